@@ -1,0 +1,23 @@
+Option Strict Off
+Option Explicit On 
+
+Public Class FixedSListBox2
+    Inherits AbstractSListBox2
+
+    ReadOnly FixedSize As System.Drawing.Size
+
+    Protected Overrides Function GetSize() As System.Drawing.Size
+        Return FixedSize
+    End Function
+
+    ''' <summary>
+    ''' Empty on purpose: items come only from AddItem and stay across shows.
+    ''' </summary>
+    Public Overrides Sub UpdateList(ByVal fB As LansaTix.WorkFrame.FormBase)
+        ' ダミークラス
+    End Sub
+
+    Public Sub AddItem(ByVal ItemText As String)
+        Me.DataBox.Items.Add(ItemText)
+    End Sub
+End Class

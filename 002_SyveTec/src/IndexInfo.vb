@@ -1,0 +1,6 @@
+''' <summary>
+''' Has no members, so only its type name can be used.
+''' </summary>
+Public Class IndexInfo
+
+End Class

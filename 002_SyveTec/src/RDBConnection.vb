@@ -1,0 +1,8 @@
+''' <summary>
+''' Has no members, so only its type name can be used.
+''' </summary>
+Public Class RDBConnection
+
+
+
+End Class

@@ -1,0 +1,24 @@
+''' <summary>
+''' Lowest level of the chain FormLocal, FormOnePiece, FormLocalOrOp, FormPlatform. Like the
+''' others it is MustInherit and adds no members.
+''' </summary>
+Public MustInherit Class FormLocal
+    Inherits FormOnePiece
+
+#Region "Construction / Destruction"
+
+    Protected Sub New( _
+        ByVal frameBase As FormBase _
+        , ByVal targetForm As System.Windows.Forms.Form _
+        , ByVal container As System.ComponentModel.IContainer _
+        , ByVal mainControl As System.Windows.Forms.Control _
+        , ByVal subControl As System.Windows.Forms.Control _
+        , ByVal mainScrollBar As System.Windows.Forms.VScrollBar _
+        , ByVal subScrollBar As System.Windows.Forms.VScrollBar _
+        )
+        MyBase.New(frameBase, targetForm, container, mainControl, subControl, mainScrollBar, subScrollBar)
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,1647 @@
+Imports System.Drawing
+
+Public MustInherit Class DriverSuper
+
+    Public myForm As System.Windows.Forms.Form = Nothing
+
+    Public MainForm As String = String.Empty
+
+    Public Px As Integer = -1   ' Current cursor px (-1 = None)
+
+    Public baseFB As FormBase
+
+    Public parentFB As FormBase
+
+    Public FormBaseId As Integer
+
+    Public HeadV As Integer
+    Public BodyV As Integer
+    Public EBodyV As Integer
+    Public TailV As Integer
+
+    Friend RepItemCount As Integer    'Actual number of RepItems in the FormBase
+
+    Public LastDe As Integer = 0    ' Last De
+
+    Public LastEDe As Integer = 0   ' Last EDe
+
+    Public MaxDe As Integer
+
+    Public MaxEDe As Integer
+
+    Friend InCursorHook As Boolean = False
+    Protected InRelCheckHookMethod As Boolean = False
+
+    Friend InRelCheck As Boolean = False
+
+    ' True: inside a Driver
+    Friend InDriver As Boolean = False
+
+    Friend InPush1 As Boolean = False
+
+    Friend ZeroFlag As Boolean = False
+
+    Friend SelectFlag As Boolean = False
+
+    ' StatusColor
+    Friend Shared StatusColor1 As Color
+    Friend Shared StatusColor2 As Color
+    Friend Shared StatusColor3 As Color
+    Friend Shared StatusColor4 As Color
+    Friend Shared StatusColor5 As Color
+    Friend Shared StatusColor6 As Color
+    Friend Shared StatusColor7 As Color
+    Friend Shared StatusColor8 As Color
+    Friend Shared StatusColor9 As Color
+
+    ' Run option
+    Protected WorkBool As Boolean
+
+    Protected Friend RunOptionLocalPiece As Boolean = False
+
+    Friend RunOptionInitValue As Boolean
+    Friend RunOptionAux As Boolean = False
+    Friend RunOptionRecalcAll As Boolean
+    Friend RunOptionExtra As Boolean = False
+    Friend ByeBody As Boolean = False
+
+    ' Process code on Deny
+    Friend Const DENY_ERROR As Integer = 1
+    Friend Const DENY_SKIP As Integer = 2
+    Friend Const DENY_JUMP As Integer = 3
+    Protected FormStatusCodes As String = String.Empty
+    Protected CursorMoveCodes As String = String.Empty
+    Protected Friend ItemDriverCodes As String = String.Empty
+
+    Public RecalcMode As Boolean = False
+    Public DerivedByInitVal As Boolean = False
+
+    Friend InRecalcInit As Boolean = False
+    Friend InInitValue As Boolean = False
+
+    Friend RepItems() As RepItem
+
+    ' Debug option with config file
+    Protected Friend DebugConfig As Boolean = False
+    Public DebugFormHook As Boolean = False     'Output the calling condition of the form's hook method
+    Public DebugItemHook As Boolean = False     'Output the calling condition of the item's hook method
+    Public DebugRelCheck As Boolean = False     'Output the calling condition of the relcheck's hook method
+    Public ShowTransferDataSize As Boolean = False     'Output the transfer data size
+    Friend FormOptionCode As Long
+    Public FormHookOption As Long
+    ''' <summary>
+    ''' New Long(50) sets the upper bound, so FormHookBits has 51 entries, 0 to 50.
+    ''' </summary>
+    Friend FormHookBits() As Long = New Long(50) {}
+    Public ItemHookOption As Long
+    ''' <summary>
+    ''' 44 entries, 0 to 43.
+    ''' </summary>
+    Friend ItemHookBits() As Long = New Long(43) {}
+    Friend ForbiddenCursorHook As Integer = -1
+    Friend FrontHookCursor As Integer
+    Protected Qx As Integer
+
+    Friend PrePostCopy As Boolean = True
+
+    ' Derived Operation
+    Public De As Integer
+    Public De2 As Integer
+    Protected PxDe As Integer
+    Protected PxEDe As Integer
+
+    Private Const DE_STACK_MAX As Integer = 10      ' Depth of De stack
+    Private DeStackPointer As Integer = 0        ' De stack pointer
+    ''' <summary>
+    ''' Bounds are 0 to DE_STACK_MAX, which gives eleven slots. SaveDe never writes past index
+    ''' DE_STACK_MAX - 1.
+    ''' </summary>
+    Private DeStack(DE_STACK_MAX) As Integer     ' De stack for SaveDe / RestoreDe
+    Private De2Stack(DE_STACK_MAX) As Integer    ' De2 stack for SaveDe / RestoreDe
+
+    Friend StatusPending As Boolean = False
+
+    ' StatusClear
+    Friend CurrentStatusMessage As String
+
+    Friend CurrentStatusColor As Color
+
+    Friend CurrentStatusBeep As Boolean
+
+    Friend StatusOutCalled As Boolean
+
+    Public ErrorC As Integer
+
+    Public DerivedOrigin As String = String.Empty
+    ''' <summary>
+    ''' True while the row being recalculated is not the last one the loop will visit.
+    ''' </summary>
+    Friend HasNextDe As Boolean
+
+
+    Friend Const TRANSFER_SEND As Boolean = False
+    Friend Const TRANSFER_RECEIVE As Boolean = True
+    ''' <summary>
+    ''' These are Boolean flags. RECALC and RELVAL are both True, and VALIDATE equals TRANSFER_SEND,
+    ''' so the values alone cannot tell them apart.
+    ''' </summary>
+    Friend Const RECALC As Boolean = True
+    Friend Const VALIDATE As Boolean = False
+    Friend Const RELVAL As Boolean = True
+
+    Friend Const INIT As Integer = 1
+    Friend Const RECALCALL As Integer = 2
+    Friend Const PM As Integer = 3
+    Friend Const CHECK As Integer = 4
+    Friend Const RECALCALLPXBASE As Integer = 5
+
+    Friend Const NORMAL As Integer = 0
+    Friend Const ERR_DATA_EXIST As Integer = 1
+    Friend Const ERR_DATA_REQUIRED As Integer = 2
+
+    Protected MustOverride Function RecalcBaseErrorDriver(ByVal code As Integer, ByVal ex As System.Exception, ByVal text As String) As Integer
+    Protected MustOverride Sub WriteDebug(ByVal message As String)
+    Protected MustOverride Sub VblHookStatus()
+    Protected MustOverride Sub SetFormMetrics(ByVal value1 As Integer, ByVal value2 As Integer, ByVal value3 As Integer, ByVal value4 As Integer, ByVal value5 As Integer, ByVal value6 As Integer, ByVal value7 As Integer, ByVal value8 As Integer)
+    Protected Friend MustOverride Sub ReportException(ByVal ex As System.Exception)
+    Protected MustOverride Function RecalcAllInitCore() As Integer
+    Protected MustOverride Function RecalcBdDeCore() As Integer
+    Protected MustOverride Function RecalcEdDeCore() As Integer
+    Protected MustOverride Function RecalcEndCore() As Integer
+    Friend MustOverride Function ReportRecalcError(ByVal source As String) As Boolean
+    Friend MustOverride Sub DefaultInputDriver(ByVal targetPx As Integer, ByVal code As Short)
+    Protected MustOverride Sub HookError(ByVal code As Integer, ByVal ex As System.Exception)
+    Friend MustOverride Sub SetHookState(ByVal value As Boolean)
+    Friend MustOverride Sub BeginHook()
+    Friend MustOverride Sub EndHook()
+    Friend MustOverride Sub ResetHook()
+    Friend MustOverride Sub MoveCursorTo(ByVal targetPx As Integer)
+    Friend MustOverride Function GetHookName() As String
+    Friend MustOverride Sub RefreshForm()
+    Friend MustOverride Function GetItemText(ByVal targetPx As Integer, ByVal targetDe As Integer) As String
+
+    Public Shared ReadOnly STATUSCLEAR_AllClear As Color = Color.Empty
+
+    '**************************************************
+    '*    Is this your central FormBase(True)?     *
+    '**************************************************
+    Public Function IsCentralFormBase() As Boolean
+        ' A driver with no form of its own is the central FormBase.
+        Return (myForm Is Nothing)
+    End Function
+
+    '**************************************************
+    '*    Vbl_Hook_Status
+    '**************************************************
+    Friend Sub HookStatus()
+        Try
+            ItemHookDebug(218)
+
+            ' An exception from VblHookStatus is reported through HookError and not rethrown.
+            VblHookStatus()
+
+        Catch ex As Exception
+            HookError(215, ex)
+
+        End Try
+        EnterForbiddenCursor(218)
+    End Sub
+
+    '**************************************************
+    '*    RepItem pointer
+    '**************************************************
+    Public Function getRI(ByVal pm_Qx As Integer) As RepItem
+
+        Dim a_RepItem As RepItem
+
+        ' Valid indexes run from 0 to RepItemCount - 1, bounded by RepItemCount rather than the
+        ' array length. Anything else throws.
+        If pm_Qx >= 0 AndAlso pm_Qx < RepItemCount Then
+            a_RepItem = Me.RepItems(pm_Qx)
+        Else
+            Throw New WorkFrameException("85385,rIsArray")
+        End If
+
+        Return a_RepItem
+
+    End Function
+
+
+    '**************************************************
+    '*    Debug information output (P_Debug)
+    '**************************************************
+    Friend Sub DebugOut(ByVal message As String)
+        ' Nothing is written unless DebugConfig is True. A failing WriteDebug is reported instead
+        ' of thrown.
+        If DebugConfig = True Then
+            Try
+                WriteDebug(message)
+            Catch ex As Exception
+                HookError(217, ex)
+            End Try
+            EnterForbiddenCursor(217)
+        End If
+    End Sub
+
+    '**************************************************
+    '*    debug
+    '**************************************************
+    Friend Sub DebugHook(ByVal code As Integer)
+
+    End Sub
+    '**************************************************
+    '*    ItemHook debug    *
+    '**************************************************
+    Friend Sub ItemHookDebug(ByVal code As Integer)
+
+        ' Logs only when DebugItemHook is on, ComLib.艫 accepts the code, and ItemHookOption shares
+        ' a bit with ItemHookBits(code - 1). ItemHookBits has 44 entries, so that lookup is in
+        ' range for codes 1 to 44. AndAlso skips it when an earlier test fails.
+        If DebugItemHook = True AndAlso ComLib.艫(code) = True AndAlso (ItemHookOption And ItemHookBits(code - 1)) > 0 Then
+            Select Case code
+                ' These codes are logged without an item name.
+                Case 1, 11, 12, 13, 14, 33, 34, 35
+                    DebugOut("ItemHook: " & MainForm & "_********_" & ComLib.舮(code))
+
+                Case Else
+                    ' The item name is added only when Qx points inside the RepItems in use.
+                    If (Qx >= 0 AndAlso Qx < RepItemCount) Then
+                        DebugOut("ItemHook: " & MainForm & "_" & ComLib.蕘(getRI(Qx).RepItemName) & "_" & ComLib.舮(code))
+                    Else
+                        DebugOut("ItemHook: " & ComLib.舮(code))
+                    End If
+            End Select
+        End If
+    End Sub
+
+    '**************************************************
+    '*    RelCheckHook debug    *
+    '**************************************************
+    Protected Sub RelCheckHookDebug(ByVal code As Integer)
+
+        ' FormHookBits(code - 101) is in range for codes 101 to 151. Codes 111 and 137 are logged
+        ' as RelCheck under DebugRelCheck, and every other code as FormHook under DebugFormHook.
+        If ComLib.艨(code) = True AndAlso (FormOptionCode And FormHookBits(code - 101)) > 0 Then
+            If (code = 111 OrElse code = 137) Then
+                If DebugRelCheck = True Then
+                    DebugOut("RelCheck: " & MainForm & "_" & ComLib.舮(code))
+                End If
+            Else
+                ' FormHook
+                If DebugFormHook = True Then
+                    DebugOut("FormHook: " & MainForm & "_" & ComLib.舮(code))
+                End If
+            End If
+        End If
+    End Sub
+
+    '**************************************************
+    '*    FormHook debug    *
+    '**************************************************
+    Friend Sub FormHookDebug(ByVal hookName As String)
+
+        If DebugFormHook = True Then
+            If (FormOptionCode And FormHookBits(8)) > 0 OrElse (FormOptionCode And FormHookBits(8)) > 0 Then
+                ' Always logged under code 109, whatever hookName is.
+                DebugOut("FormHook: " & MainForm & "_" & hookName & "_" & ComLib.舮(109))
+            End If
+        End If
+    End Sub
+
+    '**************************************************
+    '*    FormBase verification of validity    *
+    '**************************************************
+    Friend Sub VerifyFormBase(ByVal apiName As String)
+
+        ' baseFB must be set. The id held by this driver has to equal the one that baseFB reports
+        ' as current.
+        If baseFB.CurrentFormBaseId <> FormBaseId Then
+            Throw New WorkFrameException("｢現 FormBase でないので使用できません (" & apiName & ")｣")
+        End If
+    End Sub
+
+    '**************************************************
+    '*    Forbidden cursor check    *
+    '**************************************************
+    Friend Sub CheckForbiddenCursor(ByVal code As Integer)
+
+        ' -1 means no check is armed. A value that differs from FrontHookCursor changed during the
+        ' hook. It is cleared to -1 before throwing, so the next check starts disarmed.
+        If ForbiddenCursorHook <> -1 Then
+            If ForbiddenCursorHook <> FrontHookCursor Then
+                ForbiddenCursorHook = -1
+                Throw New WorkFrameException("｢フックメソッド " & ComLib.舮(code) & " の中で禁止されているカーソル移動が見つかりました｣")
+            End If
+        End If
+    End Sub
+
+    '**************************************************
+    '*    Non-Forbidden cursor moving check(互換性 #13828)  *
+    '**************************************************
+    Friend Sub ResetForbiddenCursor(ByVal code As Integer)
+
+        ForbiddenCursorHook = -1
+    End Sub
+
+    '**************************************************
+    '*    Enter Forbidden cursor check    *
+    '**************************************************
+    Friend Sub EnterForbiddenCursor(ByVal code As Integer)
+
+    End Sub
+
+    '**************************************************
+    '*    Share Sub of De Setting
+    '**************************************************
+    Friend Sub SetDe(ByVal newDe As Integer)
+        ' SetDe always makes De2 equal to De.
+        De = newDe
+        De2 = newDe
+        ' The row index is scaled by the per-row item counts. BodyV = 6 and De = 3 give PxDe = 18,
+        ' and EBodyV = 4 gives PxEDe = 12.
+        PxDe = BodyV * De
+        PxEDe = EBodyV * De
+    End Sub
+
+    '**************************************************
+    '*    Key DeSave and set
+    '**************************************************
+    Friend Sub SaveAndSetDe(ByVal newDe As Integer)
+        SaveDe()
+        SetDe(newDe)
+    End Sub
+
+    '**************************************************
+    '*    Key De Save
+    '**************************************************
+    Friend Sub SaveDe()
+        ' At most DE_STACK_MAX saves can be open at once. The eleventh throws before anything is
+        ' written.
+        If DeStackPointer >= DE_STACK_MAX Then
+            Throw New WorkFrameException("｢スタックオーバフロー (SaveDes)｣")
+        End If
+        DeStack(DeStackPointer) = De
+        De2Stack(DeStackPointer) = De2
+        DeStackPointer += 1
+    End Sub
+
+    '**************************************************
+    '*    De Pointer Restore
+    '**************************************************
+    Friend Sub RestoreDe()
+        ' A RestoreDe without a matching SaveDe throws.
+        DeStackPointer -= 1
+        If DeStackPointer < 0 Then
+            Throw New WorkFrameException("71690,RestoreDes")
+        End If
+        De = DeStack(DeStackPointer)
+        De2 = De2Stack(DeStackPointer)
+        ' PxDe and PxEDe are recomputed from the restored De, not De2. De2 is restored separately
+        ' and may differ from De.
+        PxDe = BodyV * De
+        PxEDe = EBodyV * De
+    End Sub
+
+
+    '**************************************************
+    '*    Does color symbolize StatusClear ?
+    '**************************************************
+    Friend Function IsStatusClearColor(ByVal foreColor As Color) As Boolean
+
+        ' Equals compares the whole state of the Color, so a color built as FromArgb(0, 0, 0, 0)
+        ' is not taken for Color.Empty.
+        Return (foreColor.Equals(STATUSCLEAR_AllClear))    ' 'Equals' method must be used.
+    End Function
+
+    '**************************************************
+    '*    StatusClear
+    '**************************************************
+    Public Sub StatusClear(ByVal pm_ForeColor As System.Drawing.Color)
+
+        ' Throws unless the id of this FormBase equals baseFB.CurrentFormBaseId.
+        VerifyFormBase("StatusClear")
+
+        ' VblHookStatusColor sees every color passed in, including ones that then clear nothing.
+        VblHookStatusColor(pm_ForeColor)
+
+        ' The message is cleared only for the all-clear color or the color currently held. Any
+        ' other color leaves the buffered status untouched. CurrentStatusBeep is kept as it was.
+        If IsStatusClearColor(pm_ForeColor) OrElse pm_ForeColor.Equals(CurrentStatusColor) Then
+            ' A single space stands for an empty line, matching what StatusOut stores for a null
+            ' or empty message.
+            CurrentStatusMessage = " "
+            CurrentStatusColor = pm_ForeColor
+            StatusPending = True
+        End If
+    End Sub
+
+    '**************************************************
+    '*    StatusOut
+    '**************************************************
+    Public Sub StatusOut(ByVal ps_Message As String, ByVal pm_ForeColor As System.Drawing.Color)
+        StatusOut(ps_Message, pm_ForeColor, False)
+    End Sub
+
+    Public Sub StatusOut(ByVal ps_Message As String, ByVal pm_ForeColor As System.Drawing.Color _
+                       , ByVal pm_WithBeep As Boolean)
+
+        VerifyFormBase("StatusOut")
+        StatusOutCalled = True
+
+        ' A non-central FormBase passes the message on at once through StatusOutCore. Only the
+        ' central one buffers it in the Current fields and sets StatusPending. StatusOutCalled is
+        ' set in both cases.
+        If IsCentralFormBase() = False Then
+            StatusOutCore(ps_Message, pm_ForeColor, pm_WithBeep)
+        Else
+            ' Null and empty messages are both stored as a single space.
+            If ps_Message Is Nothing OrElse ps_Message.Length = 0 Then
+                CurrentStatusMessage = " "
+            Else
+                CurrentStatusMessage = ps_Message
+            End If
+            CurrentStatusColor = pm_ForeColor
+            CurrentStatusBeep = pm_WithBeep
+            StatusPending = True
+        End If
+    End Sub
+
+    '**************************************************
+    '*    FormInitDriver
+    '**************************************************
+    Protected Overridable Sub FormInitDriver(ByVal mode As Integer)
+    End Sub
+
+    '**************************************************
+    '*    DisplayDriver
+    '**************************************************
+    Protected Overridable Function DisplayDriver() As System.IO.MemoryStream
+        ' The base returns Nothing, meaning no stream.
+        Return Nothing
+    End Function
+    '**************************************************
+    '*    ImportDriver
+    '**************************************************
+    Protected Overridable Sub ImportDriver(ByVal stream As System.IO.MemoryStream)
+
+    End Sub
+    '**************************************************
+    '*    RecalcAllDriver-Init
+    '**************************************************
+    Protected Overridable Function RecalcAllDriverInit() As Integer
+        Return RecalcAllInitCore()
+    End Function
+    '**************************************************
+    '*    RecalcBdDeDriver
+    '**************************************************
+    Protected Overridable Function RecalcBdDeDriver() As Integer
+        Return RecalcBdDeCore()
+    End Function
+
+    '**************************************************
+    '*    RecalcEdDeDriver
+    '**************************************************
+    Protected Overridable Function RecalcEdDeDriver() As Integer
+        Return RecalcEdDeCore()
+    End Function
+    '**************************************************
+    '*    RecalcEndDriver
+    '**************************************************
+    Protected Overridable Function RecalcEndDriver() As Integer
+        Return RecalcEndCore()
+    End Function
+    '**************************************************
+    '*    RecalcBaseDriver-Init
+    '**************************************************
+    Protected Overridable Sub RecalcBaseDriverInit()
+    End Sub
+
+    '**************************************************
+    '*    RecalcEndDriver-Init
+    '**************************************************
+    Protected Overridable Sub RecalcEndDriverInit()
+    End Sub
+
+    '**************************************************
+    '*    RecalcBdDeDriver-Init
+    '**************************************************
+    Protected Overridable Sub RecalcBdDeDriverInit()
+    End Sub
+
+    '**************************************************
+    '*    RecalcEdDeDriver-Init
+    '**************************************************
+    Protected Overridable Sub RecalcEdDeDriverInit()
+    End Sub
+
+    '**************************************************
+    '*    InputDriver
+    '**************************************************
+    Protected Overridable Function InputDriver(ByVal reinput As Boolean) As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    InitValueAllDriver
+    '**************************************************
+    Protected Overridable Function InitValueAllDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    AccumulateDriver
+    '**************************************************
+    Protected Overridable Function AccumulateDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    SetStatusColorDriver (非推奨)
+    '**************************************************
+    Protected Overridable Function SetStatusColorDriver() As Integer
+        Return 5
+    End Function
+
+    '**************************************************
+    '*    Tablet Select Driver
+    '**************************************************
+    Protected Overridable Function TabletSelectDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    TabletNextDriver
+    '**************************************************
+    Protected Overridable Function TabletNextDriver() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    TabletPrevDriver
+    '**************************************************
+    Protected Overridable Function TabletPrevDriver() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    RightButtonDriver
+    '**************************************************
+    Protected Overridable Function RightButtonDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    OkButtonDriver
+    '**************************************************
+    Protected Overridable Function OkButtonDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    ReturnDriver
+    '**************************************************
+    Protected Overridable Function ReturnDriver() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    PrepareStatusDriver
+    '**************************************************
+    Protected Overridable Function PrepareStatusDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    MoreJustSliderDriver
+    '**************************************************
+    Protected Overridable Function MoreJustSliderDriver() As Integer
+        Return 15
+    End Function
+
+    '**************************************************
+    '*    PrintDriver
+    '**************************************************
+    Protected Overridable Function PrintDriver() As Boolean
+        Return True
+    End Function
+    '**************************************************
+    '*    Control of the first relcheck in the RDBase in the explorer option (検索専用）
+    '**************************************************
+    Protected Overridable Function ExplorerRdBaseFirstRelCheck() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    Control of the second relcheck in the RDBase in the explorer option (検索専用）
+    '**************************************************
+    Protected Overridable Function ExplorerRdBaseSecondRelCheck() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    Control of the first relcheck in the EDBase in the explorer option (検索専用)
+    '**************************************************
+    Protected Overridable Function ExplorerEdBaseFirstRelCheck() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    Control of the first relcheck in the BdYes in the explorer option (検索専用)
+    '**************************************************
+    Protected Overridable Function ExplorerBdYesRelCheck() As Integer
+        Return 2
+    End Function
+
+    '**************************************************
+    '*    Control of the first relcheck in the BdNo in the explorer option (検索専用)
+    '**************************************************
+    Protected Overridable Function ExplorerBdNoRelCheck() As Integer
+        Return 2
+    End Function
+    '**************************************************
+    '*    CheckDriver with Allecho at 1stPiece of the driver end.
+    '**************************************************
+    Protected Overridable Function CheckDriverAllEcho() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    MenuDriver (BdAux)
+    '**************************************************
+    Protected Overridable Function MenuDriver() As Integer
+        Return 0
+    End Function
+    '**************************************************
+    '*    Process of disable ReturnKey
+    '**************************************************
+    Protected Overridable Function DisableReturnKeyDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    InputDriver (item)
+    '**************************************************
+    Protected Overridable Sub ItemInputDriver(ByVal targetPx As Integer, ByVal code As Short)
+
+    End Sub
+
+    '**************************************************
+    '*  MoveCursorDriver
+    '**************************************************
+    Protected Overridable Function MoveCursorDriver() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*  CursorMoveNextDriver
+    '**************************************************
+    Protected Overridable Function CursorMoveNextDriver() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*  UpDownArrowDriver
+    '**************************************************
+    Protected Overridable Function UpDownArrowDriver() As Integer
+        Return 0
+    End Function
+
+    '**************************************************
+    '*    PermitCursorMoveDriver
+    '**************************************************
+    Protected Overridable Function PermitCursorMoveDriver(ByVal targetPx As Integer) As Boolean
+        ' By default no cursor move is permitted.
+        Return False
+    End Function
+    '**************************************************
+    '*    MoveCursorSubDriver
+    '**************************************************
+    Protected Overridable Function MoveCursorSubDriver(ByVal mode As Integer) As Integer
+        Return 0
+    End Function
+    '**************************************************
+    '*    PostInputDriver
+    '**************************************************
+    Protected Overridable Function PostInputDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    DisplaySubDriver
+    '**************************************************
+    Protected Overridable Function DisplaySubDriver() As Boolean
+        Return True
+    End Function
+
+    '**************************************************
+    '*    ServerProcessingDriver
+    '**************************************************
+    Protected Overridable Function ServerProcessingDriver() As String
+        Return Nothing
+    End Function
+
+    '**************************************************
+    '*    ServerProcessingEndDriver
+    '**************************************************
+    Protected Overridable Sub ServerProcessingEndDriver()
+
+    End Sub
+
+    '**************************************************
+    '*    PFDriver
+    '**************************************************
+    Protected Overridable Function PFDriver(ByVal keyNo As Integer) As String
+        Return Nothing
+    End Function
+    '**************************************************
+    '*    PF1Driver
+    '**************************************************
+    Protected Overridable Sub PF1Driver()
+        ' HookStatus runs only for a non-central FormBase.
+        If IsCentralFormBase() = False Then
+            HookStatus()
+        End If
+    End Sub
+
+    '**************************************************
+    '*    PF2Driver
+    '**************************************************
+    Protected Overridable Sub PF2Driver()
+        If IsCentralFormBase() = False Then
+            HookStatus()
+        End If
+    End Sub
+
+    '**************************************************
+    '*    PF3Driver
+    '**************************************************
+    Protected Overridable Sub PF3Driver()
+        If IsCentralFormBase() = False Then
+            HookStatus()
+        End If
+        ' PF3 always writes this status with a beep in StatusColor8. On the central FormBase it is
+        ' only buffered.
+        StatusOut("この項目にヘルプはありません。", StatusColor8, True)
+    End Sub
+
+    '****************************************************************
+    '*     Loop procedure of the recalcbasedriver overall             *
+    '****************************************************************
+    Protected Function RecalcBaseLoop() As Integer
+
+        Dim i_RcB0 As Integer = 0
+        Dim bl_PrePostCopy As Boolean = PrePostCopy
+
+        ' PrePostCopy is forced True for the rows, and the caller's value is put back after the
+        ' loop.
+        PrePostCopy = True
+
+        ' ErrorC is cleared first so that only a count left nonzero during this pass leads to
+        ' ReportRecalcError below.
+        ErrorC = 0
+        HasNextDe = True
+
+        ' The caller's De and De2 are pushed here and popped by RestoreDe after the loop, so each
+        ' running loop holds one of the ten stack slots.
+        SaveAndSetDe(0)
+
+        ' Visits rows from 0 up to the smaller of LastDe and MaxDe + 1. With LastDe = 5 and MaxDe
+        ' = 3, rows 0 to 3 run and HasNextDe turns False on row 3. With LastDe = 0 no row runs.
+        While De < LastDe AndAlso De <= MaxDe
+            If (De + 1 = LastDe) OrElse (De = MaxDe) Then HasNextDe = False
+            Dim recalcBaseItem As Integer = RecalcBdDeCall()
+
+            ' A later nonzero row result replaces an earlier one and a zero leaves it in place.
+            ' Rows returning 0, 2, 0, 1 give 1.
+            If recalcBaseItem Then i_RcB0 = recalcBaseItem
+            SetDe(De + 1)
+        End While
+
+        HasNextDe = False
+
+        RestoreDe()
+        PrePostCopy = bl_PrePostCopy
+
+        If ErrorC Then
+            ' WorkBool receives the answer of ReportRecalcError. The loop's own result is returned
+            ' unchanged.
+            WorkBool = ReportRecalcError("Recalc")
+        End If
+
+        Return (i_RcB0)
+    End Function
+
+    '****************************************************************
+    '*     Loop procedure of the recalcedriver overall         *
+    '****************************************************************
+    Protected Function RecalcEBaseLoop() As Integer
+
+        Dim i_ReE0 As Integer = 0
+        Dim bl_PrePostCopy As Boolean = PrePostCopy
+
+        PrePostCopy = True
+
+        ErrorC = 0
+        HasNextDe = True
+
+        SaveAndSetDe(0)
+
+        While De < LastEDe AndAlso De <= MaxEDe
+            If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then HasNextDe = False
+            Dim RecalcEBaseItem As Integer = RecalcEdDeCall()
+
+            ' A later nonzero row result replaces an earlier one, so rows returning 3, 0, 2 give
+            ' 2.
+            If RecalcEBaseItem Then i_ReE0 = RecalcEBaseItem
+            SetDe(De + 1)
+        End While
+
+        HasNextDe = False
+
+        RestoreDe()
+        PrePostCopy = bl_PrePostCopy
+
+        If ErrorC Then
+            WorkBool = ReportRecalcError("Recalc")
+        End If
+
+        Return (i_ReE0)
+    End Function
+
+    '**************************************************
+    '*    TextUp
+    '**************************************************
+    Friend Overridable Sub TextUp()
+
+    End Sub
+    '**************************************************
+    '*    TextDown
+    '**************************************************
+    Friend Overridable Sub TextDown()
+
+    End Sub
+    '**************************************************
+    '*    TextPut
+    '**************************************************
+    Friend Overridable Sub TextPut()
+
+    End Sub
+    '**************************************************
+    '*    Vbl_Hook_StatusColor
+    '**************************************************
+    Friend Overridable Sub VblHookStatusColor(ByVal foreColor As System.Drawing.Color)
+
+    End Sub
+
+    '**************************************************
+    '*    GetTextEx
+    '**************************************************
+    Friend Overridable Function GetTextEx(ByVal kind As Char, ByVal value As Object, ByVal index As Integer) As Object
+
+        Return Nothing
+    End Function
+    '**************************************************
+    '*    StatusOut
+    '**************************************************
+    Friend Overridable Sub StatusOutCore(ByVal message As String, ByVal foreColor As System.Drawing.Color, ByVal withBeep As Boolean)
+
+    End Sub
+
+    '**************************************************
+    '*    Balloon message box
+    '**************************************************
+    Friend Overridable Function BalloonMsgBox(ByVal owner As System.Windows.Forms.IWin32Window, ByVal prompt As String, ByVal style As MsgBoxStyle, ByVal title As String, ByVal extra As Object) As MsgBoxResult
+        ' The base returns Yes without showing anything.
+        Return MsgBoxResult.Yes
+    End Function
+
+    '*******************************************************
+    '*     Driver status reference (CheckDriver)             *
+    '*******************************************************
+    Friend Function CheckDriverStatus(ByVal kind As Char) As Integer
+
+        Dim i_Result As Integer
+
+        ' With ByeBody set, every kind returns 1, even a kind that would otherwise throw, and no
+        ' hook runs.
+        If ByeBody = True Then
+            i_Result = 1
+        Else
+            Select Case kind
+                Case "K"c
+                    Try
+                        ItemHookDebug(9)
+                        ' InCursorHook is True only while the cursor hook runs and is cleared on
+                        ' both paths. An exception is reported and counts as result 1.
+                        InCursorHook = True
+                        i_Result = MoveCursorDriver()
+                        InCursorHook = False
+                    Catch ex As Exception
+                        HookError(9, ex)
+                        i_Result = 1
+                        InCursorHook = False
+                    End Try
+                    EnterForbiddenCursor(9)
+
+                Case "C"c
+                    Try
+                        ItemHookDebug(18)
+                        InCursorHook = True
+                        i_Result = CursorMoveNextDriver()
+                        InCursorHook = False
+                    Catch ex As Exception
+                        HookError(18, ex)
+                        i_Result = 1
+                        InCursorHook = False
+                    End Try
+                    EnterForbiddenCursor(18)
+
+                Case "R"c
+                    Try
+                        ' The up/down hook runs without InCursorHook. An exception here also gives
+                        ' 1.
+                        ItemHookDebug(23)
+                        i_Result = UpDownArrowDriver()
+                    Catch ex As Exception
+                        HookError(23, ex)
+                        i_Result = 1
+                    End Try
+                    EnterForbiddenCursor(23)
+
+                Case "-"c
+                    ' "-" returns 0 without calling a hook. "=" and unknown kinds throw, each with
+                    ' its own code.
+                    i_Result = 0
+                Case "="c
+                    Throw New WorkFrameException("71915,CheckDriver")
+                Case Else
+                    Throw New WorkFrameException("71910,CheckDriver")
+            End Select
+        End If
+
+        Return i_Result
+    End Function
+
+    '**************************************************
+    '*       Driver state of FormBase (Before InputDriver)
+    '**************************************************
+    Friend Sub GetFormStatusDriver(ByVal skipPostInput As Boolean)
+
+        ' The character at position 13 of each code string selects which hooks run below.
+        Dim byc_ChkDrv0 As Char = DOPL.祕(FormStatusCodes, 13)
+        Dim byc_ChkDrv1 As Char = DOPL.祕(CursorMoveCodes, 13)
+
+        If ByeBody = True Then
+            WorkBool = False
+            GoTo Section_End
+        End If
+
+        ' PrintDriver runs only for "L" on a non-central FormBase or "C" on the central one.
+        ' Otherwise WorkBool is True and the first section is skipped.
+        If IsCentralFormBase() = False AndAlso byc_ChkDrv0 = "L"c Then
+        ElseIf IsCentralFormBase() = True AndAlso byc_ChkDrv0 = "C"c Then
+        Else
+            WorkBool = True
+            GoTo Section_End
+        End If
+
+        ' FrontHookCursor records ForbiddenCursorHook before the hook so that CheckForbiddenCursor
+        ' can tell whether the hook changed it.
+        FrontHookCursor = ForbiddenCursorHook
+        Try
+            RelCheckHookDebug(114)
+            ZeroFlag = True
+            WorkBool = PrintDriver()
+            ZeroFlag = False
+        Catch ex As Exception
+            HookError(114, ex)
+            WorkBool = False
+        End Try
+        ' This runs outside the Try, so a forbidden cursor move reaches the caller instead of
+        ' HookError.
+        CheckForbiddenCursor(114)
+
+Section_End:
+
+        ' ByeBody is read again so that a value it holds at this point also stops the second
+        ' section.
+        If ByeBody = True Then
+            WorkBool = False
+            GoTo Section_End1
+        End If
+
+        ' The second section runs for "L" on a non-central FormBase, for "M" on any FormBase, or
+        ' for "C" on the central one. Otherwise WorkBool keeps its value from the first section.
+        If IsCentralFormBase() = False AndAlso byc_ChkDrv1 = "L"c Then
+        ElseIf byc_ChkDrv1 = "M"c Then
+        ElseIf IsCentralFormBase() = True AndAlso byc_ChkDrv1 = "C"c Then
+        Else
+            GoTo Section_End1
+        End If
+
+        FrontHookCursor = ForbiddenCursorHook
+        Try
+            ItemHookDebug(14)
+            ' With skipPostInput set, only DisplaySubDriver runs.
+            If skipPostInput = False Then
+                ZeroFlag = True
+                WorkBool = PostInputDriver()
+                ZeroFlag = False
+            End If
+            ZeroFlag = True
+            WorkBool = DisplaySubDriver()
+            ZeroFlag = False
+        Catch ex As Exception
+            HookError(14, ex)
+            WorkBool = False
+        End Try
+        CheckForbiddenCursor(14)
+Section_End1:
+    End Sub
+
+    '**************************************************
+    '*        Driver(Various code)
+    '**************************************************
+    Friend Sub InputDriverCall(ByVal item As ItemBase, ByVal code As Short)
+
+        ' The driver code is read at Qx, the current item index, while the hook receives the
+        ' item's own CpPx.
+        Dim byc_Drv1 As Char = DOPL.祕(ItemDriverCodes, Qx)
+
+        If ByeBody = True Then
+        ElseIf byc_Drv1 = "i"c Then
+            FrontHookCursor = ForbiddenCursorHook
+            Try
+                ItemHookDebug(40)
+                ItemInputDriver(item.CpPx, code)
+            Catch ex As Exception
+                HookError(40, ex)
+            End Try
+            CheckForbiddenCursor(40)
+
+        ElseIf byc_Drv1 = "I"c Then
+            If RunOptionLocalPiece = False Then
+                FrontHookCursor = ForbiddenCursorHook
+                Try
+                    ItemHookDebug(2)
+                    ItemInputDriver(item.CpPx, code)
+                Catch ex As Exception
+                    HookError(2, ex)
+                End Try
+                CheckForbiddenCursor(2)
+            End If
+        ElseIf byc_Drv1 = "="c Then
+        Else
+            DefaultInputDriver(item.CpPx, code)
+        End If
+    End Sub
+
+    '**************************************************
+    '*    Driver(Touch screen)
+    '**************************************************
+    Friend Sub TouchScreenDriverCall(ByVal item As ItemBase, ByVal code As Short)
+
+        Dim byc_Drv1 As Char = DOPL.祕(ItemDriverCodes, Qx)
+
+        ' ByeBody and "=" suppress the call. Every other code goes to item.哘.
+        If ByeBody = True Then
+        ElseIf byc_Drv1 = "="c Then
+        Else
+            item.哘(Nothing, code)
+        End If
+    End Sub
+
+    '**************************************************
+    '*    Refresh processing of RelCheckSubDriver
+    '**************************************************
+    Friend Sub RelCheckSubDriverCall(ByVal mode As Integer)
+        Try
+
+            ItemHookDebug(202)
+
+            Dim i_CurrentPx As Integer = Px
+            ' Only modes 1 and 3 call the hook, and only mode 3 marks InDriver. Any other mode
+            ' runs only the cursor check. The hook result is not used.
+            If mode = 3 Then
+                InDriver = True
+                MoveCursorSubDriver(3)
+                InDriver = False
+            ElseIf mode = 1 Then
+                MoveCursorSubDriver(1)
+            End If
+            ' The hook must not move the cursor. This throw is inside the Try, so it is reported
+            ' through HookError and not passed on.
+            If Px <> i_CurrentPx Then
+                Throw New WorkFrameException("6180,DerivedRelCheckDriver")
+            End If
+        Catch ex As Exception
+            HookError(202, ex)
+
+        End Try
+        EnterForbiddenCursor(202)
+    End Sub
+
+    '**************************************************
+    '*    Driver of ReCalcAll (Total number of process)
+    '**************************************************
+    Friend Function RecalcAllCall(ByVal headSkipped As Boolean) As Integer
+
+        ' This check comes before the ByeBody test, so skipping the head without
+        ' RunOptionRecalcAll throws even when ByeBody is True.
+        If headSkipped = True AndAlso RunOptionRecalcAll = False Then
+            Throw New WorkFrameException("81505,RecalcAllDriver")
+        End If
+
+        Dim i_RcA1 As Integer = 0
+        If ByeBody = True Then
+            Return (i_RcA1)
+        End If
+
+        DerivedOrigin = String.Empty
+
+        ' RecalcMode is forced True only while a head or tail hook runs. The saved value is put
+        ' back after the hook and again in the Catch.
+        Dim recalcMode0 As Boolean = RecalcMode
+        Try
+            ItemHookDebug(213)
+
+            DerivedOrigin = String.Empty
+
+            ' The head stage runs only when it is not skipped and HeadV is positive. Each later
+            ' stage likewise needs its own count above zero.
+            If headSkipped = False AndAlso HeadV > 0 Then
+                RecalcMode = True
+                InDriver = True
+                Dim rec_A_RcA1 As Integer = RecalcAllDriverInit()
+                InDriver = False
+                RecalcMode = recalcMode0
+                If rec_A_RcA1 Then i_RcA1 = rec_A_RcA1
+            End If
+
+            If BodyV > 0 Then
+                Dim rec_A_RcA1 As Integer = RecalcBaseLoop()
+                ' Across stages the first nonzero result wins. The head result is kept if nonzero,
+                ' and later stages only fill in while the result is still NORMAL. Head 0, body 2,
+                ' tail 1 gives 2. Inside one body loop it is the other way round: the last nonzero
+                ' row wins.
+                If rec_A_RcA1 <> 0 AndAlso i_RcA1 = NORMAL Then
+                    i_RcA1 = rec_A_RcA1
+                End If
+            End If
+
+            If EBodyV > 0 Then
+                Dim recE_A_RcA1 As Integer = RecalcEBaseLoop()
+                If recE_A_RcA1 <> 0 AndAlso i_RcA1 = NORMAL Then
+                    i_RcA1 = recE_A_RcA1
+                End If
+            End If
+
+            If TailV > 0 Then
+                RecalcMode = True
+                InDriver = True
+                Dim rec_A_RcA1 As Integer = RecalcEndDriver()
+                InDriver = False
+                RecalcMode = recalcMode0
+                If rec_A_RcA1 <> 0 AndAlso i_RcA1 = NORMAL Then
+                    i_RcA1 = rec_A_RcA1
+                End If
+            End If
+
+        Catch ex As Exception
+            RecalcMode = recalcMode0
+            HookError(213, ex)
+            ' Any exception in a stage discards the results gathered so far; NORMAL is returned
+            ' after HookError reports it.
+            i_RcA1 = NORMAL
+
+        End Try
+        ResetForbiddenCursor(213)
+        Return (i_RcA1)
+    End Function
+    '**************************************************
+    '*    Driver of ReCalcBase-Init （非推奨）
+    '**************************************************
+    Friend Function RecalcBaseInitCall() As Integer
+        ' With ByeBody set, NORMAL is returned and no hook runs.
+        If ByeBody = True Then
+            Return (NORMAL)
+        End If
+
+        Dim r_A_RcA2 As Integer
+        Dim recalcMode0 As Boolean = RecalcMode
+        Try
+            ItemHookDebug(203)
+            RecalcMode = True
+            InDriver = True
+            ' Runs the same head init hook as RecalcAllCall, so by default it reaches
+            ' RecalcAllInitCore.
+            r_A_RcA2 = RecalcAllDriverInit()
+            InDriver = False
+            RecalcMode = recalcMode0
+        Catch ex As Exception
+            RecalcMode = recalcMode0
+            HookError(203, ex)
+            r_A_RcA2 = NORMAL
+        End Try
+        ResetForbiddenCursor(203)
+        Return (r_A_RcA2)
+    End Function
+    '**************************************************
+    '*    Driver of ReCalcBase  (Initialize start item)
+    '**************************************************
+    Friend Sub RecalcBaseInitValue(ByVal startPx As Integer)
+        If ByeBody = True Then
+            Return
+        End If
+
+        ' Init values run only with RunOptionInitValue on and RunOptionLocalPiece off.
+        ' DerivedByInitVal is True only while the init hook runs and is also cleared in the Catch.
+        If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
+            InInitValue = True
+            Try
+                Dim px_keep As Integer = startPx
+                DerivedByInitVal = True
+                InDriver = True
+                ItemHookDebug(203)
+                RecalcBaseDriverInit()
+                InDriver = False
+                DerivedByInitVal = False
+                If startPx <> px_keep Then
+                    Throw New WorkFrameException("6200,DerivedPx")     'Derived Px Error
+                End If
+            Catch ex As Exception
+                DerivedByInitVal = False
+                HookError(203, ex)
+            End Try
+            ResetForbiddenCursor(203)
+            InInitValue = False
+        End If
+    End Sub
+    '**************************************************
+    '*    ReCalcBase
+    '**************************************************
+    Friend Function RecalcBaseCall() As Integer
+        If ByeBody = True Then
+            Return (NORMAL)
+        End If
+
+        Dim baseReCalc As Integer
+        Try
+            ItemHookDebug(204)
+            baseReCalc = RecalcBaseLoop()
+        Catch ex As Exception
+            HookError(204, ex)
+            baseReCalc = NORMAL
+        End Try
+        ResetForbiddenCursor(204)
+        Return (baseReCalc)
+    End Function
+    '**************************************************
+    '*     Driver(Initial case) of ReCalc
+    '**************************************************
+    Friend Function RecalcBaseInitialCall() As Integer
+        Dim baseReCalc As Integer
+        Try
+            ItemHookDebug(204)
+
+            ' Unlike RecalcBaseCall, this does not check ByeBody. It raises InRecalcInit for the
+            ' whole loop and clears it on both paths.
+            InRecalcInit = True
+            baseReCalc = RecalcBaseLoop()
+            InRecalcInit = False
+
+        Catch ex As Exception
+            InRecalcInit = False
+            HookError(204, ex)
+            baseReCalc = NORMAL
+        End Try
+        EnterForbiddenCursor(204)
+        Return (baseReCalc)
+    End Function
+    '**************************************************
+    '*    RecalcBdDeDriver
+    '**************************************************
+    Friend Function RecalcBdDeCall() As Integer
+
+        Dim i_De As Integer = De
+        Dim i_Qx As Integer = Qx
+        Dim r_A_RcA7 As Integer
+
+        If ByeBody = True Then
+            r_A_RcA7 = NORMAL
+        Else
+            Dim recalcMode0 As Boolean = RecalcMode
+            Try
+                ItemHookDebug(205)
+                RecalcMode = True
+                InDriver = True
+                r_A_RcA7 = RecalcBdDeDriver()
+                InDriver = False
+                RecalcMode = recalcMode0
+
+            Catch ex As Exception
+                RecalcMode = recalcMode0
+                HookError(205, ex)
+                r_A_RcA7 = NORMAL
+            End Try
+            ResetForbiddenCursor(205)
+        End If
+
+        ' The hook must leave De and Qx as it found them. This check sits outside the Try, so
+        ' HookError does not absorb the exception. It reaches the caller, RecalcBaseLoop, and from
+        ' there the Try in RecalcBaseCall, RecalcBaseInitialCall or RecalcAllCall.
+        If De <> i_De Then
+            Throw New WorkFrameException("43710,RecalcBdDeDriver")
+        End If
+
+        If Qx <> i_Qx Then
+            Throw New WorkFrameException("43711,RecalcBdDeDriver")
+        End If
+
+        Return (r_A_RcA7)
+    End Function
+
+    '**************************************************
+    '*    Driver of RecalcBdDe   (Initialize start item)
+    '**************************************************
+    Friend Sub RecalcBdDeInitValue(ByVal startPx As Integer)
+        If ByeBody = True Then
+            Return
+        End If
+
+        ' Same conditions as RecalcBaseInitValue, for the body row init hook.
+        If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
+            InInitValue = True
+            Try
+                Dim px_keep As Integer = startPx
+                DerivedByInitVal = True
+                InDriver = True
+                ItemHookDebug(205)
+                RecalcBdDeDriverInit()
+                InDriver = False
+                DerivedByInitVal = False
+                If startPx <> px_keep Then
+                    Throw New WorkFrameException("6240,DerivedPx")     'Derived Px Error
+                End If
+            Catch ex As Exception
+                DerivedByInitVal = False
+                HookError(205, ex)
+            End Try
+            ResetForbiddenCursor(205)
+            InInitValue = False
+        End If
+    End Sub
+
+    '**************************************************
+    '*     Driver(Initial case) of RecalcBlDe (Initial start item)
+    '**************************************************
+    Friend Sub RecalcBlDeInitValue(ByVal startPx As Integer)
+        If ByeBody = True Then
+            Return
+        End If
+
+        ' Calls the same RecalcBdDeDriverInit as RecalcBdDeInitValue; only the exception code
+        ' differs.
+        If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
+            InInitValue = True
+            Try
+                Dim px_keep As Integer = startPx
+                DerivedByInitVal = True
+                InDriver = True
+                ItemHookDebug(205)
+                RecalcBdDeDriverInit()
+                InDriver = False
+                DerivedByInitVal = False
+                If startPx <> px_keep Then
+                    Throw New WorkFrameException("6220,DerivedPx")     'Derived Px Error
+                End If
+            Catch ex As Exception
+                DerivedByInitVal = False
+                HookError(205, ex)
+            End Try
+            ResetForbiddenCursor(205)
+            InInitValue = False
+        End If
+    End Sub
+    '**************************************************
+    '*     Driver of Edrecalcbase (Loop procedure of whole number)
+    '**************************************************
+    Friend Function RecalcEBaseCall() As Integer
+        If ByeBody = True Then
+            Return (NORMAL)
+        End If
+
+        Dim eBaseReCalc As Integer
+        Try
+            ItemHookDebug(206)
+            eBaseReCalc = RecalcEBaseLoop()
+        Catch ex As Exception
+            HookError(206, ex)
+            eBaseReCalc = NORMAL
+        End Try
+        ResetForbiddenCursor(206)
+        Return (eBaseReCalc)
+    End Function
+    '**************************************************
+    '*      Initial driver of EdRecalcBase  (Loop procedure of whole number)
+    '**************************************************
+    Friend Function RecalcEBaseInitialCall() As Integer
+        Dim eBaseReCalcBase As Integer
+        Try
+            ItemHookDebug(206)
+            ' Unlike RecalcEBaseCall, this does not check ByeBody. InRecalcInit covers the whole
+            ' loop and is cleared on both paths.
+            InRecalcInit = True
+            eBaseReCalcBase = RecalcEBaseLoop()
+
+            InRecalcInit = False
+
+        Catch ex As Exception
+            InRecalcInit = False
+            HookError(206, ex)
+            eBaseReCalcBase = NORMAL
+        End Try
+        EnterForbiddenCursor(206)
+        Return (eBaseReCalcBase)
+    End Function
+    '**************************************************
+    '*    RecalcEdDeDriver
+    '**************************************************
+    Friend Function RecalcEdDeCall() As Integer
+
+        Dim i_De As Integer = De
+        Dim i_Qx As Integer = Qx
+        Dim rec_A_RcA8 As Integer
+
+        If ByeBody = True Then
+            rec_A_RcA8 = NORMAL
+        Else
+            Dim recalcMode0 As Boolean = RecalcMode
+            Try
+                ItemHookDebug(207)
+                RecalcMode = True
+                InDriver = True
+                rec_A_RcA8 = RecalcEdDeDriver()
+                InDriver = False
+                RecalcMode = recalcMode0
+
+            Catch ex As Exception
+                RecalcMode = recalcMode0
+                HookError(207, ex)
+                rec_A_RcA8 = NORMAL
+            End Try
+            ResetForbiddenCursor(207)
+        End If
+
+        ' The hook must leave De and Qx unchanged. The check is outside the Try, so the exception
+        ' passes through RecalcEBaseLoop to the Try of whichever call started the loop.
+        If De <> i_De Then
+            Throw New WorkFrameException("43720,RecalcEdDeDriver")
+        End If
+
+        If Qx <> i_Qx Then
+            Throw New WorkFrameException("43721,RecalcEdDeDriver")
+        End If
+
+        Return (rec_A_RcA8)
+    End Function
+
+    '**************************************************
+    '*     Driver(Optional case) of ReCalcEdDe (Initialize start item)
+    '**************************************************
+    Friend Sub RecalcEdDeInitValue(ByVal startPx As Integer)
+        If ByeBody = True Then
+            Return
+        End If
+
+        ' Same conditions as RecalcBaseInitValue, for the extra body row init hook.
+        If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
+            InInitValue = True
+            Try
+                Dim px_keep As Integer = startPx
+                DerivedByInitVal = True
+                InDriver = True
+                ItemHookDebug(207)
+                RecalcEdDeDriverInit()
+                InDriver = False
+                DerivedByInitVal = False
+                If startPx <> px_keep Then
+                    Throw New WorkFrameException("6250,DerivedPx")     'Derived Px Error
+                End If
+            Catch ex As Exception
+                DerivedByInitVal = False
+                HookError(207, ex)
+            End Try
+            ResetForbiddenCursor(207)
+            InInitValue = False
+        End If
+    End Sub
+    '**************************************************
+    '*     Driver(Initial case) of ReCalcElDe (Initial start item)
+    '**************************************************
+    Friend Sub RecalcElDeInitValue(ByVal startPx As Integer)
+        If ByeBody = True Then
+            Return
+        End If
+
+        ' Calls the same RecalcEdDeDriverInit as RecalcEdDeInitValue; only the exception code
+        ' differs.
+        If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
+            InInitValue = True
+            Try
+                Dim px_keep As Integer = startPx
+                DerivedByInitVal = True
+                InDriver = True
+                ItemHookDebug(207)
+                RecalcEdDeDriverInit()
+                InDriver = False
+                DerivedByInitVal = False
+                If startPx <> px_keep Then
+                    Throw New WorkFrameException("6230,DerivedPx")     'Derived Px Error
+                End If
+            Catch ex As Exception
+                DerivedByInitVal = False
+                HookError(207, ex)
+            End Try
+            ResetForbiddenCursor(207)
+            InInitValue = False
+        End If
+    End Sub
+    '**************************************************
+    '*     Driver of ReCalcEnd   (Loop procedure of whole number)
+    '**************************************************
+    Friend Function RecalcEndCall() As Integer
+        If ByeBody = True Then
+            Return (NORMAL)
+        End If
+
+        Dim r_A_RcA6 As Integer
+        Dim recalcMode0 As Boolean = RecalcMode
+        Try
+            ItemHookDebug(208)
+            ' As with the other recalc hooks, the previous RecalcMode comes back after the call
+            ' and in the Catch.
+            RecalcMode = True  'Force ReCalcMode Setting True
+            InDriver = True
+            r_A_RcA6 = RecalcEndDriver()
+            InDriver = False
+            RecalcMode = recalcMode0
+        Catch ex As Exception
+            RecalcMode = recalcMode0
+            HookError(208, ex)
+            r_A_RcA6 = NORMAL
+        End Try
+        ResetForbiddenCursor(208)
+        Return (r_A_RcA6)
+    End Function
+    '**************************************************
+    '*     Driver(Optional case) of ReCalcEnd  (Initialize start item)
+    '**************************************************
+    Friend Sub RecalcEndInitValue(ByVal startPx As Integer)
+        If ByeBody = True Then
+            Return
+        End If
+
+        ' Same conditions as RecalcBaseInitValue, for the tail init hook.
+        If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
+            InInitValue = True
+            Try
+                Dim px_keep As Integer = startPx
+                DerivedByInitVal = True
+                InDriver = True
+                ItemHookDebug(208)
+                RecalcEndDriverInit()
+                InDriver = False
+                DerivedByInitVal = False
+                If startPx <> px_keep Then
+                    Throw New WorkFrameException("6210,DerivedPx")     'Derived Px Error
+                End If
+            Catch ex As Exception
+                DerivedByInitVal = False
+                HookError(208, ex)
+            End Try
+            ResetForbiddenCursor(208)
+            InInitValue = False
+        End If
+    End Sub
+
+    '**************************************************
+    '*  ReCalcBase-Error  Driver
+    '**************************************************
+    Friend Function RecalcBaseErrorCall(ByVal code As Integer, ByVal ex As System.Exception, ByVal text As String) As Integer
+
+        Dim i_RBaseError As Integer = 0
+
+        Try
+            ItemHookDebug(215)
+
+            ' An exception from the error hook is reported, and the result stays 0.
+            i_RBaseError = RecalcBaseErrorDriver(code, ex, text)
+        Catch hookEx As Exception
+            HookError(215, hookEx)
+        End Try
+        ResetForbiddenCursor(215)
+        Return (i_RBaseError)
+    End Function
+
+End Class

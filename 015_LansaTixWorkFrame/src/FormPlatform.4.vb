@@ -1,0 +1,1121 @@
+Option Strict Off
+Option Explicit On
+Imports System
+Imports System.Drawing
+Imports Microsoft.Win32
+Imports LansaTix.Utility
+Imports LansaTix.Controls
+Imports System.Runtime.Serialization.Formatters
+Imports System.Runtime.Serialization.Formatters.Soap
+Partial Public MustInherit Class FormPlatform
+    Inherits DriverLocalOrOp
+
+    '==================================================================================
+    '   ページスクロールバーの移動時の処理 20091124
+    '================================================================================== 
+    Private Sub PageScrollBar_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Every handler in this file returns at once while ModActive is set.
+        If ModActive Then Exit Sub
+
+        ' kHandling counts nested handler depth and must end at its saved value on every path. The
+        ' restore sits after End Try, so each Exit Sub inside Try has to restore it first.
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            ' The first ValueChanged only marks loading as finished; resizing starts with the
+            ' second.
+            If Not bLoadingFinished Then
+                bLoadingFinished = True
+            ElseIf Operable AndAlso Not Prohibited Then
+
+                ' Each dimension is clamped to the design size on its own. With a 1024x768 design,
+                ' 1200x900 becomes 1024x768 and 800x900 becomes 800x768.
+                If myForm.WindowState = FormWindowState.Normal Then
+                    Dim FW As Integer = myForm.Width
+                    If FW > Me.FormWidth Then FW = Me.FormWidth
+                    Dim FH As Integer = myForm.Height
+                    If FH > Me.FormHeight Then FH = Me.FormHeight
+                    myForm.Size = New System.Drawing.Size(FW, FH)
+                ElseIf myForm.WindowState = FormWindowState.Maximized AndAlso Me.IsSubWindow Then
+                    myForm.WindowState = FormWindowState.Normal
+                    myForm.Size = New System.Drawing.Size(FormWidth, FormHeight)
+                End If
+
+            End If
+
+        Catch excpt As Exception
+            ' Exceptions go to ni and are not rethrown, so kHandling is still restored below.
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    '==================================================================================
+    'コントロール共通 ここから
+    '==================================================================================
+
+    'コントロールのイベント処理、全てここを通る
+    Private Sub EH_Any(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            If TypeOf sender Is Control Then
+                ' PxDe and PxEDe are recomputed from the current De before ExecEvent(109). With
+                ' BodyV 5 and De 3, PxDe is 15.
+                PxDe = BodyV * De
+                PxEDe = EBodyV * De
+                If Me.Operable AndAlso Not Prohibited Then
+                    Dim Nm As String = DOPL.getID(CType(sender, Control))
+                    SetSenderName(Nm)
+                    Me.ExecEvent(109)
+                End If
+            ElseIf TypeOf sender Is ToolStripButton Then
+                PxDe = BodyV * De
+                PxEDe = EBodyV * De
+                If Me.Operable AndAlso Not Prohibited Then
+                    ' ToolStripButton is not a Control, so its Name is used in place of
+                    ' DOPL.getID.
+                    Dim Nm As String = CType(sender, ToolStripButton).Name
+                    SetSenderName(Nm)
+                    Me.ExecEvent(109)
+                End If
+            End If
+
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+    'コントロールのひとつがイベントを発生する、ただしDataGridを除く　！！！親Class参照
+    Private Sub EH_Page(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            ' In a sub-window, only the button whose number is 10 is passed on to EH_Any. Other
+            ' buttons, and every sender on a main window, do nothing here.
+            If Me.IsSubWindow AndAlso TypeOf sender Is Windows.Forms.Button Then
+
+                Dim B As Windows.Forms.Button = CType(sender, Windows.Forms.Button)
+
+                If ComLib.getButtonNo(DOPL.getID(B)) = 10 Then
+                    EH_Any(sender, Nothing)
+                End If
+
+            End If
+
+            ' ButtonClick is cleared after every call, whichever branch ran.
+            ButtonClick = False
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    'クリックした時qFldLen入力補正をNeglectしてくれる
+    Private Sub EH_Click_NeglectLostFocusCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+            If TypeOf sender Is Button Then
+                ' This flag is set only for buttons, and EH_Click clears it, so it stays set only
+                ' between these two handlers.
+                NeglectLostFocusCheck = True
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+    'クリックしたらNeglectを解除
+    Private Sub EH_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            If TypeOf sender Is Button Then
+                ' It is cleared before the sub-window check so that a rejected click does not
+                ' leave it set.
+                NeglectLostFocusCheck = False
+
+                '2009.11.04 エラー発生時Click処理を受け付けない
+                If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
+                    kHandling = SavedHandling
+                    Exit Sub
+                End If
+
+                ' bCursorSetting is True only while SetCursor(0) runs.
+                bCursorSetting = True
+                SetCursor(0)
+
+                bCursorSetting = False
+                CursorOnDEnter = False
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    '78 System.Windows.Forms.MenuItem, C# ブロック、被呼出し - EH_MenuDisplay(),EH_ToolMenuDisplay()
+    Private Sub EH_Menu(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            ' Each time the context menu opens, every item's visibility and enabled state are
+            ' rebuilt from the right-clicked control.
+            If TypeOf sender Is ContextMenu Then
+
+                If sender Is ctxMenu Then
+
+                    ' While the page is not operable or is prohibited, every item and separator is
+                    ' hidden.
+                    If Not Operable OrElse Prohibited Then
+
+                        DOPL.setVisible(mnuHelp, False)
+                        DOPL.setVisible(mnuSList, False)
+                        DOPL.setVisible(mnuRelInf, False)
+                        DOPL.setVisible(mnuMaster, False)
+                        DOPL.setVisible(mnuCopy, False)
+                        DOPL.setVisible(mnuCut, False)
+                        DOPL.setVisible(mnuPaste, False)
+                        DOPL.setVisible(mnuDelete, False)
+                        DOPL.setVisible(mnuCommand44, False)
+                        DOPL.setVisible(mnuSeparator1, False)
+                        DOPL.setVisible(mnuSeparator2, False)
+                        If bExtMenu OrElse baseFB.bExtMenu Then
+                            DOPL.setVisible(mnuSepExt, False)
+                            DOPL.setVisible(mnuCommand6, False)
+                            DOPL.setVisible(mnuCommand10, False)
+                            DOPL.setVisible(mnuCommand33, False)
+                        End If
+
+                    ElseIf DOPL.getSourceControl(ctxMenu) Is EditBox1 OrElse DOPL.getSourceControl(ctxMenu) Is EditBox2 Then
+
+                        ' For EditBox1 and EditBox2, only Copy and the separators can show, and
+                        ' only when the trimmed text is not empty.
+                        DOPL.setVisible(mnuHelp, False)
+                        DOPL.setVisible(mnuSList, False)
+                        DOPL.setVisible(mnuRelInf, False)
+                        DOPL.setVisible(mnuMaster, False)
+                        DOPL.setVisible(mnuCopy, True)
+                        Dim HasText As Boolean = Not (DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length = 0)
+                        DOPL.setVisible(mnuCopy, HasText)
+                        DOPL.setVisible(mnuCut, False)
+                        DOPL.setVisible(mnuPaste, True)
+                        DOPL.setVisible(mnuPaste, False)
+                        DOPL.setVisible(mnuDelete, False)
+                        DOPL.setVisible(mnuCommand44, False)
+                        DOPL.setVisible(mnuSeparator1, HasText)
+                        DOPL.setVisible(mnuSeparator2, HasText)
+                        If bExtMenu OrElse baseFB.bExtMenu Then
+                            DOPL.setVisible(mnuSepExt, False)
+                            DOPL.setVisible(mnuCommand6, False)
+                            DOPL.setVisible(mnuCommand10, False)
+                            DOPL.setVisible(mnuCommand33, False)
+                        End If
+
+                    Else
+
+                        ' MenuQx indexes the flag strings, and a negative value hides Help, lookup
+                        ' list, related info and master. The flags are upper-cased first, so a
+                        ' lower-case letter also switches an item on.
+                        Dim MenuQx As Integer = GetQx(DOPL.getTag(DOPL.getSourceControl(ctxMenu)))
+
+                        'ヘルプ
+                        If MenuQx >= 0 AndAlso DOPL.getChar(HelpFlags.ToUpper(), MenuQx) = "H"c Then
+                            DOPL.setVisible(mnuHelp, True)
+                            ' Help is enabled only when the right-clicked control is the current
+                            ' field. Any of the three help buttons that exists and is disabled
+                            ' then turns it off; none of them can turn it back on.
+                            DOPL.setEnabled(mnuHelp, DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx)
+                            If ButtonHelp IsNot Nothing AndAlso Not DOPL.getVI(ButtonHelp) Then
+                                DOPL.setEnabled(mnuHelp, False)
+                            ElseIf ButtonHelpToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonHelpToolStrip) Then
+                                DOPL.setEnabled(mnuHelp, False)
+                            ElseIf ButtonHelpPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonHelpPicture) Then
+                                DOPL.setEnabled(mnuHelp, False)
+                            End If
+                        Else
+                            DOPL.setVisible(mnuHelp, False)
+                        End If
+
+                        '検索リスト
+                        If MenuQx >= 0 AndAlso DOPL.getChar(SListFlags.ToUpper(), MenuQx) = "S"c Then
+                            ' The lookup list is offered only on TextBox sources. To be enabled it
+                            ' needs bSListEnabled, a Mode other than 3 unless bFreeEdit is set,
+                            ' and the source item must be the current item.
+                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBox Then
+                                DOPL.setVisible(mnuSList, True)
+                                If ButtonSList IsNot Nothing AndAlso Not DOPL.getVI(ButtonSList) Then
+                                    DOPL.setEnabled(mnuSList, False)
+                                ElseIf ButtonSListToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonSListToolStrip) Then
+                                    DOPL.setEnabled(mnuSList, False)
+                                ElseIf ButtonSListPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonSListPicture) Then
+                                    DOPL.setEnabled(mnuSList, False)
+                                ElseIf bSListEnabled AndAlso (bFreeEdit OrElse Mode <> 3) Then
+                                    Dim SPx As Integer = GetPx(DOPL.getTag(DOPL.getSourceControl(ctxMenu)))
+                                    If SPx = Px Then
+                                        Dim SItem As ItemBase = getItemBase(SPx)
+                                        ' Writable items in input mode qualify. In free edit, an
+                                        ' item that only allows default writing also qualifies.
+                                        If SItem.IsWritable() AndAlso SItem.onInputMode() Then
+                                            DOPL.setEnabled(mnuSList, True)
+                                        ElseIf bFreeEdit AndAlso SItem.AllowDefaultWrite() AndAlso SItem.onInputMode() Then
+                                            DOPL.setEnabled(mnuSList, True)
+                                        Else
+                                            DOPL.setEnabled(mnuSList, False)
+                                        End If
+                                    Else
+                                        DOPL.setEnabled(mnuSList, False)
+                                    End If
+                                Else
+                                    DOPL.setEnabled(mnuSList, False)
+                                End If
+                            Else
+                                DOPL.setVisible(mnuSList, False)
+                            End If
+                        Else
+                            DOPL.setVisible(mnuSList, False)
+                        End If
+
+                        '関連情報
+                        If MenuQx >= 0 AndAlso DOPL.getChar(RelInfFlags.ToUpper(), MenuQx) = "H"c Then
+                            DOPL.setVisible(mnuRelInf, True)
+                            DOPL.setEnabled(mnuRelInf, DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx)
+                            If ButtonRelInf IsNot Nothing AndAlso Not DOPL.getVI(ButtonRelInf) Then
+                                DOPL.setEnabled(mnuRelInf, False)
+                            ElseIf ButtonRelInfToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonRelInfToolStrip) Then
+                                DOPL.setEnabled(mnuRelInf, False)
+                            ElseIf ButtonRelInfPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonRelInfPicture) Then
+                                DOPL.setEnabled(mnuRelInf, False)
+                            End If
+                        Else
+                            DOPL.setVisible(mnuRelInf, False)
+                        End If
+
+                        'マスター
+                        If MenuQx >= 0 AndAlso DOPL.getChar(MasterFlags.ToUpper(), MenuQx) = "H"c Then
+                            DOPL.setVisible(mnuMaster, True)
+                            DOPL.setEnabled(mnuMaster, DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx)
+                            If ButtonMaster IsNot Nothing AndAlso Not DOPL.getVI(ButtonMaster) Then
+                                DOPL.setEnabled(mnuMaster, False)
+                            ElseIf ButtonMasterToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonMasterToolStrip) Then
+                                DOPL.setEnabled(mnuMaster, False)
+                            ElseIf ButtonMasterPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonMasterPicture) Then
+                                DOPL.setEnabled(mnuMaster, False)
+                            End If
+                        Else
+                            DOPL.setVisible(mnuMaster, False)
+                        End If
+
+                        'コピー
+                        DOPL.setVisible(mnuCopy, True)
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.CheckBox Then
+                            DOPL.setEnabled(mnuCopy, False)
+                        ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.RadioButton Then
+                            DOPL.setEnabled(mnuCopy, False)
+                        Else
+                            ' Whitespace-only text counts as empty. Check boxes and radio buttons
+                            ' never get Copy.
+                            DOPL.setEnabled(mnuCopy, Not (DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length = 0))
+                        End If
+
+                        DOPL.setVisible(mnuCommand6, True)
+                        If DOPL.getTag(DOPL.getSourceControl(ctxMenu)) <> Tx Then
+                            DOPL.setEnabled(mnuCommand6, False)
+                        ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.CheckBox Then
+                            DOPL.setEnabled(mnuCommand6, False)
+                        ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.RadioButton Then
+                            DOPL.setEnabled(mnuCommand6, False)
+                        Else
+                            ' The source must be the current field, with non-blank text and
+                            ' GetBodyCount(Tx) above 0.
+                            DOPL.setEnabled(mnuCommand6, DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length <> 0 AndAlso GetBodyCount(Tx) > 0)
+                        End If
+
+                        '切り取り
+                        DOPL.setVisible(mnuCut, True)
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.CheckBox Then
+                            DOPL.setEnabled(mnuCut, False)
+                        ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.RadioButton Then
+                            DOPL.setEnabled(mnuCut, False)
+                        ElseIf DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
+                            Dim CanCut As Boolean = False
+                            ' Px stands for the source's item here, which holds because the tag
+                            ' was checked to equal Tx. Outside free edit the item must also not be
+                            ' ReadOnlyField.
+                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                                Dim CutItem As ItemBase = getItemBase(Px)
+                                If CutItem.IsWritable() AndAlso CutItem.onInputMode() Then
+                                    If bFreeEdit Then
+                                        CanCut = True
+                                    ElseIf Not CutItem.ReadOnlyField Then
+                                        CanCut = True
+                                    End If
+                                End If
+                            End If
+                            DOPL.setEnabled(mnuCut, CanCut)
+                        Else
+                            DOPL.setEnabled(mnuCut, False)
+                        End If
+
+                        DOPL.setVisible(mnuCommand10, True)
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.CheckBox Then
+                            DOPL.setEnabled(mnuCommand10, False)
+                        ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.RadioButton Then
+                            DOPL.setEnabled(mnuCommand10, False)
+                        ElseIf DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
+                            Dim CanCommand10 As Boolean = False
+                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx AndAlso GetBodyCount(Tx) > 0 Then
+                                Dim C10Item As ItemBase = getItemBase(Px)
+                                If C10Item.IsWritable() AndAlso C10Item.onInputMode() Then
+                                    If bFreeEdit Then
+                                        CanCommand10 = True
+                                    ElseIf Not C10Item.ReadOnlyField Then
+                                        CanCommand10 = True
+                                    End If
+                                End If
+                            End If
+                            DOPL.setEnabled(mnuCommand10, CanCommand10)
+                        Else
+                            DOPL.setEnabled(mnuCommand10, False)
+                        End If
+
+                        '貼り付け
+                        DOPL.setVisible(mnuPaste, True)
+                        Dim CanPaste As Boolean = False
+                        ' Paste also needs DOPL.canPaste(); unlike Cut, it does not need existing
+                        ' text.
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                            Dim PasteItem As ItemBase = getItemBase(Px)
+                            If PasteItem.IsWritable() AndAlso PasteItem.onInputMode() Then
+                                If bFreeEdit Then
+                                    CanPaste = True
+                                ElseIf Not PasteItem.ReadOnlyField Then
+                                    CanPaste = True
+                                End If
+                            End If
+                        End If
+                        DOPL.setEnabled(mnuPaste, CanPaste)
+
+                        DOPL.setVisible(mnuCommand33, True)
+                        Dim CanCommand33 As Boolean = False
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                            Dim C33Item As ItemBase = getItemBase(Px)
+                            If C33Item.IsWritable() AndAlso C33Item.onInputMode() Then
+                                If bFreeEdit Then
+                                    CanCommand33 = True
+                                ElseIf Not C33Item.ReadOnlyField Then
+                                    CanCommand33 = True
+                                End If
+                            End If
+                        End If
+                        DOPL.setEnabled(mnuCommand33, CanCommand33)
+
+                        '削除
+                        DOPL.setVisible(mnuDelete, True)
+                        Dim CanDelete As Boolean = False
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                            Dim DelItem As ItemBase = getItemBase(Px)
+                            ' Delete does not depend on text. In free edit it needs IsWritable,
+                            ' otherwise AllowModify, and input mode in both cases.
+                            If bFreeEdit Then
+                                If DelItem.IsWritable() AndAlso DelItem.onInputMode() Then
+                                    CanDelete = True
+                                End If
+                            ElseIf DelItem.AllowModify() AndAlso DelItem.onInputMode() Then
+                                CanDelete = True
+                            End If
+                        End If
+                        DOPL.setEnabled(mnuDelete, CanDelete)
+
+                        DOPL.setVisible(mnuCommand44, True)
+                        Dim CanCommand44 As Boolean = False
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                            Dim C44Item As ItemBase = getItemBase(Px)
+                            If bFreeEdit Then
+                                If C44Item.IsWritable() AndAlso C44Item.onInputMode() Then
+                                    CanCommand44 = True
+                                End If
+                            ElseIf C44Item.AllowModify() AndAlso C44Item.onInputMode() Then
+                                CanCommand44 = True
+                            End If
+                        End If
+                        DOPL.setEnabled(mnuCommand44, CanCommand44)
+
+                        ' Both separators show for any field; mnuSepExt shows only when the
+                        ' extended menu is on.
+                        DOPL.setVisible(mnuSeparator1, True)
+                        DOPL.setVisible(mnuSeparator2, True)
+                        If bExtMenu OrElse baseFB.bExtMenu Then
+                            DOPL.setVisible(mnuSepExt, True)
+                        End If
+
+                    End If
+
+                End If
+
+            ElseIf TypeOf sender Is MenuItem Then
+
+                ' Menu clicks do nothing while the page is not operable or is prohibited.
+                If Not Operable OrElse Prohibited Then
+                    kHandling = SavedHandling
+                    Exit Sub
+                End If
+
+                If sender Is mnuHelp Then
+                    ExecCommand(23)
+                ElseIf sender Is mnuSList Then
+                    ' On the current field, the lookup list goes through ExecCommand(42). For
+                    ' another field, a tag from 0 to ControlsC - 1 opens the list there directly;
+                    ' any other tag is ignored.
+                    Dim STx As Integer = DOPL.getTag(DOPL.getSourceControl(ctxMenu))
+                    If STx = Tx Then
+                        ExecCommand(42)
+                    ElseIf STx >= 0 AndAlso STx < ControlsC Then
+                        ShowSListAt(STx, False)
+                    End If
+                ElseIf sender Is mnuRelInf Then
+                    ExecCommand(37)
+                ElseIf sender Is mnuMaster Then
+                    ExecCommand(28)
+                ElseIf sender Is mnuCopy Then
+                    Try
+                        DOPL.copyText(DOPL.getSourceControl(ctxMenu))
+                    Catch CopyEx As Exception
+                        DOPL.showError(CopyEx.ToString())
+                    End Try
+                ElseIf sender Is mnuCut Then
+                    ' Cut copies the text, then runs the same ExecCommand(5) and SetCursor(0) as
+                    ' Delete.
+                    Try
+                        DOPL.copyText(DOPL.getSourceControl(ctxMenu))
+                    Catch CutEx As Exception
+                        DOPL.showError(CutEx.ToString())
+                    End Try
+                    ExecCommand(5)
+                    SetCursor(0)
+                ElseIf sender Is mnuPaste Then
+                    ' The checks made when the menu was built are repeated, because the clipboard
+                    ' or field state can change between opening the menu and clicking.
+                    If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                        Dim PItem As ItemBase = getItemBase(Px)
+                        If PItem.IsWritable() AndAlso PItem.onInputMode() Then
+                            PItem.Paste(CType(GetControl(Tx), TextBoxBase))
+                        End If
+                    End If
+                ElseIf sender Is mnuDelete Then
+                    ExecCommand(5)
+                    SetCursor(0)
+                ElseIf sender Is mnuCommand44 Then
+                    ExecCommand(44)
+                ElseIf sender Is mnuCommand6 Then
+                    ExecCommand(6)
+                ElseIf sender Is mnuCommand10 Then
+                    ExecCommand(10)
+                ElseIf sender Is mnuCommand33 Then
+                    ExecCommand(33)
+                Else
+                    Dim MI As MenuItem = CType(sender, MenuItem)
+                    ' Outside free edit, an F4 item on a combo box field toggles its drop-down. An
+                    ' open list gets DriverSuper.瘉 sent to it; a closed one is opened and
+                    ' OnComboDropDown is called. Any other item is passed on as event 109.
+                    If Not bFreeEdit AndAlso DOPL.hasShortcut(MI, Shortcut.F4) AndAlso Tx >= 0 AndAlso TypeOf GetControl(Tx) Is ComboBox Then
+                        Dim CBo As ComboBox = CType(GetControl(Tx), ComboBox)
+                        If CBo.DroppedDown Then
+                            DOPL.sendKeyTo(CBo, DriverSuper.瘉)
+                        Else
+                            CBo.DroppedDown = True
+                            OnComboDropDown(CBo)
+                        End If
+                    Else
+                        PxDe = BodyV * De
+                        PxEDe = EBodyV * De
+                        SetSenderMenu(MI)
+                        ExecEvent(109)
+                    End If
+                End If
+
+            ElseIf TypeOf sender Is ToolStripMenuItem Then
+
+                If Not Operable OrElse Prohibited Then
+                    kHandling = SavedHandling
+                    Exit Sub
+                End If
+
+                Dim TMI As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
+                ' This is the same F4 handling as for MenuItem, read from ShortcutKeys.
+                If Not bFreeEdit AndAlso TMI.ShortcutKeys = Keys.F4 AndAlso Tx >= 0 AndAlso TypeOf GetControl(Tx) Is ComboBox Then
+                    Dim CBo As ComboBox = CType(GetControl(Tx), ComboBox)
+                    If CBo.DroppedDown Then
+                        DOPL.sendKeyTo(CBo, DriverSuper.瘉)
+                    Else
+                        CBo.DroppedDown = True
+                        OnComboDropDown(CBo)
+                    End If
+                Else
+                    PxDe = BodyV * De
+                    PxEDe = EBodyV * De
+                    SetSenderMenu(TMI)
+                    ExecEvent(109)
+                End If
+
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    Private Sub Page_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' While LockObject is set, focus is ignored entirely.
+        If LockObject IsNot Nothing Then Exit Sub
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            ClearStatus()
+            SetStatusVisible(False)
+            kq()
+
+            ' With PrpC at 0 there is no field to return to, so only the focus frame is hidden.
+            If PrpC = 0 Then
+                De2 = -1
+                ShowFocusFrame(FocusFrame, False)
+            ElseIf FocusTx = 10000 Then
+                Tx = -1
+                PrevTx = -1
+                Px = -1
+                De2 = -1
+                ' A pending field is used once, and PendingTx is reset to -1 whether or not focus
+                ' moved. The move always happens with bAlwaysReturn; otherwise it happens only
+                ' when Mode is not 3.
+                If PendingTx >= 0 Then
+                    If bAlwaysReturn OrElse (Not bAlwaysReturn AndAlso Mode <> 3) Then
+                        ' A PendingTx of 10000 enters the first field through EnterField(-1),
+                        ' moving forward.
+                        If PendingTx = 10000 Then
+                            CursorDirection = 1
+                            bSkipCheck = False
+                            If EnterField(-1) Then
+                                ShowFocusFrame(FocusFrame, False)
+                            End If
+                        Else
+                            Dim PItem As ItemBase = getItemBase(GetPx(PendingTx))
+                            ' Items with TypeA 79, 82 or 114 never get focus back here.
+                            If PItem.TypeA <> 79 AndAlso PItem.TypeA <> 82 AndAlso PItem.TypeA <> 114 AndAlso 譎(PendingTx) Then
+                                FocusTx = PendingTx
+                                證(PendingTx)
+                                CursorOnDEnter = False
+                                ShowFocusFrame(FocusFrame, False)
+                            End If
+                        End If
+                    End If
+                    PendingTx = -1
+                Else
+                    LastMode = Mode
+                End If
+            Else
+                De2 = -1
+                ' If the current field can take focus back, it keeps its position and the method
+                ' returns. Otherwise the focus frame is shown and all position state is cleared to
+                ' -1.
+                If Tx >= 0 Then
+                    Dim CItem As ItemBase = getItemBase(GetPx(Tx))
+                    If CItem.TypeA <> 79 AndAlso CItem.TypeA <> 82 AndAlso CItem.TypeA <> 114 AndAlso 譎(Tx) Then
+                        證(Tx)
+                        ShowFocusFrame(FocusFrame, False)
+                        kHandling = SavedHandling
+                        Exit Sub
+                    End If
+                End If
+                ShowFocusFrame(FocusFrame, True)
+                Tx = -1
+                PrevTx = -1
+                Px = -1
+                De2 = -1
+                PendingTx = -1
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    Private Sub Page_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    End Sub
+
+
+    Private Sub Page_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+        ' While locked, every key is swallowed.
+        If LockObject IsNot Nothing Then
+            DOPL.setHandled(e, True)
+            Exit Sub
+        End If
+        If ModActive Then
+            DOPL.setHandled(e, True)
+            Exit Sub
+        End If
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            ' KeyDownMode records the mode at key-down, before HandleKeyDown can change it.
+            KeyDownMode = Mode
+
+            If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
+                DOPL.setHandled(e, True)
+                kHandling = SavedHandling
+                Exit Sub
+            End If
+
+            ' Modifier keys live above the low 16 bits of KeyData, so dividing by 65536 gives
+            ' Shift=1, Control=2 and Alt=4, added together. Ctrl+Shift+A is 0x30041, which gives
+            ' 3.
+            Dim ShiftState As Integer = CInt(e.KeyData) \ 65536
+            ' The key is marked handled only when HandleKeyDown says it took it.
+            If HandleKeyDown(e.KeyCode, ShiftState) Then
+                DOPL.setHandled(e, True)
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    Private Sub Page_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        If LockObject IsNot Nothing Then
+            DOPL.setHandled(e, True)
+            Exit Sub
+        End If
+        ' Unlike KeyDown, a key press during ModActive is left unhandled.
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
+                DOPL.setHandled(e, True)
+                kHandling = SavedHandling
+                Exit Sub
+            End If
+
+            ' Every key press that gets this far is marked handled; outside Mode 3 the cursor also
+            ' moves with SetCursor(1).
+            If Mode = 3 Then
+                DOPL.setHandled(e, True)
+            Else
+                DOPL.setHandled(e, True)
+                SetCursor(1)
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    'コントロール共通 ここまで
+
+    'チェックボックス ここから
+
+    Private Sub PW_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            ' Only check boxes may be wired to this handler; any other sender throws.
+            If Not (TypeOf sender Is Windows.Forms.CheckBox) Then
+                Throw New WorkFrameException("88795,EH_CheckStateChanged")
+            End If
+
+            Dim CB As Windows.Forms.CheckBox = CType(sender, Windows.Forms.CheckBox)
+            Dim CTx As Integer = DOPL.getTag(CB)
+            CursorSet = False
+            Dim CPx As Integer = GetPx(CTx)
+            Dim CItem As ItemBase = getItemBase(CPx)
+
+            If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
+                kHandling = SavedHandling
+                Exit Sub
+            End If
+
+            ' Changes that arrive while bSupplying is set are not treated as user input.
+            If Not bSupplying Then
+
+                ButtonClick = True
+
+                If Not Operable OrElse Prohibited Then
+                    kHandling = SavedHandling
+                    Exit Sub
+                End If
+
+                If CTx < 0 Then
+                    Throw New WorkFrameException("88787,EH_CheckStateChanged")
+                End If
+
+                Dim X As Object
+                Dim CDe As Integer
+                ' Only the BodyTx to EBodyTx and EBodyTx to TailTx ranges have a row. Tags from
+                ' ControlsC upward throw.
+                If CTx < BodyTx Then
+                    CDe = -1
+                ElseIf CTx < EBodyTx Then
+                    ' The row comes from the tag. With BodyTx 20, BodyN 4 and TopDe 10, tag 29
+                    ' gives 9 \ 4 = 2, so row 12. Any extension happens before supply.
+                    CDe = (CTx - BodyTx) \ BodyN + TopDe
+                    If ExecuteCheckBox AndAlso CDe >= LastDe Then
+                        ExtendBodyDe(CDe + 1)
+                    End If
+                ElseIf CTx < TailTx Then
+                    CDe = (CTx - EBodyTx) \ EBodyN + TopEDe
+                    If ExecuteCheckBox AndAlso CDe >= LastEDe Then
+                        ExtendEBodyDe(CDe + 1)
+                    End If
+                ElseIf CTx < ControlsC Then
+                    CDe = -1
+                Else
+                    Throw New WorkFrameException("88793,EH_CheckStateChanged")
+                End If
+
+                Dim S As String
+                ' Indeterminate maps to an empty string, so a three-state box can clear the value.
+                If CB.CheckState = CheckState.Checked Then
+                    S = "1"
+                ElseIf CB.CheckState = CheckState.Unchecked Then
+                    S = "0"
+                Else
+                    S = String.Empty
+                End If
+
+                ' The item is cleared before TpStr is set, so no earlier content reaches
+                ' getContent.
+                CItem.Clear()
+                CItem.TpStr = S
+                CursorDirection = 1
+                bSkipCheck = False
+                CurrentCursorDirection = 9
+                X = CItem.getContent()
+                supply(CPx, X, False)
+
+                ' The follow-up runs only when CheckCode is 0 after supply. AutoEnter bit 1 enters
+                ' the field (3 qualifies, 2 does not); otherwise bAutoMove advances, else
+                ' AfterCheck runs.
+                If CheckCode = 0 AndAlso (CItem.AutoEnter And 1) = 1 Then
+                    EnterField(CTx)
+                ElseIf CheckCode = 0 Then
+                    If bAutoMove Then
+                        AdvanceField(CTx)
+                    Else
+                        CItem.AfterCheck(CTx)
+                    End If
+                End If
+
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+
+    '76  Label（Click 2012/1/18　Immediateにコピーあり）　　（マウスClick）　(c# ブロック)
+    '77 その他（ラジオボタン・チェックボックス以外）（Click 2012/1/18　Immediateにコピーあり）（元はL_Click）
+    '77 ラジオボタン（Click 2012/1/18　Immediateにコピーあり）
+    '77 チェックボックス（Click 2012/1/18　Immediateにコピーあり）
+
+    'OCX対応はされていない
+
+    Private Sub EH_Click_Item(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        If ModActive Then Exit Sub
+
+        Dim SavedHandling As Integer = kHandling
+        kHandling += 1
+
+        Try
+
+            Dim C As Windows.Forms.Control
+
+            If TypeOf sender Is Control Then
+                C = CType(sender, Control)
+            Else
+                Throw New WorkFrameException("88726,EH_Click")
+            End If
+
+            If Not Me.Operable OrElse Prohibited Then
+                kHandling = SavedHandling
+                Exit Sub
+            End If
+
+            ' This local Tx hides the field of the same name. Inside this method plain Tx is the
+            ' clicked control's tag and Me.Tx is the current field, so keep the two apart when
+            ' editing.
+            Dim Tx As Integer
+            If TypeOf C Is Windows.Forms.RadioButton Then
+                Tx = DOPL.getTag(C)
+            Else
+                Tx = DOPL.getTag(C)
+            End If
+
+            If Tx < 0 Then
+                Throw New WorkFrameException("98810,EH_Click")
+            End If
+
+            Dim Dex, Vex As Integer
+            If Tx < Me.BodyTx Then
+                Dex = -1
+                Vex = 1
+            ElseIf Tx < Me.EBodyTx Then
+                Dex = ((Tx - Me.BodyTx) \ Me.BodyN) + Me.TopDe
+                Vex = 3
+            ElseIf Tx < Me.TailTx Then
+                Dex = ((Tx - Me.EBodyTx) \ Me.EBodyN) + Me.TopEDe
+                Vex = 5
+            ElseIf Tx < Me.ControlsC Then           'Vex = 7はDetail部分のみの設定だが今はここを通らないのでつくったやつ
+                Dex = -1
+                Vex = 7
+            Else
+                Throw New WorkFrameException("98820,EH_Click")
+            End If
+
+            Dim Px As Integer
+            Px = GetPx(Tx)
+
+            ' In a sub-window, clicks on fields that are not in input mode are ignored.
+            If Me.IsSubWindow AndAlso Not getItemBase(Px).onInputMode() Then
+                kHandling = SavedHandling
+                Exit Sub
+            End If
+
+            Dim DefLeave As Boolean = False
+            If TypeOf C Is Label Then
+                DefLeave = True
+            ElseIf TypeOf C Is TextBoxBase Then
+                DefLeave = True
+            End If
+
+            If TypeOf C Is Windows.Forms.CheckBox Then
+
+                ' With ExecuteCheckBox set, a click on the current field's box with AutoCheck off
+                ' toggles it here, which raises CheckStateChanged.
+                If ExecuteCheckBox AndAlso Me.Tx = Tx Then
+                    Dim CB As Windows.Forms.CheckBox = CType(C, Windows.Forms.CheckBox)
+                    If Not CB.AutoCheck Then
+                        CB.Checked = Not CB.Checked
+                    End If
+                End If
+
+            ElseIf TypeOf C Is Windows.Forms.RadioButton Then
+
+                If SelectedControlGot Then 'ページ表示時クリックそして表示となりGotFocusでもう、押されたものがCheckedとなっているため、そのままPickUp
+
+                    SelectedControlGot = False
+                    Me.SetCursor(0)
+
+                ElseIf Not bSupplying Then
+
+                    ButtonClick = True
+
+                    Dim iKey, sPreTx, sPrePx As Integer
+                    iKey = DOPL.getIndexOf(DOPL.getID(C))
+                    sPreTx = Me.Tx
+                    sPrePx = Me.Px
+
+                    ' The group's item sits at the first button's index. If the third button (iKey
+                    ' 2) has tag 42, Me.Tx becomes 40, and Me.Px moves back by 2 the same way.
+                    ' Both are restored after supply.
+                    Me.Tx = Tx - iKey
+                    Me.Px = Px - iKey
+
+                    Dim RBItem As ItemBase = getItemBase(Me.Px)
+
+                    RBItem.Clear()
+                    ' The clicked button's index within its group becomes the item's text value.
+                    RBItem.TpStr = DOPL.getIDString(iKey)
+                    CursorDirection = 1
+                    Me.CurrentCursorDirection = 9
+                    Dim X As Object = RBItem.getContent()
+                    supply(Me.Px, X, False)
+
+                    'Par Control
+                    Me.Tx = sPreTx
+                    Me.Px = sPrePx
+
+                End If
+
+            ElseIf DefLeave = True Then '78: default:  ' その他（ラジオボタン・チェックボックス以外）
+
+                'Par Control
+                If Vex = 3 Or Vex = 5 Then
+
+                    ' AdjBodyDe and AdjBodyDeEnd bracket the link handling for both body ranges
+                    ' and must stay paired.
+                    AdjBodyDe(Dex) '1行も見せていない 2008/09/30
+
+                End If
+
+                ' Link actions run only outside free edit, and only for items that do not allow
+                ' default writing.
+                If Not bFreeEdit AndAlso Not getItemBase(Px).AllowDefaultWrite() Then
+
+                    ' 10000 leaves fields outside the body ranges unlimited. In the body ranges
+                    ' the limit is the last row minus its compensation, compared with De as it was
+                    ' before the click.
+                    Dim LastLimit As Integer = 10000
+                    If Px < BodyPx Then
+                    ElseIf Px < EBodyPx Then
+                        LastLimit = LastDe - GetDeCompensation()
+                    ElseIf Px < TailPx Then
+                        LastLimit = LastEDe - GetEDeCompensation()
+                    End If
+
+                    If De <= LastLimit Then
+
+                        Dim sPreDe2 As Integer
+                        Dim Flag As Char
+                        Dim sPrePrevTx, sPreTx, sPreDe, sPrePx As Integer
+                        Dim sPreQx As Integer = Qx
+                        sPreTx = Me.Tx
+                        sPrePrevTx = PrevTx
+                        sPrePx = Me.Px
+                        sPreDe = De
+                        sPreDe2 = De2
+
+                        ' Position state is moved to the clicked field for the link call and put
+                        ' back afterwards, PxDe and PxEDe included. Any value changed here must
+                        ' also be saved and restored. De becomes 0 when the field has no row.
+                        Me.Tx = Tx
+                        PrevTx = Tx
+                        Me.Px = Px
+                        De2 = GetDeOfPx(Me.Px)
+                        If De2 < 0 Then
+                            De = 0
+                        Else
+                            De = De2
+                        End If
+                        PxDe = BodyV * De
+                        PxEDe = EBodyV * De
+                        Qx = GetQx(Me.Tx)
+                        Flag = DOPL.getChar(LinkFlags, Qx)
+
+                        ' Link flags are case-sensitive here. G calls CallLocal, and only when
+                        ' RunOptionLocalPiece is set; g runs event 17. CShort throws
+                        ' OverflowException for Px above 32767, and that exception reaches ni.
+                        If RunOptionLocalPiece AndAlso Flag = "G"c Then
+                            CallLocal(3500, CShort(Me.Px))
+                        ElseIf Flag = "g"c Then
+                            讖(Qx)
+                            ExecEvent(17)
+                        End If
+
+                        Qx = sPreQx
+                        Me.Tx = sPreTx
+                        PrevTx = sPrePrevTx
+                        Me.Px = sPrePx
+                        De = sPreDe
+                        De2 = sPreDe2
+                        PxDe = BodyV * De
+                        PxEDe = EBodyV * De
+
+                    End If
+
+                End If
+
+                'Par Control
+                If Vex = 3 Or Vex = 5 Then
+
+                    AdjBodyDeEnd()
+
+                End If
+
+            ElseIf TypeOf C Is ComboBox Then
+
+                Dim CBo As ComboBox = CType(C, ComboBox)
+                ' An open drop-down is passed to OnComboDropDown.
+                If CBo.DroppedDown Then
+                    OnComboDropDown(CBo)
+                ElseIf bAutoMove AndAlso 譎(Tx) Then
+                End If
+
+            End If
+
+        Catch excpt As Exception
+            ni(excpt)
+        End Try
+
+        kHandling = SavedHandling
+
+    End Sub
+
+    'チェックボックス ここまで
+
+End Class

@@ -1,0 +1,1815 @@
+Option Explicit On
+
+'''********************************************************************************************
+''' <summary>
+''' 機種固有処理を行うための抽象クラス
+''' </summary>
+'''********************************************************************************************
+Public MustInherit Class ItemSuper
+    ''' <summary>エディタの所属先の帳票</summary>
+    Friend ReadOnly myFormBase As FormBase
+    Friend StatusN As Short
+    Friend AdjustYearRepresentation As Boolean
+    Friend SpecialDisplay As Short
+    Friend DataFont As Short
+    Friend StatusRR As Short
+    Friend DerivativeLevel As Integer
+    Friend StatusN3 As Short
+    Friend ErrorR As String = String.Empty
+    Friend BlockNoO As Short
+    Friend RelChkTp As Boolean
+    Friend PgmChgF As Integer
+
+    '!!プログラムによる変更のビット
+    Friend Const RPGCHANGE_Value As Integer = 1
+    ''' <summary>
+    ''' The RPGCHANGE values are separate bits that are combined in PgmChgF.
+    ''' </summary>
+    Friend Const RPGCHANGE_FORMATCHR As Integer = 2
+    Friend Const RPGCHANGE_MaxLength As Integer = 4
+    Friend Const RPGCHANGE_KeyInOkClass As Integer = 8
+
+    Public Modified As Short
+    Public Incoherent As Boolean
+    Public AutoEnter As Short
+    Friend CharSetKind As Short
+    Private mvt_CPx As Integer
+    Private mvt_MaxLength As Short
+    Private mvt_KeyInOkClass As Short
+    Private mvt_TypeA As Short
+    ''' <summary>
+    ''' 表示形式
+    ''' </summary>
+    Private mvt_FormatChr As String = String.Empty
+    Friend Palettes As Byte = 0
+    Friend PaletteChanged As Boolean = False
+
+    Friend Const KEYIN_None As Short = 0
+    Friend Const KEYIN_Any As Short = 1
+    Friend Const KEYIN_A As Short = 65
+    Friend Const KEYIN_LowerA As Short = 97
+    Friend Const KEYIN_K As Short = 75
+    Friend Const KEYIN_LowerK As Short = 107
+    Friend Const KEYIN_H As Short = 72
+    Friend Const KEYIN_D As Short = 68
+    Friend Const KEYIN_N As Short = 78
+    Friend Const KEYIN_O As Short = 79
+    Friend Const KEYIN_Minus As Short = 45
+    Friend Const KEYIN_C As Short = 67
+    Friend Const KEYIN_V As Short = 86
+    Friend Const KEYIN_I As Short = 73
+    Friend Const SUB_O As Short = 79
+    Friend Const SUB_LowerO As Short = 111
+    Friend Const SUB_K As Short = 75
+    Friend Const SUB_L As Short = 76
+    Friend Const SUB_R As Short = 82
+    Friend Const SUB_LowerR As Short = 114
+    Friend Const FLAG_ON As Integer = 1
+
+    Public cuVal As Object
+    Public StatusC As Short
+    Public Const STATUS_Error As Short = 2
+    Public Const STATUS_DerivedError As Short = -1
+    Public exVal As Object
+    Public ExStatus As Short
+    Friend ExStatus2 As Short
+    Friend InOutModeOfItem As Integer
+    Public TpStr As String = String.Empty
+    Friend RelCheckList As String = String.Empty
+    Friend Const CALLER_Derived As Integer = 1
+    Friend Const CALLER_DerivedCCLC As Integer = 2
+    Friend Const CALLER_DerivedRRLC As Integer = 4
+    ''' <summary>
+    ''' CALLER_Furigana is 3, which equals CALLER_Derived Or CALLER_DerivedCCLC, so these values
+    ''' cannot be tested as independent bits.
+    ''' </summary>
+    Friend Const CALLER_Furigana As Integer = 3
+    Friend Const VALUE_TRUE As Boolean = True
+    Friend Const VALUE_FALSE As Boolean = False
+    Friend AncestorX As Short = 0
+    Friend AddPosL As Short
+    Friend _decimalSeparatorInFormat As Boolean = False
+    Friend _NumberOfOmitedCharacters As Integer = 0
+    Private _useSeparatorNotInFormat As Boolean = False
+
+    Friend Sub New(ByVal thisFormBase As FormBase)
+        myFormBase = thisFormBase
+    End Sub
+
+    ''' <summary>
+    ''' 派生クラスからオーバーライドされる
+    ''' </summary>
+    Friend Overridable Sub NotifyStatusChanged()
+    End Sub
+
+    ''' <summary>
+    ''' エディタに対するデータの反映 ( 派生クラスからオーバーライドされる )
+    ''' </summary>
+    Friend Overridable Sub RefreshEditor()
+    End Sub
+
+    ''' <summary>
+    ''' 不整合状態にする( 派生クラスからオーバーライドされる )
+    ''' </summary>
+    Friend Overridable Sub DiscordItem()
+        Incoherent = True
+    End Sub
+
+    Friend Overridable Sub SetEditorStatus(ByVal pm_NewStatus As Short)
+    End Sub
+
+    Friend Overridable Function GetEditorStatus() As Short
+        ' Returns 0 unless a derived class overrides this.
+        Dim Tempv As Short
+        Return Tempv
+    End Function
+
+    Friend Overridable Sub SetPalette(ByVal Palette As Integer)
+    End Sub
+
+    '******************************************************************************************
+    '* 機能       アイテムのステータスを設定する
+    '******************************************************************************************
+    Friend Sub AssignStatus(ByVal NewStatus As Short)
+        ' Status 1 goes through PutError, which leaves StatusC unchanged while the form's
+        ' error handler is active. StatusN takes the new value in every case.
+        If NewStatus = 1 Then
+            PutError()
+        Else
+            StatusC = NewStatus
+        End If
+        StatusN = NewStatus
+    End Sub
+
+    '******************************************************************************************
+    '* 機能       AutoEnter に対するビットセットとビットマスクを行う
+    '******************************************************************************************
+    Friend Sub SetAutoEnter(ByVal BitNbr As Integer)
+        ' Or adds the given bits. The result must fit in a Short, or CShort throws
+        ' OverflowException.
+        AutoEnter = CShort(AutoEnter Or BitNbr)
+    End Sub
+
+    Friend Sub MaskAutoEnter(ByVal BitNbr As Integer)
+        ' Keeps only the bits that are set in BitNbr.
+        AutoEnter = CShort(AutoEnter And BitNbr)
+    End Sub
+
+    '******************************************************************************************
+    '* 機能       項目文字セットを返す
+    '* 
+    '* 機能説明  　KEYINOKCLASS，文字セット，大小文字変換の三値をつなげて返す
+    '******************************************************************************************
+    Public Function GetCharacterSet() As String
+        Dim Qx As Integer
+        Dim RItem As RepItem
+
+        ' Returns three characters in this order: KeyInOkClass, CharSetKind and the repository
+        ' item's CharCase, each through DOPL.ChrOf.
+        Qx = myFormBase.GetQxFromPx(CpPx)
+        RItem = myFormBase.getRI(Qx)
+        GetCharacterSet = String.Empty
+        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(KeyInOkClass)
+        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(CharSetKind)
+        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(RItem.CharCase)
+    End Function
+
+    '******************************************************************************************
+    '* 機能       CpPxのメンバをセットする
+    '******************************************************************************************
+    Friend Sub SetCpPx(ByVal pm_Px As Integer)
+        mvt_CPx = pm_Px
+    End Sub
+
+    Public ReadOnly Property CpPx() As Integer
+        Get
+            CpPx = mvt_CPx
+        End Get
+    End Property
+
+    Public Property FormatChr() As String
+        Get
+            FormatChr = mvt_FormatChr
+        End Get
+        Set(ByVal atrFromatChr As String)
+            setupFormatChr(atrFromatChr)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' 項目長
+    ''' </summary>
+    Public Property MaxLength() As Short
+        Get
+            MaxLength = mvt_MaxLength
+        End Get
+        Set(ByVal atrMaxLength As Short)
+            ' Assigning the same length does nothing, so it never marks the item.
+            If mvt_MaxLength = atrMaxLength Then Return
+
+            ' Changes made after the initial image is built mark the item incoherent and
+            ' record the matching RPGCHANGE bit.
+            If myFormBase.InitialDcImageStatus = False Then
+                Incoherent = True
+                PgmChgF = (PgmChgF Or RPGCHANGE_MaxLength)
+            End If
+            mvt_MaxLength = atrMaxLength
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' 入力可能な文字種別
+    ''' </summary>
+    Public Property KeyInOkClass() As Short
+        Get
+            KeyInOkClass = mvt_KeyInOkClass
+        End Get
+        Set(ByVal Value As Short)
+            If mvt_KeyInOkClass = Value Then
+                Return
+            End If
+            If myFormBase.InitialDcImageStatus = False Then
+                Incoherent = True
+                PgmChgF = (PgmChgF Or RPGCHANGE_KeyInOkClass)
+            End If
+            mvt_KeyInOkClass = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' DCのTYPEＡの取得と設定
+    ''' </summary>
+    Friend Sub SetTypeA(ByVal pff_SetValue As Short)
+        mvt_TypeA = pff_SetValue
+    End Sub
+    Public ReadOnly Property TypeA() As Short
+        Get
+            TypeA = mvt_TypeA
+        End Get
+    End Property
+
+    Private Sub setupFormatChr(ByVal atrFormatChr As String)
+        ' Nothing is stored as an empty string, so later Length and Equals calls always have a
+        ' string.
+        If atrFormatChr Is Nothing Then atrFormatChr = String.Empty
+        If Not mvt_FormatChr.Equals(atrFormatChr) Then
+            If myFormBase.InitialDcImageStatus = False Then
+                Incoherent = True
+                PgmChgF = PgmChgF Or RPGCHANGE_FORMATCHR
+            End If
+            mvt_FormatChr = atrFormatChr
+
+        End If
+        ' This runs on every assignment, even when the format is unchanged. An empty format
+        ' leaves the previous numeric flags as they were.
+        If myFormBase.UseNewFormat Then
+            If IsNumericItem() Then
+                If atrFormatChr.Length > 0 Then
+                    _useSeparatorNotInFormat = atrFormatChr.StartsWith("\")
+                    ' For "#,##0.00" the point is at position 6 of 8, so two characters follow
+                    ' it.
+                    Dim pos As Integer = DOPL.InStrPos(atrFormatChr, ".")
+                    If pos > 0 Then
+                        _NumberOfOmitedCharacters = atrFormatChr.Length - pos
+                        _decimalSeparatorInFormat = True
+                    Else
+                        _NumberOfOmitedCharacters = 0
+                        _decimalSeparatorInFormat = False
+                    End If
+                End If
+            End If
+        End If
+    End Sub
+
+    Public Function GetCLs() As Integer
+        ' A Px outside 0 to PrpC - 1 reports palette 0.
+        If Me.CpPx >= 0 AndAlso Me.CpPx < myFormBase.PrpC Then
+            Return Palettes
+        Else
+            Return 0
+        End If
+    End Function
+
+    Public Sub SetCLs(ByVal pm_Palettes As Integer)
+        myFormBase.CheckStatus("SetCLs")
+        ' Values outside 0 to 100 throw before CByte is reached. PaletteChanged is set only on
+        ' a real change, but SetPalette is called every time.
+        If pm_Palettes < 0 OrElse pm_Palettes > 100 Then
+            Throw New WorkFrameException("｢パラメタの誤り (SetCLs)｣")
+        End If
+        If Palettes <> CByte(pm_Palettes) Then
+            Palettes = CByte(pm_Palettes)
+            PaletteChanged = True
+        End If
+        SetPalette(pm_Palettes)
+    End Sub
+
+    Friend Sub PutError()
+        If myFormBase.HasErrorHandlerIsActive Then Return
+        StatusC = 1
+    End Sub
+
+    '******************************************************************************************
+    '* 機能       カレントの項目の入出属性をテキストで返す
+    '******************************************************************************************
+
+    ''' <summary>
+    ''' モード毎の入出属性を返す。
+    ''' </summary>
+    ''' <returns>モード1～4の入出属性 (0～3) を順に並べた４文字の文字列</returns>
+    Public Function GetCurrentInOutMode() As String
+        ' InOutModeOfItem packs four 2-bit attributes, with mode 1 in the highest pair. 228
+        ' (3*64 + 2*16 + 1*4 + 0) gives "3210".
+        Dim i1 As Integer, i2 As Integer
+        GetCurrentInOutMode = String.Empty
+        i1 = InOutModeOfItem
+        For i2 = 0 To 3
+            GetCurrentInOutMode = DOPL.IntToStr(i1 Mod 4) & GetCurrentInOutMode
+            i1 = i1 \ 4
+        Next
+    End Function
+
+    Friend Function GetInOutModeOfMode(ByVal Mode As Integer) As Integer
+        Dim Temp As Integer
+        Dim Times As Integer
+        ' Mode must be 1 to 4; any other value throws.
+        Select Case Mode
+            Case 1
+                Times = 64
+            Case 2
+                Times = 16
+            Case 3
+                Times = 4
+            Case 4
+                Times = 1
+            Case Else
+                Throw New WorkFrameException("64005,GetInOutModeOfMode")
+        End Select
+        ' Shifts the mode's pair to the bottom and keeps its two bits: for 228 and mode 2, 228
+        ' \ 16 = 14 and 14 Mod 4 = 2.
+        Temp = InOutModeOfItem \ Times Mod 4
+        GetInOutModeOfMode = Temp
+    End Function
+
+    Friend Function CurrentItemIsOmitted() As Boolean
+        ' An attribute of 3 in the current mode marks the item as omitted.
+        If GetInOutModeOfMode(myFormBase.Mode) = 3 Then
+            CurrentItemIsOmitted = True
+        Else
+            CurrentItemIsOmitted = False
+        End If
+    End Function
+
+    Friend Function EffectiveInputP() As Boolean
+        ' Attributes 2 and 3 both count as input.
+        If GetInOutModeOfMode(myFormBase.Mode) >= 2 Then
+            EffectiveInputP = True
+        Else
+            EffectiveInputP = False
+        End If
+    End Function
+
+    Friend Function CanAutoTab() As Boolean
+        ' Form mode 3 and items with KeyInOkClass KEYIN_Minus never auto-tab, even when input
+        ' is allowed.
+        If myFormBase.Mode <> 3 AndAlso KeyInOkClass <> KEYIN_Minus AndAlso GetInOutModeOfMode(myFormBase.Mode) >= 2 Then
+            CanAutoTab = True
+        Else
+            CanAutoTab = False
+        End If
+    End Function
+
+    Friend Function CanAutoJump() As Boolean
+        If myFormBase.Mode <> 3 AndAlso GetInOutModeOfMode(myFormBase.Mode) >= 2 Then
+            CanAutoJump = True
+        Else
+            CanAutoJump = False
+        End If
+    End Function
+
+    Friend Function IsOnTheWayLoading() As Boolean
+        ' ActiveBlockNo -1 treats every item as being in the active block.
+        If myFormBase.ActiveBlockNo = -1 OrElse BlockNoO = myFormBase.ActiveBlockNo Then
+            IsOnTheWayLoading = True
+        Else
+            IsOnTheWayLoading = False
+        End If
+    End Function
+
+    Friend Sub ConvertInOutMode()
+        Dim RItem As RepItem
+        RItem = myFormBase.getRI(myFormBase.GetQxFromPx(CpPx))
+        ' The high byte of the repository attribute holds this item's packed modes.
+        InOutModeOfItem = RItem.InOutMode \ 256
+    End Sub
+
+    Friend Sub ConvertInOutModex()
+        Dim Temp As Integer
+        Dim RItem As RepItem
+        '   入出属性のフォーマットをByte単位で上下分割して入替える。
+        RItem = myFormBase.getRI(myFormBase.GetQxFromPx(CpPx))
+        ' The low byte ends up in both bytes: 228 becomes 228 * 256 + 228 = 58596, and the
+        ' item reads back 228.
+        Temp = RItem.InOutMode And 255
+        RItem.InOutMode = Temp * 256 + Temp
+        InOutModeOfItem = RItem.InOutMode \ 256
+    End Sub
+
+    Friend Function ZeroIsNoValue() As Boolean
+        If myFormBase.Paging Then
+            ' With paging, zero counts as empty only for items in block 1.
+            Return myFormBase.ZeroMeansEmpty AndAlso BlockNoO = 1
+        Else
+            Return myFormBase.ZeroMeansEmpty
+        End If
+    End Function
+
+    '******************************************************************************************
+    '* 機能      二つの値が同じであるか否かをテストする
+    '* 形式      IsSameValue
+    '* 備考      ゼロを空とみなす場合は、ゼロとNULLを同じ値とする
+    '******************************************************************************************
+    Friend Function IsSameValue(ByVal Val As Object, ByVal Val2 As Object) As Boolean
+        ' With zero as empty, Nothing equals a decimal or integer zero in either order.
+        ' Boolean False and blank strings get no such treatment here.
+        If ZeroIsNoValue() Then
+            If Val Is Nothing AndAlso Val2 Is Nothing Then
+            ElseIf Val Is Nothing AndAlso TypeOf Val2 Is WrpDecimal Then
+                If DirectCast(Val2, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero)) Then
+                    Return True
+                End If
+            ElseIf TypeOf Val Is WrpDecimal AndAlso Val2 Is Nothing Then
+                If DirectCast(Val, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero)) Then
+                    Return True
+                End If
+            ElseIf Val Is Nothing AndAlso TypeOf Val2 Is WrpInteger Then
+                If DirectCast(Val2, WrpInteger).intValue() = 0 Then
+                    Return True
+                End If
+            ElseIf TypeOf Val Is WrpInteger AndAlso Val2 Is Nothing AndAlso DirectCast(Val, WrpInteger).intValue() = 0 Then
+                Return True
+            End If
+        End If
+
+        If Val Is Nothing AndAlso Val2 Is Nothing Then
+            Return True
+        ElseIf Val IsNot Nothing AndAlso Val2 IsNot Nothing Then
+            ' The same reference is always equal. Values of different wrapper types, or of
+            ' types not listed, are never equal.
+            If Val Is Val2 Then
+                Return True
+            ElseIf TypeOf Val Is String AndAlso TypeOf Val2 Is String Then
+                Return CStr(Val).Equals(CStr(Val2))
+            ElseIf TypeOf Val Is WrpDecimal AndAlso TypeOf Val2 Is WrpDecimal Then
+                Return DirectCast(Val, WrpDecimal).equals(DirectCast(Val2, WrpDecimal))
+            ElseIf TypeOf Val Is WrpInteger AndAlso TypeOf Val2 Is WrpInteger Then
+                Return DirectCast(Val, WrpInteger).intValue() = DirectCast(Val2, WrpInteger).intValue()
+            ElseIf TypeOf Val Is WrpBoolean AndAlso TypeOf Val2 Is WrpBoolean Then
+                Return DirectCast(Val, WrpBoolean).booleanValue() = DirectCast(Val2, WrpBoolean).booleanValue()
+            Else
+                Return False
+            End If
+        Else
+            Return False
+        End If
+    End Function
+
+    '******************************************************************************************
+    '* 機能      項目が空であるか否かをテストする
+    '* 形式      IsItEmpty
+    '* 機能説明  　引数の値がNULLに相当するかもしくは文字列が空であるか否かをテストする
+    '******************************************************************************************
+    Friend Function IsItEmpty(ByVal Val As Object) As Boolean
+        ' With zero as empty, zero numbers and False are empty too. Otherwise only Nothing and
+        ' strings that are blank after TrimAll are empty.
+        If ZeroIsNoValue() Then
+            If Val Is Nothing Then
+                Return True
+            ElseIf TypeOf Val Is String Then
+                Return DOPL.TrimAll(CStr(Val)).Length = 0
+            ElseIf TypeOf Val Is WrpInteger Then
+                Return DirectCast(Val, WrpInteger).intValue() = 0
+            ElseIf TypeOf Val Is WrpDecimal Then
+                Return DirectCast(Val, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero))
+            ElseIf TypeOf Val Is WrpBoolean Then
+                Return Not DirectCast(Val, WrpBoolean).booleanValue()
+            Else
+                Return False
+            End If
+        ElseIf Val Is Nothing Then
+            Return True
+        ElseIf TypeOf Val Is String Then
+            Return DOPL.TrimAll(CStr(Val)).Length = 0
+        Else
+            Return False
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Applies a derived value to the item; ModeOfDerivative follows the CALLER constants. Mode
+    ''' 3 skips the cancel handling and keeps DerivativeLevel.
+    ''' </summary>
+    Friend Sub Derivative(ByVal ModeOfDerivative As Integer, ByVal Val As Object)
+        Dim TempValue As Object
+
+        myFormBase.CheckStatus("Derivative")
+        ' Outside recalculation, mode 2 is refused when the form derives from initial values.
+        If myFormBase.RecalcMode = False AndAlso ModeOfDerivative = 2 Then
+            If myFormBase.DerivedByInitVal = True Then
+                Throw New WorkFrameException("65110,Derivative")
+            End If
+        End If
+
+        ' Modes 2 and 4 need a derivation origin unless DerivedCCLCOn is set.
+        If ModeOfDerivative = 2 OrElse ModeOfDerivative = 4 Then
+            If myFormBase.DerivedOrigin Is Nothing OrElse myFormBase.DerivedOrigin.Length = 0 Then
+                If myFormBase.DerivedCCLCOn = False Then
+                    Throw New WorkFrameException("65120,Derivative")
+                End If
+            End If
+        End If
+
+        If ModeOfDerivative <> 3 Then
+            ' A pending cancel is used up by this one call. The flag is cleared, a derived
+            ' error becomes a counted error, and no value is assigned.
+            If myFormBase.DerivedCanceled = True Then
+                myFormBase.DerivedCanceled = False
+                If StatusC = STATUS_DerivedError Then
+                    myFormBase.ErrorC = myFormBase.ErrorC + 1
+                    AssignStatus(STATUS_Error)
+                    NotifyStatusChanged()
+                End If
+                Exit Sub
+            End If
+            DerivativeLevel = 0
+        End If
+
+        If Val Is Nothing Then
+            TempValue = Nothing
+        ElseIf TypeOf Val Is String Then
+            TempValue = CalculateCharacterCasing(CStr(Val))
+        ElseIf TypeOf Val Is Decimal OrElse TypeOf Val Is Integer OrElse TypeOf Val Is Boolean Then
+            TempValue = myFormBase.ConvertNumericToString(Val)
+        Else
+            TempValue = Val
+        End If
+        If myFormBase.CentralNormalize Then
+            ' Me must be an ItemBase; DirectCast throws otherwise.
+            TempValue = myFormBase.CentralNormalization(DirectCast(Me, ItemBase), TempValue)
+        End If
+        ' An unchanged value on an item already at status 6 or above is not derived again, and
+        ' TpStr is kept.
+        If IsSameValue(TempValue, cuVal) AndAlso StatusC >= 6 Then
+            ' 値に変化がない場合には派生そのものを行わない( TPを再設定も行わない )
+            ' そうでない場合には不整合状態にしておく
+            If ModeOfDerivative <> 3 Then
+                ' On a central form, an empty value whose status matches both previous
+                ' statuses stays coherent.
+                If Not (myFormBase.IsCentralFormBase() AndAlso cuVal Is Nothing AndAlso StatusC = ExStatus AndAlso ExStatus = ExStatus2) Then
+                    Incoherent = True
+                    NotifyStatusChanged()
+                End If
+            End If
+        Else
+            cuVal = TempValue
+            Incoherent = True
+            TpStr = ConvertValue(cuVal)
+            Dim RecalcModeOfThis As Boolean
+            ' The outer value is put back after the refresh, so a derivation started inside an
+            ' editor update keeps that state.
+            RecalcModeOfThis = myFormBase.InEditorUpdate
+            myFormBase.InEditorUpdate = True
+            RefreshEditor()
+            'エディタからputValueが呼ばれる可能性がある
+            myFormBase.InEditorUpdate = RecalcModeOfThis
+            SetInitialStatusX()
+
+            ' A derived error becomes STATUS_Error and is counted in ErrorC. Any status other
+            ' than 6 becomes 7.
+            If StatusC = STATUS_DerivedError Then
+                myFormBase.ErrorC = myFormBase.ErrorC + 1
+                AssignStatus(STATUS_Error)
+                NotifyStatusChanged()
+            ElseIf StatusC <> 6 Then
+                AssignStatus(7)
+                NotifyStatusChanged()
+            Else
+                If ModeOfDerivative <> 3 AndAlso myFormBase.Paging = True Then
+                    NotifyStatusChanged()
+                End If
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Builds the fixed-width display text for Val. MaxLength is the width, and SpecialDisplay
+    ''' 1 aligns right. AllowF carries the typing state from AddPosL, and ZapNo0 True ignores
+    ''' it. Debugging 1 clips over-long results, and 2 also shows a message.
+    ''' </summary>
+    Friend Function FormatNumber(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer) As String
+        Dim MaxL1 As Integer
+        MaxL1 = MaxLength
+        ' Nothing shows as blanks: MaxLength of them, or AllowF of them when the item has no
+        ' length and typing is in progress.
+        If Val Is Nothing Then
+            If MaxL1 = 0 AndAlso AllowF > 0 AndAlso Not ZapNo0 Then
+                FormatNumber = myFormBase.MkS(AllowF)
+            Else
+                FormatNumber = myFormBase.MkS(MaxL1)
+            End If
+        ElseIf TypeOf Val Is WrpDecimal OrElse TypeOf Val Is WrpInteger OrElse TypeOf Val Is WrpBoolean OrElse TypeOf Val Is String Then
+            Dim Temp As String
+            Dim TmpLen As Integer
+            Dim DateStr As String
+            ' For DataFont 3, text with a blank inside is returned untouched and is clipped
+            ' only when Debugging is on. Other text is edited as a date with FormatChr.
+            If DataFont = 3 Then
+                If DOPL.InStrPos(CStr(Val), " ") > 0 Then
+                    If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(CStr(Val)) > MaxL1 Then
+                        If Debugging >= 2 Then
+                            myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                        End If
+                        Return FormSuper.LeftWid(CStr(Val), MaxL1)
+                    Else
+                        Return CStr(Val)
+                    End If
+                End If
+                If myFormBase.KeepRawText Then
+                    DateStr = CStr(Val)
+                Else
+                    If myFormBase.IsDateString(CStr(Val)) Then
+                        DateStr = DOPL.EditDate(CStr(Val), FormatChr, False)
+
+                        ' An edit that would make the text longer is discarded, and the raw
+                        ' text is shown instead.
+                        If DateStr.Length > CStr(Val).Length Then
+                            DateStr = CStr(Val)
+                        Else
+                            ' With year adjustment, a result starting with a digit gets a
+                            ' fixed prefix. For the two "gg" formats it goes in front of the
+                            ' raw text from position 5 or 7. For other formats, a date before
+                            ' year 1000 gets a leading "0".
+                            If AdjustYearRepresentation AndAlso DOPL.FirstChar(DateStr) >= "1"c AndAlso DOPL.FirstChar(DateStr) <= "9"c Then
+                                If FormatChr.ToLower().StartsWith("ggee") Then
+                                    DateStr = "明01" & DOPL.MidStr(CStr(Val), 5)
+                                ElseIf FormatChr.ToLower().StartsWith("gggee") Then
+                                    DateStr = "明治01" & DOPL.MidStr(CStr(Val), 7)
+                                Else
+                                    Dim longDate As Date = FormSuper.CVDate(DateStr)
+                                    If longDate.CompareTo(DOPL.MakeDate(1000, 1, 1)) < 0 Then
+                                        DateStr = "0" & DateStr
+                                    End If
+                                End If
+                            End If
+                        End If
+                    Else
+                        DateStr = CStr(Val)
+                    End If
+                End If
+                DateStr = CalculateCharacterCasing(DateStr)
+                If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(DateStr) > MaxL1 AndAlso Debugging >= 2 Then
+                    myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                End If
+                If SpecialDisplay = 1 Then
+                    '右寄せ
+                    Temp = FormSuper.RightWid(DateStr, MaxL1)
+                    TmpLen = FormSuper.LenWid(Temp)
+                    If TmpLen < MaxL1 Then
+                        Temp = myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                    End If
+                Else
+                    '左寄せ
+                    Temp = FormSuper.LeftWid(DateStr, MaxL1)
+                    TmpLen = FormSuper.LenWid(Temp)
+                    If TmpLen < MaxL1 Then
+                        Temp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                    End If
+                End If
+                Return Temp
+            ElseIf IsBooleanItem() Then
+                If DirectCast(Val, WrpBoolean).booleanValue() Then
+                    Return "1"
+                Else
+                    Return "0"
+                End If
+            Else
+                If IsNumericItem() = False Then
+                    Temp = CalculateCharacterCasing(CStr(Val))
+                    ' Without ZapNo0, AllowF blanks are appended, so spaces being typed stay
+                    ' visible.
+                    If FormatChr Is Nothing OrElse FormatChr.Length = 0 OrElse ZapNo0 = False Then
+                        If ZapNo0 = False Then Temp = Temp & myFormBase.MkS(AllowF)
+                    Else
+                        If DataFont = 1 OrElse DataFont = 6 Then
+                            If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
+                            Else
+                                Temp = FormatCHelper(DOPL.TrimAll(Temp))
+                            End If
+                        End If
+                    End If
+                    TmpLen = FormSuper.LenWid(Temp)
+                    If TmpLen < MaxL1 Then
+                        If SpecialDisplay = 1 Then
+                            Return myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                        Else
+                            Return Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                        End If
+                    ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
+                        If Debugging >= 2 Then
+                            myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                        End If
+                        If SpecialDisplay = 1 Then
+                            Return FormSuper.RightWid(Temp, MaxL1)
+                        Else
+                            Return FormSuper.LeftWid(Temp, MaxL1)
+                        End If
+                    Else
+                        Return Temp
+                    End If
+                ElseIf IsIntegerItem() Then
+                    If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
+                        Temp = DOPL.IntToStr(DirectCast(Val, WrpInteger).intValue())
+                        If ZapNo0 Then
+                        Else
+                            ' AllowF -1000 means only "-" has been typed, so "-" is shown
+                            ' instead of the zero value.
+                            If AllowF = -1000 Then
+                                Temp = "-"
+                            End If
+                        End If
+                    Else
+                        Temp = DOPL.FormatInteger(DirectCast(Val, WrpInteger).intValue(), NormalizeFormat(FormatChr))
+                        If ZapNo0 = False Then
+                            If AllowF = -1000 Then
+                                Temp = "-"
+                            End If
+                        End If
+                    End If
+                    TmpLen = FormSuper.LenWid(Temp)
+                    Dim OverFlw As Boolean
+                    OverFlw = False
+                    ' Right-aligned integers that are too long are not cut here. Only
+                    ' Debugging clips them afterwards, keeping the right-hand characters.
+                    If SpecialDisplay = 1 Then
+                        If TmpLen < MaxL1 Then
+                            Temp = myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                        ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
+                            OverFlw = True
+                        End If
+                    Else
+                        If TmpLen < MaxL1 Then
+                            Temp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                        ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
+                            OverFlw = True
+                            Temp = FormSuper.LeftWid(Temp, MaxL1)
+                        End If
+                    End If
+
+                    If Debugging >= 1 Then
+                        If OverFlw OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
+                            If Debugging >= 2 Then
+                                myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            End If
+                            Return FormSuper.RightWid(Temp, MaxL1)
+                        End If
+                    End If
+                    Return Temp
+                Else
+                    ' TmpDcml is the size of AllowF. A positive AllowF is one more than the
+                    ' number of decimal places typed. "12.30" gives 3, so the value 12.3 is
+                    ' padded to "12.30". "12." gives 1, which keeps the bare point.
+                    Dim TmpDcml As Integer
+                    TmpDcml = AllowF
+                    If TmpDcml < 0 Then
+                        TmpDcml = 0 - AllowF
+                    End If
+
+                    Dim BackOverFlow As Boolean
+                    BackOverFlow = False
+                    If SpecialDisplay = 1 Then
+                        If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
+                            Temp = DirectCast(Val, WrpDecimal).toString()
+                            If ZapNo0 Then
+                            Else
+                                If AllowF = -1000 Then
+                                    Temp = "-"
+                                ElseIf AllowF = -1001 Then
+                                    Temp = "-0"
+                                ElseIf AllowF < 0 AndAlso DirectCast(Val, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero)) Then
+                                    ' A negative AllowF other than -1000 and -1001 with a zero
+                                    ' value rebuilds the typed "-0." text: AllowF -3 shows
+                                    ' "-0.00".
+                                    Temp = "-0." & DOPL.Repeat("0"c, 0 - AllowF - 1)
+                                ElseIf TmpDcml >= 1 Then
+                                    Dim Keta As Integer
+                                    Dim DcmlPntPos As Integer
+                                    Keta = DOPL.InStrPos(Temp, ".")
+                                    If Keta = 0 Then
+                                        DcmlPntPos = 0
+                                        Temp = Temp & "."
+                                    Else
+                                        DcmlPntPos = Temp.Length - Keta
+                                    End If
+                                    If (TmpDcml - 1) > DcmlPntPos Then
+                                        Temp = Temp & DOPL.Repeat("0"c, TmpDcml - DcmlPntPos - 1)
+                                    End If
+                                End If
+                            End If
+                        Else
+                            Dim Format As String
+                            Dim Chtpos As Integer
+                            Dim DcmlPntPos As Integer
+                            ' Only the first ";" section of FormatChr is used to count its
+                            ' decimal places: "#,##0.00" gives DcmlPntPos 2.
+                            Chtpos = DOPL.InStrPos(FormatChr, ";")
+                            If Chtpos = 0 Then
+                                Format = NormalizeFormat(FormatChr)
+                            Else
+                                Format = NormalizeFormat(DOPL.LeftStr(FormatChr, Chtpos - 1))
+                            End If
+                            Chtpos = DOPL.InStrPos(Format, ".")
+                            If Chtpos = 0 Then
+                                DcmlPntPos = 0
+                            Else
+                                DcmlPntPos = Format.Length - Chtpos
+                            End If
+                            Temp = FormBase.FormatAndRound(DirectCast(Val, WrpDecimal), NormalizeFormat(FormatChr))
+                            If ZapNo0 Then
+                            Else
+                                If AllowF = -1000 Then
+                                    Temp = "-"
+                                ElseIf AllowF = -1001 Then
+                                    Temp = "-0"
+                                ElseIf AllowF < 0 Then
+                                    Temp = "-0." & DOPL.Repeat("0"c, 0 - AllowF - 1)
+                                ElseIf DcmlPntPos = 0 Then
+                                Else
+                                    'FormatAndRoundの結果小数部にAllowF分の0を付加するのが基本。
+                                    'ただしSLIST側の値にそれ以上の小数桁がある場合は優先する
+
+                                    Temp = DirectCast(Val, WrpDecimal).toString()
+                                    Dim TmpPos As Integer
+                                    TmpPos = DOPL.InStrPos(Temp, ".")
+                                    If TmpPos > 0 Then
+                                        TmpPos = Temp.Length - TmpPos
+                                    End If
+
+                                    ' When fewer places were typed than the format has, the
+                                    ' format is cut to match. With "#,##0.00" and "12.3" typed
+                                    ' (AllowF 2), the text is formatted with "#,##0.0".
+                                    If TmpDcml <= DcmlPntPos Then
+                                        Dim TempStr As String
+                                        TempStr = DOPL.LeftStr(Format, Chtpos - 1 + TmpDcml)
+                                        Temp = DOPL.FormatText(Temp, TempStr)
+                                    Else
+                                        ' When the value has more places than the format, the
+                                        ' extra digits are cut off as text before rounding:
+                                        ' "1.2345" with two places becomes "1.23".
+                                        If TmpPos > DcmlPntPos Then
+                                            Temp = FormBase.FormatAndRound(New WrpDecimal(DOPL.LeftStr(Temp, Temp.Length - TmpPos + DcmlPntPos)), Format)
+                                        Else
+                                            Temp = FormBase.FormatAndRound(DirectCast(Val, WrpDecimal), Format)
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+                        TmpLen = FormSuper.LenWid(Temp)
+
+                        If TmpLen < MaxL1 Then
+                            Temp = myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                        ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
+                            BackOverFlow = True
+                        End If
+
+                    Else
+                        Temp = DirectCast(Val, WrpDecimal).toString()
+                        If ZapNo0 Then
+                        Else
+                            If AllowF = -1000 Then
+                                Temp = "-"
+                            ElseIf AllowF = -1001 Then
+                                Temp = "-0"
+                            ElseIf AllowF < 0 AndAlso DirectCast(Val, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero)) Then
+                                Temp = "-0." & DOPL.Repeat("0"c, 0 - AllowF - 1)
+                            ElseIf TmpDcml >= 1 Then
+                                Dim Keta As Integer
+                                Dim DcmlPntPos As Integer
+                                Keta = DOPL.InStrPos(Temp, ".")
+                                If Keta = 0 Then
+                                    DcmlPntPos = 0
+                                    Temp = Temp & "."
+                                Else
+                                    DcmlPntPos = Temp.Length - Keta
+                                End If
+                                If (TmpDcml - 1) > DcmlPntPos Then
+                                    Temp = Temp & DOPL.Repeat("0"c, TmpDcml - DcmlPntPos - 1)
+                                End If
+                            End If
+                        End If
+                        TmpLen = FormSuper.LenWid(Temp)
+
+                        ' Left-aligned decimals are padded or cut to MaxLength first. Only
+                        ' then do they go through FormatAndRound, which can change the width
+                        ' again.
+                        Dim SwapTemp As String
+                        If TmpLen < MaxL1 Then
+                            SwapTemp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                        ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
+                            SwapTemp = FormSuper.LeftWid(Temp, MaxL1)
+                        Else
+                            SwapTemp = Temp
+                        End If
+
+                        ' A lone "-" is not a number, so it is shown padded without going
+                        ' through FormatAndRound.
+                        If ZapNo0 = False AndAlso AllowF = -1000 Then
+                            Temp = SwapTemp
+                        Else
+                            If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
+                                Temp = SwapTemp
+                            Else
+                                Temp = FormBase.FormatAndRound(New WrpDecimal(SwapTemp), NormalizeFormat(FormatChr))
+                                TmpLen = FormSuper.LenWid(Temp)
+                                If TmpLen < MaxL1 Then
+                                    Temp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                                ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
+                                    BackOverFlow = True
+                                    Temp = FormSuper.LeftWid(Temp, MaxL1)
+                                End If
+                            End If
+                        End If
+                    End If
+
+                    If Debugging >= 1 Then
+                        If BackOverFlow OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
+                            If Debugging >= 2 Then
+                                myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            End If
+                            Return FormSuper.RightWid(Temp, MaxL1)
+                        End If
+                    End If
+                    Return Temp
+                End If
+            End If
+        Else
+            Return DOPL.LeftStr(Val.ToString() & myFormBase.MkS(MaxL1), MaxL1)
+        End If
+    End Function
+
+    Friend Function ConvertValue(ByVal Val As Object) As String
+        ConvertValue = ConvertValue(Val, 0, True)
+    End Function
+
+    Friend Function ConvertValue(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean) As String
+        Return ConvertValue(Val, 0, ZapNo0, 0)
+    End Function
+
+    Friend Function ConvertValue(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer) As String
+        If Not myFormBase.UseNewFormat Then
+            Return FormatNumber(Val, AllowF, ZapNo0, Debugging)
+        Else
+            Return ConvertValue(Val, AllowF, ZapNo0, Debugging, Nothing)
+        End If
+    End Function
+
+    Friend Function ConvertValue(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer, ByVal typeM As String) As String
+        ' The older FormatNumber path is also used whenever year adjustment is on.
+        If myFormBase.UseNewFormat = False OrElse AdjustYearRepresentation Then
+            Return FormatNumber(Val, AllowF, ZapNo0, Debugging)
+        Else
+            If Val Is Nothing Then
+                Return String.Empty
+            End If
+            ' With ZapNo0, numbers are formatted with FormatChr as a .NET custom format
+            ' string.
+            If ZapNo0 AndAlso TypeOf Val Is WrpDecimal Then
+                Return DirectCast(Val, WrpDecimal).decimalValue().ToString(FormatChr)
+            ElseIf ZapNo0 AndAlso TypeOf Val Is WrpInteger Then
+                Return DirectCast(Val, WrpInteger).intValue().ToString(FormatChr)
+            Else
+                If TypeOf Val Is WrpDecimal OrElse TypeOf Val Is WrpInteger Then
+                    ' typeM is the typed text: numbers are only regrouped, and strings are
+                    ' shown unchanged.
+                    If typeM IsNot Nothing Then
+                        Return ReformatDecimal(typeM)
+                    End If
+                ElseIf TypeOf Val Is String Then
+                    If typeM IsNot Nothing Then
+                        Return typeM
+                    End If
+                End If
+                Return ToSimpleString(Val)
+            End If
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Rewrites each ";" section so that optional decimal places become fixed ones. Zeros
+    ''' directly after the point are kept, and if everything after them is "#", those become
+    ''' "0". "0.0##" becomes "0.000", and "#,##0.0#;-#,##0.0#" becomes "#,##0.00;-#,##0.00".
+    ''' "0.#0" is left as it is.
+    ''' </summary>
+    Private Shared Function NormalizeFormat(ByVal fmt As String) As String
+        ' The leading ";" gives the first section the same shape as the others, so the search
+        ' from position 2 finds the next separator. It is removed again at the end.
+        fmt = ";" & fmt
+        Dim result As String = String.Empty
+        Do While fmt IsNot Nothing AndAlso fmt.Length <> 0
+            Dim section As String
+            Dim pos As Integer = DOPL.InStrFrom(2, fmt, ";")
+            If pos = 0 Then
+                section = fmt
+                fmt = String.Empty
+            Else
+                section = DOPL.LeftStr(fmt, pos - 1)
+                fmt = DOPL.MidStr(fmt, pos)
+            End If
+            pos = DOPL.InStrPos(section, ".")
+            If pos > 0 Then
+                Dim intPart As String = DOPL.LeftStr(section, pos)
+                Dim decPart As String = DOPL.MidStr(section, pos + 1)
+                Do While decPart.Length <> 0 AndAlso DOPL.FirstChar(decPart) = "0"c
+                    intPart = intPart & "0"
+                    decPart = DOPL.MidStr(decPart, 2)
+                Loop
+                If decPart.Equals(DOPL.Repeat("#"c, decPart.Length)) Then
+                    section = intPart & DOPL.Repeat("0"c, decPart.Length)
+                End If
+            End If
+            result = result & section
+        Loop
+        Return DOPL.MidStr(result, 2)
+    End Function
+
+    Friend Sub LoadValue(ByVal NewVal As Object, ByVal NewExStatus As Short)
+        Dim CmpVal As Object
+        ' During slip recalculation, an item under relation check keeps its current value and
+        ' NewVal is not used.
+        If myFormBase.SlipRecalcMode AndAlso RelChkTp Then
+            CmpVal = cuVal
+        Else
+            CmpVal = NewVal
+            CmpVal = myFormBase.ConvertNumericToString(NewVal)
+        End If
+        If myFormBase.CentralNormalize Then
+            CmpVal = myFormBase.CentralNormalization(DirectCast(Me, ItemBase), CmpVal)
+        End If
+        ' The previous value and ExStatus are kept in exVal and ExStatus2 before they are
+        ' replaced.
+        exVal = cuVal
+        If CmpVal Is Nothing Then
+            cuVal = Nothing
+        ElseIf IsDecimalItem() Then
+            cuVal = GetCData(DirectCast(CmpVal, WrpDecimal).toString())
+        ElseIf IsIntegerItem() Then
+            cuVal = GetCData(DOPL.IntToStr(DirectCast(CmpVal, WrpInteger).intValue()))
+        ElseIf IsListItem() Then
+            cuVal = CmpVal
+        ElseIf IsBooleanItem() Then
+            cuVal = CmpVal
+        Else
+            cuVal = GetCData(CStr(CmpVal))
+        End If
+
+        ExStatus2 = ExStatus
+        ExStatus = NewExStatus
+        TpStr = ConvertValue(cuVal)
+        ' A loaded item gets status 8 and an empty relation-check list.
+        AssignStatus(8)
+        RelCheckList = String.Empty
+        DerivativeLevel = 0
+        RefreshEditor()
+        NotifyStatusChanged()
+    End Sub
+
+    Friend Sub SetInitialStatusX()
+        myFormBase.CheckStatus("SetInitValStatus")
+        ' Unlike SetInitialStatusY, this also marks the item incoherent.
+        myFormBase.InitValStatus = 0
+        Modified = 0
+        Incoherent = True
+    End Sub
+
+    Friend Sub SetInitialStatusY()
+        myFormBase.CheckStatus("SetInitValStatus")
+        myFormBase.InitValStatus = 0
+        Modified = 0
+    End Sub
+
+    '******************************************************************************************
+    '* 機能       関係整合性チェックの対象項目の登録と復元を行う
+    '******************************************************************************************
+    Friend Function RelCheckFunc(ByVal PxNbr As Integer, ByVal Restore As Boolean) As Integer
+        '   項目整合性チェックの対象項目を指定し、復元のためPxを保存する
+        myFormBase.CheckStatus("RelCheckFunc")
+        ' RelCheckList holds one character per registered Px, with no duplicates. Registering
+        ' moves a settled status (6 to 8) down by three into 3 to 5. Removing the last entry
+        ' moves it back up. The result is 1 while the status is 2 or below, and 0 otherwise.
+        If Restore = True Then
+            Dim TmpPx As Integer
+            TmpPx = RelCheckList.IndexOf(DOPL.ChrOf(PxNbr)) + 1
+            ' The 0-based and 1-based searches must find the same position, or this throws.
+            If TmpPx <> DOPL.InStrPos(RelCheckList, DOPL.Repeat(DOPL.ChrOf(PxNbr), 1)) Then
+                Throw New WorkFrameException("16110,RelCheckFunc")
+            End If
+
+            ' Only one occurrence is removed, and an unknown Px leaves the list unchanged.
+            If TmpPx > 0 Then
+                RelCheckList = DOPL.LeftStr(RelCheckList, TmpPx - 1) & DOPL.MidStr(RelCheckList, TmpPx + 1)
+            End If
+
+            If StatusC >= 3 AndAlso StatusC <= 5 Then
+
+                If RelCheckList Is Nothing OrElse RelCheckList.Length = 0 Then
+                    StatusC = CShort(StatusC + 3)
+                    StatusN = StatusC
+                    Incoherent = True
+                    NotifyStatusChanged()
+                    Return 0
+                End If
+            End If
+
+            If StatusC <= 2 Then
+                Return 1
+            Else
+                Return 0
+            End If
+        Else
+            ' The Px is appended only when it is not already in the list.
+            If RelCheckList.IndexOf(DOPL.ChrOf(PxNbr)) < 0 Then RelCheckList = RelCheckList & DOPL.ChrOf(PxNbr)
+            If RelCheckList.IndexOf(DOPL.ChrOf(PxNbr)) + 1 <> DOPL.InStrPos(RelCheckList, DOPL.Repeat(DOPL.ChrOf(PxNbr), 1)) Then
+                Throw New WorkFrameException("16120,RelCheckFunc")
+            End If
+            If StatusC >= 6 Then
+                StatusC = CShort(StatusC - 3)
+                StatusN = StatusC
+                Incoherent = True
+                NotifyStatusChanged()
+                Return 0
+            ElseIf StatusC <= 2 Then
+                Return 1
+            Else
+                Return 0
+            End If
+        End If
+    End Function
+
+    Friend Function FormatCHelper(ByVal Val As String) As String
+        ' Only DataFont 1 or 6 with a non-empty FormatChr is accepted; anything else throws.
+        If DataFont <> 1 AndAlso DataFont <> 6 Then
+            Throw New WorkFrameException("15180,FormatCHelper")
+        End If
+
+        If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
+            Throw New WorkFrameException("15190,FormatCHelper")
+        End If
+
+        Dim Temp As String, TempD As String
+        ' Only numeric text, optionally with a leading "-", goes through FormatText; other
+        ' text is kept as it is.
+        If DOPL.IsNumericText(Val) Then
+            TempD = DOPL.FormatText(Val, FormatChr)
+        ElseIf Val.StartsWith("-") AndAlso DOPL.IsNumericText(DOPL.MidStr(Val, 2)) Then
+            TempD = DOPL.FormatText(Val, FormatChr)
+        Else
+            TempD = Val
+        End If
+
+        If SpecialDisplay = 1 AndAlso FormSuper.LenWid(TempD) < MaxLength Then
+            Temp = myFormBase.MkS(CType(MaxLength - FormSuper.LenWid(TempD), Integer)) & TempD
+        Else
+            Temp = TempD
+        End If
+        Return Temp
+    End Function
+
+    Friend Function CharCaseCnv(ByVal Val As String) As String
+        ' Nothing is passed through here, whereas CalculateCharacterCasing throws on it.
+        If Val Is Nothing Then Return Nothing
+
+        Return CalculateCharacterCasing(Val)
+    End Function
+
+    Friend Function CalculateCharacterCasing(ByVal val As String) As String
+        If val Is Nothing Then Throw New WorkFrameException("16710,ApplyCharacterCasing")
+
+        Dim RItem As RepItem
+        Dim tmpCase As Short
+
+        RItem = myFormBase.getRI(myFormBase.GetQxFromPx(CpPx))
+        tmpCase = RItem.CharCase
+        ' CharCase 76 lowers the text, 85 raises it, and 45 keeps it; any other code throws.
+        ' ToLower and ToUpper use the current culture.
+        Select Case tmpCase
+            Case 76
+                Return val.ToLower()
+            Case 85
+                Return val.ToUpper()
+            Case 45
+                Return val
+            Case Else
+                Throw New WorkFrameException("16720,ApplyCharacterCasing")
+        End Select
+    End Function
+
+    Friend Shared Function ParseInOutMode(ByVal lb As String) As Short
+        ' Inverse of GetCurrentInOutMode, one character per mode: "3210" gives 228.
+        ParseInOutMode = CShort(DOPL.ToInt(DOPL.MidChar(lb, 1)) * 64 + DOPL.ToInt(DOPL.MidChar(lb, 2)) * 16 + DOPL.ToInt(DOPL.MidChar(lb, 3)) * 4 + DOPL.ToInt(DOPL.MidChar(lb, 4)))
+    End Function
+
+    Friend Function IsStringItem() As Boolean
+        Select Case DataFont
+            ' DataFont 3 counts as a string item but is parsed and shown as a date.
+            Case 1, 3, 5, 6, 7
+                IsStringItem = True
+            Case Else
+                IsStringItem = False
+        End Select
+    End Function
+
+    Friend Function IsNumericItem() As Boolean
+        Select Case DataFont
+            Case 10, 12, 14
+                IsNumericItem = True
+            Case Else
+                IsNumericItem = False
+        End Select
+    End Function
+
+    Friend Function IsIntegerItem() As Boolean
+        Select Case DataFont
+            Case 10
+                IsIntegerItem = True
+            Case Else
+                IsIntegerItem = False
+        End Select
+    End Function
+
+    Friend Function IsDecimalItem() As Boolean
+        Select Case CType(DataFont, Integer)
+            Case 12, 14
+                IsDecimalItem = True
+            ' DataFont 13 falls through and returns False.
+            Case 13
+            Case Else
+                IsDecimalItem = False
+        End Select
+    End Function
+
+    Friend Function IsBooleanItem() As Boolean
+        Select Case DataFont
+            Case 21
+                IsBooleanItem = True
+            Case Else
+                IsBooleanItem = False
+        End Select
+    End Function
+
+    Friend Function IsListItem() As Boolean
+        Select Case CType(DataFont, Integer)
+            Case 31
+                IsListItem = True
+            Case Else
+                IsListItem = False
+        End Select
+    End Function
+
+    Friend Function GetCData() As Object
+        Return GetCData(TpStr)
+    End Function
+
+    Friend Function GetCData(ByVal cdTpStr As String) As Object
+        Dim cdTstp As String
+        Dim cdTit2 As String
+        Dim index As Integer
+        Dim cdIdx As Integer
+        Dim cdC2C As String
+        Dim keta As Integer
+        Dim ch As Char
+
+        'Integer
+        Dim cdw1s As Boolean
+        Dim cdS4 As Integer
+        Dim cdMinus As Boolean
+        Dim i9 As Integer
+        Dim is1 As Integer
+
+        'Decimal
+        Dim cdw1u As Boolean
+        Dim cdS5 As Integer
+        Dim keta1 As Integer
+
+        ' Casing is applied before any parsing, so every item type sees cased text; a Nothing
+        ' argument throws here.
+        cdTstp = CalculateCharacterCasing(cdTpStr)
+        cdTit2 = DOPL.TrimAll(cdTstp)
+
+        ' DataFont 3 is parsed as date text. The trimmed copy drives the checks, and the
+        ' untrimmed copy is stored when no date is recognised.
+        If DataFont = 3 Then
+            AddPosL = 0
+            If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
+                Return Nothing
+            ElseIf myFormBase.KeepRawText Then
+                Return myFormBase.ToItemValue(cdTstp)
+            ElseIf DOPL.InStrPos(cdTit2, " ") > 0 AndAlso myFormBase.Paging = False Then
+                Return myFormBase.ToItemValue(cdTstp)
+            ElseIf SpecialDisplay = 0 AndAlso DOPL.FirstChar(cdTstp) = " "c Then
+                Return myFormBase.ToItemValue(cdTstp)
+            Else
+                ' Eight characters are split 4/2/2 with slashes, for example "12345678" gives
+                ' "1234/56/78".
+                If cdTit2.Length = 8 Then
+                    For cdIdx = 1 To 8
+                        If Not DOPL.IsDigitChar(DOPL.CharAt(cdTit2, cdIdx)) Then
+                            Exit For
+                        End If
+                    Next
+                    cdTit2 = DOPL.LeftStr(cdTit2, 4) & "/" & DOPL.MidStr(cdTit2, 5, 2) & "/" & DOPL.RightStr(cdTit2, 2)
+                ElseIf cdTit2.Length = 6 AndAlso DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso myFormBase.Paging Then
+                    For cdIdx = 1 To 6
+                        If Not DOPL.IsDigitChar(DOPL.CharAt(cdTit2, cdIdx)) Then
+                            Exit For
+                        End If
+                    Next
+                    cdTit2 = DOPL.LeftStr(cdTit2, 4) & "/" & DOPL.MidStr(cdTit2, 5, 2)
+                ElseIf cdTit2.Length = 9 Then
+                    ' Nine characters keep the first three, skip the fourth, and take
+                    ' characters five to six and the last two: "abc.de.fg" gives "abc/de/fg".
+                    cdTit2 = DOPL.LeftStr(cdTit2, 3) & "/" & DOPL.MidStr(cdTit2, 5, 2) & "/" & DOPL.RightStr(cdTit2, 2)
+                End If
+                ' The slash form is returned only when re-editing it gives back the same last
+                ' two characters. Otherwise the raw text, trimmed on the right, is stored.
+                If myFormBase.IsDateString(cdTit2) Then
+                    If DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM", False), 2)) AndAlso myFormBase.Paging Then
+                        Return myFormBase.ToItemValue(DOPL.TrimRight(cdTit2))
+                    ElseIf DOPL.RightStr(FormatChr, 2).ToUpper().Equals("DD") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM/dd", False), 2)) Then
+                        Return myFormBase.ToItemValue(DOPL.TrimRight(cdTit2))
+                    Else
+                        Return myFormBase.ToItemValue(DOPL.TrimRight(cdTstp))
+                    End If
+
+                Else
+                    Return myFormBase.ToItemValue(DOPL.TrimRight(cdTstp))
+                End If
+            End If
+
+        ElseIf DataFont = 7 Then
+            If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
+                Return Nothing
+            Else
+                Return myFormBase.ToItemValue(cdTstp)
+            End If
+        ElseIf IsIntegerItem() Then
+            If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
+                AddPosL = 0
+                Return Nothing
+            Else
+                cdw1s = False
+                cdS4 = 0
+                cdC2C = String.Empty
+                keta = cdTit2.Length
+                ' Reads the trimmed text one character at a time. The digits collect in cdC2C,
+                ' and a typing-state code collects in cdS4, which ends up in AddPosL. A
+                ' leading "-" sets -1000 and "-0" sets -1001. "-0." sets -1, and each further
+                ' zero lowers it by one. A "." after ordinary digits sets 1, and each later
+                ' digit raises it by one, so "12.30" ends at 3 and "-0.0" ends at -2.
+                For is1 = 1 To keta
+                    ch = DOPL.CharAt(cdTit2, is1)
+                    If ch >= "1"c AndAlso ch <= "9"c Then
+                        If cdS4 > 0 Then
+                            cdS4 = cdS4 + 1
+                        End If
+                        If cdS4 <= -1000 Then cdS4 = 0
+                        If cdS4 < 0 Then
+                            cdS4 = 1 - cdS4
+                        End If
+                        cdC2C = cdC2C & ch
+                        cdw1s = True
+                    ElseIf ch = "0"c Then
+                        If cdS4 > 0 Then
+                            cdS4 = cdS4 + 1
+                            cdC2C = cdC2C & ch
+                        ElseIf cdS4 <= -1000 Then
+                            cdS4 = -1001
+                            cdC2C = "-0"
+                        ElseIf cdS4 < 0 Then
+                            cdS4 = cdS4 - 1
+                            cdC2C = cdC2C & ch
+                        Else
+                            cdC2C = cdC2C & ch
+                        End If
+                        cdw1s = True
+                    ElseIf ch = "."c Then
+                        If cdS4 = 0 Then
+                            cdS4 = 1
+                            cdC2C = cdC2C & ch
+                        ElseIf cdS4 <= -1000 Then
+                            cdS4 = -1
+                            cdC2C = "-0."
+                        Else
+                            myFormBase.Beep()
+                        End If
+                    ElseIf ch = "+"c OrElse ch = "-"c Then
+                        ' A sign counts only as the first character; anywhere else it beeps
+                        ' and is ignored. "+" replaces cdC2C with "+" but leaves the state at
+                        ' 0.
+                        If is1 = 1 Then
+                            cdC2C = DOPL.Repeat(ch, 1)
+                            If ch = "-"c Then
+                                cdS4 = -1000
+                            End If
+                        Else
+                            myFormBase.Beep()
+                        End If
+                    ElseIf ch = "\"c OrElse ch = ","c Then
+                    ElseIf ch = " "c Then
+                    Else
+                        ' Any other character beeps and is dropped, and parsing carries on
+                        ' with the next one.
+                        myFormBase.Beep()
+                    End If
+                Next
+                ' FormatNumber takes this code back as AllowF. That lets the display keep the
+                ' exact text being typed, such as a lone "-", a bare point or trailing zeros.
+                AddPosL = CShort(cdS4)
+                If cdw1s Then
+                    cdMinus = False
+                    If DOPL.FirstChar(cdC2C) = "-"c Then
+                        cdMinus = True
+                    End If
+                    i9 = DOPL.InStrPos(cdC2C, ".")
+                    ' An integer item has no fraction, so the point is removed with a beep and
+                    ' the digits on both sides join: "12.5" becomes 125.
+                    If i9 > 0 Then
+                        myFormBase.Beep()
+                        cdC2C = DOPL.LeftStr(cdC2C, i9 - 1) & DOPL.MidStr(cdC2C, i9 + 1)
+                    End If
+                    ' Clips the digit text so it fits in Int32, comparing text of the same
+                    ' length with the limit. For "12345678901" the first ten digits
+                    ' "1234567890" sort below "2147483648" and are kept. "2147483648" itself
+                    ' is cut to nine digits. The minus sign counts in the length, so the
+                    ' negative limits are one character longer.
+                    If cdMinus Then
+                        If cdC2C.Length >= 12 Then
+                            myFormBase.Beep()
+                            If DOPL.LeftStr(cdC2C, 11).CompareTo("-2147483648") > 0 Then
+                                cdC2C = DOPL.LeftStr(cdC2C, 10)
+                            Else
+                                cdC2C = DOPL.LeftStr(cdC2C, 11)
+                            End If
+                        ElseIf cdC2C.Length >= 11 AndAlso cdC2C.CompareTo("-2147483648") > 0 Then
+                            myFormBase.Beep()
+                            cdC2C = DOPL.LeftStr(cdC2C, 10)
+                        End If
+                    Else
+                        If cdC2C.Length >= 11 Then
+                            myFormBase.Beep()
+                            If DOPL.LeftStr(cdC2C, 10).CompareTo("2147483648") >= 0 Then
+                                cdC2C = DOPL.LeftStr(cdC2C, 9)
+                            Else
+                                cdC2C = DOPL.LeftStr(cdC2C, 10)
+                            End If
+                        ElseIf cdC2C.Length >= 10 AndAlso cdC2C.CompareTo("2147483648") >= 0 Then
+                            myFormBase.Beep()
+                            cdC2C = DOPL.LeftStr(cdC2C, 9)
+                        End If
+                    End If
+                    Return WrpInteger.valueOf(DOPL.ToInt(cdC2C))
+                Else
+                    ' Text with no digits at all, such as a lone "-", gives zero rather than
+                    ' Nothing. AddPosL still holds -1000, so the "-" can stay on screen.
+                    Return WrpInteger.valueOf(0)
+                End If
+            End If
+        ElseIf IsDecimalItem() Then
+            If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
+                AddPosL = 0
+                Return Nothing
+            Else
+                cdw1u = False
+                cdS5 = 0
+                cdC2C = String.Empty
+                keta1 = cdTit2.Length
+                For is1 = 1 To keta1
+                    ch = DOPL.CharAt(cdTit2, is1)
+                    If ch >= "1"c AndAlso ch <= "9"c Then
+                        If cdS5 > 0 Then
+                            cdS5 = cdS5 + 1
+                        End If
+                        If cdS5 <= -1000 Then cdS5 = 0
+                        If cdS5 < 0 Then
+                            cdS5 = 1 - cdS5
+                        End If
+                        cdC2C = cdC2C & ch
+                        cdw1u = True
+                    ElseIf ch = "0"c Then
+                        If cdS5 > 0 Then
+                            cdS5 = cdS5 + 1
+                            cdC2C = cdC2C & ch
+                        ElseIf cdS5 <= -1000 Then
+                            cdS5 = -1001
+                            cdC2C = "-0"
+                        ElseIf cdS5 < 0 Then
+                            cdS5 = cdS5 - 1
+                            cdC2C = cdC2C & ch
+                        Else
+                            cdC2C = cdC2C & ch
+                        End If
+                        cdw1u = True
+                    ElseIf ch = "."c Then
+                        If cdS5 = 0 Then
+                            cdS5 = 1
+                            cdC2C = cdC2C & ch
+                        ElseIf cdS5 <= -1000 Then
+                            cdS5 = -1
+                            cdC2C = "-0."
+                        Else
+                            myFormBase.Beep()
+                        End If
+                    ElseIf ch = "+"c OrElse ch = "-"c Then
+                        If is1 = 1 Then
+                            cdC2C = DOPL.Repeat(ch, 1)
+                            If ch = "-"c Then
+                                cdS5 = -1000
+                            End If
+                        Else
+                            myFormBase.Beep()
+                        End If
+                    ElseIf ch = "\"c OrElse ch = ","c Then
+                    ElseIf ch = " "c Then
+                    Else
+                        myFormBase.Beep()
+                    End If
+                Next
+                AddPosL = CShort(cdS5)
+                If cdw1u Then
+                    Dim Long1 As Integer
+
+                    Long1 = 0
+                    If DOPL.FirstChar(cdC2C) = "-"c Then Long1 = 1
+
+                    ' Limits the text to what Decimal can hold. Text with a point keeps at
+                    ' most 28 digits after it, and its total length is held to 30 characters
+                    ' after a leading "0." and 29 otherwise. Text without a point keeps 28
+                    ' digits. Long1 adds one character for a leading "-".
+                    index = DOPL.InStrPos(cdC2C, ".")
+                    If index > 0 Then
+                        If cdC2C.StartsWith("0.") AndAlso cdC2C.Length >= 31 + Long1 Then
+                            myFormBase.Beep()
+                            cdC2C = DOPL.LeftStr(cdC2C, 30 + Long1)
+                        ElseIf (cdC2C.StartsWith("0.") = False) AndAlso cdC2C.Length >= 30 + Long1 Then
+                            myFormBase.Beep()
+                            cdC2C = DOPL.LeftStr(cdC2C, 29 + Long1)
+                        ElseIf cdC2C.Length - index > 28 Then
+                            myFormBase.Beep()
+                            cdC2C = DOPL.LeftStr(cdC2C, index + 28)
+                        End If
+                    Else
+                        If cdC2C.Length >= 29 + Long1 Then
+                            myFormBase.Beep()
+                            cdC2C = DOPL.LeftStr(cdC2C, 28 + Long1)
+                        End If
+                    End If
+                    Return New WrpDecimal(cdC2C)
+                Else
+                    ' As for integers, text without digits gives zero instead of Nothing.
+                    Return WrpDecimal.valueOf(Decimal.Zero)
+                End If
+            End If
+
+        ElseIf IsBooleanItem() Then
+            If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
+                Return Nothing
+            ElseIf DOPL.TrimZero(cdTit2).Length = 0 Then
+                Return New WrpBoolean(False)
+            Else
+                Return New WrpBoolean(True)
+            End If
+        ElseIf myFormBase.UseNewFormat Then
+            AddPosL = 0
+            Return cdTpStr
+        Else
+            Dim cdTrimmed As String
+            cdTrimmed = DOPL.TrimRight(cdTstp)
+            If cdTrimmed Is Nothing OrElse cdTrimmed.Length = 0 Then
+                AddPosL = 0
+                ' With KeyInOkClass 77, text that is blank after right trimming still keeps
+                ' its leading U+3000 ideographic spaces as the value. Other items store
+                ' Nothing.
+                If KeyInOkClass = 77 Then
+                    cdIdx = 0
+                    If cdTstp.Length <> 0 Then
+                        Do While AscW(DOPL.CharAt(cdTstp, cdIdx + 1)) = 12288
+                            cdIdx = cdIdx + 1
+                        Loop
+                    End If
+                    If cdIdx = 0 Then
+                        Return Nothing
+                    Else
+                        Return myFormBase.ToItemValue(DOPL.LeftStr(cdTstp, cdIdx))
+                    End If
+                Else
+                    Return Nothing
+                End If
+            ElseIf myFormBase.Paging Then
+                AddPosL = 0
+                Return myFormBase.ToItemValue(cdTstp)
+            Else
+                ' AddPosL records the width taken by the trailing blanks: single-width "ab  "
+                ' stores "ab" with AddPosL 2.
+                AddPosL = CShort(FormSuper.LenWid(cdTstp) - FormSuper.LenWid(cdTrimmed))
+                Return myFormBase.ToItemValue(cdTrimmed)
+            End If
+        End If
+    End Function
+
+    Friend Function ApplyFormatToValue(ByVal val As String) As String
+        Dim is1 As Integer
+        Dim cdTpStr As String = CalculateCharacterCasing(val)
+        Dim Pos As Integer = 1
+        Dim LenSum As Integer = 0
+        Dim Swk As String = String.Empty
+
+        ' Each "-", ".", "/" or ":" in FormatChr is copied, and every other format character
+        ' takes one character of val. "12345678" with "yyyy/MM/dd" gives "1234/56/78".
+        For is1 = 1 To FormatChr.Length
+            Dim fc As Char = DOPL.CharAt(FormatChr, is1)
+            Select Case fc
+                Case "-"c, "."c, "/"c, ":"c
+                    If LenSum > 0 Then
+                        If Pos = 1 Then
+                            Swk = Swk & DOPL.LeftStr(cdTpStr, LenSum)
+                        Else
+                            Swk = Swk & DOPL.MidStr(cdTpStr, Pos, LenSum)
+                        End If
+                    End If
+                    Swk = Swk & fc
+                    Pos = Pos + LenSum
+                    LenSum = 0
+                Case Else
+                    LenSum = LenSum + 1
+            End Select
+        Next
+        If LenSum > 0 Then
+            Swk = Swk & DOPL.MidStr(cdTpStr, Pos, LenSum)
+        End If
+        Return CStr(myFormBase.ToItemValue(Swk))
+    End Function
+
+    Public Sub InOutModeItem(ByVal ps_InOutString As String)
+        myFormBase.CheckStatus("InOutModeItem")
+        ' This is refused in raw-text mode. The attribute string must pass InOutMode2Q before
+        ' it is applied to this Px.
+        If myFormBase.KeepRawText Then
+            Throw New WorkFrameException("｢FormBase のメソッド InOutModeN に移行してください (InOutMode2)｣")
+        End If
+
+        If myFormBase.InOutMode2Q(ps_InOutString) = False Then
+            Throw New WorkFrameException("｢パラメタの入出の値 '" & ps_InOutString & "' の誤り (InOutModeItem)｣")
+        End If
+        myFormBase.InOutMode2(CpPx, ps_InOutString)
+    End Sub
+
+    ''' <summary>
+    ''' Restores state from a backup item. InOutModeOfItem is copied and the grid moved even
+    ''' when nothing else is restored.
+    ''' </summary>
+    Friend Function WriteSYfromBK(ByVal OldItem As ItemBase) As Boolean
+        InOutModeOfItem = OldItem.InOutModeOfItem
+        myFormBase.MoveOCForGrid(CpPx, CpPx)
+        Dim RetlCode As Boolean
+        ' A loaded item (status 8) that has a value keeps its own state, and False is
+        ' returned. List items are always restored.
+        If (OldItem.StatusC <> 8 OrElse OldItem.IsItEmpty(OldItem.cuVal)) OrElse OldItem.IsListItem() Then
+            AncestorX = OldItem.AncestorX
+            cuVal = OldItem.cuVal
+            Incoherent = True
+            StatusN3 = OldItem.StatusN3
+            TpStr = OldItem.TpStr
+            ErrorR = OldItem.ErrorR
+            RelCheckList = OldItem.RelCheckList
+            Modified = OldItem.Modified
+            ' MaxLength, KeyInOkClass and FormatChr go through their setters. After the
+            ' initial image, this can mark the item and set PgmChgF.
+            MaxLength = OldItem.MaxLength
+            AutoEnter = OldItem.AutoEnter
+            KeyInOkClass = OldItem.KeyInOkClass
+            AdjustYearRepresentation = OldItem.AdjustYearRepresentation
+            SpecialDisplay = OldItem.SpecialDisplay
+            DataFont = OldItem.DataFont
+            StatusC = OldItem.StatusC
+            StatusN = OldItem.StatusN
+            ' ExStatus2 is set to -1 rather than copied.
+            ExStatus2 = -1
+            ExStatus = OldItem.ExStatus
+            PropertyPx(OldItem)
+            exVal = OldItem.exVal
+            StatusRR = OldItem.StatusRR
+            DerivativeLevel = OldItem.DerivativeLevel
+            FormatChr = OldItem.FormatChr
+            BlockNoO = OldItem.BlockNoO
+            Dim OpenBlk As Integer
+            OpenBlk = myFormBase.BlkOfItem(CpPx)
+            If OpenBlk >= 0 Then
+                '項目を埋め込むブロックを確定し、埋め込む
+                myFormBase.BlockX(OpenBlk, OldItem)
+                myFormBase.RefreshBlock(OpenBlk, OpenBlk, 0)
+            End If
+            ' Listeners are notified only when either side is at status 5 or below.
+            If StatusC <= 5 OrElse OldItem.StatusC <= 5 Then
+                NotifyStatusChanged()
+            End If
+            RetlCode = True
+        Else
+            RetlCode = False
+        End If
+        WriteSYfromBK = RetlCode
+    End Function
+
+    Friend Overridable Sub PropertyPx(ByVal OldItem As ItemBase)
+    End Sub
+
+    ''' <summary>
+    ''' The setters run on NewItem as well, so copying FormatChr, MaxLength and KeyInOkClass can
+    ''' set its PgmChgF bits.
+    ''' </summary>
+    Friend Sub BackUpItem(ByVal NewItem As ItemBase)
+        NewItem.AncestorX = AncestorX
+        NewItem.cuVal = cuVal
+        NewItem.StatusN3 = StatusN3
+        NewItem.TpStr = TpStr
+        NewItem.ErrorR = ErrorR
+        NewItem.RelCheckList = RelCheckList
+        NewItem.Modified = Modified
+        NewItem.Incoherent = Incoherent
+        NewItem.InOutModeOfItem = InOutModeOfItem
+        NewItem.MaxLength = MaxLength
+        NewItem.AutoEnter = AutoEnter
+        NewItem.KeyInOkClass = KeyInOkClass
+        NewItem.AdjustYearRepresentation = AdjustYearRepresentation
+        NewItem.SpecialDisplay = SpecialDisplay
+        NewItem.DataFont = DataFont
+        NewItem.StatusC = StatusC
+        NewItem.StatusN = StatusN
+        NewItem.ExStatus = ExStatus
+        BackUpPropertyPx(NewItem)
+        NewItem.CharSetKind = CharSetKind
+        NewItem.exVal = exVal
+        NewItem.StatusRR = StatusRR
+        NewItem.DerivativeLevel = DerivativeLevel
+        NewItem.FormatChr = FormatChr
+        NewItem.BlockNoO = BlockNoO
+    End Sub
+
+    Friend Overridable Sub BackUpPropertyPx(ByVal NewItem As ItemBase)
+    End Sub
+
+    ''' <summary>
+    ''' Regroups the integer part of typed text from right to left. Existing commas are dropped
+    ''' and one is inserted every DigitGroupSize digits, while signs and other characters stay.
+    ''' With a group size of 3, "-1234567.8" becomes "-1,234,567.8".
+    ''' </summary>
+    Protected Function ReformatDecimal(ByVal value As String) As String
+        Dim pos As Integer = DOPL.InStrPos(value, ".")
+        Dim sb As New System.Text.StringBuilder()
+        If pos = 0 Then
+            pos = value.Length + 1
+        Else
+            sb.Append(DOPL.MidStr(value, pos))
+        End If
+        Dim count As Integer = 0
+        Do While pos > 1
+            Dim ch As Char = DOPL.CharAt(value, pos - 1)
+            If DOPL.IsDigitChar(ch) Then
+                If count = DOPL.DigitGroupSize() Then
+                    count = 0
+                    sb.Insert(0, ","c)
+                End If
+                sb.Insert(0, ch)
+                count = count + 1
+            ElseIf ch <> ","c Then
+                sb.Insert(0, ch)
+            End If
+            pos = pos - 1
+        Loop
+        ' Adds a leading "\" when the format started with one and the text does not.
+        If _useSeparatorNotInFormat AndAlso sb(0) <> "\"c Then
+            sb.Insert(0, "\"c)
+        End If
+        Return sb.ToString()
+    End Function
+
+    Private Function ToSimpleString(ByVal Val As Object) As String
+        If TypeOf Val Is String Then
+            Return CStr(Val)
+        ElseIf TypeOf Val Is WrpDecimal Then
+            Return DirectCast(Val, WrpDecimal).toString()
+        ElseIf TypeOf Val Is WrpInteger Then
+            Return DirectCast(Val, WrpInteger).toString()
+        Else
+            Return Val.ToString()
+        End If
+    End Function
+End Class

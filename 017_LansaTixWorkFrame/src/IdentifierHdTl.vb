@@ -1,0 +1,3 @@
+Public MustInherit Class IdentifierHdTl
+    Public Offset As Integer
+End Class

@@ -1,0 +1,6 @@
+Public NotInheritable Class IntegerHdTl
+    Inherits IdentifierHdTl
+    Public Sub New(ByVal pm_Offset As Integer)
+        Me.Offset = pm_Offset
+    End Sub
+End Class

@@ -1,0 +1,2 @@
+Public MustInherit Class RepItemLocalOrOp
+End Class

@@ -1,0 +1,48 @@
+Option Explicit On
+Option Strict On
+
+''' <summary>
+''' Same pattern as IdentifierBdEd but with only an offset; the concrete subclass is the sole
+''' type marker.
+''' </summary>
+Public MustInherit Class IdentifierHdTl
+    Public Offset As Integer
+End Class
+
+''' <summary>
+''' Each constructor stores the offset unchecked, and it stays publicly writable.
+''' </summary>
+Public NotInheritable Class BooleanHdTl
+    Inherits IdentifierHdTl
+    Public Sub New(ByVal pm_Offset As Integer)
+        Offset = pm_Offset
+    End Sub
+End Class
+
+Public NotInheritable Class DecimalHdTl
+    Inherits IdentifierHdTl
+    Public Sub New(ByVal pm_Offset As Integer)
+        Offset = pm_Offset
+    End Sub
+End Class
+
+Public NotInheritable Class IntegerHdTl
+    Inherits IdentifierHdTl
+    Public Sub New(ByVal pm_Offset As Integer)
+        Offset = pm_Offset
+    End Sub
+End Class
+
+Public NotInheritable Class ObjectHdTl
+    Inherits IdentifierHdTl
+    Public Sub New(ByVal pm_Offset As Integer)
+        Offset = pm_Offset
+    End Sub
+End Class
+
+Public NotInheritable Class StringHdTl
+    Inherits IdentifierHdTl
+    Public Sub New(ByVal pm_Offset As Integer)
+        Offset = pm_Offset
+    End Sub
+End Class
