@@ -548,7 +548,7 @@ Friend Class ComLib
     ''' This maps a control name to a CtrlType code using only its first three characters. Only an
     ''' exact prefix match counts; the rest of the name is never examined.
     ''' </summary>
-    Friend Shared Function QuerySysCtrlType(ByVal name As String) As Int32
+    Friend Shared Function 蕈(ByVal name As String) As Int32
 
         Dim prefix As String
 
@@ -613,7 +613,7 @@ Friend Class ComLib
 
     End Function
 
-    Friend Shared Function SysCtrlTypeSeq(ByVal name As String) As String
+    Friend Shared Function 蕘(ByVal name As String) As String
 
         ' Position 4 is the first character after a three-character prefix such as "HD_", the part
         ' that QuerySysCtrlType reads.
@@ -624,19 +624,19 @@ Friend Class ComLib
     '
     '   標準関数群
     '
-    Friend Shared Function GetStandardHookName(ByVal hookNo As Int32) As String
+    Friend Shared Function 舮(ByVal hookNo As Int32) As String
 
-        If IsLocalHook(hookNo) Then
+        If 艨(hookNo) Then
             ' LocalHookNames is indexed by hookNo - 101, so its order must follow the LocalHook
             ' constants exactly. For example, 125 (SelectExec) reads index 24, and 126 (Timer)
             ' reads index 25.
             Return LocalHookNames(hookNo - 101)     'Local
-        ElseIf IsStdCtrlHook(hookNo) Then
+        ElseIf 艫(hookNo) Then
             ' StdCtrlHookNames is indexed by hookNo - 1. For example, 9 reads index 8, "Check",
             ' and 37 reads index 36, "Central". The pairs 9/10, 18/19, 28/29 and 30/31 return the
             ' same name, so a returned name cannot tell the two hooks of a pair apart.
             Return StdCtrlHookNames(hookNo - 1) '標準ＸＸコントロール
-        ElseIf IsDerivedHook(hookNo) Then
+        ElseIf 艪(hookNo) Then
             ' DerivedHookNames is indexed by hookNo - 201. For example, 203 reads index 2,
             ' "RecalcHd", and 217 reads index 16, "DebugCaller".
             Return DerivedHookNames(hookNo - 201) 'Derived
@@ -649,19 +649,19 @@ Friend Class ComLib
 
     End Function
 
-    Friend Shared Function IsStdCtrlHook(ByVal hookNo As Int32) As Boolean
+    Friend Shared Function 艫(ByVal hookNo As Int32) As Boolean
         ' The upper bound is StdCtrlHookLast. Raising it admits more numbers into
         ' GetStandardHookName, so StdCtrlHookNames must grow to match.
         If hookNo >= 1 AndAlso hookNo <= StdCtrlHookLast Then Return True Else Return False
     End Function
 
-    Friend Shared Function IsDerivedHook(ByVal hookNo As Int32) As Boolean
+    Friend Shared Function 艪(ByVal hookNo As Int32) As Boolean
         ' Like IsLocalHook, this takes its lower bound from a literal (201) and its upper bound
         ' from a constant (DerivedHookLast).
         If hookNo >= 201 AndAlso hookNo <= DerivedHookLast Then Return True Else Return False
     End Function
 
-    Friend Shared Function IsLocalHook(ByVal hookNo As Int32) As Boolean
+    Friend Shared Function 艨(ByVal hookNo As Int32) As Boolean
         ' This uses the literal 101 rather than LocalHookFirst, so changing that constant does not
         ' move the range. The upper bound does follow LocalHookLast, and each number it admits
         ' needs a matching LocalHookNames entry.
@@ -674,5 +674,18 @@ End Class
 '*
 '**************************************************************
 Public MustInherit Class CommonBase
+
+    ''' <summary>
+    ''' A common class that takes no form, such as one built around a coherent area.
+    ''' </summary>
+    Protected Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Each application common class hands its FormBase here. The form keeps the common (n8) and
+    ''' gives it out through getCommon; the common itself holds no reference to the form.
+    ''' </summary>
+    Protected Sub New(ByVal pm_fB As FormBase)
+    End Sub
 
 End Class

@@ -28,7 +28,7 @@ Partial Friend Class ExceptionForm
 	'コード エディタを使って変更しないでください。
 	Friend WithEvents txtDetail As System.Windows.Forms.TextBox
 	Private WithEvents btnCopy As System.Windows.Forms.Button
-	Friend WithEvents lblMessage As System.Windows.Forms.Label
+	Friend WithEvents 璞 As System.Windows.Forms.Label
 	Friend WithEvents btnSkip As System.Windows.Forms.Button
 	Friend WithEvents btnNotepad As System.Windows.Forms.Button
 	Friend WithEvents btnStop As System.Windows.Forms.Button
@@ -39,7 +39,7 @@ Partial Friend Class ExceptionForm
 		Me.btnStop = New System.Windows.Forms.Button
 		Me.txtDetail = New System.Windows.Forms.TextBox
 		Me.pb_CriticalPicture = New System.Windows.Forms.PictureBox
-		Me.lblMessage = New System.Windows.Forms.Label
+		Me.璞 = New System.Windows.Forms.Label
 		Me.btnCopy = New System.Windows.Forms.Button
 		Me.btnNotepad = New System.Windows.Forms.Button
 		CType(Me.pb_CriticalPicture, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -90,12 +90,12 @@ Partial Friend Class ExceptionForm
 		'
 		'lblMessage
 		'
-		Me.lblMessage.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-		Me.lblMessage.Location = New System.Drawing.Point(54, 14)
-		Me.lblMessage.Name = "lblMessage"
-		Me.lblMessage.Size = New System.Drawing.Size(606, 20)
-		Me.lblMessage.TabIndex = 3
-		Me.lblMessage.Text = "ローカル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。"
+		Me.璞.Font = New System.Drawing.Font("MS UI Gothic", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+		Me.璞.Location = New System.Drawing.Point(54, 14)
+		Me.璞.Name = "lblMessage"
+		Me.璞.Size = New System.Drawing.Size(606, 20)
+		Me.璞.TabIndex = 3
+		Me.璞.Text = "ローカル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。"
 		'
 		'btnCopy
 		'
@@ -126,7 +126,7 @@ Partial Friend Class ExceptionForm
 		Me.ControlBox = False
 		Me.Controls.Add(Me.btnNotepad)
 		Me.Controls.Add(Me.btnCopy)
-		Me.Controls.Add(Me.lblMessage)
+		Me.Controls.Add(Me.璞)
 		Me.Controls.Add(Me.pb_CriticalPicture)
 		Me.Controls.Add(Me.txtDetail)
 		Me.Controls.Add(Me.btnStop)

@@ -56,7 +56,7 @@ Partial Friend Class ExceptionForm
 		Try
 			'テキストボックス設定内容書き込み
 			Call DOPL.誑(doplOutputFile, _
-			DOPL.諍(lblMessage) & DOPL.脣 & DOPL.脣 & DOPL.諍(txtDetail))
+			DOPL.諍(璞) & DOPL.脣 & DOPL.脣 & DOPL.諍(txtDetail))
 
 		Catch ex As Exception
 			Call DOPL.碪(ex.ToString())
@@ -99,7 +99,7 @@ Partial Friend Class ExceptionForm
 		Try
 			' Keep this text in step with what Activated writes to the file: message, two
 			' separators, then the detail.
-			dataObj.SetData(DataFormats.Text, DOPL.諍(lblMessage) & DOPL.脣 & DOPL.脣 & DOPL.諍(txtDetail))
+			dataObj.SetData(DataFormats.Text, DOPL.諍(璞) & DOPL.脣 & DOPL.脣 & DOPL.諍(txtDetail))
 			' Passing True keeps the text on the clipboard after the application exits.
 			Clipboard.SetDataObject(dataObj, True)
 		Catch ex As Exception

@@ -8,40 +8,40 @@ Friend Class ForAi21
 	''' Shared fields exist once per process and are seen by every caller; nothing here locks
 	''' them.
 	''' </summary>
-	Friend Shared ReturnCode As Int16 = 0
+	Friend Shared Create_Bright_Result As Int16 = 0
 
-	Friend Shared SendText As String = String.Empty
-	Friend Shared ReceiveText As String = String.Empty
+	Friend Shared Create_Bright_Rectangle_X As String = String.Empty
+	Friend Shared Create_Bright_Rectangle_Y As String = String.Empty
 
-	Friend Shared ErrorCode As Short = 0
+	Friend Shared Create_Bright_Step As Short = 0
 
-	Friend Shared ErrorText As String = String.Empty
+	Friend Shared ParentWindowName As String = String.Empty
 
 	''' <summary>
 	''' マウス移動量
 	''' </summary>
-	Friend Shared MouseMoveAmount As Integer
+	Friend Shared ParentHandle As Integer
 	''' <summary>
 	''' ボール(変位)移動量
 	''' </summary>
-	Friend Shared BallMoveAmount As Integer
+	Friend Shared ParentWidth As Integer
 	''' <summary>
 	''' パン移動量
 	''' </summary>
-	Friend Shared PanMoveAmount As Integer
+	Friend Shared ParentHeight As Integer
 	''' <summary>
 	''' チルト移動量
 	''' </summary>
-	Friend Shared TiltMoveAmount As Integer
+	Friend Shared ParentLeft As Integer
 	''' <summary>
 	''' スピン移動量
 	''' </summary>
-	Friend Shared SpinMoveAmount As Integer
+	Friend Shared ParentTop As Integer
 
 	''' <summary>
 	''' マウスドラックチェック
 	''' </summary>
-	Friend Shared IsMouseDragging As Boolean = False
+	Friend Shared CodeTable As Boolean = False
 
 #End Region
 #Region "Member Functions"
@@ -50,7 +50,7 @@ Friend Class ForAi21
 	''' </summary>
 	''' <param name="message">メッセージ</param>
 	''' <param name="clampName">クランプ名</param>
-	Friend Shared Function SetClampName(ByVal message As String, ByVal clampName As String) As Short
+	Friend Shared Function CreateBrightscreen(ByVal message As String, ByVal clampName As String) As Short
 		' Always returns 0, whatever the message or clamp name.
 		Dim result As Short = 0
 
@@ -61,12 +61,12 @@ Friend Class ForAi21
 	''' </summary>
 	''' <param name="message">メッセージ</param>
 	''' <param name="clampName">クランプ名</param>
-	Friend Shared Sub ReleaseClamp(ByVal message As Short, ByVal clampName As String)
+	Friend Shared Sub CheckResult(ByVal message As Short, ByVal clampName As String)
 	End Sub
 	''' <summary>
 	''' ズームレンズ個別解像度取得
 	''' </summary>
-	Friend Shared Function GetZoomLensResolution() As Integer
+	Friend Shared Function GetParentWindowHandle() As Integer
 		' Always returns 0.
 		Dim resolution As Integer = 0
 
@@ -78,7 +78,7 @@ Friend Class ForAi21
 	''' <param name="message">メッセージ</param>
 	''' <param name="statusData">状態取得データ</param>
 	''' <param name="statusFlag">状態フラグ</param>
-	Friend Shared Function GetDeviceStatus(ByVal message As String, ByVal statusData As Integer, ByVal statusFlag As Boolean) As Short
+	Friend Shared Function Decrypt(ByVal message As String, ByVal statusData As Integer, ByVal statusFlag As Boolean) As Short
 		' Always returns 0; statusData and statusFlag are passed ByVal, so no status can flow
 		' back to the caller through them.
 		Dim result As Short = 0
@@ -94,7 +94,7 @@ Friend Class ForAi21
 	''' <param name="keyInput">キイ入力項目</param>
 	''' <param name="scanner">スキャンナー項目</param>
 	''' <param name="deskRotation">机回動項目</param>
-	Friend Shared Function ControlDevice(ByVal message As String, ByVal control As Integer, ByVal flag As Integer, _
+	Friend Shared Function 珞(ByVal message As String, ByVal control As Integer, ByVal flag As Integer, _
 		ByVal keyInput As Integer, ByVal scanner As Integer, ByVal deskRotation As Integer) As Short
 		' Always returns 0; no device is reached and no shared field is changed.
 		Dim result As Short = 0
@@ -110,7 +110,7 @@ Friend Class ForAi21
 	''' <param name="keyInput">キイ入力項目</param>
 	''' <param name="scanner">スキャンナー項目</param>
 	''' <param name="deskRotation">机回動項目</param>
-	Friend Shared Function ControlDeviceEx(ByVal message As String, ByVal control As Integer, ByVal flag As Integer, _
+	Friend Shared Function GetWindowRectangle(ByVal message As String, ByVal control As Integer, ByVal flag As Integer, _
 		ByVal keyInput As Integer, ByVal scanner As Integer, ByVal deskRotation As Integer) As Short
 		' Takes the same arguments as ControlDevice and likewise always returns 0.
 		Dim result As Short = 0

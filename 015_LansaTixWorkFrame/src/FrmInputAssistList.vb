@@ -61,7 +61,7 @@ Friend Class FrmInputAssistList
 #End Region
 
 #Region "テキストボックス/チェックボックス/ラジオボタン共通"
-    Friend Sub oSetTextboxInput( _
+    Friend Sub 垪( _
                 ByVal pmForm As Form _
               , ByVal pmTextBox As TextBox _
               , ByVal pmItemT As ItemBase _
