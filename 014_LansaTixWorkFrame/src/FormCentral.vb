@@ -159,7 +159,7 @@ Public MustInherit Class FormCentral
         informedAssembly = pm_Assembly
     End Sub
 
-    Friend Overrides Sub jumpToCentralHook(ByVal p_ssg As String)
+    Friend Overrides Sub 貳(ByVal p_ssg As String)
         ' Messages accumulate newest first, separated by a blank line. SerializeLclCnt sends the
         ' whole text with the next response and then clears it.
         If CentralHookException Is Nothing OrElse _
@@ -170,7 +170,7 @@ Public MustInherit Class FormCentral
         End If
     End Sub
 
-    Friend Overrides Sub prepareToInvokeCentralHook(ByVal p_ItemNumber As Integer, ByVal p_PointVal As Short)
+    Friend Overrides Sub 讀(ByVal p_ItemNumber As Integer, ByVal p_PointVal As Short)
         getItem(p_ItemNumber).setPointHelper(Nothing, p_PointVal)
     End Sub
 
@@ -178,7 +178,7 @@ Public MustInherit Class FormCentral
     ''' Without central-lead mode or while finishing, the client is not asked; the previously
     ''' received boolean answer is returned unchanged.
     ''' </summary>
-    Friend Overrides Function jumpToClientHook(ByVal p_onlyMsg As String) As Boolean
+    Friend Overrides Function 譽(ByVal p_onlyMsg As String) As Boolean
         If Not I_CentralSideLead Then
             Return centralBooleanResponse
         End If
@@ -401,7 +401,7 @@ Public MustInherit Class FormCentral
 
     ' systemException
 
-    Protected Friend Overrides Sub systemException(ByVal e As Exception)
+    Protected Friend Overrides Sub ni(ByVal e As Exception)
         ' A message split at its first comma is treated as a code and a text. The code becomes a
         ' parenthesized tail, and a text ending with "。" is already a sentence and is only
         ' prefixed. A message that is not split is shown as it is.
@@ -450,14 +450,14 @@ Public MustInherit Class FormCentral
         End If
     End Sub
 
-    Protected Overrides Function setMyPath() As String
+    Protected Overrides Function n1() As String
         myPath = DOPL.GetStartupPath()
         MyBinPath = DOPL.GetBinPath()
         Dim gn As String = DOPL.GetAssemblyFileName()
         Return gn
     End Function
 
-    Protected Overrides Sub setBody(ByVal p_modeDe As Integer, _
+    Protected Overrides Sub nj(ByVal p_modeDe As Integer, _
         ByVal p_maxBodyDe As Integer, _
         ByVal p_maxEBodyDe As Integer, _
         ByVal p_BodyV As Integer, _
@@ -487,7 +487,7 @@ Public MustInherit Class FormCentral
 
     ' DeSerializePostHelper
 
-    Friend Overrides Sub DeSerializePostHelper( _
+    Friend Overrides Sub 豕( _
         ByVal pm_RequestCode As Byte, _
         ByVal pm_reader As BinaryReader, _
         ByVal pm_upStream As MemoryStream)
@@ -647,7 +647,7 @@ Public MustInherit Class FormCentral
 
     ' SerializeLclCnt
 
-    Friend Overrides Sub SerializeLclCnt( _
+    Friend Overrides Sub 豎( _
         ByVal pm_RequestCode As Byte, _
         ByVal pm_writer As BinaryWriter)
         If pm_RequestCode = 61 Then
@@ -661,7 +661,7 @@ Public MustInherit Class FormCentral
 
     ' SerializePostHelper
 
-    Friend Overrides Sub SerializePostHelper( _
+    Friend Overrides Sub 豐( _
         ByVal pm_RequestCode As Byte, _
         ByVal pm_writer As BinaryWriter)
         Select Case pm_RequestCode
@@ -1075,7 +1075,7 @@ Public MustInherit Class FormCentral
     ''' Sends the hook name, item number, piece id and piece to the client as code 92 and blocks
     ''' until code 82 answers. The row count carried in that answer is returned.
     ''' </summary>
-    Friend Overrides Function defineCentralHelper(ByVal hn As String, ByVal p_ItemNumber As Integer, ByVal p_PieceId As String, ByVal p_Piece As Object) As Integer
+    Friend Overrides Function 贇(ByVal hn As String, ByVal p_ItemNumber As Integer, ByVal p_PieceId As String, ByVal p_Piece As Object) As Integer
         '
         saved_hn = hn
         saved_ItemNumber = p_ItemNumber
@@ -1092,7 +1092,7 @@ Public MustInherit Class FormCentral
     ''' Sent to the client as code 95; the answer arrives as code 85 and carries only the finishing
     ''' flag.
     ''' </summary>
-    Friend Overrides Sub realSessionIdHelper(ByVal p_prevow As Boolean)
+    Friend Overrides Sub 贅(ByVal p_prevow As Boolean)
         saved_prevow = p_prevow
         '
         baseFB.CentralLeadResponse = True
@@ -1103,7 +1103,7 @@ Public MustInherit Class FormCentral
     ''' <summary>
     ''' Sent as code 96 with the priority and id; the answer is code 86.
     ''' </summary>
-    Friend Overrides Sub setThreadPriorityHelper(ByVal p_priority As Byte, ByVal p_myId As Integer)
+    Friend Overrides Sub 贊(ByVal p_priority As Byte, ByVal p_myId As Integer)
         saved_priority = p_priority
         saved_myId = p_myId
         '
@@ -1421,13 +1421,13 @@ Public MustInherit Class FormCentral
                         End Select
                         ifTriggerForSelectiveRecalc = False
                     Case 76
-                        DeleteDeManager()
+                        跌()
                         setResultToShowMessage(0)
                     Case 77
-                        Dim tmp29 As Integer = InsertDeManager()
+                        Dim tmp29 As Integer = 跛()
                         setResultToShowMessage(tmp29)
                     Case 78
-                        UndoDeManager()
+                        跋()
                         setResultToShowMessage(0)
                     Case 79
                         CopyDeManager()
@@ -1461,7 +1461,7 @@ Public MustInherit Class FormCentral
             End If
             writer.Close()
         Catch e As Exception
-            systemException(e)
+            ni(e)
             bufferStream = New MemoryStream(1024)
             Dim errWriter As New BinaryWriter(bufferStream)
             writeByte(errWriter, 91)
@@ -1857,7 +1857,7 @@ Public MustInherit Class FormCentral
     ''' 3. p_diffDe 1 sets and 2 clears the extended enable. 0 returns at once, and other values
     ''' change nothing.
     ''' </summary>
-    Friend Overrides Sub changeDeInOExHelper(ByVal p_FocusDe As Integer, ByVal p_BodY As Byte, ByVal p_diffDe As Integer)
+    Friend Overrides Sub 贔(ByVal p_FocusDe As Integer, ByVal p_BodY As Byte, ByVal p_diffDe As Integer)
         If p_diffDe = 0 Then
             Exit Sub
         End If
@@ -1942,11 +1942,11 @@ Public MustInherit Class FormCentral
     ''' Body and extended body are exclusive Px ranges, so at most one branch runs; Mode 3 forbids
     ''' all row editing.
     ''' </summary>
-    Friend Overrides Sub DeleteDeManager()
+    Friend Overrides Sub 跌()
         If Mode = 3 Then
             Throw New WorkFrameException("63110,DeleteDeManager")
         End If
-        If JDe_() Then
+        If 跫() Then
             markFocusDe(De)
             If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
                 Throw New WorkFrameException("63120,DeleteDeManager")
@@ -1985,7 +1985,7 @@ Public MustInherit Class FormCentral
             End If
             afterDeleteDe()
         End If
-        If JDe_ELine() Then
+        If 跣() Then
             markFocusDe(De)
             If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
                 Throw New WorkFrameException("63130,DeleteDeManager")
@@ -2023,11 +2023,11 @@ Public MustInherit Class FormCentral
         InitValStatus = 0
     End Sub
 
-    Friend Overrides Function InsertDeManager() As Integer
+    Friend Overrides Function 跛() As Integer
         If Mode = 3 Then
             Throw New WorkFrameException("63210,InsertDeManager")
         End If
-        If JDe_() Then
+        If 跫() Then
             If keepLastDe(-1) <> NewFocusDe Then
                 NewFocusDe = keepLastDe(-1)
             End If
@@ -2065,7 +2065,7 @@ Public MustInherit Class FormCentral
             endLineOperation()
             afterDeleteDe()
         End If
-        If JDe_ELine() Then
+        If 跣() Then
             If keepLastEDe(-1) <> NewFocusDeE Then
                 NewFocusDeE = keepLastEDe(-1)
             End If
@@ -2104,12 +2104,12 @@ Public MustInherit Class FormCentral
         Return 0
     End Function
 
-    Friend Overrides Sub UndoDeManager()
+    Friend Overrides Sub 跋()
 
         If Mode = 3 Then
             Throw New WorkFrameException("63310,UndoDeManager")
         End If
-        If JIDe_() Then
+        If 跟() Then
             If keepLastDe(-1) <> NewFocusDe Then
                 NewFocusDe = keepLastDe(-1)
             End If
@@ -2145,7 +2145,7 @@ Public MustInherit Class FormCentral
             endLineOperation()
             afterDeleteDe()
         End If
-        If JIDe_ELine() Then
+        If 跼() Then
             If keepLastEDe(-1) <> NewFocusDeE Then
                 NewFocusDeE = keepLastEDe(-1)
             End If
@@ -2183,7 +2183,7 @@ Public MustInherit Class FormCentral
         If Mode = 3 Then
             Throw New WorkFrameException("63410,CopyDeManager")
         End If
-        If JDe_() Then
+        If 跫() Then
             ' The new row is filled from the one above it, so row 0 and rows below an inactive row
             ' cannot be copied.
             If De = 0 OrElse deActivateRowsKeepered(De - 1) Then
@@ -2227,7 +2227,7 @@ Public MustInherit Class FormCentral
             End If
             afterDeleteDe()
         End If
-        If JDe_ELine() Then
+        If 跣() Then
             If De = 0 OrElse deActivateRowsKeeperE(De - 1) Then
                 Throw New WorkFrameException("63430,CopyDeManager")
             End If
@@ -2271,7 +2271,7 @@ Public MustInherit Class FormCentral
         InitValStatus = 0
     End Sub
 
-    Friend Overrides Function JDe_() As Boolean
+    Friend Overrides Function 跫() As Boolean
         If Px >= BodyPx AndAlso Px < EBodyPx Then
             Return True
         End If
@@ -2281,14 +2281,14 @@ Public MustInherit Class FormCentral
     ''' <summary>
     ''' With no extended body (EBodyV 0), undo applies to the body wherever Px is.
     ''' </summary>
-    Friend Overrides Function JIDe_() As Boolean
+    Friend Overrides Function 跟() As Boolean
         If ((Px >= BodyPx AndAlso Px < EBodyPx) OrElse (EBodyV = 0)) Then
             Return True
         End If
         Return False
     End Function
 
-    Friend Overrides Function JDe_ELine() As Boolean
+    Friend Overrides Function 跣() As Boolean
         If (Px >= EBodyPx AndAlso Px < TailPx) Then
             Return True
         End If
@@ -2298,7 +2298,7 @@ Public MustInherit Class FormCentral
     ''' <summary>
     ''' With no body (BodyV 0), undo applies to the extended body wherever Px is.
     ''' </summary>
-    Friend Overrides Function JIDe_ELine() As Boolean
+    Friend Overrides Function 跼() As Boolean
         If ((Px >= EBodyPx AndAlso Px < TailPx) OrElse (BodyV = 0)) Then
             Return True
         End If

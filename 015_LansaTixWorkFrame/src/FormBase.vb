@@ -2040,10 +2040,10 @@ Public MustInherit Class FormBase
         ''
         '' データクラスからデータへ
         Dim Max As Integer
-        If getRI(GetQxFromPx(p_Px)).Max = 0 Then
+        If getRI(GetQxFromPx(p_Px)).呷 = 0 Then
             Max = lp_ItemBase.MaxLength
         Else
-            Max = getRI(GetQxFromPx(p_Px)).Max
+            Max = getRI(GetQxFromPx(p_Px)).呷
         End If
 
         If lp_ItemBase.CSType = 3 Then
@@ -2224,7 +2224,7 @@ Public MustInherit Class FormBase
         p_ItemBase = GetItemBase_protected(p_Px)
 
         ''データクラスからデータへ
-        p_WorkLen = getRI(GetQxFromPx(p_Px)).Len
+        p_WorkLen = getRI(GetQxFromPx(p_Px)).呱
 
         ' Date items (CSType 3) and CSType 7 are tested before the Boolean and numeric checks,
         ' so their CSType always decides the branch.
