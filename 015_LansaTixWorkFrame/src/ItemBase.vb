@@ -46,9 +46,9 @@ Public NotInheritable Class ItemBase
         pmItem.嚠(0)
         pmItem.喙 = -1
         pmItem.ExStatus = 0
-        pmItem.踞(Me.踐())
+        pmItem.setCT1(Me.getCT1())
 
-        pmItem.嘛 = Me.嘛
+        pmItem.iImeMode = Me.iImeMode
 
         ' 嗾 receives this item's TypeA, and 嗽 further down receives the caller's pmTypeA. Both
         ' are called, in this order.
@@ -141,7 +141,7 @@ Public NotInheritable Class ItemBase
         ElseIf TypeOf (value) Is WrpBoolean AndAlso Me.咢() Then
             setforset(value)
 
-        ElseIf Me.哇() Then
+        ElseIf Me.IsListItem() Then
             setforset(value)
 
         Else
@@ -177,7 +177,7 @@ Public NotInheritable Class ItemBase
             setforset(pm)
         ElseIf TypeOf (pm) Is WrpBoolean AndAlso Me.咢() Then
             setforset(pm)
-        ElseIf Me.哇() Then
+        ElseIf Me.IsListItem() Then
             setforset(pm)
         Else
             Throw New WorkFrameException("｢パラメタの型に誤りがあります (setValueNullable)｣")
@@ -208,7 +208,7 @@ Public NotInheritable Class ItemBase
         ElseIf TypeOf (value) Is WrpBoolean AndAlso Me.咢() Then
             setforset(value)
 
-        ElseIf Me.哇() Then
+        ElseIf Me.IsListItem() Then
             setforset(value)
 
         Else

@@ -5,6 +5,24 @@ Public MustInherit Class ItemLclCnt
     Private Const ValueMarkFalse As Byte = 2
     Private Const ValueMarkInteger As Byte = 4
 
+    ''' <summary>
+    ''' The data type codes of 嚆 as the serializer groups them: the five string codes, the
+    ''' integer code 10 (WrpInteger), the decimal codes 12 and 14 (WrpDecimal), Boolean 21 and
+    ''' list 31, as the type tests of ItemSuper read them.
+    ''' </summary>
+    Friend Enum BasicDataTypeE As Short
+        Perc = 1
+        Num = 3
+        Dlar = 5
+        LclCur = 6
+        ElmCur = 7
+        YN = 10
+        Int = 12
+        Lng = 14
+        Bln = 21
+        Obj = 31
+    End Enum
+
     ' コンストラクタ
     Friend Sub New(ByVal owner As FormBase)
         MyBase.New(owner)
@@ -136,7 +154,7 @@ Sejo:
         If TpStr.Equals(蹂(cuVal)) = False Then
             shrt = shrt + 16384
         End If
-        If 售 IsNot Nothing AndAlso 售.Length <> 0 Then
+        If RelCheckList IsNot Nothing AndAlso RelCheckList.Length <> 0 Then
             shrt = shrt + 8192
         End If
         If 噬 <> 0 Then
@@ -155,7 +173,7 @@ Sejo:
             shrt = shrt - 16384
         End If
         If shrt >= 8192 Then  '售の出力
-            嚏.熾(writer, NullToEmpty(售))
+            嚏.熾(writer, NullToEmpty(RelCheckList))
             shrt = shrt - 8192
         End If
         If shrt >= 4096 Then  '噬の出力
@@ -183,9 +201,9 @@ Sejo:
         If 嚏.嫗 = False Then
             嘲 = 嚏.燧(reader)
             If (嘲 And 1) = 1 Then
-                Me.噎(1)
+                Me.SetIFc(1)
             Else
-                Me.嗹(&HFFFE)
+                Me.AndIFc(&HFFFE)
             End If
             If (嘲 And 2) = 2 Then
                 FormatChr = 嚏.熄(reader)
@@ -279,10 +297,10 @@ Sejo:
             Me.TpStr = 蹂(Me.cuVal)
         End If
         If shrt >= 8192 Then  '售の復旧
-            售 = 嚏.熄(reader)
+            RelCheckList = 嚏.熄(reader)
             shrt = shrt - 8192
         Else
-            售 = String.Empty
+            RelCheckList = String.Empty
         End If
         If shrt >= 4096 Then  '噬の復旧
             Me.噬 = 嚏.燼(reader)

@@ -36,7 +36,7 @@ Public MustInherit Class ItemLocalOrOp
     ''' <summary>
     ''' True only for TypeA 67 and 86. This gates the cursor update and the extra 續 call.
     ''' </summary>
-    Friend Function jdUpdateValuableArea() As Boolean
+    Friend Function 囹() As Boolean
         If TypeA = 67 Then
             Return True
         ElseIf TypeA = 86 Then
@@ -563,7 +563,7 @@ skip_change:
 
         '--------------------------
 
-        If jdUpdateValuableArea() Then
+        If 囹() Then
             If 嚀 = 0 Then
                 ' The cursor moves by the length gained or lost through formatting, and never
                 ' below 0. For example, "1234" shown as "1,234" moves it one to the right.
@@ -621,7 +621,7 @@ skip_change:
         TpStr = argVW
         喀()
         DOPL.纈(argCTL, 嚏.灣(1))
-        If jdUpdateValuableArea() OrElse TypeA = 73 OrElse TypeA = 75 Then
+        If 囹() OrElse TypeA = 73 OrElse TypeA = 75 Then
             DOPL.續(argCTL, 嚏.巒)
         End If
         嚏.焙()
@@ -634,7 +634,7 @@ skip_change:
     ''' and decimal checks. Otherwise the last accepted text in DcValue is put back with a beep.
     ''' This path always returns False, so it never auto-completes.
     ''' </summary>
-    Friend Function jrUpdateConvert(ByVal argCTL As System.Windows.Forms.Control, ByVal argGyouseki As Boolean) As Boolean
+    Friend Function 囑(ByVal argCTL As System.Windows.Forms.Control, ByVal argGyouseki As Boolean) As Boolean
         Dim cnvValue As String
         Dim CnVW As String
         Dim cnvObj As Object
@@ -658,7 +658,7 @@ skip_change:
                 TpStr = dcvwEnDeVW
                 喀()
                 DOPL.纈(argCTL, 嚏.灣(1))
-                If jdUpdateValuableArea() OrElse TypeA = 73 OrElse TypeA = 75 Then
+                If 囹() OrElse TypeA = 73 OrElse TypeA = 75 Then
                     DOPL.續(argCTL, 嚏.巒)
                 End If
 
@@ -682,8 +682,8 @@ skip_change:
     ''' This places the cursor after a change: at the text end for classes 49 to 51 and the
     ''' listed settings, otherwise at 嚏.濮. With 嚏.Mode = 3 and no 嚏.孀 it goes to 0.
     ''' </summary>
-    Friend Sub jqSetCursorPura(ByVal gtItemIndex As System.Windows.Forms.Control, ByVal argGyouseki As Boolean)
-        If jdUpdateValuableArea() Then
+    Friend Sub 囎(ByVal gtItemIndex As System.Windows.Forms.Control, ByVal argGyouseki As Boolean)
+        If 囹() Then
             Dim setOnly手動入力 As Boolean = False
             If 嚏.Mode = 3 AndAlso Not 嚏.孀 Then
                 嚏.幟(gtItemIndex, 0)
@@ -710,21 +710,21 @@ skip_change:
         End If
     End Sub
 
-    Friend Overrides Sub ColorSetup()
+    Friend Overrides Sub NotifyStatusChanged()
         Dim setColorPk As Integer = 嚏.贄(CpPx)
         If setColorPk >= 0 Then
-            setColorTx(setColorPk)
+            囈(setColorPk)
         End If
     End Sub
     ''' <summary>
     ''' setColorPk must be this item's own index and not negative.
     ''' </summary>
-    Friend Sub setColorTx(ByVal setColorPk As Integer)
+    Friend Sub 囈(ByVal setColorPk As Integer)
         If setColorPk <> 嚏.贄(CpPx) Then Throw New WorkFrameException("94160,SetColorTx")
         If setColorPk < 0 Then Throw New WorkFrameException("94170,SetColorTx")
 
         If 嚏.鑛 Then
-            setColorHelper(嘖, setColorPk)
+            setColorHelper(Palettes, setColorPk)
         Else
             setColorHelper(0, setColorPk)
         End If
@@ -736,7 +736,7 @@ skip_change:
     Private Sub setColorHelper(ByVal bodyTailIndicate As Integer, ByVal setColorPk As Integer)
         Dim setColorIX As Integer = bodyTailIndicate \ 10
         Dim setColorCE As Integer = bodyTailIndicate Mod 10
-        Dim modeS As Integer = 唳(嚏.Mode)
+        Dim modeS As Integer = GetInOutModeOfMode(嚏.Mode)
 
         If TypeA = 67 OrElse TypeA = 73 OrElse TypeA = 75 OrElse TypeA = 76 Then
             Dim readStrA As String = Nothing
@@ -803,7 +803,7 @@ skip_change:
         If setColorCE = 0 Then
             If 嚏.烋 Then
                 Dim modeS As Integer
-                modeS = 唳(嚏.Mode)
+                modeS = GetInOutModeOfMode(嚏.Mode)
                 If modeS >= 3 Then
                     If setColorCEPane1(setColorPk) Then
                         嚏.漓(setColorPk, 嚏.ColorMustInput11) 'Pane1
@@ -873,12 +873,12 @@ skip_change:
         End If
     End Function
 
-    Friend Overrides Sub ColorSetupB(ByVal setColorCE As Integer)
+    Friend Overrides Sub SetPalette(ByVal setColorCE As Integer)
         Dim setColorPk As Integer = 嚏.贄(CpPx)
         If setColorPk < 0 Then Exit Sub
         setColorHelper(setColorCE, setColorPk)
     End Sub
-    Friend Overrides Sub ColorSetupC()
+    Friend Overrides Sub RefreshEditor()
         Dim setColorPk As Integer = 嚏.贄(CpPx)
         If setColorPk < 0 Then Exit Sub
         嚏.煥(Me, False)
@@ -892,7 +892,7 @@ skip_change:
     ''' <summary>
     ''' TypeA 86 and unknown types throw. Incoherent is set even when the item has no index.
     ''' </summary>
-    Friend Overrides Sub setInOutMode()
+    Friend Overrides Sub 踝()
         Dim setInOutModePk As Integer = 嚏.贄(CpPx)
         If setInOutModePk >= 0 Then
             Select Case TypeA
@@ -925,7 +925,7 @@ skip_change:
     ''' This applies only under 嚏.嫐. AutoEnter bit 512 is applied only to body rows (BodyPx ≤
     ''' CpPx &lt; TailPx) when character 8 of 婬 is "1".
     ''' </summary>
-    Friend Sub setCt22()
+    Friend Sub 囀()
         If Not 嚏.嫐 Then Exit Sub
 
         Dim setCt22Pk As Integer = 嚏.贄(CpPx)
@@ -951,11 +951,11 @@ skip_change:
         End Select
     End Sub
 
-    Friend Overrides Sub ct1Copy(ByVal _tgt As ItemBase)
+    Friend Overrides Sub BackUpPropertyPx(ByVal _tgt As ItemBase)
         _tgt.嚴 = 嚴
     End Sub
 
-    Friend Overrides Sub ct1Paste(ByVal _src As ItemBase)
+    Friend Overrides Sub PropertyPx(ByVal _src As ItemBase)
         嚴 = _src.嚴
     End Sub
 
@@ -982,13 +982,13 @@ skip_change:
     ''' </summary>
     Private Function jlTempImpl(ByVal DcVW As String) As Boolean
 
-        If Not (呻) Then
+        If Not (_decimalSeparatorInFormat) Then
             Return True
         Else
             Dim blankOkPU As Integer = DOPL.秕(DcVW, ".")
             If blankOkPU > 0 Then
                 Dim gyouseki As Integer = DcVW.Length - blankOkPU
-                Return gyouseki <= 咒
+                Return gyouseki <= _NumberOfOmitedCharacters
             Else
                 Return True
             End If

@@ -6,9 +6,9 @@ Public MustInherit Class ItemPlatform
 	Friend Const 中 As Short = 2
 	Friend Const 十 As Short = 3
 
-	Friend 自動フォーマット終了 As Short = 無
+	Friend 嚴 As Short = 無
 
-	Protected valuePasting As Boolean = False
+	Friend 圀 As Boolean = False
 
 	Friend Sub New(ByVal itemForm As FormBase)
 		MyBase.New(itemForm)
@@ -20,7 +20,7 @@ Public MustInherit Class ItemPlatform
 	' 戻値：なし                                   *
 	' 機能：Leave時のﾌｫｰﾏｯﾄ                         *
 	'****************************************
-	Friend Sub DoKeyPress(ByVal ctl As TextBoxBase)
+	Friend Sub 嚶(ByVal ctl As TextBoxBase)
 
 		'処理には入らない
 		If Not DOPL.開始() Then
@@ -34,7 +34,7 @@ Public MustInherit Class ItemPlatform
 		tmp = DOPL.FirstChar()
 		Do While ((tmp IsNot Nothing) AndAlso (tmp.Length <> 0))
 			Dim ch As Char = DOPL.LeftChar(tmp)
-			If (FEEL.InpAttrCharCheck(ch, KeyInOkClass) AndAlso (ch <> Chr(0))) Then
+			If (嚏.InpAttrCharCheck(ch, KeyInOkClass) AndAlso (ch <> Chr(0))) Then
 				' Under input class 78 a full-width space is stored as two half-width spaces.
 				If ((ch = "　"c) AndAlso (KeyInOkClass = 78)) Then
 					framBuf += "  "
@@ -54,7 +54,7 @@ Public MustInherit Class ItemPlatform
 
 		If (maxLengthPri = 0) Then Exit Sub
 
-		If (formatC_AutoMode = 1) Then
+		If (嚀 = 1) Then
 			Dim lenCnt As Integer
 			Dim PutData As String = System.String.Empty
 			' Tries the rightmost lenCnt width of the text, shrinking by one each pass until the
@@ -62,17 +62,17 @@ Public MustInherit Class ItemPlatform
 			For lenCnt = maxLengthPri To 0 Step -1
 				If ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
 					Try
-						If (IsDecimalType() = True) Then
+						If (咸() = True) Then
 							'数値型の場合FORMAT
 							Dim 桁あふれ監査結果 As WrpDecimal = New WrpDecimal(FormSuper.RightWid(framBuf, lenCnt))
 							PutData = FormBase.FormatAndRound(桁あふれ監査結果, FormatChr)
-						ElseIf (IsNumberType() = True) Then
+						ElseIf (咥() = True) Then
 							PutData = FormBase.FormatAndRound(DOPL.CnvNumber(FormSuper.RightWid(framBuf, lenCnt)), FormatChr)
 						Else
 							'数値型以外の場合FORMATしない
-							If ((formatC_KeyMode = 1) OrElse (formatC_KeyMode = 6)) AndAlso ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
-								PutData = カタカナ変換(DOPL.ToWideCase(FormSuper.RightWid(framBuf, lenCnt)))
-							ElseIf (formatC_KeyMode <> 31) Then
+							If ((嚆 = 1) OrElse (嚆 = 6)) AndAlso ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
+								PutData = FormatCHelper(DOPL.ToWideCase(FormSuper.RightWid(framBuf, lenCnt)))
+							ElseIf (嚆 <> 31) Then
 								PutData = FormSuper.RightWid(framBuf, lenCnt)
 							End If
 						End If
@@ -92,14 +92,14 @@ Public MustInherit Class ItemPlatform
 				If (FormSuper.LenWid(PutData) <= maxLengthPri) Then Exit For
 			Next
 
-			自動フォーマット終了 = 中
-			FEEL.WP_SetText(ctl, PutData)
-			FEEL.WP_setSelectedTextBoxRange(ctl, maxLengthPri, FEEL.EDIT_CURSOR_NONE)
+			嚴 = 中
+			嚏.WP_SetText(ctl, PutData)
+			嚏.WP_setSelectedTextBoxRange(ctl, maxLengthPri, 嚏.EDIT_CURSOR_NONE)
 		Else
 			'カンマや小数点の削除
 			If ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
 				' Key mode 3 keeps only as much input as the format's digit part is wide.
-				If (formatC_KeyMode = 3) Then
+				If (嚆 = 3) Then
 					Dim lp1 As Integer = FormSuper.LenWid(FormBase.FormatDigits(FormatChr))
 					framBuf = FormSuper.LeftWid(framBuf, lp1)
 				End If
@@ -108,8 +108,8 @@ Public MustInherit Class ItemPlatform
 			Dim swBufFore As String
 			Dim swBufRear As String = System.String.Empty
 			Dim lenCnt As Integer
-			If (FEEL.DBCSKeyInType = True) Then
-				If (formatC_KeyMode = 1) OrElse (formatC_KeyMode = 6) OrElse (formatC_KeyMode = 5) Then
+			If (嚏.DBCSKeyInType = True) Then
+				If (嚆 = 1) OrElse (嚆 = 6) OrElse (嚆 = 5) Then
 					' Text after the cursor plus the fixed length is kept only when that length is
 					' 2 or more.
 					Dim rearL As Integer = DOPL.SS_TextBox_GetFixedLength(ctl)
@@ -120,7 +120,7 @@ Public MustInherit Class ItemPlatform
 			End If
 
 			'開始位置形成
-			If (FEEL.DBCSKeyInType = True) Then
+			If (嚏.DBCSKeyInType = True) Then
 				swBufFore = DOPL.ＬＭＩＤ(DOPL.GetText(CType(ctl, Control)), DOPL.SS_GetLeftCursorPosition(ctl))
 			Else
 				swBufFore = System.String.Empty
@@ -134,7 +134,7 @@ Public MustInherit Class ItemPlatform
 				If framBuf Is Nothing OrElse framBuf.Length = 0 Then
 					wchar = " "c
 				Else
-					If (wchar = " "c) OrElse (wchar = Chr(0)) OrElse FEEL.InpAttrCharCheck(wchar, KeyInOkClass) Then
+					If (wchar = " "c) OrElse (wchar = Chr(0)) OrElse 嚏.InpAttrCharCheck(wchar, KeyInOkClass) Then
 						wchar = DOPL.LeftChar(framBuf)
 						framBuf = DOPL.ＭＩＤ(framBuf, 2)
 					End If
@@ -157,9 +157,9 @@ Public MustInherit Class ItemPlatform
 					Exit For
 				End If
 			Next
-			自動フォーマット終了 = 中
-			FEEL.WP_SetText(ctl, FormSuper.LeftWid(swBufFore & swBufRear, maxLengthPri))
-			FEEL.WP_setSelectedTextBoxRange(ctl, 0, FEEL.EDIT_CURSOR_NONE)
+			嚴 = 中
+			嚏.WP_SetText(ctl, FormSuper.LeftWid(swBufFore & swBufRear, maxLengthPri))
+			嚏.WP_setSelectedTextBoxRange(ctl, 0, 嚏.EDIT_CURSOR_NONE)
 		End If
 	End Sub
 
@@ -169,7 +169,7 @@ Public MustInherit Class ItemPlatform
 	' 戻値：ImeMode                                *
 	' 機能：ImeModeプロパティをコマンドコードに変換       *
 	'****************************************
-	Friend Function getImeMode() As ImeMode
+	Friend Function 嚮() As ImeMode
 		' Unknown codes throw; keep this table the exact inverse of setImeMode.
 		Select Case (iImeMode)
 			Case 65 : Return System.Windows.Forms.ImeMode.AlphaFull
@@ -192,7 +192,7 @@ Public MustInherit Class ItemPlatform
 	' 戻値：なし                                   *
 	' 機能：ImeCodeコードをImeModeプロパティに変換       *
 	'****************************************
-	Friend Sub setImeMode(ByVal imeModeValue As ImeMode)
+	Friend Sub 嚥(ByVal imeModeValue As ImeMode)
 		Select Case (imeModeValue)
 			Case System.Windows.Forms.ImeMode.AlphaFull : iImeMode = 65
 			Case System.Windows.Forms.ImeMode.Alpha : iImeMode = 97

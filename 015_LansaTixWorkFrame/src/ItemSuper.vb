@@ -7,18 +7,18 @@ Option Explicit On
 '''********************************************************************************************
 Public MustInherit Class ItemSuper
     ''' <summary>エディタの所属先の帳票</summary>
-    Friend ReadOnly myFormBase As FormBase
-    Friend StatusN As Short
-    Friend AdjustYearRepresentation As Boolean
-    Friend SpecialDisplay As Short
-    Friend DataFont As Short
-    Friend StatusRR As Short
-    Friend DerivativeLevel As Integer
-    Friend StatusN3 As Short
-    Friend ErrorR As String = String.Empty
-    Friend BlockNoO As Short
-    Friend RelChkTp As Boolean
-    Friend PgmChgF As Integer
+    Friend ReadOnly 嚏 As FormBase
+    Friend 嚔 As Short
+    Friend 嚊 As Boolean
+    Friend 嚀 As Short
+    Friend 嚆 As Short
+    Friend 噪 As Short
+    Friend 噬 As Integer
+    Friend 嘯 As Short
+    Friend 噤 As String = String.Empty
+    Friend 噫 As Short
+    Friend 嘸 As Boolean
+    Friend 嘲 As Integer
 
     '!!プログラムによる変更のビット
     Friend Const RPGCHANGE_Value As Integer = 1
@@ -32,7 +32,7 @@ Public MustInherit Class ItemSuper
     Public Modified As Short
     Public Incoherent As Boolean
     Public AutoEnter As Short
-    Friend CharSetKind As Short
+    Friend iImeMode As Short
     Private mvt_CPx As Integer
     Private mvt_MaxLength As Short
     Private mvt_KeyInOkClass As Short
@@ -42,7 +42,7 @@ Public MustInherit Class ItemSuper
     ''' </summary>
     Private mvt_FormatChr As String = String.Empty
     Friend Palettes As Byte = 0
-    Friend PaletteChanged As Boolean = False
+    Friend 嗷 As Boolean = False
 
     Friend Const KEYIN_None As Short = 0
     Friend Const KEYIN_Any As Short = 1
@@ -72,8 +72,8 @@ Public MustInherit Class ItemSuper
     Public Const STATUS_DerivedError As Short = -1
     Public exVal As Object
     Public ExStatus As Short
-    Friend ExStatus2 As Short
-    Friend InOutModeOfItem As Integer
+    Friend 喙 As Short
+    Friend 啝 As Integer
     Public TpStr As String = String.Empty
     Friend RelCheckList As String = String.Empty
     Friend Const CALLER_Derived As Integer = 1
@@ -86,14 +86,14 @@ Public MustInherit Class ItemSuper
     Friend Const CALLER_Furigana As Integer = 3
     Friend Const VALUE_TRUE As Boolean = True
     Friend Const VALUE_FALSE As Boolean = False
-    Friend AncestorX As Short = 0
-    Friend AddPosL As Short
+    Friend 咆 As Short = 0
+    Friend 咐 As Short
     Friend _decimalSeparatorInFormat As Boolean = False
     Friend _NumberOfOmitedCharacters As Integer = 0
     Private _useSeparatorNotInFormat As Boolean = False
 
     Friend Sub New(ByVal thisFormBase As FormBase)
-        myFormBase = thisFormBase
+        嚏 = thisFormBase
     End Sub
 
     ''' <summary>
@@ -111,14 +111,14 @@ Public MustInherit Class ItemSuper
     ''' <summary>
     ''' 不整合状態にする( 派生クラスからオーバーライドされる )
     ''' </summary>
-    Friend Overridable Sub DiscordItem()
+    Friend Overridable Sub 踝()
         Incoherent = True
     End Sub
 
-    Friend Overridable Sub SetEditorStatus(ByVal pm_NewStatus As Short)
+    Friend Overridable Sub setCT1(ByVal pm_NewStatus As Short)
     End Sub
 
-    Friend Overridable Function GetEditorStatus() As Short
+    Friend Overridable Function getCT1() As Short
         ' Returns 0 unless a derived class overrides this.
         Dim Tempv As Short
         Return Tempv
@@ -130,27 +130,27 @@ Public MustInherit Class ItemSuper
     '******************************************************************************************
     '* 機能       アイテムのステータスを設定する
     '******************************************************************************************
-    Friend Sub AssignStatus(ByVal NewStatus As Short)
+    Friend Sub 嚠(ByVal NewStatus As Short)
         ' Status 1 goes through PutError, which leaves StatusC unchanged while the form's
         ' error handler is active. StatusN takes the new value in every case.
         If NewStatus = 1 Then
-            PutError()
+            喀()
         Else
             StatusC = NewStatus
         End If
-        StatusN = NewStatus
+        嚔 = NewStatus
     End Sub
 
     '******************************************************************************************
     '* 機能       AutoEnter に対するビットセットとビットマスクを行う
     '******************************************************************************************
-    Friend Sub SetAutoEnter(ByVal BitNbr As Integer)
+    Friend Sub SetIFc(ByVal BitNbr As Integer)
         ' Or adds the given bits. The result must fit in a Short, or CShort throws
         ' OverflowException.
         AutoEnter = CShort(AutoEnter Or BitNbr)
     End Sub
 
-    Friend Sub MaskAutoEnter(ByVal BitNbr As Integer)
+    Friend Sub AndIFc(ByVal BitNbr As Integer)
         ' Keeps only the bits that are set in BitNbr.
         AutoEnter = CShort(AutoEnter And BitNbr)
     End Sub
@@ -166,18 +166,18 @@ Public MustInherit Class ItemSuper
 
         ' Returns three characters in this order: KeyInOkClass, CharSetKind and the repository
         ' item's CharCase, each through DOPL.ChrOf.
-        Qx = myFormBase.GetQxFromPx(CpPx)
-        RItem = myFormBase.getRI(Qx)
+        Qx = 嚏.GetQxFromPx(CpPx)
+        RItem = 嚏.getRI(Qx)
         GetCharacterSet = String.Empty
         GetCharacterSet = GetCharacterSet & DOPL.ChrOf(KeyInOkClass)
-        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(CharSetKind)
-        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(RItem.CharCase)
+        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(iImeMode)
+        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(RItem.吽)
     End Function
 
     '******************************************************************************************
     '* 機能       CpPxのメンバをセットする
     '******************************************************************************************
-    Friend Sub SetCpPx(ByVal pm_Px As Integer)
+    Friend Sub 嗽(ByVal pm_Px As Integer)
         mvt_CPx = pm_Px
     End Sub
 
@@ -209,9 +209,9 @@ Public MustInherit Class ItemSuper
 
             ' Changes made after the initial image is built mark the item incoherent and
             ' record the matching RPGCHANGE bit.
-            If myFormBase.InitialDcImageStatus = False Then
+            If 嚏.InitialDcImageStatus = False Then
                 Incoherent = True
-                PgmChgF = (PgmChgF Or RPGCHANGE_MaxLength)
+                嘲 = (嘲 Or RPGCHANGE_MaxLength)
             End If
             mvt_MaxLength = atrMaxLength
         End Set
@@ -228,9 +228,9 @@ Public MustInherit Class ItemSuper
             If mvt_KeyInOkClass = Value Then
                 Return
             End If
-            If myFormBase.InitialDcImageStatus = False Then
+            If 嚏.InitialDcImageStatus = False Then
                 Incoherent = True
-                PgmChgF = (PgmChgF Or RPGCHANGE_KeyInOkClass)
+                嘲 = (嘲 Or RPGCHANGE_KeyInOkClass)
             End If
             mvt_KeyInOkClass = Value
         End Set
@@ -239,7 +239,7 @@ Public MustInherit Class ItemSuper
     ''' <summary>
     ''' DCのTYPEＡの取得と設定
     ''' </summary>
-    Friend Sub SetTypeA(ByVal pff_SetValue As Short)
+    Friend Sub 嗾(ByVal pff_SetValue As Short)
         mvt_TypeA = pff_SetValue
     End Sub
     Public ReadOnly Property TypeA() As Short
@@ -253,17 +253,17 @@ Public MustInherit Class ItemSuper
         ' string.
         If atrFormatChr Is Nothing Then atrFormatChr = String.Empty
         If Not mvt_FormatChr.Equals(atrFormatChr) Then
-            If myFormBase.InitialDcImageStatus = False Then
+            If 嚏.InitialDcImageStatus = False Then
                 Incoherent = True
-                PgmChgF = PgmChgF Or RPGCHANGE_FORMATCHR
+                嘲 = 嘲 Or RPGCHANGE_FORMATCHR
             End If
             mvt_FormatChr = atrFormatChr
 
         End If
         ' This runs on every assignment, even when the format is unchanged. An empty format
         ' leaves the previous numeric flags as they were.
-        If myFormBase.UseNewFormat Then
-            If IsNumericItem() Then
+        If 嚏.UseNewFormat Then
+            If 咬() Then
                 If atrFormatChr.Length > 0 Then
                     _useSeparatorNotInFormat = atrFormatChr.StartsWith("\")
                     ' For "#,##0.00" the point is at position 6 of 8, so two characters follow
@@ -283,7 +283,7 @@ Public MustInherit Class ItemSuper
 
     Public Function GetCLs() As Integer
         ' A Px outside 0 to PrpC - 1 reports palette 0.
-        If Me.CpPx >= 0 AndAlso Me.CpPx < myFormBase.PrpC Then
+        If Me.CpPx >= 0 AndAlso Me.CpPx < 嚏.PrpC Then
             Return Palettes
         Else
             Return 0
@@ -291,7 +291,7 @@ Public MustInherit Class ItemSuper
     End Function
 
     Public Sub SetCLs(ByVal pm_Palettes As Integer)
-        myFormBase.CheckStatus("SetCLs")
+        嚏.CheckStatus("SetCLs")
         ' Values outside 0 to 100 throw before CByte is reached. PaletteChanged is set only on
         ' a real change, but SetPalette is called every time.
         If pm_Palettes < 0 OrElse pm_Palettes > 100 Then
@@ -299,13 +299,13 @@ Public MustInherit Class ItemSuper
         End If
         If Palettes <> CByte(pm_Palettes) Then
             Palettes = CByte(pm_Palettes)
-            PaletteChanged = True
+            嗷 = True
         End If
         SetPalette(pm_Palettes)
     End Sub
 
-    Friend Sub PutError()
-        If myFormBase.HasErrorHandlerIsActive Then Return
+    Friend Sub 喀()
+        If 嚏.HasErrorHandlerIsActive Then Return
         StatusC = 1
     End Sub
 
@@ -322,7 +322,7 @@ Public MustInherit Class ItemSuper
         ' (3*64 + 2*16 + 1*4 + 0) gives "3210".
         Dim i1 As Integer, i2 As Integer
         GetCurrentInOutMode = String.Empty
-        i1 = InOutModeOfItem
+        i1 = 啝
         For i2 = 0 To 3
             GetCurrentInOutMode = DOPL.IntToStr(i1 Mod 4) & GetCurrentInOutMode
             i1 = i1 \ 4
@@ -347,80 +347,80 @@ Public MustInherit Class ItemSuper
         End Select
         ' Shifts the mode's pair to the bottom and keeps its two bits: for 228 and mode 2, 228
         ' \ 16 = 14 and 14 Mod 4 = 2.
-        Temp = InOutModeOfItem \ Times Mod 4
+        Temp = 啝 \ Times Mod 4
         GetInOutModeOfMode = Temp
     End Function
 
-    Friend Function CurrentItemIsOmitted() As Boolean
+    Friend Function 唸() As Boolean
         ' An attribute of 3 in the current mode marks the item as omitted.
-        If GetInOutModeOfMode(myFormBase.Mode) = 3 Then
-            CurrentItemIsOmitted = True
+        If GetInOutModeOfMode(嚏.Mode) = 3 Then
+            唸 = True
         Else
-            CurrentItemIsOmitted = False
+            唸 = False
         End If
     End Function
 
-    Friend Function EffectiveInputP() As Boolean
+    Friend Function 啗() As Boolean
         ' Attributes 2 and 3 both count as input.
-        If GetInOutModeOfMode(myFormBase.Mode) >= 2 Then
-            EffectiveInputP = True
+        If GetInOutModeOfMode(嚏.Mode) >= 2 Then
+            啗 = True
         Else
-            EffectiveInputP = False
+            啗 = False
         End If
     End Function
 
-    Friend Function CanAutoTab() As Boolean
+    Friend Function 啖() As Boolean
         ' Form mode 3 and items with KeyInOkClass KEYIN_Minus never auto-tab, even when input
         ' is allowed.
-        If myFormBase.Mode <> 3 AndAlso KeyInOkClass <> KEYIN_Minus AndAlso GetInOutModeOfMode(myFormBase.Mode) >= 2 Then
-            CanAutoTab = True
+        If 嚏.Mode <> 3 AndAlso KeyInOkClass <> KEYIN_Minus AndAlso GetInOutModeOfMode(嚏.Mode) >= 2 Then
+            啖 = True
         Else
-            CanAutoTab = False
+            啖 = False
         End If
     End Function
 
-    Friend Function CanAutoJump() As Boolean
-        If myFormBase.Mode <> 3 AndAlso GetInOutModeOfMode(myFormBase.Mode) >= 2 Then
-            CanAutoJump = True
+    Friend Function 啅() As Boolean
+        If 嚏.Mode <> 3 AndAlso GetInOutModeOfMode(嚏.Mode) >= 2 Then
+            啅 = True
         Else
-            CanAutoJump = False
+            啅 = False
         End If
     End Function
 
-    Friend Function IsOnTheWayLoading() As Boolean
+    Friend Function 啜() As Boolean
         ' ActiveBlockNo -1 treats every item as being in the active block.
-        If myFormBase.ActiveBlockNo = -1 OrElse BlockNoO = myFormBase.ActiveBlockNo Then
-            IsOnTheWayLoading = True
+        If 嚏.ActiveBlockNo = -1 OrElse 噫 = 嚏.ActiveBlockNo Then
+            啜 = True
         Else
-            IsOnTheWayLoading = False
+            啜 = False
         End If
     End Function
 
-    Friend Sub ConvertInOutMode()
+    Friend Sub 啌()
         Dim RItem As RepItem
-        RItem = myFormBase.getRI(myFormBase.GetQxFromPx(CpPx))
+        RItem = 嚏.getRI(嚏.GetQxFromPx(CpPx))
         ' The high byte of the repository attribute holds this item's packed modes.
-        InOutModeOfItem = RItem.InOutMode \ 256
+        啝 = RItem.呰 \ 256
     End Sub
 
-    Friend Sub ConvertInOutModex()
+    Friend Sub 啣()
         Dim Temp As Integer
         Dim RItem As RepItem
         '   入出属性のフォーマットをByte単位で上下分割して入替える。
-        RItem = myFormBase.getRI(myFormBase.GetQxFromPx(CpPx))
+        RItem = 嚏.getRI(嚏.GetQxFromPx(CpPx))
         ' The low byte ends up in both bytes: 228 becomes 228 * 256 + 228 = 58596, and the
         ' item reads back 228.
-        Temp = RItem.InOutMode And 255
-        RItem.InOutMode = Temp * 256 + Temp
-        InOutModeOfItem = RItem.InOutMode \ 256
+        Temp = RItem.呰 And 255
+        RItem.呰 = Temp * 256 + Temp
+        啝 = RItem.呰 \ 256
     End Sub
 
-    Friend Function ZeroIsNoValue() As Boolean
-        If myFormBase.Paging Then
+    Friend Function 啀() As Boolean
+        If 嚏.Paging Then
             ' With paging, zero counts as empty only for items in block 1.
-            Return myFormBase.ZeroMeansEmpty AndAlso BlockNoO = 1
+            Return 嚏.ZeroMeansEmpty AndAlso 噫 = 1
         Else
-            Return myFormBase.ZeroMeansEmpty
+            Return 嚏.ZeroMeansEmpty
         End If
     End Function
 
@@ -429,10 +429,10 @@ Public MustInherit Class ItemSuper
     '* 形式      IsSameValue
     '* 備考      ゼロを空とみなす場合は、ゼロとNULLを同じ値とする
     '******************************************************************************************
-    Friend Function IsSameValue(ByVal Val As Object, ByVal Val2 As Object) As Boolean
+    Friend Function 唹(ByVal Val As Object, ByVal Val2 As Object) As Boolean
         ' With zero as empty, Nothing equals a decimal or integer zero in either order.
         ' Boolean False and blank strings get no such treatment here.
-        If ZeroIsNoValue() Then
+        If 啀() Then
             If Val Is Nothing AndAlso Val2 Is Nothing Then
             ElseIf Val Is Nothing AndAlso TypeOf Val2 Is WrpDecimal Then
                 If DirectCast(Val2, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero)) Then
@@ -479,10 +479,10 @@ Public MustInherit Class ItemSuper
     '* 形式      IsItEmpty
     '* 機能説明  　引数の値がNULLに相当するかもしくは文字列が空であるか否かをテストする
     '******************************************************************************************
-    Friend Function IsItEmpty(ByVal Val As Object) As Boolean
+    Friend Function 哢(ByVal Val As Object) As Boolean
         ' With zero as empty, zero numbers and False are empty too. Otherwise only Nothing and
         ' strings that are blank after TrimAll are empty.
-        If ZeroIsNoValue() Then
+        If 啀() Then
             If Val Is Nothing Then
                 Return True
             ElseIf TypeOf Val Is String Then
@@ -512,18 +512,18 @@ Public MustInherit Class ItemSuper
     Friend Sub Derivative(ByVal ModeOfDerivative As Integer, ByVal Val As Object)
         Dim TempValue As Object
 
-        myFormBase.CheckStatus("Derivative")
+        嚏.CheckStatus("Derivative")
         ' Outside recalculation, mode 2 is refused when the form derives from initial values.
-        If myFormBase.RecalcMode = False AndAlso ModeOfDerivative = 2 Then
-            If myFormBase.DerivedByInitVal = True Then
+        If 嚏.RecalcMode = False AndAlso ModeOfDerivative = 2 Then
+            If 嚏.DerivedByInitVal = True Then
                 Throw New WorkFrameException("65110,Derivative")
             End If
         End If
 
         ' Modes 2 and 4 need a derivation origin unless DerivedCCLCOn is set.
         If ModeOfDerivative = 2 OrElse ModeOfDerivative = 4 Then
-            If myFormBase.DerivedOrigin Is Nothing OrElse myFormBase.DerivedOrigin.Length = 0 Then
-                If myFormBase.DerivedCCLCOn = False Then
+            If 嚏.DerivedOrigin Is Nothing OrElse 嚏.DerivedOrigin.Length = 0 Then
+                If 嚏.DerivedCCLCOn = False Then
                     Throw New WorkFrameException("65120,Derivative")
                 End If
             End If
@@ -532,16 +532,16 @@ Public MustInherit Class ItemSuper
         If ModeOfDerivative <> 3 Then
             ' A pending cancel is used up by this one call. The flag is cleared, a derived
             ' error becomes a counted error, and no value is assigned.
-            If myFormBase.DerivedCanceled = True Then
-                myFormBase.DerivedCanceled = False
+            If 嚏.DerivedCanceled = True Then
+                嚏.DerivedCanceled = False
                 If StatusC = STATUS_DerivedError Then
-                    myFormBase.ErrorC = myFormBase.ErrorC + 1
-                    AssignStatus(STATUS_Error)
+                    嚏.ErrorC = 嚏.ErrorC + 1
+                    嚠(STATUS_Error)
                     NotifyStatusChanged()
                 End If
                 Exit Sub
             End If
-            DerivativeLevel = 0
+            噬 = 0
         End If
 
         If Val Is Nothing Then
@@ -549,23 +549,23 @@ Public MustInherit Class ItemSuper
         ElseIf TypeOf Val Is String Then
             TempValue = CalculateCharacterCasing(CStr(Val))
         ElseIf TypeOf Val Is Decimal OrElse TypeOf Val Is Integer OrElse TypeOf Val Is Boolean Then
-            TempValue = myFormBase.ConvertNumericToString(Val)
+            TempValue = 嚏.ConvertNumericToString(Val)
         Else
             TempValue = Val
         End If
-        If myFormBase.CentralNormalize Then
+        If 嚏.CentralNormalize Then
             ' Me must be an ItemBase; DirectCast throws otherwise.
-            TempValue = myFormBase.CentralNormalization(DirectCast(Me, ItemBase), TempValue)
+            TempValue = 嚏.CentralNormalization(DirectCast(Me, ItemBase), TempValue)
         End If
         ' An unchanged value on an item already at status 6 or above is not derived again, and
         ' TpStr is kept.
-        If IsSameValue(TempValue, cuVal) AndAlso StatusC >= 6 Then
+        If 唹(TempValue, cuVal) AndAlso StatusC >= 6 Then
             ' 値に変化がない場合には派生そのものを行わない( TPを再設定も行わない )
             ' そうでない場合には不整合状態にしておく
             If ModeOfDerivative <> 3 Then
                 ' On a central form, an empty value whose status matches both previous
                 ' statuses stays coherent.
-                If Not (myFormBase.IsCentralFormBase() AndAlso cuVal Is Nothing AndAlso StatusC = ExStatus AndAlso ExStatus = ExStatus2) Then
+                If Not (嚏.IsCentralFormBase() AndAlso cuVal Is Nothing AndAlso StatusC = ExStatus AndAlso ExStatus = 喙) Then
                     Incoherent = True
                     NotifyStatusChanged()
                 End If
@@ -573,28 +573,28 @@ Public MustInherit Class ItemSuper
         Else
             cuVal = TempValue
             Incoherent = True
-            TpStr = ConvertValue(cuVal)
+            TpStr = 蹂(cuVal)
             Dim RecalcModeOfThis As Boolean
             ' The outer value is put back after the refresh, so a derivation started inside an
             ' editor update keeps that state.
-            RecalcModeOfThis = myFormBase.InEditorUpdate
-            myFormBase.InEditorUpdate = True
+            RecalcModeOfThis = 嚏.InEditorUpdate
+            嚏.InEditorUpdate = True
             RefreshEditor()
             'エディタからputValueが呼ばれる可能性がある
-            myFormBase.InEditorUpdate = RecalcModeOfThis
+            嚏.InEditorUpdate = RecalcModeOfThis
             SetInitialStatusX()
 
             ' A derived error becomes STATUS_Error and is counted in ErrorC. Any status other
             ' than 6 becomes 7.
             If StatusC = STATUS_DerivedError Then
-                myFormBase.ErrorC = myFormBase.ErrorC + 1
-                AssignStatus(STATUS_Error)
+                嚏.ErrorC = 嚏.ErrorC + 1
+                嚠(STATUS_Error)
                 NotifyStatusChanged()
             ElseIf StatusC <> 6 Then
-                AssignStatus(7)
+                嚠(7)
                 NotifyStatusChanged()
             Else
-                If ModeOfDerivative <> 3 AndAlso myFormBase.Paging = True Then
+                If ModeOfDerivative <> 3 AndAlso 嚏.Paging = True Then
                     NotifyStatusChanged()
                 End If
             End If
@@ -613,9 +613,9 @@ Public MustInherit Class ItemSuper
         ' length and typing is in progress.
         If Val Is Nothing Then
             If MaxL1 = 0 AndAlso AllowF > 0 AndAlso Not ZapNo0 Then
-                FormatNumber = myFormBase.MkS(AllowF)
+                FormatNumber = 嚏.MkS(AllowF)
             Else
-                FormatNumber = myFormBase.MkS(MaxL1)
+                FormatNumber = 嚏.MkS(MaxL1)
             End If
         ElseIf TypeOf Val Is WrpDecimal OrElse TypeOf Val Is WrpInteger OrElse TypeOf Val Is WrpBoolean OrElse TypeOf Val Is String Then
             Dim Temp As String
@@ -623,21 +623,21 @@ Public MustInherit Class ItemSuper
             Dim DateStr As String
             ' For DataFont 3, text with a blank inside is returned untouched and is clipped
             ' only when Debugging is on. Other text is edited as a date with FormatChr.
-            If DataFont = 3 Then
+            If 嚆 = 3 Then
                 If DOPL.InStrPos(CStr(Val), " ") > 0 Then
                     If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(CStr(Val)) > MaxL1 Then
                         If Debugging >= 2 Then
-                            myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                         End If
                         Return FormSuper.LeftWid(CStr(Val), MaxL1)
                     Else
                         Return CStr(Val)
                     End If
                 End If
-                If myFormBase.KeepRawText Then
+                If 嚏.KeepRawText Then
                     DateStr = CStr(Val)
                 Else
-                    If myFormBase.IsDateString(CStr(Val)) Then
+                    If 嚏.IsDateString(CStr(Val)) Then
                         DateStr = DOPL.EditDate(CStr(Val), FormatChr, False)
 
                         ' An edit that would make the text longer is discarded, and the raw
@@ -649,7 +649,7 @@ Public MustInherit Class ItemSuper
                             ' fixed prefix. For the two "gg" formats it goes in front of the
                             ' raw text from position 5 or 7. For other formats, a date before
                             ' year 1000 gets a leading "0".
-                            If AdjustYearRepresentation AndAlso DOPL.FirstChar(DateStr) >= "1"c AndAlso DOPL.FirstChar(DateStr) <= "9"c Then
+                            If 嚊 AndAlso DOPL.FirstChar(DateStr) >= "1"c AndAlso DOPL.FirstChar(DateStr) <= "9"c Then
                                 If FormatChr.ToLower().StartsWith("ggee") Then
                                     DateStr = "明01" & DOPL.MidStr(CStr(Val), 5)
                                 ElseIf FormatChr.ToLower().StartsWith("gggee") Then
@@ -668,39 +668,39 @@ Public MustInherit Class ItemSuper
                 End If
                 DateStr = CalculateCharacterCasing(DateStr)
                 If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(DateStr) > MaxL1 AndAlso Debugging >= 2 Then
-                    myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
-                If SpecialDisplay = 1 Then
+                If 嚀 = 1 Then
                     '右寄せ
                     Temp = FormSuper.RightWid(DateStr, MaxL1)
                     TmpLen = FormSuper.LenWid(Temp)
                     If TmpLen < MaxL1 Then
-                        Temp = myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                        Temp = 嚏.MkS(MaxL1 - TmpLen) & Temp
                     End If
                 Else
                     '左寄せ
                     Temp = FormSuper.LeftWid(DateStr, MaxL1)
                     TmpLen = FormSuper.LenWid(Temp)
                     If TmpLen < MaxL1 Then
-                        Temp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                        Temp = Temp & 嚏.MkS(MaxL1 - TmpLen)
                     End If
                 End If
                 Return Temp
-            ElseIf IsBooleanItem() Then
+            ElseIf 咢() Then
                 If DirectCast(Val, WrpBoolean).booleanValue() Then
                     Return "1"
                 Else
                     Return "0"
                 End If
             Else
-                If IsNumericItem() = False Then
+                If 咬() = False Then
                     Temp = CalculateCharacterCasing(CStr(Val))
                     ' Without ZapNo0, AllowF blanks are appended, so spaces being typed stay
                     ' visible.
                     If FormatChr Is Nothing OrElse FormatChr.Length = 0 OrElse ZapNo0 = False Then
-                        If ZapNo0 = False Then Temp = Temp & myFormBase.MkS(AllowF)
+                        If ZapNo0 = False Then Temp = Temp & 嚏.MkS(AllowF)
                     Else
-                        If DataFont = 1 OrElse DataFont = 6 Then
+                        If 嚆 = 1 OrElse 嚆 = 6 Then
                             If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
                             Else
                                 Temp = FormatCHelper(DOPL.TrimAll(Temp))
@@ -709,16 +709,16 @@ Public MustInherit Class ItemSuper
                     End If
                     TmpLen = FormSuper.LenWid(Temp)
                     If TmpLen < MaxL1 Then
-                        If SpecialDisplay = 1 Then
-                            Return myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                        If 嚀 = 1 Then
+                            Return 嚏.MkS(MaxL1 - TmpLen) & Temp
                         Else
-                            Return Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                            Return Temp & 嚏.MkS(MaxL1 - TmpLen)
                         End If
                     ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                         If Debugging >= 2 Then
-                            myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                         End If
-                        If SpecialDisplay = 1 Then
+                        If 嚀 = 1 Then
                             Return FormSuper.RightWid(Temp, MaxL1)
                         Else
                             Return FormSuper.LeftWid(Temp, MaxL1)
@@ -726,7 +726,7 @@ Public MustInherit Class ItemSuper
                     Else
                         Return Temp
                     End If
-                ElseIf IsIntegerItem() Then
+                ElseIf 咥() Then
                     If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
                         Temp = DOPL.IntToStr(DirectCast(Val, WrpInteger).intValue())
                         If ZapNo0 Then
@@ -750,15 +750,15 @@ Public MustInherit Class ItemSuper
                     OverFlw = False
                     ' Right-aligned integers that are too long are not cut here. Only
                     ' Debugging clips them afterwards, keeping the right-hand characters.
-                    If SpecialDisplay = 1 Then
+                    If 嚀 = 1 Then
                         If TmpLen < MaxL1 Then
-                            Temp = myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                            Temp = 嚏.MkS(MaxL1 - TmpLen) & Temp
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             OverFlw = True
                         End If
                     Else
                         If TmpLen < MaxL1 Then
-                            Temp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                            Temp = Temp & 嚏.MkS(MaxL1 - TmpLen)
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             OverFlw = True
                             Temp = FormSuper.LeftWid(Temp, MaxL1)
@@ -768,7 +768,7 @@ Public MustInherit Class ItemSuper
                     If Debugging >= 1 Then
                         If OverFlw OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
                             If Debugging >= 2 Then
-                                myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                                嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                             End If
                             Return FormSuper.RightWid(Temp, MaxL1)
                         End If
@@ -786,7 +786,7 @@ Public MustInherit Class ItemSuper
 
                     Dim BackOverFlow As Boolean
                     BackOverFlow = False
-                    If SpecialDisplay = 1 Then
+                    If 嚀 = 1 Then
                         If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
                             Temp = DirectCast(Val, WrpDecimal).toString()
                             If ZapNo0 Then
@@ -877,7 +877,7 @@ Public MustInherit Class ItemSuper
                         TmpLen = FormSuper.LenWid(Temp)
 
                         If TmpLen < MaxL1 Then
-                            Temp = myFormBase.MkS(MaxL1 - TmpLen) & Temp
+                            Temp = 嚏.MkS(MaxL1 - TmpLen) & Temp
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             BackOverFlow = True
                         End If
@@ -914,7 +914,7 @@ Public MustInherit Class ItemSuper
                         ' again.
                         Dim SwapTemp As String
                         If TmpLen < MaxL1 Then
-                            SwapTemp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                            SwapTemp = Temp & 嚏.MkS(MaxL1 - TmpLen)
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             SwapTemp = FormSuper.LeftWid(Temp, MaxL1)
                         Else
@@ -932,7 +932,7 @@ Public MustInherit Class ItemSuper
                                 Temp = FormBase.FormatAndRound(New WrpDecimal(SwapTemp), NormalizeFormat(FormatChr))
                                 TmpLen = FormSuper.LenWid(Temp)
                                 If TmpLen < MaxL1 Then
-                                    Temp = Temp & myFormBase.MkS(MaxL1 - TmpLen)
+                                    Temp = Temp & 嚏.MkS(MaxL1 - TmpLen)
                                 ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                                     BackOverFlow = True
                                     Temp = FormSuper.LeftWid(Temp, MaxL1)
@@ -944,7 +944,7 @@ Public MustInherit Class ItemSuper
                     If Debugging >= 1 Then
                         If BackOverFlow OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
                             If Debugging >= 2 Then
-                                myFormBase.ShowMsgBox(myFormBase.myForm, DOPL.DebugPrefix() & "項目 " & myFormBase.getRI(myFormBase.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                                嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                             End If
                             Return FormSuper.RightWid(Temp, MaxL1)
                         End If
@@ -953,29 +953,29 @@ Public MustInherit Class ItemSuper
                 End If
             End If
         Else
-            Return DOPL.LeftStr(Val.ToString() & myFormBase.MkS(MaxL1), MaxL1)
+            Return DOPL.LeftStr(Val.ToString() & 嚏.MkS(MaxL1), MaxL1)
         End If
     End Function
 
-    Friend Function ConvertValue(ByVal Val As Object) As String
-        ConvertValue = ConvertValue(Val, 0, True)
+    Friend Function 蹂(ByVal Val As Object) As String
+        蹂 = 蹂(Val, 0, True)
     End Function
 
-    Friend Function ConvertValue(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean) As String
-        Return ConvertValue(Val, 0, ZapNo0, 0)
+    Friend Function 蹂(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean) As String
+        Return 蹂(Val, 0, ZapNo0, 0)
     End Function
 
-    Friend Function ConvertValue(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer) As String
-        If Not myFormBase.UseNewFormat Then
+    Friend Function 蹂(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer) As String
+        If Not 嚏.UseNewFormat Then
             Return FormatNumber(Val, AllowF, ZapNo0, Debugging)
         Else
-            Return ConvertValue(Val, AllowF, ZapNo0, Debugging, Nothing)
+            Return 蹂(Val, AllowF, ZapNo0, Debugging, Nothing)
         End If
     End Function
 
-    Friend Function ConvertValue(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer, ByVal typeM As String) As String
+    Friend Function 蹂(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer, ByVal typeM As String) As String
         ' The older FormatNumber path is also used whenever year adjustment is on.
-        If myFormBase.UseNewFormat = False OrElse AdjustYearRepresentation Then
+        If 嚏.UseNewFormat = False OrElse 嚊 Then
             Return FormatNumber(Val, AllowF, ZapNo0, Debugging)
         Else
             If Val Is Nothing Then
@@ -1042,58 +1042,58 @@ Public MustInherit Class ItemSuper
         Return DOPL.MidStr(result, 2)
     End Function
 
-    Friend Sub LoadValue(ByVal NewVal As Object, ByVal NewExStatus As Short)
+    Friend Sub 哘(ByVal NewVal As Object, ByVal NewExStatus As Short)
         Dim CmpVal As Object
         ' During slip recalculation, an item under relation check keeps its current value and
         ' NewVal is not used.
-        If myFormBase.SlipRecalcMode AndAlso RelChkTp Then
+        If 嚏.SlipRecalcMode AndAlso 嘸 Then
             CmpVal = cuVal
         Else
             CmpVal = NewVal
-            CmpVal = myFormBase.ConvertNumericToString(NewVal)
+            CmpVal = 嚏.ConvertNumericToString(NewVal)
         End If
-        If myFormBase.CentralNormalize Then
-            CmpVal = myFormBase.CentralNormalization(DirectCast(Me, ItemBase), CmpVal)
+        If 嚏.CentralNormalize Then
+            CmpVal = 嚏.CentralNormalization(DirectCast(Me, ItemBase), CmpVal)
         End If
         ' The previous value and ExStatus are kept in exVal and ExStatus2 before they are
         ' replaced.
         exVal = cuVal
         If CmpVal Is Nothing Then
             cuVal = Nothing
-        ElseIf IsDecimalItem() Then
-            cuVal = GetCData(DirectCast(CmpVal, WrpDecimal).toString())
-        ElseIf IsIntegerItem() Then
-            cuVal = GetCData(DOPL.IntToStr(DirectCast(CmpVal, WrpInteger).intValue()))
+        ElseIf 咸() Then
+            cuVal = 踵(DirectCast(CmpVal, WrpDecimal).toString())
+        ElseIf 咥() Then
+            cuVal = 踵(DOPL.IntToStr(DirectCast(CmpVal, WrpInteger).intValue()))
         ElseIf IsListItem() Then
             cuVal = CmpVal
-        ElseIf IsBooleanItem() Then
+        ElseIf 咢() Then
             cuVal = CmpVal
         Else
-            cuVal = GetCData(CStr(CmpVal))
+            cuVal = 踵(CStr(CmpVal))
         End If
 
-        ExStatus2 = ExStatus
+        喙 = ExStatus
         ExStatus = NewExStatus
-        TpStr = ConvertValue(cuVal)
+        TpStr = 蹂(cuVal)
         ' A loaded item gets status 8 and an empty relation-check list.
-        AssignStatus(8)
+        嚠(8)
         RelCheckList = String.Empty
-        DerivativeLevel = 0
+        噬 = 0
         RefreshEditor()
         NotifyStatusChanged()
     End Sub
 
     Friend Sub SetInitialStatusX()
-        myFormBase.CheckStatus("SetInitValStatus")
+        嚏.CheckStatus("SetInitValStatus")
         ' Unlike SetInitialStatusY, this also marks the item incoherent.
-        myFormBase.InitValStatus = 0
+        嚏.InitValStatus = 0
         Modified = 0
         Incoherent = True
     End Sub
 
-    Friend Sub SetInitialStatusY()
-        myFormBase.CheckStatus("SetInitValStatus")
-        myFormBase.InitValStatus = 0
+    Friend Sub 咼()
+        嚏.CheckStatus("SetInitValStatus")
+        嚏.InitValStatus = 0
         Modified = 0
     End Sub
 
@@ -1102,7 +1102,7 @@ Public MustInherit Class ItemSuper
     '******************************************************************************************
     Friend Function RelCheckFunc(ByVal PxNbr As Integer, ByVal Restore As Boolean) As Integer
         '   項目整合性チェックの対象項目を指定し、復元のためPxを保存する
-        myFormBase.CheckStatus("RelCheckFunc")
+        嚏.CheckStatus("RelCheckFunc")
         ' RelCheckList holds one character per registered Px, with no duplicates. Registering
         ' moves a settled status (6 to 8) down by three into 3 to 5. Removing the last entry
         ' moves it back up. The result is 1 while the status is 2 or below, and 0 otherwise.
@@ -1123,7 +1123,7 @@ Public MustInherit Class ItemSuper
 
                 If RelCheckList Is Nothing OrElse RelCheckList.Length = 0 Then
                     StatusC = CShort(StatusC + 3)
-                    StatusN = StatusC
+                    嚔 = StatusC
                     Incoherent = True
                     NotifyStatusChanged()
                     Return 0
@@ -1143,7 +1143,7 @@ Public MustInherit Class ItemSuper
             End If
             If StatusC >= 6 Then
                 StatusC = CShort(StatusC - 3)
-                StatusN = StatusC
+                嚔 = StatusC
                 Incoherent = True
                 NotifyStatusChanged()
                 Return 0
@@ -1157,7 +1157,7 @@ Public MustInherit Class ItemSuper
 
     Friend Function FormatCHelper(ByVal Val As String) As String
         ' Only DataFont 1 or 6 with a non-empty FormatChr is accepted; anything else throws.
-        If DataFont <> 1 AndAlso DataFont <> 6 Then
+        If 嚆 <> 1 AndAlso 嚆 <> 6 Then
             Throw New WorkFrameException("15180,FormatCHelper")
         End If
 
@@ -1176,15 +1176,15 @@ Public MustInherit Class ItemSuper
             TempD = Val
         End If
 
-        If SpecialDisplay = 1 AndAlso FormSuper.LenWid(TempD) < MaxLength Then
-            Temp = myFormBase.MkS(CType(MaxLength - FormSuper.LenWid(TempD), Integer)) & TempD
+        If 嚀 = 1 AndAlso FormSuper.LenWid(TempD) < MaxLength Then
+            Temp = 嚏.MkS(CType(MaxLength - FormSuper.LenWid(TempD), Integer)) & TempD
         Else
             Temp = TempD
         End If
         Return Temp
     End Function
 
-    Friend Function CharCaseCnv(ByVal Val As String) As String
+    Friend Function 咫(ByVal Val As String) As String
         ' Nothing is passed through here, whereas CalculateCharacterCasing throws on it.
         If Val Is Nothing Then Return Nothing
 
@@ -1197,8 +1197,8 @@ Public MustInherit Class ItemSuper
         Dim RItem As RepItem
         Dim tmpCase As Short
 
-        RItem = myFormBase.getRI(myFormBase.GetQxFromPx(CpPx))
-        tmpCase = RItem.CharCase
+        RItem = 嚏.getRI(嚏.GetQxFromPx(CpPx))
+        tmpCase = RItem.吽
         ' CharCase 76 lowers the text, 85 raises it, and 45 keeps it; any other code throws.
         ' ToLower and ToUpper use the current culture.
         Select Case tmpCase
@@ -1213,61 +1213,61 @@ Public MustInherit Class ItemSuper
         End Select
     End Function
 
-    Friend Shared Function ParseInOutMode(ByVal lb As String) As Short
+    Friend Shared Function 哈(ByVal lb As String) As Short
         ' Inverse of GetCurrentInOutMode, one character per mode: "3210" gives 228.
-        ParseInOutMode = CShort(DOPL.ToInt(DOPL.MidChar(lb, 1)) * 64 + DOPL.ToInt(DOPL.MidChar(lb, 2)) * 16 + DOPL.ToInt(DOPL.MidChar(lb, 3)) * 4 + DOPL.ToInt(DOPL.MidChar(lb, 4)))
+        哈 = CShort(DOPL.ToInt(DOPL.MidChar(lb, 1)) * 64 + DOPL.ToInt(DOPL.MidChar(lb, 2)) * 16 + DOPL.ToInt(DOPL.MidChar(lb, 3)) * 4 + DOPL.ToInt(DOPL.MidChar(lb, 4)))
     End Function
 
-    Friend Function IsStringItem() As Boolean
-        Select Case DataFont
+    Friend Function 哄() As Boolean
+        Select Case 嚆
             ' DataFont 3 counts as a string item but is parsed and shown as a date.
             Case 1, 3, 5, 6, 7
-                IsStringItem = True
+                哄 = True
             Case Else
-                IsStringItem = False
+                哄 = False
         End Select
     End Function
 
-    Friend Function IsNumericItem() As Boolean
-        Select Case DataFont
+    Friend Function 咬() As Boolean
+        Select Case 嚆
             Case 10, 12, 14
-                IsNumericItem = True
+                咬 = True
             Case Else
-                IsNumericItem = False
+                咬 = False
         End Select
     End Function
 
-    Friend Function IsIntegerItem() As Boolean
-        Select Case DataFont
+    Friend Function 咥() As Boolean
+        Select Case 嚆
             Case 10
-                IsIntegerItem = True
+                咥 = True
             Case Else
-                IsIntegerItem = False
+                咥 = False
         End Select
     End Function
 
-    Friend Function IsDecimalItem() As Boolean
-        Select Case CType(DataFont, Integer)
+    Friend Function 咸() As Boolean
+        Select Case CType(嚆, Integer)
             Case 12, 14
-                IsDecimalItem = True
+                咸 = True
             ' DataFont 13 falls through and returns False.
             Case 13
             Case Else
-                IsDecimalItem = False
+                咸 = False
         End Select
     End Function
 
-    Friend Function IsBooleanItem() As Boolean
-        Select Case DataFont
+    Friend Function 咢() As Boolean
+        Select Case 嚆
             Case 21
-                IsBooleanItem = True
+                咢 = True
             Case Else
-                IsBooleanItem = False
+                咢 = False
         End Select
     End Function
 
     Friend Function IsListItem() As Boolean
-        Select Case CType(DataFont, Integer)
+        Select Case CType(嚆, Integer)
             Case 31
                 IsListItem = True
             Case Else
@@ -1275,11 +1275,11 @@ Public MustInherit Class ItemSuper
         End Select
     End Function
 
-    Friend Function GetCData() As Object
-        Return GetCData(TpStr)
+    Friend Function 踵() As Object
+        Return 踵(TpStr)
     End Function
 
-    Friend Function GetCData(ByVal cdTpStr As String) As Object
+    Friend Function 踵(ByVal cdTpStr As String) As Object
         Dim cdTstp As String
         Dim cdTit2 As String
         Dim index As Integer
@@ -1307,16 +1307,16 @@ Public MustInherit Class ItemSuper
 
         ' DataFont 3 is parsed as date text. The trimmed copy drives the checks, and the
         ' untrimmed copy is stored when no date is recognised.
-        If DataFont = 3 Then
-            AddPosL = 0
+        If 嚆 = 3 Then
+            咐 = 0
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
-            ElseIf myFormBase.KeepRawText Then
-                Return myFormBase.ToItemValue(cdTstp)
-            ElseIf DOPL.InStrPos(cdTit2, " ") > 0 AndAlso myFormBase.Paging = False Then
-                Return myFormBase.ToItemValue(cdTstp)
-            ElseIf SpecialDisplay = 0 AndAlso DOPL.FirstChar(cdTstp) = " "c Then
-                Return myFormBase.ToItemValue(cdTstp)
+            ElseIf 嚏.KeepRawText Then
+                Return 嚏.ToItemValue(cdTstp)
+            ElseIf DOPL.InStrPos(cdTit2, " ") > 0 AndAlso 嚏.Paging = False Then
+                Return 嚏.ToItemValue(cdTstp)
+            ElseIf 嚀 = 0 AndAlso DOPL.FirstChar(cdTstp) = " "c Then
+                Return 嚏.ToItemValue(cdTstp)
             Else
                 ' Eight characters are split 4/2/2 with slashes, for example "12345678" gives
                 ' "1234/56/78".
@@ -1327,7 +1327,7 @@ Public MustInherit Class ItemSuper
                         End If
                     Next
                     cdTit2 = DOPL.LeftStr(cdTit2, 4) & "/" & DOPL.MidStr(cdTit2, 5, 2) & "/" & DOPL.RightStr(cdTit2, 2)
-                ElseIf cdTit2.Length = 6 AndAlso DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso myFormBase.Paging Then
+                ElseIf cdTit2.Length = 6 AndAlso DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso 嚏.Paging Then
                     For cdIdx = 1 To 6
                         If Not DOPL.IsDigitChar(DOPL.CharAt(cdTit2, cdIdx)) Then
                             Exit For
@@ -1341,29 +1341,29 @@ Public MustInherit Class ItemSuper
                 End If
                 ' The slash form is returned only when re-editing it gives back the same last
                 ' two characters. Otherwise the raw text, trimmed on the right, is stored.
-                If myFormBase.IsDateString(cdTit2) Then
-                    If DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM", False), 2)) AndAlso myFormBase.Paging Then
-                        Return myFormBase.ToItemValue(DOPL.TrimRight(cdTit2))
+                If 嚏.IsDateString(cdTit2) Then
+                    If DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM", False), 2)) AndAlso 嚏.Paging Then
+                        Return 嚏.ToItemValue(DOPL.TrimRight(cdTit2))
                     ElseIf DOPL.RightStr(FormatChr, 2).ToUpper().Equals("DD") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM/dd", False), 2)) Then
-                        Return myFormBase.ToItemValue(DOPL.TrimRight(cdTit2))
+                        Return 嚏.ToItemValue(DOPL.TrimRight(cdTit2))
                     Else
-                        Return myFormBase.ToItemValue(DOPL.TrimRight(cdTstp))
+                        Return 嚏.ToItemValue(DOPL.TrimRight(cdTstp))
                     End If
 
                 Else
-                    Return myFormBase.ToItemValue(DOPL.TrimRight(cdTstp))
+                    Return 嚏.ToItemValue(DOPL.TrimRight(cdTstp))
                 End If
             End If
 
-        ElseIf DataFont = 7 Then
+        ElseIf 嚆 = 7 Then
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
             Else
-                Return myFormBase.ToItemValue(cdTstp)
+                Return 嚏.ToItemValue(cdTstp)
             End If
-        ElseIf IsIntegerItem() Then
+        ElseIf 咥() Then
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
-                AddPosL = 0
+                咐 = 0
                 Return Nothing
             Else
                 cdw1s = False
@@ -1409,7 +1409,7 @@ Public MustInherit Class ItemSuper
                             cdS4 = -1
                             cdC2C = "-0."
                         Else
-                            myFormBase.Beep()
+                            嚏.Beep()
                         End If
                     ElseIf ch = "+"c OrElse ch = "-"c Then
                         ' A sign counts only as the first character; anywhere else it beeps
@@ -1421,19 +1421,19 @@ Public MustInherit Class ItemSuper
                                 cdS4 = -1000
                             End If
                         Else
-                            myFormBase.Beep()
+                            嚏.Beep()
                         End If
                     ElseIf ch = "\"c OrElse ch = ","c Then
                     ElseIf ch = " "c Then
                     Else
                         ' Any other character beeps and is dropped, and parsing carries on
                         ' with the next one.
-                        myFormBase.Beep()
+                        嚏.Beep()
                     End If
                 Next
                 ' FormatNumber takes this code back as AllowF. That lets the display keep the
                 ' exact text being typed, such as a lone "-", a bare point or trailing zeros.
-                AddPosL = CShort(cdS4)
+                咐 = CShort(cdS4)
                 If cdw1s Then
                     cdMinus = False
                     If DOPL.FirstChar(cdC2C) = "-"c Then
@@ -1443,7 +1443,7 @@ Public MustInherit Class ItemSuper
                     ' An integer item has no fraction, so the point is removed with a beep and
                     ' the digits on both sides join: "12.5" becomes 125.
                     If i9 > 0 Then
-                        myFormBase.Beep()
+                        嚏.Beep()
                         cdC2C = DOPL.LeftStr(cdC2C, i9 - 1) & DOPL.MidStr(cdC2C, i9 + 1)
                     End If
                     ' Clips the digit text so it fits in Int32, comparing text of the same
@@ -1453,26 +1453,26 @@ Public MustInherit Class ItemSuper
                     ' negative limits are one character longer.
                     If cdMinus Then
                         If cdC2C.Length >= 12 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             If DOPL.LeftStr(cdC2C, 11).CompareTo("-2147483648") > 0 Then
                                 cdC2C = DOPL.LeftStr(cdC2C, 10)
                             Else
                                 cdC2C = DOPL.LeftStr(cdC2C, 11)
                             End If
                         ElseIf cdC2C.Length >= 11 AndAlso cdC2C.CompareTo("-2147483648") > 0 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             cdC2C = DOPL.LeftStr(cdC2C, 10)
                         End If
                     Else
                         If cdC2C.Length >= 11 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             If DOPL.LeftStr(cdC2C, 10).CompareTo("2147483648") >= 0 Then
                                 cdC2C = DOPL.LeftStr(cdC2C, 9)
                             Else
                                 cdC2C = DOPL.LeftStr(cdC2C, 10)
                             End If
                         ElseIf cdC2C.Length >= 10 AndAlso cdC2C.CompareTo("2147483648") >= 0 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             cdC2C = DOPL.LeftStr(cdC2C, 9)
                         End If
                     End If
@@ -1483,9 +1483,9 @@ Public MustInherit Class ItemSuper
                     Return WrpInteger.valueOf(0)
                 End If
             End If
-        ElseIf IsDecimalItem() Then
+        ElseIf 咸() Then
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
-                AddPosL = 0
+                咐 = 0
                 Return Nothing
             Else
                 cdw1u = False
@@ -1526,7 +1526,7 @@ Public MustInherit Class ItemSuper
                             cdS5 = -1
                             cdC2C = "-0."
                         Else
-                            myFormBase.Beep()
+                            嚏.Beep()
                         End If
                     ElseIf ch = "+"c OrElse ch = "-"c Then
                         If is1 = 1 Then
@@ -1535,15 +1535,15 @@ Public MustInherit Class ItemSuper
                                 cdS5 = -1000
                             End If
                         Else
-                            myFormBase.Beep()
+                            嚏.Beep()
                         End If
                     ElseIf ch = "\"c OrElse ch = ","c Then
                     ElseIf ch = " "c Then
                     Else
-                        myFormBase.Beep()
+                        嚏.Beep()
                     End If
                 Next
-                AddPosL = CShort(cdS5)
+                咐 = CShort(cdS5)
                 If cdw1u Then
                     Dim Long1 As Integer
 
@@ -1557,18 +1557,18 @@ Public MustInherit Class ItemSuper
                     index = DOPL.InStrPos(cdC2C, ".")
                     If index > 0 Then
                         If cdC2C.StartsWith("0.") AndAlso cdC2C.Length >= 31 + Long1 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             cdC2C = DOPL.LeftStr(cdC2C, 30 + Long1)
                         ElseIf (cdC2C.StartsWith("0.") = False) AndAlso cdC2C.Length >= 30 + Long1 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             cdC2C = DOPL.LeftStr(cdC2C, 29 + Long1)
                         ElseIf cdC2C.Length - index > 28 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             cdC2C = DOPL.LeftStr(cdC2C, index + 28)
                         End If
                     Else
                         If cdC2C.Length >= 29 + Long1 Then
-                            myFormBase.Beep()
+                            嚏.Beep()
                             cdC2C = DOPL.LeftStr(cdC2C, 28 + Long1)
                         End If
                     End If
@@ -1579,7 +1579,7 @@ Public MustInherit Class ItemSuper
                 End If
             End If
 
-        ElseIf IsBooleanItem() Then
+        ElseIf 咢() Then
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
             ElseIf DOPL.TrimZero(cdTit2).Length = 0 Then
@@ -1587,14 +1587,14 @@ Public MustInherit Class ItemSuper
             Else
                 Return New WrpBoolean(True)
             End If
-        ElseIf myFormBase.UseNewFormat Then
-            AddPosL = 0
+        ElseIf 嚏.UseNewFormat Then
+            咐 = 0
             Return cdTpStr
         Else
             Dim cdTrimmed As String
             cdTrimmed = DOPL.TrimRight(cdTstp)
             If cdTrimmed Is Nothing OrElse cdTrimmed.Length = 0 Then
-                AddPosL = 0
+                咐 = 0
                 ' With KeyInOkClass 77, text that is blank after right trimming still keeps
                 ' its leading U+3000 ideographic spaces as the value. Other items store
                 ' Nothing.
@@ -1608,24 +1608,24 @@ Public MustInherit Class ItemSuper
                     If cdIdx = 0 Then
                         Return Nothing
                     Else
-                        Return myFormBase.ToItemValue(DOPL.LeftStr(cdTstp, cdIdx))
+                        Return 嚏.ToItemValue(DOPL.LeftStr(cdTstp, cdIdx))
                     End If
                 Else
                     Return Nothing
                 End If
-            ElseIf myFormBase.Paging Then
-                AddPosL = 0
-                Return myFormBase.ToItemValue(cdTstp)
+            ElseIf 嚏.Paging Then
+                咐 = 0
+                Return 嚏.ToItemValue(cdTstp)
             Else
                 ' AddPosL records the width taken by the trailing blanks: single-width "ab  "
                 ' stores "ab" with AddPosL 2.
-                AddPosL = CShort(FormSuper.LenWid(cdTstp) - FormSuper.LenWid(cdTrimmed))
-                Return myFormBase.ToItemValue(cdTrimmed)
+                咐 = CShort(FormSuper.LenWid(cdTstp) - FormSuper.LenWid(cdTrimmed))
+                Return 嚏.ToItemValue(cdTrimmed)
             End If
         End If
     End Function
 
-    Friend Function ApplyFormatToValue(ByVal val As String) As String
+    Friend Function 咄(ByVal val As String) As String
         Dim is1 As Integer
         Dim cdTpStr As String = CalculateCharacterCasing(val)
         Dim Pos As Integer = 1
@@ -1655,40 +1655,40 @@ Public MustInherit Class ItemSuper
         If LenSum > 0 Then
             Swk = Swk & DOPL.MidStr(cdTpStr, Pos, LenSum)
         End If
-        Return CStr(myFormBase.ToItemValue(Swk))
+        Return CStr(嚏.ToItemValue(Swk))
     End Function
 
     Public Sub InOutModeItem(ByVal ps_InOutString As String)
-        myFormBase.CheckStatus("InOutModeItem")
+        嚏.CheckStatus("InOutModeItem")
         ' This is refused in raw-text mode. The attribute string must pass InOutMode2Q before
         ' it is applied to this Px.
-        If myFormBase.KeepRawText Then
+        If 嚏.KeepRawText Then
             Throw New WorkFrameException("｢FormBase のメソッド InOutModeN に移行してください (InOutMode2)｣")
         End If
 
-        If myFormBase.InOutMode2Q(ps_InOutString) = False Then
+        If 嚏.InOutMode2Q(ps_InOutString) = False Then
             Throw New WorkFrameException("｢パラメタの入出の値 '" & ps_InOutString & "' の誤り (InOutModeItem)｣")
         End If
-        myFormBase.InOutMode2(CpPx, ps_InOutString)
+        嚏.InOutMode2(CpPx, ps_InOutString)
     End Sub
 
     ''' <summary>
     ''' Restores state from a backup item. InOutModeOfItem is copied and the grid moved even
     ''' when nothing else is restored.
     ''' </summary>
-    Friend Function WriteSYfromBK(ByVal OldItem As ItemBase) As Boolean
-        InOutModeOfItem = OldItem.InOutModeOfItem
-        myFormBase.MoveOCForGrid(CpPx, CpPx)
+    Friend Function 呶(ByVal OldItem As ItemBase) As Boolean
+        啝 = OldItem.啝
+        嚏.MoveOCForGrid(CpPx, CpPx)
         Dim RetlCode As Boolean
         ' A loaded item (status 8) that has a value keeps its own state, and False is
         ' returned. List items are always restored.
-        If (OldItem.StatusC <> 8 OrElse OldItem.IsItEmpty(OldItem.cuVal)) OrElse OldItem.IsListItem() Then
-            AncestorX = OldItem.AncestorX
+        If (OldItem.StatusC <> 8 OrElse OldItem.哢(OldItem.cuVal)) OrElse OldItem.IsListItem() Then
+            咆 = OldItem.咆
             cuVal = OldItem.cuVal
             Incoherent = True
-            StatusN3 = OldItem.StatusN3
+            嘯 = OldItem.嘯
             TpStr = OldItem.TpStr
-            ErrorR = OldItem.ErrorR
+            噤 = OldItem.噤
             RelCheckList = OldItem.RelCheckList
             Modified = OldItem.Modified
             ' MaxLength, KeyInOkClass and FormatChr go through their setters. After the
@@ -1696,26 +1696,26 @@ Public MustInherit Class ItemSuper
             MaxLength = OldItem.MaxLength
             AutoEnter = OldItem.AutoEnter
             KeyInOkClass = OldItem.KeyInOkClass
-            AdjustYearRepresentation = OldItem.AdjustYearRepresentation
-            SpecialDisplay = OldItem.SpecialDisplay
-            DataFont = OldItem.DataFont
+            嚊 = OldItem.嚊
+            嚀 = OldItem.嚀
+            嚆 = OldItem.嚆
             StatusC = OldItem.StatusC
-            StatusN = OldItem.StatusN
+            嚔 = OldItem.嚔
             ' ExStatus2 is set to -1 rather than copied.
-            ExStatus2 = -1
+            喙 = -1
             ExStatus = OldItem.ExStatus
             PropertyPx(OldItem)
             exVal = OldItem.exVal
-            StatusRR = OldItem.StatusRR
-            DerivativeLevel = OldItem.DerivativeLevel
+            噪 = OldItem.噪
+            噬 = OldItem.噬
             FormatChr = OldItem.FormatChr
-            BlockNoO = OldItem.BlockNoO
+            噫 = OldItem.噫
             Dim OpenBlk As Integer
-            OpenBlk = myFormBase.BlkOfItem(CpPx)
+            OpenBlk = 嚏.BlkOfItem(CpPx)
             If OpenBlk >= 0 Then
                 '項目を埋め込むブロックを確定し、埋め込む
-                myFormBase.BlockX(OpenBlk, OldItem)
-                myFormBase.RefreshBlock(OpenBlk, OpenBlk, 0)
+                嚏.BlockX(OpenBlk, OldItem)
+                嚏.RefreshBlock(OpenBlk, OpenBlk, 0)
             End If
             ' Listeners are notified only when either side is at status 5 or below.
             If StatusC <= 5 OrElse OldItem.StatusC <= 5 Then
@@ -1725,7 +1725,7 @@ Public MustInherit Class ItemSuper
         Else
             RetlCode = False
         End If
-        WriteSYfromBK = RetlCode
+        呶 = RetlCode
     End Function
 
     Friend Overridable Sub PropertyPx(ByVal OldItem As ItemBase)
@@ -1735,32 +1735,32 @@ Public MustInherit Class ItemSuper
     ''' The setters run on NewItem as well, so copying FormatChr, MaxLength and KeyInOkClass can
     ''' set its PgmChgF bits.
     ''' </summary>
-    Friend Sub BackUpItem(ByVal NewItem As ItemBase)
-        NewItem.AncestorX = AncestorX
+    Friend Sub 咀(ByVal NewItem As ItemBase)
+        NewItem.咆 = 咆
         NewItem.cuVal = cuVal
-        NewItem.StatusN3 = StatusN3
+        NewItem.嘯 = 嘯
         NewItem.TpStr = TpStr
-        NewItem.ErrorR = ErrorR
+        NewItem.噤 = 噤
         NewItem.RelCheckList = RelCheckList
         NewItem.Modified = Modified
         NewItem.Incoherent = Incoherent
-        NewItem.InOutModeOfItem = InOutModeOfItem
+        NewItem.啝 = 啝
         NewItem.MaxLength = MaxLength
         NewItem.AutoEnter = AutoEnter
         NewItem.KeyInOkClass = KeyInOkClass
-        NewItem.AdjustYearRepresentation = AdjustYearRepresentation
-        NewItem.SpecialDisplay = SpecialDisplay
-        NewItem.DataFont = DataFont
+        NewItem.嚊 = 嚊
+        NewItem.嚀 = 嚀
+        NewItem.嚆 = 嚆
         NewItem.StatusC = StatusC
-        NewItem.StatusN = StatusN
+        NewItem.嚔 = 嚔
         NewItem.ExStatus = ExStatus
         BackUpPropertyPx(NewItem)
-        NewItem.CharSetKind = CharSetKind
+        NewItem.iImeMode = iImeMode
         NewItem.exVal = exVal
-        NewItem.StatusRR = StatusRR
-        NewItem.DerivativeLevel = DerivativeLevel
+        NewItem.噪 = 噪
+        NewItem.噬 = 噬
         NewItem.FormatChr = FormatChr
-        NewItem.BlockNoO = BlockNoO
+        NewItem.噫 = 噫
     End Sub
 
     Friend Overridable Sub BackUpPropertyPx(ByVal NewItem As ItemBase)
