@@ -252,7 +252,7 @@ Public NotInheritable Class ItemBase
         Else
             ansNmtf = pmVal
             ' 嚏.ng is applied only on this branch and only while 嚏.嬲 is set.
-            If 嚏.嬲 Then ansNmtf = 嚏.ng(Me, ansNmtf)
+            If 嚏.嬲 Then ansNmtf = 嚏.RoundValueByFormat(Me, ansNmtf)
         End If
 
         'いったん配列へ流す。

@@ -291,7 +291,7 @@ Public MustInherit Class ItemSuper
     End Function
 
     Public Sub SetCLs(ByVal pm_Palettes As Integer)
-        嚏.CheckStatus("SetCLs")
+        嚏.疚("SetCLs")
         ' Values outside 0 to 100 throw before CByte is reached. PaletteChanged is set only on
         ' a real change, but SetPalette is called every time.
         If pm_Palettes < 0 OrElse pm_Palettes > 100 Then
@@ -512,7 +512,7 @@ Public MustInherit Class ItemSuper
     Friend Sub Derivative(ByVal ModeOfDerivative As Integer, ByVal Val As Object)
         Dim TempValue As Object
 
-        嚏.CheckStatus("Derivative")
+        嚏.疚("Derivative")
         ' Outside recalculation, mode 2 is refused when the form derives from initial values.
         If 嚏.RecalcMode = False AndAlso ModeOfDerivative = 2 Then
             If 嚏.DerivedByInitVal = True Then
@@ -553,9 +553,9 @@ Public MustInherit Class ItemSuper
         Else
             TempValue = Val
         End If
-        If 嚏.CentralNormalize Then
+        If 嚏.嬲 Then
             ' Me must be an ItemBase; DirectCast throws otherwise.
-            TempValue = 嚏.CentralNormalization(DirectCast(Me, ItemBase), TempValue)
+            TempValue = 嚏.RoundValueByFormat(DirectCast(Me, ItemBase), TempValue)
         End If
         ' An unchanged value on an item already at status 6 or above is not derived again, and
         ' TpStr is kept.
@@ -1052,8 +1052,8 @@ Public MustInherit Class ItemSuper
             CmpVal = NewVal
             CmpVal = 嚏.ConvertNumericToString(NewVal)
         End If
-        If 嚏.CentralNormalize Then
-            CmpVal = 嚏.CentralNormalization(DirectCast(Me, ItemBase), CmpVal)
+        If 嚏.嬲 Then
+            CmpVal = 嚏.RoundValueByFormat(DirectCast(Me, ItemBase), CmpVal)
         End If
         ' The previous value and ExStatus are kept in exVal and ExStatus2 before they are
         ' replaced.
@@ -1084,7 +1084,7 @@ Public MustInherit Class ItemSuper
     End Sub
 
     Friend Sub SetInitialStatusX()
-        嚏.CheckStatus("SetInitValStatus")
+        嚏.疚("SetInitValStatus")
         ' Unlike SetInitialStatusY, this also marks the item incoherent.
         嚏.InitValStatus = 0
         Modified = 0
@@ -1092,7 +1092,7 @@ Public MustInherit Class ItemSuper
     End Sub
 
     Friend Sub 咼()
-        嚏.CheckStatus("SetInitValStatus")
+        嚏.疚("SetInitValStatus")
         嚏.InitValStatus = 0
         Modified = 0
     End Sub
@@ -1102,7 +1102,7 @@ Public MustInherit Class ItemSuper
     '******************************************************************************************
     Friend Function RelCheckFunc(ByVal PxNbr As Integer, ByVal Restore As Boolean) As Integer
         '   項目整合性チェックの対象項目を指定し、復元のためPxを保存する
-        嚏.CheckStatus("RelCheckFunc")
+        嚏.疚("RelCheckFunc")
         ' RelCheckList holds one character per registered Px, with no duplicates. Registering
         ' moves a settled status (6 to 8) down by three into 3 to 5. Removing the last entry
         ' moves it back up. The result is 1 while the status is 2 or below, and 0 otherwise.
@@ -1312,11 +1312,11 @@ Public MustInherit Class ItemSuper
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
             ElseIf 嚏.KeepRawText Then
-                Return 嚏.ToItemValue(cdTstp)
+                Return 嚏.na(cdTstp)
             ElseIf DOPL.InStrPos(cdTit2, " ") > 0 AndAlso 嚏.Paging = False Then
-                Return 嚏.ToItemValue(cdTstp)
+                Return 嚏.na(cdTstp)
             ElseIf 嚀 = 0 AndAlso DOPL.FirstChar(cdTstp) = " "c Then
-                Return 嚏.ToItemValue(cdTstp)
+                Return 嚏.na(cdTstp)
             Else
                 ' Eight characters are split 4/2/2 with slashes, for example "12345678" gives
                 ' "1234/56/78".
@@ -1343,15 +1343,15 @@ Public MustInherit Class ItemSuper
                 ' two characters. Otherwise the raw text, trimmed on the right, is stored.
                 If 嚏.IsDateString(cdTit2) Then
                     If DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM", False), 2)) AndAlso 嚏.Paging Then
-                        Return 嚏.ToItemValue(DOPL.TrimRight(cdTit2))
+                        Return 嚏.na(DOPL.TrimRight(cdTit2))
                     ElseIf DOPL.RightStr(FormatChr, 2).ToUpper().Equals("DD") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM/dd", False), 2)) Then
-                        Return 嚏.ToItemValue(DOPL.TrimRight(cdTit2))
+                        Return 嚏.na(DOPL.TrimRight(cdTit2))
                     Else
-                        Return 嚏.ToItemValue(DOPL.TrimRight(cdTstp))
+                        Return 嚏.na(DOPL.TrimRight(cdTstp))
                     End If
 
                 Else
-                    Return 嚏.ToItemValue(DOPL.TrimRight(cdTstp))
+                    Return 嚏.na(DOPL.TrimRight(cdTstp))
                 End If
             End If
 
@@ -1359,7 +1359,7 @@ Public MustInherit Class ItemSuper
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
             Else
-                Return 嚏.ToItemValue(cdTstp)
+                Return 嚏.na(cdTstp)
             End If
         ElseIf 咥() Then
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
@@ -1608,19 +1608,19 @@ Public MustInherit Class ItemSuper
                     If cdIdx = 0 Then
                         Return Nothing
                     Else
-                        Return 嚏.ToItemValue(DOPL.LeftStr(cdTstp, cdIdx))
+                        Return 嚏.na(DOPL.LeftStr(cdTstp, cdIdx))
                     End If
                 Else
                     Return Nothing
                 End If
             ElseIf 嚏.Paging Then
                 咐 = 0
-                Return 嚏.ToItemValue(cdTstp)
+                Return 嚏.na(cdTstp)
             Else
                 ' AddPosL records the width taken by the trailing blanks: single-width "ab  "
                 ' stores "ab" with AddPosL 2.
                 咐 = CShort(FormSuper.LenWid(cdTstp) - FormSuper.LenWid(cdTrimmed))
-                Return 嚏.ToItemValue(cdTrimmed)
+                Return 嚏.na(cdTrimmed)
             End If
         End If
     End Function
@@ -1655,11 +1655,11 @@ Public MustInherit Class ItemSuper
         If LenSum > 0 Then
             Swk = Swk & DOPL.MidStr(cdTpStr, Pos, LenSum)
         End If
-        Return CStr(嚏.ToItemValue(Swk))
+        Return CStr(嚏.na(Swk))
     End Function
 
     Public Sub InOutModeItem(ByVal ps_InOutString As String)
-        嚏.CheckStatus("InOutModeItem")
+        嚏.疚("InOutModeItem")
         ' This is refused in raw-text mode. The attribute string must pass InOutMode2Q before
         ' it is applied to this Px.
         If 嚏.KeepRawText Then
