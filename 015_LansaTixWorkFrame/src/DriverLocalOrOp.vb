@@ -140,13 +140,13 @@ Public MustInherit Class DriverLocalOrOp
 #End Region
 
 #Region "MustOverride"
-  Friend MustOverride Sub EndProc(ByVal e As System.Windows.Forms.FormClosingEventArgs, ByVal pm_System As Boolean)
-  Protected MustOverride Function ProjectLocal() As Integer
-  Protected MustOverride Function KeyPressLocal(ByVal pm_Char As Char, ByVal pm_Code As Short) As Boolean
-  Protected MustOverride Function ExecuteCommand(ByVal pm_Key As String) As Boolean
-  Protected MustOverride Sub AE_Exit()
+  Friend MustOverride Sub 謇(ByVal e As System.Windows.Forms.FormClosingEventArgs, ByVal pm_System As Boolean)
+  Protected MustOverride Function mw() As Integer
+  Protected MustOverride Function ka(ByVal pm_Char As Char, ByVal pm_Code As Short) As Boolean
+  Protected MustOverride Function kc(ByVal pm_Key As String) As Boolean
+  Protected MustOverride Sub ke()
   Friend MustOverride Function IsFocusable(ByVal pm_Tx As Integer) As Boolean
-  Friend MustOverride Sub MoveFocus(ByVal pm_Tx As Integer)
+  Friend MustOverride Sub 證(ByVal pm_Tx As Integer)
   Friend MustOverride Function FocusSinkTextBox() As System.Windows.Forms.TextBox
   Friend MustOverride Sub SetFocusTo(ByVal pm_Tx As Integer)
 #End Region
@@ -192,11 +192,11 @@ Public MustInherit Class DriverLocalOrOp
 
 #Region "Local Hooking Methods"
 
-  Protected Overridable Function MsgBoxShow(ByVal owner As System.Windows.Forms.IWin32Window, ByVal prompt As String, ByVal buttons As Microsoft.VisualBasic.MsgBoxStyle, ByVal title As String, ByVal defaultValue As Object) As Microsoft.VisualBasic.MsgBoxResult
+  Protected Overridable Function kg(ByVal owner As System.Windows.Forms.IWin32Window, ByVal prompt As String, ByVal buttons As Microsoft.VisualBasic.MsgBoxStyle, ByVal title As String, ByVal defaultValue As Object) As Microsoft.VisualBasic.MsgBoxResult
     Return MsgBoxResult.Ok
   End Function
 
-  Protected Overridable Function Execute() As Integer
+  Protected Overridable Function ki() As Integer
 
     Dim retVal As Integer = 0
 
@@ -204,7 +204,7 @@ Public MustInherit Class DriverLocalOrOp
 
       '方針  Executing を True にしてから実行し、実行終了後に False に戻す。
       Executing = True
-      retVal = ProjectLocal()
+      retVal = mw()
       Executing = False
     End If
 
@@ -212,54 +212,54 @@ Public MustInherit Class DriverLocalOrOp
 
   End Function
 
-  Protected Overridable Sub KeyDownLocal(ByVal e As System.Windows.Forms.KeyEventArgs)
+  Protected Overridable Sub g3(ByVal e As System.Windows.Forms.KeyEventArgs)
   End Sub
-  Protected Overridable Function FrontOfPrg() As Boolean
+  Protected Overridable Function g4() As Boolean
     Return True
   End Function
-  Protected Overridable Sub InputDataOnSYMD(ByVal Tx As Integer, ByVal PointChar As Char)
+  Protected Overridable Sub i6(ByVal Tx As Integer, ByVal PointChar As Char)
   End Sub
-  Protected Overridable Sub KeyDownOnSYMD(ByVal e As System.Windows.Forms.KeyEventArgs)
+  Protected Overridable Sub i7(ByVal e As System.Windows.Forms.KeyEventArgs)
 
   End Sub
-  Protected Overridable Function NextCursorPosOnSYMD(ByVal OldTx As Integer) As Integer
+  Protected Overridable Function i8(ByVal OldTx As Integer) As Integer
 
     Return -1
 
   End Function
-  Protected Overridable Function AfterFrontOfPrg() As Boolean
+  Protected Overridable Function i9() As Boolean
     Return True
   End Function
-  Protected Overridable Function ExistsSelectOnSYMD() As Boolean
+  Protected Overridable Function ia() As Boolean
     Return False
   End Function
-  Protected Overridable Sub KeyDownOnZY(ByVal e As System.Windows.Forms.KeyEventArgs)
+  Protected Overridable Sub jl(ByVal e As System.Windows.Forms.KeyEventArgs)
   End Sub
-  Protected Overridable Function NextCursorPosOnZY() As Boolean
+  Protected Overridable Function kh() As Boolean
     Return True
   End Function
-  Protected Overridable Sub LocalCheckOnVXOrVW()
+  Protected Overridable Sub kj()
 
   End Sub
 
-  Protected Overridable Sub SelectDetailOnSTR(ByVal pm_Key As String)
+  Protected Overridable Sub km(ByVal pm_Key As String)
   End Sub
 
-  Protected Overridable Sub SelectDetailOnSTRMenuItem(ByVal pm_Key As Object)
+  Protected Overridable Sub ko(ByVal pm_Key As Object)
   End Sub
 
-  Protected Overridable Function SelectDetailOnSTRFuncKey(ByVal pm_W As Integer, ByVal pm_L As Integer) As Boolean
+  Protected Overridable Function kp(ByVal pm_W As Integer, ByVal pm_L As Integer) As Boolean
     Return False
   End Function
 
-  Protected Overridable Sub AfterCopy()
+  Protected Overridable Sub kq()
   End Sub
 
-  Protected Overridable Function BeforeListScroll(ByVal pm_Down As Boolean) As Boolean
+  Protected Overridable Function t1(ByVal pm_Down As Boolean) As Boolean
     Return False
   End Function
 
-  Protected Overridable Function ExecuteOnINK(ByVal pm_Arg As Object) As Object
+  Protected Overridable Function h6(ByVal pm_Arg As Object) As Object
     Beep()
     If DebugConfig Then
       豁(myForm, _
@@ -270,85 +270,85 @@ Public MustInherit Class DriverLocalOrOp
     Throw New WorkFrameException("｢Local フックメソッドが見つかりません (invokeLocal)｣")
   End Function
 
-  Protected Overridable Function JudgeEcExStOnREP(ByVal pm_KeyCode As Integer, ByVal pm_TypeA As Object) As Boolean
+  Protected Overridable Function i3(ByVal pm_KeyCode As Integer, ByVal pm_TypeA As Object) As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AlterFlow() As Boolean
+  Protected Overridable Function i4() As Boolean
 
     Return True
 
   End Function
 
-  Protected Overridable Function ExistsSelectOnZY() As Boolean
+  Protected Overridable Function i5() As Boolean
     Return False
   End Function
 
-  Protected Overridable Sub InitializeField(ByVal pm_Tx As Integer, ByVal pm_Data As Object)
+  Protected Overridable Sub zu(ByVal pm_Tx As Integer, ByVal pm_Data As Object)
   End Sub
-  Protected Overridable Function GetNewCursor() As Object
+  Protected Overridable Function ij() As Object
     Return Nothing
   End Function
-  Protected Overridable Function AlterItemValueOnINIorREP(ByVal Qx As Integer) As Boolean
+  Protected Overridable Function g1(ByVal Qx As Integer) As Boolean
     Return True
   End Function
 
   '  ================================================================
   '  ChangeForm によってその画面が表示される直前に呼ばれる
   '  ================================================================
-  Protected Overridable Function AE_Last() As Boolean
+  Protected Overridable Function g2() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AE_Field() As Boolean
+  Protected Overridable Function g5() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AE_Record() As Boolean
+  Protected Overridable Function g6() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AE_Check() As Boolean
+  Protected Overridable Function g7() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AE_Update() As Boolean
+  Protected Overridable Function g8() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function SelectDetailOnMessageBoardMain() As Boolean
+  Protected Overridable Function g9() As Boolean
     Return False
   End Function
 
-  Protected Overridable Function AE_Confirm() As Boolean
+  Protected Overridable Function ga() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function ContinueExecute() As Boolean
+  Protected Overridable Function gd() As Boolean
     Return False
   End Function
 
-  Protected Overridable Function AE_Before() As Boolean
+  Protected Overridable Function hi() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AE_After() As Boolean
+  Protected Overridable Function hq() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function GetNextTx() As Integer
+  Protected Overridable Function ge() As Integer
     Return -1
   End Function
 
-  Protected Overridable Function AE_Enter() As Boolean
+  Protected Overridable Function h7() As Boolean
     Return True
   End Function
 
-  Protected Overridable Function AE_Leave() As Boolean
+  Protected Overridable Function jh() As Boolean
     Return True
   End Function
 
-  Protected Friend Overridable Function ExecuteOnItemINK(ByVal pm_Arg As Object) As Object
+  Protected Friend Overridable Function jd(ByVal pm_Arg As Object) As Object
     Beep()
     If DebugConfig Then
       豁(myForm, _
@@ -359,43 +359,43 @@ Public MustInherit Class DriverLocalOrOp
     Throw New WorkFrameException("｢Local フックメソッドが見つかりません (invokeLocal)｣")
   End Function
 
-  Friend Overridable Sub SetItemEnabled(ByVal pm_Qx As Short, ByVal pm_Enabled As Boolean)
+  Friend Overridable Sub 謚(ByVal pm_Qx As Short, ByVal pm_Enabled As Boolean)
   End Sub
-  Friend Overridable Sub RefreshItem(ByVal pm_Qx As Short)
+  Friend Overridable Sub 諡(ByVal pm_Qx As Short)
   End Sub
-  Friend Overridable Sub ClearItem(ByVal pm_Qx As Short)
+  Friend Overridable Sub 謖(ByVal pm_Qx As Short)
   End Sub
-  Friend Overridable Sub EndProcOnAbnormal(ByVal pm_Code As Short)
+  Friend Overridable Sub 謐(ByVal pm_Code As Short)
   End Sub
-  Friend Overridable Function SetItemValue(ByVal pm_Qx As Short, ByVal pm_De As Short, ByVal pm_Value As String) As Integer
+  Friend Overridable Function 謗(ByVal pm_Qx As Short, ByVal pm_De As Short, ByVal pm_Value As String) As Integer
     Return 0
   End Function
-  Friend Overridable Sub SetItemVisible(ByVal pm_Qx As Short, ByVal pm_Visible As Boolean)
+  Friend Overridable Sub 謠(ByVal pm_Qx As Short, ByVal pm_Visible As Boolean)
   End Sub
-  Friend Overridable Sub SetListMode(ByVal pm_Flag1 As Boolean, ByVal pm_Flag2 As Boolean)
+  Friend Overridable Sub 謳(ByVal pm_Flag1 As Boolean, ByVal pm_Flag2 As Boolean)
   End Sub
-  Friend Overridable Function SendItemData(ByVal pm_Kind As Byte, ByVal pm_Qx As Short, ByVal pm_Flag As Boolean, ByVal pm_De As Short, ByVal pm_Value As Integer) As Integer
+  Friend Overridable Function 鞫(ByVal pm_Kind As Byte, ByVal pm_Qx As Short, ByVal pm_Flag As Boolean, ByVal pm_De As Short, ByVal pm_Value As Integer) As Integer
     Return 0
   End Function
-  Friend Overridable Function ReceiveItemData(ByVal pm_Kind As Byte, ByVal pm_Qx As Short, ByVal pm_Flag As Boolean) As Integer
+  Friend Overridable Function 謦(ByVal pm_Kind As Byte, ByVal pm_Qx As Short, ByVal pm_Flag As Boolean) As Integer
     Return 0
   End Function
-  Friend Overridable Function GetItemValue(ByVal pm_Qx As Short, ByVal pm_De As Short, ByVal pm_Default As Object) As Object
+  Friend Overridable Function 謫(ByVal pm_Qx As Short, ByVal pm_De As Short, ByVal pm_Default As Object) As Object
     Return Nothing
   End Function
-  Friend Overridable Function ScrollList(ByVal pm_Flag1 As Boolean, ByVal pm_Flag2 As Boolean) As Integer
+  Friend Overridable Function 謾(ByVal pm_Flag1 As Boolean, ByVal pm_Flag2 As Boolean) As Integer
     Return 0
   End Function
-  Friend Overridable Function GetListCount() As Integer
+  Friend Overridable Function 謨() As Integer
     Return 0
   End Function
-  Friend Overridable Function GetEListCount() As Integer
+  Friend Overridable Function 譁() As Integer
     Return 0
   End Function
-  Friend Overridable Function MoveListRow(ByVal pm_From As Integer, ByVal pm_To As Integer) As Integer
+  Friend Overridable Function 譌(ByVal pm_From As Integer, ByVal pm_To As Integer) As Integer
     Return 0
   End Function
-  Friend Overridable Function GetActiveBlock() As Integer
+  Friend Overridable Function 譏() As Integer
     Return 0
   End Function
 #End Region
@@ -525,15 +525,15 @@ Public MustInherit Class DriverLocalOrOp
          MyTitle.Equals("ｅｅｅ.net") OrElse _
          MyTitle.StartsWith("各画面のファンクションキー") Then
 
-        DOPL.諄(dlgBox.璋, False)
-        SetControlText(dlgBox.瑶, "停止(&Q)")
+        DOPL.諄(dlgBox.btnSkip, False)
+        SetControlText(dlgBox.btnStop, "停止(&Q)")
         FormPlatform.帑(dlgBox, "")
         If RunOptionLocalPiece Then
           SetControlText(dlgBox.璞, "ローカル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。")
         Else
           SetControlText(dlgBox.璞, "異常状態が発生しました。調査のためにご連絡をお願いいたします。")
         End If
-        SetControlText(dlgBox.璧, pm_Message)
+        SetControlText(dlgBox.txtDetail, pm_Message)
         If 瓊(2, pm_Ex, pm_Message) = 0 Then
           ModalFlag = True
           dlgBox.ShowDialog(myForm)
@@ -541,7 +541,7 @@ Public MustInherit Class DriverLocalOrOp
         End If
         dlgBox.Dispose()
         dlgBox = Nothing
-        If RunOptionLocalPiece Then baseFB.EndProcOnAbnormal(4500)
+        If RunOptionLocalPiece Then baseFB.謐(4500)
         SafeAbortProcess()
         Throw New WorkFrameException("AvoidJavaWarning")
       End If
@@ -554,7 +554,7 @@ Public MustInherit Class DriverLocalOrOp
     Else
       SetControlText(dlgBox.璞, "処置のされていない例外が発生しました。")
     End If
-    SetControlText(dlgBox.璧, pm_Message)
+    SetControlText(dlgBox.txtDetail, pm_Message)
 
     Dim retVal1 As System.Windows.Forms.DialogResult
     Select Case 瓊(4, pm_Ex, pm_Message)
@@ -576,7 +576,7 @@ Public MustInherit Class DriverLocalOrOp
 
     If retVal1 = System.Windows.Forms.DialogResult.Abort Then
       Call SafeCloseForm()
-      If RunOptionLocalPiece Then baseFB.EndProcOnAbnormal(4500)
+      If RunOptionLocalPiece Then baseFB.謐(4500)
       SafeAbortProcess()
     End If
   End Sub
@@ -585,7 +585,7 @@ Public MustInherit Class DriverLocalOrOp
 
     Try
       疥(209)
-      AE_Exit()
+      ke()
     Catch ee As System.Exception
       Dim msg As String = ee.Message + DOPL.脣 + DOPL.碎(ee)
       Do
@@ -639,7 +639,7 @@ Public MustInherit Class DriverLocalOrOp
   Friend Sub SafeCloseForm() 'DR側での登録を完了してforms.Closeを呼ぶ
     If Not CompatibilityExMode AndAlso Not SuppExMsgOnce Then
       CloseCode = 12
-      EndProc(Nothing, True)
+      謇(Nothing, True)
     End If
   End Sub
 
@@ -791,7 +791,7 @@ Public MustInherit Class DriverLocalOrOp
     If DOPL.祕(za, 47) = "L"c Then
       Try
         nz(148)
-        WorkBool = AE_Before()
+        WorkBool = hi()
       Catch ex As System.Exception
         k1(148, ex)
         WorkBool = False
@@ -806,7 +806,7 @@ Public MustInherit Class DriverLocalOrOp
     If DOPL.祕(za, 48) = "L"c Then
       Try
         nz(149)
-        WorkBool = AE_After()
+        WorkBool = hq()
       Catch ex As System.Exception
         k1(149, ex)
         WorkBool = False
@@ -836,7 +836,7 @@ Public MustInherit Class DriverLocalOrOp
     Dim result As Boolean
     Try
       疥(210)
-      result = KeyPressLocal(pm_Char, pm_Code)
+      result = ka(pm_Char, pm_Code)
     Catch ex As System.Exception
       k1(210, ex)
       result = False
@@ -849,7 +849,7 @@ Public MustInherit Class DriverLocalOrOp
     Dim result As Microsoft.VisualBasic.MsgBoxResult
     Try
       疥(211)
-      result = MsgBoxShow(owner, prompt, buttons, title, defaultValue)
+      result = kg(owner, prompt, buttons, title, defaultValue)
     Catch ex As System.Exception
       k1(211, ex)
       result = MsgBoxResult.Ok
@@ -864,7 +864,7 @@ Public MustInherit Class DriverLocalOrOp
     Dim result As Boolean
     Try
       疥(212)
-      result = ExecuteCommand(pm_Key)
+      result = kc(pm_Key)
     Catch ex As System.Exception
       k1(212, ex)
       result = False
@@ -878,7 +878,7 @@ Public MustInherit Class DriverLocalOrOp
       疂 = 疔
       Try
         nz(135)
-        WorkBool = AE_Field()
+        WorkBool = g5()
       Catch ex As System.Exception
         k1(135, ex)
         WorkBool = False
@@ -894,7 +894,7 @@ Public MustInherit Class DriverLocalOrOp
       疂 = 疔
       Try
         nz(134)
-        WorkBool = AE_Record()
+        WorkBool = g6()
       Catch ex As System.Exception
         k1(134, ex)
         WorkBool = False
@@ -910,7 +910,7 @@ Public MustInherit Class DriverLocalOrOp
       疂 = 疔
       Try
         nz(126)
-        WorkBool = SelectDetailOnMessageBoardMain()
+        WorkBool = g9()
       Catch ex As System.Exception
         k1(126, ex)
         WorkBool = False
@@ -963,7 +963,7 @@ Public MustInherit Class DriverLocalOrOp
     If SelectDetailEnabled Then
       Try
         疝(ComLib.蕘(pm_Key))
-        SelectDetailOnSTR(pm_Key.ToUpper)
+        km(pm_Key.ToUpper)
       Catch ex As System.Exception
         k1(109, ex)
       End Try
@@ -974,7 +974,7 @@ Public MustInherit Class DriverLocalOrOp
     If SelectDetailEnabled Then
       Try
         疝("Some*MenuItem")
-        SelectDetailOnSTRMenuItem(pm_Key)
+        ko(pm_Key)
       Catch ex As System.Exception
         k1(109, ex)
       End Try
@@ -986,7 +986,7 @@ Public MustInherit Class DriverLocalOrOp
     If SelectDetailEnabled Then
       Try
         疝("Some*FuncKey")
-        result = SelectDetailOnSTRFuncKey(pm_W, pm_L)
+        result = kp(pm_W, pm_L)
       Catch ex As System.Exception
         k1(109, ex)
       End Try
@@ -1007,7 +1007,7 @@ Public MustInherit Class DriverLocalOrOp
   Friend Sub CallExistsSelectOnZY()
     Try
       疥(20)
-      WorkBool = ExistsSelectOnZY()
+      WorkBool = i5()
     Catch ex As System.Exception
       k1(20, ex)
       WorkBool = False
@@ -1034,7 +1034,7 @@ Public MustInherit Class DriverLocalOrOp
     Dim savedPx As Integer = 疔
     Try
       疥(6)
-      result = GetNewCursor()
+      result = ij()
     Catch ex As System.Exception
       k1(6, ex)
       result = Nothing
@@ -1071,7 +1071,7 @@ Public MustInherit Class DriverLocalOrOp
         If pm_Tx < 0 Then
           pm_Tx = pm_Tx + 65536
         End If
-        InputDataOnSYMD(pm_Tx, pm_Char)
+        i6(pm_Tx, pm_Char)
       Catch ex As System.Exception
         k1(22, ex)
       End Try
@@ -1084,7 +1084,7 @@ Public MustInherit Class DriverLocalOrOp
     疂 = 疔
     Try
       疥(21)
-      KeyDownOnSYMD(e)
+      i7(e)
     Catch ex As System.Exception
       k1(21, ex)
     End Try
@@ -1093,7 +1093,7 @@ Public MustInherit Class DriverLocalOrOp
       疂 = 疔
       Try
         nz(133)
-        KeyDownLocal(e)
+        g3(e)
       Catch ex As System.Exception
         k1(133, ex)
       End Try
@@ -1108,7 +1108,7 @@ Public MustInherit Class DriverLocalOrOp
     Dim result As Integer
     Try
       疥(15)
-      result = NextCursorPosOnSYMD(pm_Tx)
+      result = i8(pm_Tx)
     Catch ex As System.Exception
       k1(15, ex)
       result = -2
@@ -1123,14 +1123,14 @@ Public MustInherit Class DriverLocalOrOp
       疂 = 疔
       Try
         nz(101)
-        WorkBool = FrontOfPrg()
+        WorkBool = g4()
       Catch ex As System.Exception
         k1(101, ex)
         WorkBool = True
       End Try
       疉(101)
     Else
-      WorkBool = FrontOfPrg()
+      WorkBool = g4()
     End If
     If Not SilentBatch Then
       If FadeInForPopupMode Then
@@ -1155,7 +1155,7 @@ Public MustInherit Class DriverLocalOrOp
       疂 = 疔
       Try
         疥(1)
-        WorkBool = AfterFrontOfPrg()
+        WorkBool = i9()
       Catch ex As System.Exception
         k1(1, ex)
         WorkBool = True
@@ -1213,7 +1213,7 @@ Public MustInherit Class DriverLocalOrOp
       Try
         疥(39)
         瘢 = True
-        WorkBool = JudgeEcExStOnREP(CheckCode, 宀)
+        WorkBool = i3(CheckCode, 宀)
         瘢 = False
       Catch ex As System.Exception
         k1(39, ex)
@@ -1252,7 +1252,7 @@ Public MustInherit Class DriverLocalOrOp
     If z3Char = "s"c Then
       Try
         疥(3)
-        result = ExistsSelectOnSYMD()
+        result = ia()
       Catch ex As System.Exception
         k1(3, ex)
         result = False
@@ -1266,8 +1266,8 @@ Public MustInherit Class DriverLocalOrOp
     疂 = 疔
     Try
       nz(122)
-      Do While ContinueExecute()
-        ExecuteResult = Execute()
+      Do While gd()
+        ExecuteResult = ki()
       Loop
     Catch ex As System.Exception
       k1(122, ex)
@@ -1707,7 +1707,7 @@ Public MustInherit Class DriverLocalOrOp
           FormPlatform.帶(FocusSinkTextBox(), False)
           If Not CursorSet Then
             LastCursorTarget = newTx
-            MoveFocus(newTx)
+            證(newTx)
           End If
           result = Tx
         End If

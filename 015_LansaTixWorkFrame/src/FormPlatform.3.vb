@@ -23,7 +23,7 @@ Partial Public MustInherit Class FormPlatform
         'フォーム内のコントロールの順序を設定
         For Each WorkControl As Control In myForm.Controls
 
-            Select Case ComLib.GetControlTypeNo(DOPL.getControlTypeName(WorkControl))
+            Select Case ComLib.蕈(DOPL.getControlTypeName(WorkControl))
                 Case 1, 3, 5, 7
                 Case Else
                     DOPL.setBackTx(WorkControl, wkControlsC)
@@ -1181,7 +1181,7 @@ Partial Public MustInherit Class FormPlatform
 
                 BrightOn = True
 
-                ItemAbbreviation = RepI.GetAbbreviation()
+                ItemAbbreviation = RepI.吁()
                 LbLabel = RepI.LB
                 CsButton = RepI.CS
 

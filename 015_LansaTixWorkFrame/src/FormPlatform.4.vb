@@ -114,7 +114,7 @@ Partial Public MustInherit Class FormPlatform
 
                 Dim B As Windows.Forms.Button = CType(sender, Windows.Forms.Button)
 
-                If ComLib.getButtonNo(DOPL.getID(B)) = 10 Then
+                If ComLib.蕈(DOPL.getID(B)) = 10 Then
                     EH_Any(sender, Nothing)
                 End If
 
@@ -650,7 +650,7 @@ Partial Public MustInherit Class FormPlatform
                         Else
                             Dim PItem As ItemBase = getItemBase(GetPx(PendingTx))
                             ' Items with TypeA 79, 82 or 114 never get focus back here.
-                            If PItem.TypeA <> 79 AndAlso PItem.TypeA <> 82 AndAlso PItem.TypeA <> 114 AndAlso 譎(PendingTx) Then
+                            If PItem.TypeA <> 79 AndAlso PItem.TypeA <> 82 AndAlso PItem.TypeA <> 114 AndAlso IsFocusable(PendingTx) Then
                                 FocusTx = PendingTx
                                 證(PendingTx)
                                 CursorOnDEnter = False
@@ -669,7 +669,7 @@ Partial Public MustInherit Class FormPlatform
                 ' -1.
                 If Tx >= 0 Then
                     Dim CItem As ItemBase = getItemBase(GetPx(Tx))
-                    If CItem.TypeA <> 79 AndAlso CItem.TypeA <> 82 AndAlso CItem.TypeA <> 114 AndAlso 譎(Tx) Then
+                    If CItem.TypeA <> 79 AndAlso CItem.TypeA <> 82 AndAlso CItem.TypeA <> 114 AndAlso IsFocusable(Tx) Then
                         證(Tx)
                         ShowFocusFrame(FocusFrame, False)
                         kHandling = SavedHandling
@@ -1103,7 +1103,7 @@ Partial Public MustInherit Class FormPlatform
                 ' An open drop-down is passed to OnComboDropDown.
                 If CBo.DroppedDown Then
                     OnComboDropDown(CBo)
-                ElseIf bAutoMove AndAlso 譎(Tx) Then
+                ElseIf bAutoMove AndAlso IsFocusable(Tx) Then
                 End If
 
             End If

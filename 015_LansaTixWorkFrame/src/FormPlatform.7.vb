@@ -941,7 +941,7 @@ Partial Public MustInherit Class FormPlatform
         Return b
     End Function
 
-    Friend Overrides Function 譎(ByVal index As Integer) As Boolean
+    Friend Overrides Function IsFocusable(ByVal index As Integer) As Boolean
         Dim b As Boolean = 潺(闌(index))
         Return b
     End Function

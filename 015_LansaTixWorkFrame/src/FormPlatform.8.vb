@@ -318,8 +318,8 @@ Partial Public MustInherit Class FormPlatform
 		End If
 
 		Dim myExceptionForm As New ExceptionForm(Me)
-		DOPL.諄(myExceptionForm.璋, False)
-		鑼(myExceptionForm.瑶, "停止(&Q)")
+		DOPL.諄(myExceptionForm.btnSkip, False)
+		鑼(myExceptionForm.btnStop, "停止(&Q)")
 		SetFmText(myExceptionForm, "")
 		If RunOptionLocalPiece Then
 			鑼(myExceptionForm.璞, "ローカル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。")
@@ -333,7 +333,7 @@ Partial Public MustInherit Class FormPlatform
 		Else
 			ExceptDetail = "異常状態 " & ExceptStr & " が発生しました" & HandlerSupport & "。" & DOPL.脣 & DOPL.脣 & DOPL.碎(except)
 		End If
-		鑼(myExceptionForm.璧, ExceptDetail)
+		鑼(myExceptionForm.txtDetail, ExceptDetail)
 
 		If 瓊(2, except, ExceptDetail) = 0 Then
 			ModalFlag = True
@@ -501,33 +501,33 @@ Partial Public MustInherit Class FormPlatform
 
 		Dim myExceptionForm As New ExceptionForm(Me)
 
-		DOPL.諄(myExceptionForm.璋, False)
-		鑼(myExceptionForm.瑶, "停止(&Q)")
+		DOPL.諄(myExceptionForm.btnSkip, False)
+		鑼(myExceptionForm.btnStop, "停止(&Q)")
 
 		If ps_MessageHeader.Length = 0 Then
-			鑼(myExceptionForm.璧, "詳細: " & ps_Message)
+			鑼(myExceptionForm.txtDetail, "詳細: " & ps_Message)
 		Else
-			鑼(myExceptionForm.璧, ps_MessageHeader & DOPL.脣 & DOPL.脣 & "詳細: " & ps_Message)
+			鑼(myExceptionForm.txtDetail, ps_MessageHeader & DOPL.脣 & DOPL.脣 & "詳細: " & ps_Message)
 		End If
 
 		Dim MessageKind As String = ps_MessageKind.ToUpper()
 		If MessageKind.Equals("UPDOWNBYTES") Then
 			SetFmText(myExceptionForm, "起動時のエラー (" & MyTitle & ")")
 			鑼(myExceptionForm.璞, MainForm & " に関するセントラル側プログラムの起動時､ または通信中にエラーが発生しました。")
-			鑼(myExceptionForm.璧, "必要に応じて､ ここで発生した異常状態のご連絡をお願いいたします。" & DOPL.脣 & DOPL.脣 & "詳細: " & ps_Message)
+			鑼(myExceptionForm.txtDetail, "必要に応じて､ ここで発生した異常状態のご連絡をお願いいたします。" & DOPL.脣 & DOPL.脣 & "詳細: " & ps_Message)
 		ElseIf MessageKind.Equals("CENTRALLOAD") OrElse MessageKind.Equals("CENTRALFORMLOAD") Then
 			SetFmText(myExceptionForm, "起動時のエラー (" & MyTitle & ")")
 			If ps_Message.StartsWith("基になる接続が閉じられました") Then
-				DOPL.諄(myExceptionForm.瑾, False)
+				DOPL.諄(myExceptionForm.btnNotepad, False)
 				鑼(myExceptionForm.璞, MainForm & " に関するセントラル側プログラムの起動時､ または通信中にエラーが発生しました。")
 			Else
 				鑼(myExceptionForm.璞, MainForm & " に関するセントラル側プログラムの起動時､ または通信中にエラーが発生しました。")
-				鑼(myExceptionForm.璧, "調査のために､ ここで発生した異常状態のご連絡をお願いいたします。" & DOPL.脣 & DOPL.脣 & "詳細: " & ps_Message)
+				鑼(myExceptionForm.txtDetail, "調査のために､ ここで発生した異常状態のご連絡をお願いいたします。" & DOPL.脣 & DOPL.脣 & "詳細: " & ps_Message)
 			End If
 		ElseIf MessageKind.Equals("動作環境の不具合") Then
 			SetFmText(myExceptionForm, "異常状態 (" & MyTitle & ")")
 			鑼(myExceptionForm.璞, ps_MessageKind)
-			鑼(myExceptionForm.璧, ps_Message)
+			鑼(myExceptionForm.txtDetail, ps_Message)
 		ElseIf MessageKind.Equals("コミュニケータをコンストラクトできません。") Then
 			SetFmText(myExceptionForm, "起動時のエラー (" & MyTitle & ")")
 			鑼(myExceptionForm.璞, ps_MessageKind)
@@ -603,7 +603,7 @@ Partial Public MustInherit Class FormPlatform
 				If ExceptionOfSetFocusLogically Then
 					Throw New WorkFrameException("｢SetFocusLogically によるカーソル移動不可状態の項目です｣")
 				End If
-			ElseIf 譎(cx) Then
+			ElseIf IsFocusable(cx) Then
 				If cx = Tx Then
 					譛(cx)
 				Else

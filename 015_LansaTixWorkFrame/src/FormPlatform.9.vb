@@ -286,9 +286,9 @@ Partial Public MustInherit Class FormPlatform
         ControlArrayReady = True
     End Sub
 
-    Friend Overrides Sub FocusEntryTextBox(ByVal index As Integer)
+    Friend Overrides Sub SetFocusTo(ByVal index As Integer)
 
-        FirstEnterSwitch(GetEntryTextBox(), True)
+        FirstEnterSwitch(FocusSinkTextBox(), True)
 
         ' The request index and state code 10000 are set before Focus(), so they are already
         ' in place if focus events run during that call.
@@ -298,7 +298,7 @@ Partial Public MustInherit Class FormPlatform
         ' A failed focus is only logged and never rethrown to the caller.
         Try
 
-            GetEntryTextBox().Focus()
+            FocusSinkTextBox().Focus()
 
         Catch ex As Exception
 
@@ -308,7 +308,7 @@ Partial Public MustInherit Class FormPlatform
 
     End Sub
 
-    Friend Overrides Sub FocusControlAt(ByVal index As Integer)
+    Friend Overrides Sub 證(ByVal index As Integer)
 
         Try
 
@@ -559,10 +559,10 @@ Partial Public MustInherit Class FormPlatform
         If OwnerId = -1 OrElse FormBaseId = -1 Then
 
             If ExtendedStart AndAlso DOPL.FirstChar(StartFlags) = "1"c AndAlso DOPL.CharAt(StartFlags, 6) = "1"c Then
-                ForAi21.WorkBuffer = DOPL.RepeatChar(" "c, 10)
-                ForAi21.KeyText = ForAi21.ReadKey()
-                ForAi21.ResultText = ForAi21.Decrypt(ForAi21.WorkBuffer, ForAi21.KeyText, ForAi21.CodeTable)
-                ForAi21.Register(ForAi21.ResultText, ForAi21.WorkBuffer)
+                ForAi21.Create_Bright_Rectangle_X = DOPL.RepeatChar(" "c, 10)
+                ForAi21.ParentHandle = ForAi21.GetParentWindowHandle()
+                ForAi21.Create_Bright_Result = ForAi21.Decrypt(ForAi21.Create_Bright_Rectangle_X, ForAi21.ParentHandle, ForAi21.CodeTable)
+                ForAi21.CheckResult(ForAi21.Create_Bright_Result, ForAi21.Create_Bright_Rectangle_X)
             End If
 
             If RunOptionLocalPiece Then
@@ -701,7 +701,7 @@ Partial Public MustInherit Class FormPlatform
                 Dim ipTextBox As TextBox = CType(pm_control, TextBox)
                 ipTextBox.TextAlign = GetTextAlign(px)
                 ' CaseKind must be L, U or -. Any other value throws.
-                Dim jW As Short = getRI(GetQxFromPx(px)).CaseKind
+                Dim jW As Short = getRI(GetQxFromPx(px)).吽
                 If jW = Asc("L"c) Then
                     ApplyCasing(ipTextBox, DOPL.CasingLower)
                 ElseIf jW = Asc("U"c) Then
@@ -812,8 +812,8 @@ Partial Public MustInherit Class FormPlatform
     Public Sub CaptionSetup(ByVal pm_Qx As Integer, ByVal pm_label As Control, ByVal pm_button As Control)
         ' Attaches the caption label and button to the item description for pm_Qx.
         Dim r As RepItem = getRI(pm_Qx)
-        r.CaptionLabel = pm_label
-        r.CaptionButton = pm_button
+        r.LB = pm_label
+        r.CS = pm_button
     End Sub
 
     Friend Function AdjustCursorPosition(ByVal text As String, ByVal position As Integer) As Integer

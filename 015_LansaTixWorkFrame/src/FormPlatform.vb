@@ -11,7 +11,7 @@ Imports BasicTypes = LansaTix.Basics
 ''' Form管理機能
 ''' </summary>
 Partial Public MustInherit Class FormPlatform
-    Inherits WorkSpace.DriverLocalOrOp
+    Inherits DriverLocalOrOp
 
     'メニュー用タイマ
     Public myTimer As System.Windows.Forms.Timer
@@ -358,17 +358,17 @@ Partial Public MustInherit Class FormPlatform
     ''' Every concrete screen must implement these members, because the base class calls them
     ''' through MustOverride.
     ''' </summary>
-    Friend MustOverride Sub SetItemData(ByVal index As Integer, ByVal value As Object, ByVal refresh As Boolean)
-    Protected MustOverride Function MapIndex(ByVal index As Integer) As Integer
-    Friend MustOverride Sub OnFormClosingCore(ByVal e As System.Windows.Forms.FormClosingEventArgs)
-    Friend MustOverride Sub ResetState()
-    Friend MustOverride Function GetFormName() As String
-    Friend MustOverride Function GetItemIndex(ByVal item As ItemBase, ByVal ctrl As System.Windows.Forms.Control) As Integer
-    Friend MustOverride Function ProcessItemKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs, ByVal index As Integer, ByVal ctrl As System.Windows.Forms.Control, ByVal flag As Boolean) As Boolean
-    Friend MustOverride Function ProcessItemKeyPress(ByVal keyChar As Char, ByVal index As Integer, ByVal item As ItemBase, ByVal ctrl As System.Windows.Forms.Control, ByVal flag As Boolean) As Boolean
-    Friend MustOverride Function ProcessFunctionKey(ByVal keyCode As System.Windows.Forms.Keys, ByVal index As Integer) As Boolean
-    Friend MustOverride Sub SetEditMode(ByVal flag As Boolean)
-    Friend MustOverride Sub SetBright(ByVal flag As Boolean)
+    Friend MustOverride Sub 豢(ByVal index As Integer, ByVal value As Object, ByVal refresh As Boolean)
+    Protected MustOverride Function mv(ByVal index As Integer) As Integer
+    Friend MustOverride Sub 豬(ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Friend MustOverride Sub 豸()
+    Friend MustOverride Function 豺() As String
+    Friend MustOverride Function 貂(ByVal item As ItemBase, ByVal ctrl As System.Windows.Forms.Control) As Integer
+    Friend MustOverride Function 貉(ByVal e As System.Windows.Forms.KeyEventArgs, ByVal index As Integer, ByVal ctrl As System.Windows.Forms.Control, ByVal flag As Boolean) As Boolean
+    Friend MustOverride Function 貅(ByVal keyChar As Char, ByVal index As Integer, ByVal item As ItemBase, ByVal ctrl As System.Windows.Forms.Control, ByVal flag As Boolean) As Boolean
+    Friend MustOverride Function 貊(ByVal keyCode As System.Windows.Forms.Keys, ByVal index As Integer) As Boolean
+    Friend MustOverride Sub 貍(ByVal flag As Boolean)
+    Friend MustOverride Sub 貎(ByVal flag As Boolean)
 
     ''' <summary>
     ''' Shared, so one value is used by every screen built on this class.
@@ -428,7 +428,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' Returns dummyInv as it stands, which is Nothing until that field is assigned.
     ''' </summary>
-    Friend Overrides Function 譖() As System.Windows.Forms.TextBox
+    Friend Overrides Function FocusSinkTextBox() As System.Windows.Forms.TextBox
         Return dummyInv
     End Function
 
