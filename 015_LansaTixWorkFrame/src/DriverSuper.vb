@@ -19,7 +19,7 @@ Public MustInherit Class DriverSuper
     Public EBodyV As Integer
     Public TailV As Integer
 
-    Friend RepItemCount As Integer    'Actual number of RepItems in the FormBase
+    Friend 瘴 As Integer    'Actual number of RepItems in the FormBase
 
     Public LastDe As Integer = 0    ' Last De
 
@@ -32,27 +32,27 @@ Public MustInherit Class DriverSuper
     Friend InCursorHook As Boolean = False
     Protected InRelCheckHookMethod As Boolean = False
 
-    Friend InRelCheck As Boolean = False
+    Friend 瘢 As Boolean = False
 
     ' True: inside a Driver
     Friend InDriver As Boolean = False
 
-    Friend InPush1 As Boolean = False
+    Friend 瘠 As Boolean = False
 
     Friend ZeroFlag As Boolean = False
 
-    Friend SelectFlag As Boolean = False
+    Friend 瘟 As Boolean = False
 
     ' StatusColor
-    Friend Shared StatusColor1 As Color
-    Friend Shared StatusColor2 As Color
-    Friend Shared StatusColor3 As Color
-    Friend Shared StatusColor4 As Color
-    Friend Shared StatusColor5 As Color
-    Friend Shared StatusColor6 As Color
-    Friend Shared StatusColor7 As Color
-    Friend Shared StatusColor8 As Color
-    Friend Shared StatusColor9 As Color
+    Friend Shared 瘉 As Color
+    Friend Shared 瘍 As Color
+    Friend Shared 瘋 As Color
+    Friend Shared 痳 As Color
+    Friend Shared 痲 As Color
+    Friend Shared 痺 As Color
+    Friend Shared 痰 As Color
+    Friend Shared 瘁 As Color
+    Friend Shared 痼 As Color
 
     ' Run option
     Protected WorkBool As Boolean
@@ -60,26 +60,26 @@ Public MustInherit Class DriverSuper
     Protected Friend RunOptionLocalPiece As Boolean = False
 
     Friend RunOptionInitValue As Boolean
-    Friend RunOptionAux As Boolean = False
-    Friend RunOptionRecalcAll As Boolean
-    Friend RunOptionExtra As Boolean = False
-    Friend ByeBody As Boolean = False
+    Friend 痾 As Boolean = False
+    Friend 痞 As Boolean
+    Friend 痣 As Boolean = False
+    Friend 痙 As Boolean = False
 
     ' Process code on Deny
     Friend Const DENY_ERROR As Integer = 1
     Friend Const DENY_SKIP As Integer = 2
     Friend Const DENY_JUMP As Integer = 3
-    Protected FormStatusCodes As String = String.Empty
-    Protected CursorMoveCodes As String = String.Empty
-    Protected Friend ItemDriverCodes As String = String.Empty
+    Protected za As String = String.Empty
+    Protected zb As String = String.Empty
+    Protected Friend zp As String = String.Empty
 
     Public RecalcMode As Boolean = False
     Public DerivedByInitVal As Boolean = False
 
     Friend InRecalcInit As Boolean = False
-    Friend InInitValue As Boolean = False
+    Friend 疼 As Boolean = False
 
-    Friend RepItems() As RepItem
+    Friend 疽() As RepItem
 
     ' Debug option with config file
     Protected Friend DebugConfig As Boolean = False
@@ -98,11 +98,11 @@ Public MustInherit Class DriverSuper
     ''' 44 entries, 0 to 43.
     ''' </summary>
     Friend ItemHookBits() As Long = New Long(43) {}
-    Friend ForbiddenCursorHook As Integer = -1
-    Friend FrontHookCursor As Integer
+    Friend 疔 As Integer = -1
+    Friend 疂 As Integer
     Protected Qx As Integer
 
-    Friend PrePostCopy As Boolean = True
+    Friend 疇 As Boolean = True
 
     ' Derived Operation
     Public De As Integer
@@ -122,13 +122,13 @@ Public MustInherit Class DriverSuper
     Friend StatusPending As Boolean = False
 
     ' StatusClear
-    Friend CurrentStatusMessage As String
+    Friend 畤 As String
 
-    Friend CurrentStatusColor As Color
+    Friend 畩 As Color
 
-    Friend CurrentStatusBeep As Boolean
+    Friend 畚 As Boolean
 
-    Friend StatusOutCalled As Boolean
+    Friend 畆 As Boolean
 
     Public ErrorC As Integer
 
@@ -136,7 +136,7 @@ Public MustInherit Class DriverSuper
     ''' <summary>
     ''' True while the row being recalculated is not the last one the loop will visit.
     ''' </summary>
-    Friend HasNextDe As Boolean
+    Friend 畛 As Boolean
 
 
     Friend Const TRANSFER_SEND As Boolean = False
@@ -159,26 +159,26 @@ Public MustInherit Class DriverSuper
     Friend Const ERR_DATA_EXIST As Integer = 1
     Friend Const ERR_DATA_REQUIRED As Integer = 2
 
-    Protected MustOverride Function RecalcBaseErrorDriver(ByVal code As Integer, ByVal ex As System.Exception, ByVal text As String) As Integer
-    Protected MustOverride Sub WriteDebug(ByVal message As String)
-    Protected MustOverride Sub VblHookStatus()
-    Protected MustOverride Sub SetFormMetrics(ByVal value1 As Integer, ByVal value2 As Integer, ByVal value3 As Integer, ByVal value4 As Integer, ByVal value5 As Integer, ByVal value6 As Integer, ByVal value7 As Integer, ByVal value8 As Integer)
-    Protected Friend MustOverride Sub ReportException(ByVal ex As System.Exception)
-    Protected MustOverride Function RecalcAllInitCore() As Integer
-    Protected MustOverride Function RecalcBdDeCore() As Integer
-    Protected MustOverride Function RecalcEdDeCore() As Integer
-    Protected MustOverride Function RecalcEndCore() As Integer
-    Friend MustOverride Function ReportRecalcError(ByVal source As String) As Boolean
-    Friend MustOverride Sub DefaultInputDriver(ByVal targetPx As Integer, ByVal code As Short)
-    Protected MustOverride Sub HookError(ByVal code As Integer, ByVal ex As System.Exception)
-    Friend MustOverride Sub SetHookState(ByVal value As Boolean)
-    Friend MustOverride Sub BeginHook()
-    Friend MustOverride Sub EndHook()
-    Friend MustOverride Sub ResetHook()
-    Friend MustOverride Sub MoveCursorTo(ByVal targetPx As Integer)
-    Friend MustOverride Function GetHookName() As String
-    Friend MustOverride Sub RefreshForm()
-    Friend MustOverride Function GetItemText(ByVal targetPx As Integer, ByVal targetDe As Integer) As String
+    Protected MustOverride Function k2(ByVal code As Integer, ByVal ex As System.Exception, ByVal text As String) As Integer
+    Protected MustOverride Sub k3(ByVal message As String)
+    Protected MustOverride Sub k6()
+    Protected MustOverride Sub nj(ByVal value1 As Integer, ByVal value2 As Integer, ByVal value3 As Integer, ByVal value4 As Integer, ByVal value5 As Integer, ByVal value6 As Integer, ByVal value7 As Integer, ByVal value8 As Integer)
+    Protected Friend MustOverride Sub ni(ByVal ex As System.Exception)
+    Protected MustOverride Function m1() As Integer
+    Protected MustOverride Function m2() As Integer
+    Protected MustOverride Function m3() As Integer
+    Protected MustOverride Function m4() As Integer
+    Friend MustOverride Function 譽(ByVal source As String) As Boolean
+    Friend MustOverride Sub 讀(ByVal targetPx As Integer, ByVal code As Short)
+    Protected MustOverride Sub k1(ByVal code As Integer, ByVal ex As System.Exception)
+    Friend MustOverride Sub 讌(ByVal value As Boolean)
+    Friend MustOverride Sub 讎()
+    Friend MustOverride Sub 讒()
+    Friend MustOverride Sub 讓()
+    Friend MustOverride Sub 讖(ByVal targetPx As Integer)
+    Friend MustOverride Function 讙() As String
+    Friend MustOverride Sub 讚()
+    Friend MustOverride Function 谺(ByVal targetPx As Integer, ByVal targetDe As Integer) As String
 
     Public Shared ReadOnly STATUSCLEAR_AllClear As Color = Color.Empty
 
@@ -195,16 +195,16 @@ Public MustInherit Class DriverSuper
     '**************************************************
     Friend Sub HookStatus()
         Try
-            ItemHookDebug(218)
+            疥(218)
 
             ' An exception from VblHookStatus is reported through HookError and not rethrown.
-            VblHookStatus()
+            k6()
 
         Catch ex As Exception
-            HookError(215, ex)
+            k1(215, ex)
 
         End Try
-        EnterForbiddenCursor(218)
+        畴(218)
     End Sub
 
     '**************************************************
@@ -216,8 +216,8 @@ Public MustInherit Class DriverSuper
 
         ' Valid indexes run from 0 to RepItemCount - 1, bounded by RepItemCount rather than the
         ' array length. Anything else throws.
-        If pm_Qx >= 0 AndAlso pm_Qx < RepItemCount Then
-            a_RepItem = Me.RepItems(pm_Qx)
+        If pm_Qx >= 0 AndAlso pm_Qx < 瘴 Then
+            a_RepItem = Me.疽(pm_Qx)
         Else
             Throw New WorkFrameException("85385,rIsArray")
         End If
@@ -235,11 +235,11 @@ Public MustInherit Class DriverSuper
         ' of thrown.
         If DebugConfig = True Then
             Try
-                WriteDebug(message)
+                k3(message)
             Catch ex As Exception
-                HookError(217, ex)
+                k1(217, ex)
             End Try
-            EnterForbiddenCursor(217)
+            畴(217)
         End If
     End Sub
 
@@ -252,7 +252,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    ItemHook debug    *
     '**************************************************
-    Friend Sub ItemHookDebug(ByVal code As Integer)
+    Friend Sub 疥(ByVal code As Integer)
 
         ' Logs only when DebugItemHook is on, ComLib.艫 accepts the code, and ItemHookOption shares
         ' a bit with ItemHookBits(code - 1). ItemHookBits has 44 entries, so that lookup is in
@@ -265,7 +265,7 @@ Public MustInherit Class DriverSuper
 
                 Case Else
                     ' The item name is added only when Qx points inside the RepItems in use.
-                    If (Qx >= 0 AndAlso Qx < RepItemCount) Then
+                    If (Qx >= 0 AndAlso Qx < 瘴) Then
                         DebugOut("ItemHook: " & MainForm & "_" & ComLib.蕘(getRI(Qx).RepItemName) & "_" & ComLib.舮(code))
                     Else
                         DebugOut("ItemHook: " & ComLib.舮(code))
@@ -277,7 +277,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    RelCheckHook debug    *
     '**************************************************
-    Protected Sub RelCheckHookDebug(ByVal code As Integer)
+    Protected Sub nz(ByVal code As Integer)
 
         ' FormHookBits(code - 101) is in range for codes 101 to 151. Codes 111 and 137 are logged
         ' as RelCheck under DebugRelCheck, and every other code as FormHook under DebugFormHook.
@@ -298,7 +298,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    FormHook debug    *
     '**************************************************
-    Friend Sub FormHookDebug(ByVal hookName As String)
+    Friend Sub 疝(ByVal hookName As String)
 
         If DebugFormHook = True Then
             If (FormOptionCode And FormHookBits(8)) > 0 OrElse (FormOptionCode And FormHookBits(8)) > 0 Then
@@ -311,7 +311,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    FormBase verification of validity    *
     '**************************************************
-    Friend Sub VerifyFormBase(ByVal apiName As String)
+    Friend Sub 疚(ByVal apiName As String)
 
         ' baseFB must be set. The id held by this driver has to equal the one that baseFB reports
         ' as current.
@@ -323,13 +323,13 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    Forbidden cursor check    *
     '**************************************************
-    Friend Sub CheckForbiddenCursor(ByVal code As Integer)
+    Friend Sub 疉(ByVal code As Integer)
 
         ' -1 means no check is armed. A value that differs from FrontHookCursor changed during the
         ' hook. It is cleared to -1 before throwing, so the next check starts disarmed.
-        If ForbiddenCursorHook <> -1 Then
-            If ForbiddenCursorHook <> FrontHookCursor Then
-                ForbiddenCursorHook = -1
+        If 疔 <> -1 Then
+            If 疔 <> 疂 Then
+                疔 = -1
                 Throw New WorkFrameException("｢フックメソッド " & ComLib.舮(code) & " の中で禁止されているカーソル移動が見つかりました｣")
             End If
         End If
@@ -340,20 +340,20 @@ Public MustInherit Class DriverSuper
     '**************************************************
     Friend Sub ResetForbiddenCursor(ByVal code As Integer)
 
-        ForbiddenCursorHook = -1
+        疔 = -1
     End Sub
 
     '**************************************************
     '*    Enter Forbidden cursor check    *
     '**************************************************
-    Friend Sub EnterForbiddenCursor(ByVal code As Integer)
+    Friend Sub 畴(ByVal code As Integer)
 
     End Sub
 
     '**************************************************
     '*    Share Sub of De Setting
     '**************************************************
-    Friend Sub SetDe(ByVal newDe As Integer)
+    Friend Sub 疆(ByVal newDe As Integer)
         ' SetDe always makes De2 equal to De.
         De = newDe
         De2 = newDe
@@ -366,15 +366,15 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    Key DeSave and set
     '**************************************************
-    Friend Sub SaveAndSetDe(ByVal newDe As Integer)
-        SaveDe()
-        SetDe(newDe)
+    Friend Sub 當(ByVal newDe As Integer)
+        畸()
+        疆(newDe)
     End Sub
 
     '**************************************************
     '*    Key De Save
     '**************************************************
-    Friend Sub SaveDe()
+    Friend Sub 畸()
         ' At most DE_STACK_MAX saves can be open at once. The eleventh throws before anything is
         ' written.
         If DeStackPointer >= DE_STACK_MAX Then
@@ -388,7 +388,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    De Pointer Restore
     '**************************************************
-    Friend Sub RestoreDe()
+    Friend Sub 畭()
         ' A RestoreDe without a matching SaveDe throws.
         DeStackPointer -= 1
         If DeStackPointer < 0 Then
@@ -419,18 +419,18 @@ Public MustInherit Class DriverSuper
     Public Sub StatusClear(ByVal pm_ForeColor As System.Drawing.Color)
 
         ' Throws unless the id of this FormBase equals baseFB.CurrentFormBaseId.
-        VerifyFormBase("StatusClear")
+        疚("StatusClear")
 
         ' VblHookStatusColor sees every color passed in, including ones that then clear nothing.
-        VblHookStatusColor(pm_ForeColor)
+        譬(pm_ForeColor)
 
         ' The message is cleared only for the all-clear color or the color currently held. Any
         ' other color leaves the buffered status untouched. CurrentStatusBeep is kept as it was.
-        If IsStatusClearColor(pm_ForeColor) OrElse pm_ForeColor.Equals(CurrentStatusColor) Then
+        If IsStatusClearColor(pm_ForeColor) OrElse pm_ForeColor.Equals(畩) Then
             ' A single space stands for an empty line, matching what StatusOut stores for a null
             ' or empty message.
-            CurrentStatusMessage = " "
-            CurrentStatusColor = pm_ForeColor
+            畤 = " "
+            畩 = pm_ForeColor
             StatusPending = True
         End If
     End Sub
@@ -445,23 +445,23 @@ Public MustInherit Class DriverSuper
     Public Sub StatusOut(ByVal ps_Message As String, ByVal pm_ForeColor As System.Drawing.Color _
                        , ByVal pm_WithBeep As Boolean)
 
-        VerifyFormBase("StatusOut")
-        StatusOutCalled = True
+        疚("StatusOut")
+        畆 = True
 
         ' A non-central FormBase passes the message on at once through StatusOutCore. Only the
         ' central one buffers it in the Current fields and sets StatusPending. StatusOutCalled is
         ' set in both cases.
         If IsCentralFormBase() = False Then
-            StatusOutCore(ps_Message, pm_ForeColor, pm_WithBeep)
+            譴(ps_Message, pm_ForeColor, pm_WithBeep)
         Else
             ' Null and empty messages are both stored as a single space.
             If ps_Message Is Nothing OrElse ps_Message.Length = 0 Then
-                CurrentStatusMessage = " "
+                畤 = " "
             Else
-                CurrentStatusMessage = ps_Message
+                畤 = ps_Message
             End If
-            CurrentStatusColor = pm_ForeColor
-            CurrentStatusBeep = pm_WithBeep
+            畩 = pm_ForeColor
+            畚 = pm_WithBeep
             StatusPending = True
         End If
     End Sub
@@ -475,57 +475,57 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    DisplayDriver
     '**************************************************
-    Protected Overridable Function DisplayDriver() As System.IO.MemoryStream
+    Protected Overridable Function k4() As System.IO.MemoryStream
         ' The base returns Nothing, meaning no stream.
         Return Nothing
     End Function
     '**************************************************
     '*    ImportDriver
     '**************************************************
-    Protected Overridable Sub ImportDriver(ByVal stream As System.IO.MemoryStream)
+    Protected Overridable Sub k5(ByVal stream As System.IO.MemoryStream)
 
     End Sub
     '**************************************************
     '*    RecalcAllDriver-Init
     '**************************************************
-    Protected Overridable Function RecalcAllDriverInit() As Integer
-        Return RecalcAllInitCore()
+    Protected Overridable Function ic() As Integer
+        Return m1()
     End Function
     '**************************************************
     '*    RecalcBdDeDriver
     '**************************************************
-    Protected Overridable Function RecalcBdDeDriver() As Integer
-        Return RecalcBdDeCore()
+    Protected Overridable Function ie() As Integer
+        Return m2()
     End Function
 
     '**************************************************
     '*    RecalcEdDeDriver
     '**************************************************
     Protected Overridable Function RecalcEdDeDriver() As Integer
-        Return RecalcEdDeCore()
+        Return m3()
     End Function
     '**************************************************
     '*    RecalcEndDriver
     '**************************************************
-    Protected Overridable Function RecalcEndDriver() As Integer
-        Return RecalcEndCore()
+    Protected Overridable Function ih() As Integer
+        Return m4()
     End Function
     '**************************************************
     '*    RecalcBaseDriver-Init
     '**************************************************
-    Protected Overridable Sub RecalcBaseDriverInit()
+    Protected Overridable Sub m5()
     End Sub
 
     '**************************************************
     '*    RecalcEndDriver-Init
     '**************************************************
-    Protected Overridable Sub RecalcEndDriverInit()
+    Protected Overridable Sub m6()
     End Sub
 
     '**************************************************
     '*    RecalcBdDeDriver-Init
     '**************************************************
-    Protected Overridable Sub RecalcBdDeDriverInit()
+    Protected Overridable Sub m7()
     End Sub
 
     '**************************************************
@@ -537,7 +537,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    InputDriver
     '**************************************************
-    Protected Overridable Function InputDriver(ByVal reinput As Boolean) As Boolean
+    Protected Overridable Function jg(ByVal reinput As Boolean) As Boolean
         Return True
     End Function
 
@@ -614,7 +614,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    MoreJustSliderDriver
     '**************************************************
-    Protected Overridable Function MoreJustSliderDriver() As Integer
+    Protected Overridable Function gp() As Integer
         Return 15
     End Function
 
@@ -627,35 +627,35 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    Control of the first relcheck in the RDBase in the explorer option (検索専用）
     '**************************************************
-    Protected Overridable Function ExplorerRdBaseFirstRelCheck() As Integer
+    Protected Overridable Function gf() As Integer
         Return 0
     End Function
 
     '**************************************************
     '*    Control of the second relcheck in the RDBase in the explorer option (検索専用）
     '**************************************************
-    Protected Overridable Function ExplorerRdBaseSecondRelCheck() As Integer
+    Protected Overridable Function gi() As Integer
         Return 0
     End Function
 
     '**************************************************
     '*    Control of the first relcheck in the EDBase in the explorer option (検索専用)
     '**************************************************
-    Protected Overridable Function ExplorerEdBaseFirstRelCheck() As Integer
+    Protected Overridable Function gy() As Integer
         Return 0
     End Function
 
     '**************************************************
     '*    Control of the first relcheck in the BdYes in the explorer option (検索専用)
     '**************************************************
-    Protected Overridable Function ExplorerBdYesRelCheck() As Integer
+    Protected Overridable Function gu() As Integer
         Return 2
     End Function
 
     '**************************************************
     '*    Control of the first relcheck in the BdNo in the explorer option (検索専用)
     '**************************************************
-    Protected Overridable Function ExplorerBdNoRelCheck() As Integer
+    Protected Overridable Function gv() As Integer
         Return 2
     End Function
     '**************************************************
@@ -681,14 +681,14 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    InputDriver (item)
     '**************************************************
-    Protected Overridable Sub ItemInputDriver(ByVal targetPx As Integer, ByVal code As Short)
+    Protected Overridable Sub ik(ByVal targetPx As Integer, ByVal code As Short)
 
     End Sub
 
     '**************************************************
     '*  MoveCursorDriver
     '**************************************************
-    Protected Overridable Function MoveCursorDriver() As Integer
+    Protected Overridable Function il() As Integer
         Return 0
     End Function
 
@@ -709,20 +709,20 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    PermitCursorMoveDriver
     '**************************************************
-    Protected Overridable Function PermitCursorMoveDriver(ByVal targetPx As Integer) As Boolean
+    Protected Overridable Function it(ByVal targetPx As Integer) As Boolean
         ' By default no cursor move is permitted.
         Return False
     End Function
     '**************************************************
     '*    MoveCursorSubDriver
     '**************************************************
-    Protected Overridable Function MoveCursorSubDriver(ByVal mode As Integer) As Integer
+    Protected Overridable Function iu(ByVal mode As Integer) As Integer
         Return 0
     End Function
     '**************************************************
     '*    PostInputDriver
     '**************************************************
-    Protected Overridable Function PostInputDriver() As Boolean
+    Protected Overridable Function iv() As Boolean
         Return True
     End Function
 
@@ -736,27 +736,27 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    ServerProcessingDriver
     '**************************************************
-    Protected Overridable Function ServerProcessingDriver() As String
+    Protected Overridable Function ix() As String
         Return Nothing
     End Function
 
     '**************************************************
     '*    ServerProcessingEndDriver
     '**************************************************
-    Protected Overridable Sub ServerProcessingEndDriver()
+    Protected Overridable Sub iy()
 
     End Sub
 
     '**************************************************
     '*    PFDriver
     '**************************************************
-    Protected Overridable Function PFDriver(ByVal keyNo As Integer) As String
+    Protected Overridable Function iz(ByVal keyNo As Integer) As String
         Return Nothing
     End Function
     '**************************************************
     '*    PF1Driver
     '**************************************************
-    Protected Overridable Sub PF1Driver()
+    Protected Overridable Sub j1()
         ' HookStatus runs only for a non-central FormBase.
         If IsCentralFormBase() = False Then
             HookStatus()
@@ -766,7 +766,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    PF2Driver
     '**************************************************
-    Protected Overridable Sub PF2Driver()
+    Protected Overridable Sub j2()
         If IsCentralFormBase() = False Then
             HookStatus()
         End If
@@ -775,13 +775,13 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    PF3Driver
     '**************************************************
-    Protected Overridable Sub PF3Driver()
+    Protected Overridable Sub j3()
         If IsCentralFormBase() = False Then
             HookStatus()
         End If
         ' PF3 always writes this status with a beep in StatusColor8. On the central FormBase it is
         ' only buffered.
-        StatusOut("この項目にヘルプはありません。", StatusColor8, True)
+        StatusOut("この項目にヘルプはありません。", 瘁, True)
     End Sub
 
     '****************************************************************
@@ -790,42 +790,42 @@ Public MustInherit Class DriverSuper
     Protected Function RecalcBaseLoop() As Integer
 
         Dim i_RcB0 As Integer = 0
-        Dim bl_PrePostCopy As Boolean = PrePostCopy
+        Dim bl_PrePostCopy As Boolean = 疇
 
         ' PrePostCopy is forced True for the rows, and the caller's value is put back after the
         ' loop.
-        PrePostCopy = True
+        疇 = True
 
         ' ErrorC is cleared first so that only a count left nonzero during this pass leads to
         ' ReportRecalcError below.
         ErrorC = 0
-        HasNextDe = True
+        畛 = True
 
         ' The caller's De and De2 are pushed here and popped by RestoreDe after the loop, so each
         ' running loop holds one of the ten stack slots.
-        SaveAndSetDe(0)
+        當(0)
 
         ' Visits rows from 0 up to the smaller of LastDe and MaxDe + 1. With LastDe = 5 and MaxDe
         ' = 3, rows 0 to 3 run and HasNextDe turns False on row 3. With LastDe = 0 no row runs.
         While De < LastDe AndAlso De <= MaxDe
-            If (De + 1 = LastDe) OrElse (De = MaxDe) Then HasNextDe = False
+            If (De + 1 = LastDe) OrElse (De = MaxDe) Then 畛 = False
             Dim recalcBaseItem As Integer = RecalcBdDeCall()
 
             ' A later nonzero row result replaces an earlier one and a zero leaves it in place.
             ' Rows returning 0, 2, 0, 1 give 1.
             If recalcBaseItem Then i_RcB0 = recalcBaseItem
-            SetDe(De + 1)
+            疆(De + 1)
         End While
 
-        HasNextDe = False
+        畛 = False
 
-        RestoreDe()
-        PrePostCopy = bl_PrePostCopy
+        畭()
+        疇 = bl_PrePostCopy
 
         If ErrorC Then
             ' WorkBool receives the answer of ReportRecalcError. The loop's own result is returned
             ' unchanged.
-            WorkBool = ReportRecalcError("Recalc")
+            WorkBool = 譽("Recalc")
         End If
 
         Return (i_RcB0)
@@ -837,32 +837,32 @@ Public MustInherit Class DriverSuper
     Protected Function RecalcEBaseLoop() As Integer
 
         Dim i_ReE0 As Integer = 0
-        Dim bl_PrePostCopy As Boolean = PrePostCopy
+        Dim bl_PrePostCopy As Boolean = 疇
 
-        PrePostCopy = True
+        疇 = True
 
         ErrorC = 0
-        HasNextDe = True
+        畛 = True
 
-        SaveAndSetDe(0)
+        當(0)
 
         While De < LastEDe AndAlso De <= MaxEDe
-            If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then HasNextDe = False
+            If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then 畛 = False
             Dim RecalcEBaseItem As Integer = RecalcEdDeCall()
 
             ' A later nonzero row result replaces an earlier one, so rows returning 3, 0, 2 give
             ' 2.
             If RecalcEBaseItem Then i_ReE0 = RecalcEBaseItem
-            SetDe(De + 1)
+            疆(De + 1)
         End While
 
-        HasNextDe = False
+        畛 = False
 
-        RestoreDe()
-        PrePostCopy = bl_PrePostCopy
+        畭()
+        疇 = bl_PrePostCopy
 
         If ErrorC Then
-            WorkBool = ReportRecalcError("Recalc")
+            WorkBool = 譽("Recalc")
         End If
 
         Return (i_ReE0)
@@ -871,46 +871,46 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    TextUp
     '**************************************************
-    Friend Overridable Sub TextUp()
+    Friend Overridable Sub 譫()
 
     End Sub
     '**************************************************
     '*    TextDown
     '**************************************************
-    Friend Overridable Sub TextDown()
+    Friend Overridable Sub 譚()
 
     End Sub
     '**************************************************
     '*    TextPut
     '**************************************************
-    Friend Overridable Sub TextPut()
+    Friend Overridable Sub 譟()
 
     End Sub
     '**************************************************
     '*    Vbl_Hook_StatusColor
     '**************************************************
-    Friend Overridable Sub VblHookStatusColor(ByVal foreColor As System.Drawing.Color)
+    Friend Overridable Sub 譬(ByVal foreColor As System.Drawing.Color)
 
     End Sub
 
     '**************************************************
     '*    GetTextEx
     '**************************************************
-    Friend Overridable Function GetTextEx(ByVal kind As Char, ByVal value As Object, ByVal index As Integer) As Object
+    Friend Overridable Function 譯(ByVal kind As Char, ByVal value As Object, ByVal index As Integer) As Object
 
         Return Nothing
     End Function
     '**************************************************
     '*    StatusOut
     '**************************************************
-    Friend Overridable Sub StatusOutCore(ByVal message As String, ByVal foreColor As System.Drawing.Color, ByVal withBeep As Boolean)
+    Friend Overridable Sub 譴(ByVal message As String, ByVal foreColor As System.Drawing.Color, ByVal withBeep As Boolean)
 
     End Sub
 
     '**************************************************
     '*    Balloon message box
     '**************************************************
-    Friend Overridable Function BalloonMsgBox(ByVal owner As System.Windows.Forms.IWin32Window, ByVal prompt As String, ByVal style As MsgBoxStyle, ByVal title As String, ByVal extra As Object) As MsgBoxResult
+    Friend Overridable Function 豁(ByVal owner As System.Windows.Forms.IWin32Window, ByVal prompt As String, ByVal style As MsgBoxStyle, ByVal title As String, ByVal extra As Object) As MsgBoxResult
         ' The base returns Yes without showing anything.
         Return MsgBoxResult.Yes
     End Function
@@ -918,55 +918,55 @@ Public MustInherit Class DriverSuper
     '*******************************************************
     '*     Driver status reference (CheckDriver)             *
     '*******************************************************
-    Friend Function CheckDriverStatus(ByVal kind As Char) As Integer
+    Friend Function 畉(ByVal kind As Char) As Integer
 
         Dim i_Result As Integer
 
         ' With ByeBody set, every kind returns 1, even a kind that would otherwise throw, and no
         ' hook runs.
-        If ByeBody = True Then
+        If 痙 = True Then
             i_Result = 1
         Else
             Select Case kind
                 Case "K"c
                     Try
-                        ItemHookDebug(9)
+                        疥(9)
                         ' InCursorHook is True only while the cursor hook runs and is cleared on
                         ' both paths. An exception is reported and counts as result 1.
                         InCursorHook = True
-                        i_Result = MoveCursorDriver()
+                        i_Result = il()
                         InCursorHook = False
                     Catch ex As Exception
-                        HookError(9, ex)
+                        k1(9, ex)
                         i_Result = 1
                         InCursorHook = False
                     End Try
-                    EnterForbiddenCursor(9)
+                    畴(9)
 
                 Case "C"c
                     Try
-                        ItemHookDebug(18)
+                        疥(18)
                         InCursorHook = True
                         i_Result = CursorMoveNextDriver()
                         InCursorHook = False
                     Catch ex As Exception
-                        HookError(18, ex)
+                        k1(18, ex)
                         i_Result = 1
                         InCursorHook = False
                     End Try
-                    EnterForbiddenCursor(18)
+                    畴(18)
 
                 Case "R"c
                     Try
                         ' The up/down hook runs without InCursorHook. An exception here also gives
                         ' 1.
-                        ItemHookDebug(23)
+                        疥(23)
                         i_Result = UpDownArrowDriver()
                     Catch ex As Exception
-                        HookError(23, ex)
+                        k1(23, ex)
                         i_Result = 1
                     End Try
-                    EnterForbiddenCursor(23)
+                    畴(23)
 
                 Case "-"c
                     ' "-" returns 0 without calling a hook. "=" and unknown kinds throw, each with
@@ -985,13 +985,13 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*       Driver state of FormBase (Before InputDriver)
     '**************************************************
-    Friend Sub GetFormStatusDriver(ByVal skipPostInput As Boolean)
+    Friend Sub 甦(ByVal skipPostInput As Boolean)
 
         ' The character at position 13 of each code string selects which hooks run below.
-        Dim byc_ChkDrv0 As Char = DOPL.祕(FormStatusCodes, 13)
-        Dim byc_ChkDrv1 As Char = DOPL.祕(CursorMoveCodes, 13)
+        Dim byc_ChkDrv0 As Char = DOPL.祕(za, 13)
+        Dim byc_ChkDrv1 As Char = DOPL.祕(zb, 13)
 
-        If ByeBody = True Then
+        If 痙 = True Then
             WorkBool = False
             GoTo Section_End
         End If
@@ -1007,25 +1007,25 @@ Public MustInherit Class DriverSuper
 
         ' FrontHookCursor records ForbiddenCursorHook before the hook so that CheckForbiddenCursor
         ' can tell whether the hook changed it.
-        FrontHookCursor = ForbiddenCursorHook
+        疂 = 疔
         Try
-            RelCheckHookDebug(114)
+            nz(114)
             ZeroFlag = True
             WorkBool = PrintDriver()
             ZeroFlag = False
         Catch ex As Exception
-            HookError(114, ex)
+            k1(114, ex)
             WorkBool = False
         End Try
         ' This runs outside the Try, so a forbidden cursor move reaches the caller instead of
         ' HookError.
-        CheckForbiddenCursor(114)
+        疉(114)
 
 Section_End:
 
         ' ByeBody is read again so that a value it holds at this point also stops the second
         ' section.
-        If ByeBody = True Then
+        If 痙 = True Then
             WorkBool = False
             GoTo Section_End1
         End If
@@ -1039,72 +1039,72 @@ Section_End:
             GoTo Section_End1
         End If
 
-        FrontHookCursor = ForbiddenCursorHook
+        疂 = 疔
         Try
-            ItemHookDebug(14)
+            疥(14)
             ' With skipPostInput set, only DisplaySubDriver runs.
             If skipPostInput = False Then
                 ZeroFlag = True
-                WorkBool = PostInputDriver()
+                WorkBool = iv()
                 ZeroFlag = False
             End If
             ZeroFlag = True
             WorkBool = DisplaySubDriver()
             ZeroFlag = False
         Catch ex As Exception
-            HookError(14, ex)
+            k1(14, ex)
             WorkBool = False
         End Try
-        CheckForbiddenCursor(14)
+        疉(14)
 Section_End1:
     End Sub
 
     '**************************************************
     '*        Driver(Various code)
     '**************************************************
-    Friend Sub InputDriverCall(ByVal item As ItemBase, ByVal code As Short)
+    Friend Sub 甓(ByVal item As ItemBase, ByVal code As Short)
 
         ' The driver code is read at Qx, the current item index, while the hook receives the
         ' item's own CpPx.
-        Dim byc_Drv1 As Char = DOPL.祕(ItemDriverCodes, Qx)
+        Dim byc_Drv1 As Char = DOPL.祕(zp, Qx)
 
-        If ByeBody = True Then
+        If 痙 = True Then
         ElseIf byc_Drv1 = "i"c Then
-            FrontHookCursor = ForbiddenCursorHook
+            疂 = 疔
             Try
-                ItemHookDebug(40)
-                ItemInputDriver(item.CpPx, code)
+                疥(40)
+                ik(item.CpPx, code)
             Catch ex As Exception
-                HookError(40, ex)
+                k1(40, ex)
             End Try
-            CheckForbiddenCursor(40)
+            疉(40)
 
         ElseIf byc_Drv1 = "I"c Then
             If RunOptionLocalPiece = False Then
-                FrontHookCursor = ForbiddenCursorHook
+                疂 = 疔
                 Try
-                    ItemHookDebug(2)
-                    ItemInputDriver(item.CpPx, code)
+                    疥(2)
+                    ik(item.CpPx, code)
                 Catch ex As Exception
-                    HookError(2, ex)
+                    k1(2, ex)
                 End Try
-                CheckForbiddenCursor(2)
+                疉(2)
             End If
         ElseIf byc_Drv1 = "="c Then
         Else
-            DefaultInputDriver(item.CpPx, code)
+            讀(item.CpPx, code)
         End If
     End Sub
 
     '**************************************************
     '*    Driver(Touch screen)
     '**************************************************
-    Friend Sub TouchScreenDriverCall(ByVal item As ItemBase, ByVal code As Short)
+    Friend Sub 甞(ByVal item As ItemBase, ByVal code As Short)
 
-        Dim byc_Drv1 As Char = DOPL.祕(ItemDriverCodes, Qx)
+        Dim byc_Drv1 As Char = DOPL.祕(zp, Qx)
 
         ' ByeBody and "=" suppress the call. Every other code goes to item.哘.
-        If ByeBody = True Then
+        If 痙 = True Then
         ElseIf byc_Drv1 = "="c Then
         Else
             item.哘(Nothing, code)
@@ -1114,20 +1114,20 @@ Section_End1:
     '**************************************************
     '*    Refresh processing of RelCheckSubDriver
     '**************************************************
-    Friend Sub RelCheckSubDriverCall(ByVal mode As Integer)
+    Friend Sub 甕(ByVal mode As Integer)
         Try
 
-            ItemHookDebug(202)
+            疥(202)
 
             Dim i_CurrentPx As Integer = Px
             ' Only modes 1 and 3 call the hook, and only mode 3 marks InDriver. Any other mode
             ' runs only the cursor check. The hook result is not used.
             If mode = 3 Then
                 InDriver = True
-                MoveCursorSubDriver(3)
+                iu(3)
                 InDriver = False
             ElseIf mode = 1 Then
-                MoveCursorSubDriver(1)
+                iu(1)
             End If
             ' The hook must not move the cursor. This throw is inside the Try, so it is reported
             ' through HookError and not passed on.
@@ -1135,25 +1135,25 @@ Section_End1:
                 Throw New WorkFrameException("6180,DerivedRelCheckDriver")
             End If
         Catch ex As Exception
-            HookError(202, ex)
+            k1(202, ex)
 
         End Try
-        EnterForbiddenCursor(202)
+        畴(202)
     End Sub
 
     '**************************************************
     '*    Driver of ReCalcAll (Total number of process)
     '**************************************************
-    Friend Function RecalcAllCall(ByVal headSkipped As Boolean) As Integer
+    Friend Function 甍(ByVal headSkipped As Boolean) As Integer
 
         ' This check comes before the ByeBody test, so skipping the head without
         ' RunOptionRecalcAll throws even when ByeBody is True.
-        If headSkipped = True AndAlso RunOptionRecalcAll = False Then
+        If headSkipped = True AndAlso 痞 = False Then
             Throw New WorkFrameException("81505,RecalcAllDriver")
         End If
 
         Dim i_RcA1 As Integer = 0
-        If ByeBody = True Then
+        If 痙 = True Then
             Return (i_RcA1)
         End If
 
@@ -1163,7 +1163,7 @@ Section_End1:
         ' back after the hook and again in the Catch.
         Dim recalcMode0 As Boolean = RecalcMode
         Try
-            ItemHookDebug(213)
+            疥(213)
 
             DerivedOrigin = String.Empty
 
@@ -1172,7 +1172,7 @@ Section_End1:
             If headSkipped = False AndAlso HeadV > 0 Then
                 RecalcMode = True
                 InDriver = True
-                Dim rec_A_RcA1 As Integer = RecalcAllDriverInit()
+                Dim rec_A_RcA1 As Integer = ic()
                 InDriver = False
                 RecalcMode = recalcMode0
                 If rec_A_RcA1 Then i_RcA1 = rec_A_RcA1
@@ -1199,7 +1199,7 @@ Section_End1:
             If TailV > 0 Then
                 RecalcMode = True
                 InDriver = True
-                Dim rec_A_RcA1 As Integer = RecalcEndDriver()
+                Dim rec_A_RcA1 As Integer = ih()
                 InDriver = False
                 RecalcMode = recalcMode0
                 If rec_A_RcA1 <> 0 AndAlso i_RcA1 = NORMAL Then
@@ -1209,7 +1209,7 @@ Section_End1:
 
         Catch ex As Exception
             RecalcMode = recalcMode0
-            HookError(213, ex)
+            k1(213, ex)
             ' Any exception in a stage discards the results gathered so far; NORMAL is returned
             ' after HookError reports it.
             i_RcA1 = NORMAL
@@ -1223,24 +1223,24 @@ Section_End1:
     '**************************************************
     Friend Function RecalcBaseInitCall() As Integer
         ' With ByeBody set, NORMAL is returned and no hook runs.
-        If ByeBody = True Then
+        If 痙 = True Then
             Return (NORMAL)
         End If
 
         Dim r_A_RcA2 As Integer
         Dim recalcMode0 As Boolean = RecalcMode
         Try
-            ItemHookDebug(203)
+            疥(203)
             RecalcMode = True
             InDriver = True
             ' Runs the same head init hook as RecalcAllCall, so by default it reaches
             ' RecalcAllInitCore.
-            r_A_RcA2 = RecalcAllDriverInit()
+            r_A_RcA2 = ic()
             InDriver = False
             RecalcMode = recalcMode0
         Catch ex As Exception
             RecalcMode = recalcMode0
-            HookError(203, ex)
+            k1(203, ex)
             r_A_RcA2 = NORMAL
         End Try
         ResetForbiddenCursor(203)
@@ -1249,21 +1249,21 @@ Section_End1:
     '**************************************************
     '*    Driver of ReCalcBase  (Initialize start item)
     '**************************************************
-    Friend Sub RecalcBaseInitValue(ByVal startPx As Integer)
-        If ByeBody = True Then
+    Friend Sub 甌(ByVal startPx As Integer)
+        If 痙 = True Then
             Return
         End If
 
         ' Init values run only with RunOptionInitValue on and RunOptionLocalPiece off.
         ' DerivedByInitVal is True only while the init hook runs and is also cleared in the Catch.
         If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
-            InInitValue = True
+            疼 = True
             Try
                 Dim px_keep As Integer = startPx
                 DerivedByInitVal = True
                 InDriver = True
-                ItemHookDebug(203)
-                RecalcBaseDriverInit()
+                疥(203)
+                m5()
                 InDriver = False
                 DerivedByInitVal = False
                 If startPx <> px_keep Then
@@ -1271,26 +1271,26 @@ Section_End1:
                 End If
             Catch ex As Exception
                 DerivedByInitVal = False
-                HookError(203, ex)
+                k1(203, ex)
             End Try
             ResetForbiddenCursor(203)
-            InInitValue = False
+            疼 = False
         End If
     End Sub
     '**************************************************
     '*    ReCalcBase
     '**************************************************
     Friend Function RecalcBaseCall() As Integer
-        If ByeBody = True Then
+        If 痙 = True Then
             Return (NORMAL)
         End If
 
         Dim baseReCalc As Integer
         Try
-            ItemHookDebug(204)
+            疥(204)
             baseReCalc = RecalcBaseLoop()
         Catch ex As Exception
-            HookError(204, ex)
+            k1(204, ex)
             baseReCalc = NORMAL
         End Try
         ResetForbiddenCursor(204)
@@ -1299,10 +1299,10 @@ Section_End1:
     '**************************************************
     '*     Driver(Initial case) of ReCalc
     '**************************************************
-    Friend Function RecalcBaseInitialCall() As Integer
+    Friend Function 甃() As Integer
         Dim baseReCalc As Integer
         Try
-            ItemHookDebug(204)
+            疥(204)
 
             ' Unlike RecalcBaseCall, this does not check ByeBody. It raises InRecalcInit for the
             ' whole loop and clears it on both paths.
@@ -1312,10 +1312,10 @@ Section_End1:
 
         Catch ex As Exception
             InRecalcInit = False
-            HookError(204, ex)
+            k1(204, ex)
             baseReCalc = NORMAL
         End Try
-        EnterForbiddenCursor(204)
+        畴(204)
         Return (baseReCalc)
     End Function
     '**************************************************
@@ -1327,21 +1327,21 @@ Section_End1:
         Dim i_Qx As Integer = Qx
         Dim r_A_RcA7 As Integer
 
-        If ByeBody = True Then
+        If 痙 = True Then
             r_A_RcA7 = NORMAL
         Else
             Dim recalcMode0 As Boolean = RecalcMode
             Try
-                ItemHookDebug(205)
+                疥(205)
                 RecalcMode = True
                 InDriver = True
-                r_A_RcA7 = RecalcBdDeDriver()
+                r_A_RcA7 = ie()
                 InDriver = False
                 RecalcMode = recalcMode0
 
             Catch ex As Exception
                 RecalcMode = recalcMode0
-                HookError(205, ex)
+                k1(205, ex)
                 r_A_RcA7 = NORMAL
             End Try
             ResetForbiddenCursor(205)
@@ -1364,20 +1364,20 @@ Section_End1:
     '**************************************************
     '*    Driver of RecalcBdDe   (Initialize start item)
     '**************************************************
-    Friend Sub RecalcBdDeInitValue(ByVal startPx As Integer)
-        If ByeBody = True Then
+    Friend Sub 甄(ByVal startPx As Integer)
+        If 痙 = True Then
             Return
         End If
 
         ' Same conditions as RecalcBaseInitValue, for the body row init hook.
         If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
-            InInitValue = True
+            疼 = True
             Try
                 Dim px_keep As Integer = startPx
                 DerivedByInitVal = True
                 InDriver = True
-                ItemHookDebug(205)
-                RecalcBdDeDriverInit()
+                疥(205)
+                m7()
                 InDriver = False
                 DerivedByInitVal = False
                 If startPx <> px_keep Then
@@ -1385,31 +1385,31 @@ Section_End1:
                 End If
             Catch ex As Exception
                 DerivedByInitVal = False
-                HookError(205, ex)
+                k1(205, ex)
             End Try
             ResetForbiddenCursor(205)
-            InInitValue = False
+            疼 = False
         End If
     End Sub
 
     '**************************************************
     '*     Driver(Initial case) of RecalcBlDe (Initial start item)
     '**************************************************
-    Friend Sub RecalcBlDeInitValue(ByVal startPx As Integer)
-        If ByeBody = True Then
+    Friend Sub 谿(ByVal startPx As Integer)
+        If 痙 = True Then
             Return
         End If
 
         ' Calls the same RecalcBdDeDriverInit as RecalcBdDeInitValue; only the exception code
         ' differs.
         If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
-            InInitValue = True
+            疼 = True
             Try
                 Dim px_keep As Integer = startPx
                 DerivedByInitVal = True
                 InDriver = True
-                ItemHookDebug(205)
-                RecalcBdDeDriverInit()
+                疥(205)
+                m7()
                 InDriver = False
                 DerivedByInitVal = False
                 If startPx <> px_keep Then
@@ -1417,26 +1417,26 @@ Section_End1:
                 End If
             Catch ex As Exception
                 DerivedByInitVal = False
-                HookError(205, ex)
+                k1(205, ex)
             End Try
             ResetForbiddenCursor(205)
-            InInitValue = False
+            疼 = False
         End If
     End Sub
     '**************************************************
     '*     Driver of Edrecalcbase (Loop procedure of whole number)
     '**************************************************
     Friend Function RecalcEBaseCall() As Integer
-        If ByeBody = True Then
+        If 痙 = True Then
             Return (NORMAL)
         End If
 
         Dim eBaseReCalc As Integer
         Try
-            ItemHookDebug(206)
+            疥(206)
             eBaseReCalc = RecalcEBaseLoop()
         Catch ex As Exception
-            HookError(206, ex)
+            k1(206, ex)
             eBaseReCalc = NORMAL
         End Try
         ResetForbiddenCursor(206)
@@ -1445,10 +1445,10 @@ Section_End1:
     '**************************************************
     '*      Initial driver of EdRecalcBase  (Loop procedure of whole number)
     '**************************************************
-    Friend Function RecalcEBaseInitialCall() As Integer
+    Friend Function 瓸() As Integer
         Dim eBaseReCalcBase As Integer
         Try
-            ItemHookDebug(206)
+            疥(206)
             ' Unlike RecalcEBaseCall, this does not check ByeBody. InRecalcInit covers the whole
             ' loop and is cleared on both paths.
             InRecalcInit = True
@@ -1458,10 +1458,10 @@ Section_End1:
 
         Catch ex As Exception
             InRecalcInit = False
-            HookError(206, ex)
+            k1(206, ex)
             eBaseReCalcBase = NORMAL
         End Try
-        EnterForbiddenCursor(206)
+        畴(206)
         Return (eBaseReCalcBase)
     End Function
     '**************************************************
@@ -1473,12 +1473,12 @@ Section_End1:
         Dim i_Qx As Integer = Qx
         Dim rec_A_RcA8 As Integer
 
-        If ByeBody = True Then
+        If 痙 = True Then
             rec_A_RcA8 = NORMAL
         Else
             Dim recalcMode0 As Boolean = RecalcMode
             Try
-                ItemHookDebug(207)
+                疥(207)
                 RecalcMode = True
                 InDriver = True
                 rec_A_RcA8 = RecalcEdDeDriver()
@@ -1487,7 +1487,7 @@ Section_End1:
 
             Catch ex As Exception
                 RecalcMode = recalcMode0
-                HookError(207, ex)
+                k1(207, ex)
                 rec_A_RcA8 = NORMAL
             End Try
             ResetForbiddenCursor(207)
@@ -1509,19 +1509,19 @@ Section_End1:
     '**************************************************
     '*     Driver(Optional case) of ReCalcEdDe (Initialize start item)
     '**************************************************
-    Friend Sub RecalcEdDeInitValue(ByVal startPx As Integer)
-        If ByeBody = True Then
+    Friend Sub 瓱(ByVal startPx As Integer)
+        If 痙 = True Then
             Return
         End If
 
         ' Same conditions as RecalcBaseInitValue, for the extra body row init hook.
         If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
-            InInitValue = True
+            疼 = True
             Try
                 Dim px_keep As Integer = startPx
                 DerivedByInitVal = True
                 InDriver = True
-                ItemHookDebug(207)
+                疥(207)
                 RecalcEdDeDriverInit()
                 InDriver = False
                 DerivedByInitVal = False
@@ -1530,29 +1530,29 @@ Section_End1:
                 End If
             Catch ex As Exception
                 DerivedByInitVal = False
-                HookError(207, ex)
+                k1(207, ex)
             End Try
             ResetForbiddenCursor(207)
-            InInitValue = False
+            疼 = False
         End If
     End Sub
     '**************************************************
     '*     Driver(Initial case) of ReCalcElDe (Initial start item)
     '**************************************************
-    Friend Sub RecalcElDeInitValue(ByVal startPx As Integer)
-        If ByeBody = True Then
+    Friend Sub 豈(ByVal startPx As Integer)
+        If 痙 = True Then
             Return
         End If
 
         ' Calls the same RecalcEdDeDriverInit as RecalcEdDeInitValue; only the exception code
         ' differs.
         If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
-            InInitValue = True
+            疼 = True
             Try
                 Dim px_keep As Integer = startPx
                 DerivedByInitVal = True
                 InDriver = True
-                ItemHookDebug(207)
+                疥(207)
                 RecalcEdDeDriverInit()
                 InDriver = False
                 DerivedByInitVal = False
@@ -1561,34 +1561,34 @@ Section_End1:
                 End If
             Catch ex As Exception
                 DerivedByInitVal = False
-                HookError(207, ex)
+                k1(207, ex)
             End Try
             ResetForbiddenCursor(207)
-            InInitValue = False
+            疼 = False
         End If
     End Sub
     '**************************************************
     '*     Driver of ReCalcEnd   (Loop procedure of whole number)
     '**************************************************
     Friend Function RecalcEndCall() As Integer
-        If ByeBody = True Then
+        If 痙 = True Then
             Return (NORMAL)
         End If
 
         Dim r_A_RcA6 As Integer
         Dim recalcMode0 As Boolean = RecalcMode
         Try
-            ItemHookDebug(208)
+            疥(208)
             ' As with the other recalc hooks, the previous RecalcMode comes back after the call
             ' and in the Catch.
             RecalcMode = True  'Force ReCalcMode Setting True
             InDriver = True
-            r_A_RcA6 = RecalcEndDriver()
+            r_A_RcA6 = ih()
             InDriver = False
             RecalcMode = recalcMode0
         Catch ex As Exception
             RecalcMode = recalcMode0
-            HookError(208, ex)
+            k1(208, ex)
             r_A_RcA6 = NORMAL
         End Try
         ResetForbiddenCursor(208)
@@ -1597,20 +1597,20 @@ Section_End1:
     '**************************************************
     '*     Driver(Optional case) of ReCalcEnd  (Initialize start item)
     '**************************************************
-    Friend Sub RecalcEndInitValue(ByVal startPx As Integer)
-        If ByeBody = True Then
+    Friend Sub 瓲(ByVal startPx As Integer)
+        If 痙 = True Then
             Return
         End If
 
         ' Same conditions as RecalcBaseInitValue, for the tail init hook.
         If RunOptionInitValue = True AndAlso RunOptionLocalPiece = False Then
-            InInitValue = True
+            疼 = True
             Try
                 Dim px_keep As Integer = startPx
                 DerivedByInitVal = True
                 InDriver = True
-                ItemHookDebug(208)
-                RecalcEndDriverInit()
+                疥(208)
+                m6()
                 InDriver = False
                 DerivedByInitVal = False
                 If startPx <> px_keep Then
@@ -1618,10 +1618,10 @@ Section_End1:
                 End If
             Catch ex As Exception
                 DerivedByInitVal = False
-                HookError(208, ex)
+                k1(208, ex)
             End Try
             ResetForbiddenCursor(208)
-            InInitValue = False
+            疼 = False
         End If
     End Sub
 
@@ -1633,12 +1633,12 @@ Section_End1:
         Dim i_RBaseError As Integer = 0
 
         Try
-            ItemHookDebug(215)
+            疥(215)
 
             ' An exception from the error hook is reported, and the result stays 0.
-            i_RBaseError = RecalcBaseErrorDriver(code, ex, text)
+            i_RBaseError = k2(code, ex, text)
         Catch hookEx As Exception
-            HookError(215, hookEx)
+            k1(215, hookEx)
         End Try
         ResetForbiddenCursor(215)
         Return (i_RBaseError)

@@ -10,18 +10,18 @@ Imports System.Runtime.Serialization.Formatters.Soap
 Partial Public MustInherit Class FormLclCnt
     Inherits FormSuper
 
-    Friend lclText1 As String
-    Friend lclNumber1 As Int32
-    Friend lclText2 As String
-    Friend lclObject1 As Object
-    Friend lclNumber2 As Int32
-    Friend lclText3 As String
-    Friend lclFlag1 As Boolean
-    Friend lclNumber3 As Int32
-    Friend lclObject2 As Object
-    Friend lclObject3 As Object
+    Friend 默 As String
+    Friend 獏 As Int32
+    Friend 獎 As String
+    Friend 猾 As Object
+    Friend 猥 As Int32
+    Friend 猩 As String
+    Friend 猯 As Boolean
+    Friend 猴 As Int32
+    Friend 猝 As Object
+    Friend 猖 As Object
     Private watchAliveInitialized As Boolean
-    Friend lclFlag2 As Boolean
+    Friend 猜 As Boolean
 
     Protected watchAliveInterval As Int32
 
@@ -40,26 +40,26 @@ Partial Public MustInherit Class FormLclCnt
     Friend Const CODE_21 As Short = 21
     Friend Const CODE_NONE As Short = -1
 
-    Friend lclShort1 As Short
-    Friend OldWindowState As Int32
-    Friend lclShort2 As Short
-    Friend lclFlag3 As Boolean
-    Friend lclFlag4 As Boolean
-    Friend lclText4 As String
-    Friend lclObject4 As Object
-    Friend lclFlag5 As Boolean
-    Friend lclShort3 As Short
-    Friend lclShort4 As Short
+    Friend 狆 As Short
+    Friend 狃 As Int32
+    Friend 犲 As Short
+    Friend 犹 As Boolean
+    Friend 犧 As Boolean
+    Friend 犢 As String
+    Friend 犖 As Object
+    Friend 犒 As Boolean
+    Friend 犇 As Short
+    Friend 犁 As Short
     Friend PieceKey1 As String
     Friend PieceKey2 As String
     Friend PieceNo As Int32
     Friend PieceName As String = String.Empty
-    Friend lclByte1 As Byte = 127
-    Friend ProcessCategory As Short = -1 ' 0 is meaningful default process category number!
-    Friend lclFlag6 As Boolean
-    Friend lclShort5 As Short
-    Friend lclNumber4 As Int32
-    Friend lclText5 As String
+    Friend 牋 As Byte = 127
+    Friend 牆 As Short = -1 ' 0 is meaningful default process category number!
+    Friend 牀 As Boolean
+    Friend 爿 As Short
+    Friend 爼 As Int32
+    Friend 爻 As String
 
     Private ByteArrayOffset As Integer = &H10000000
 
@@ -75,9 +75,9 @@ Partial Public MustInherit Class FormLclCnt
     Private flagTail As BooleanList = Nothing
     Private flagCursor As BooleanList = Nothing
 
-    Friend MustOverride Sub SerializeFormHead(requestCode As Byte, writer As BinaryWriter)
-    Friend MustOverride Sub SerializeFormBody(requestCode As Byte, writer As BinaryWriter)
-    Friend MustOverride Sub DeSerializeForm(requestCode As Byte, reader As BinaryReader, msgStream As MemoryStream)
+    Friend MustOverride Sub 豎(requestCode As Byte, writer As BinaryWriter)
+    Friend MustOverride Sub 豐(requestCode As Byte, writer As BinaryWriter)
+    Friend MustOverride Sub 豕(requestCode As Byte, reader As BinaryReader, msgStream As MemoryStream)
 
     Friend Shared 論理ラインの実行を1行ずつ詳細に表示する As Boolean = False 'ﾃﾞﾊﾞｯｸﾞ用スイッチ
 
@@ -89,22 +89,22 @@ Partial Public MustInherit Class FormLclCnt
     Protected Sub New(parentLGC As FormBase, parentFORM As System.Windows.Forms.Form)
         MyBase.New(parentLGC, parentFORM)
         watchAliveInitialized = False
-        Me.lclFlag2 = False
+        Me.猜 = False
         Me.watchAliveInterval = 0
-        OldWindowState = -1 'FormLclcnt中にてより値が設定されるため-1にてinitialize
+        狃 = -1 'FormLclcnt中にてより値が設定されるため-1にてinitialize
     End Sub
 
-    Friend Sub SerializeLclCnt(requestCode As Byte, callCode As Byte, writer As BinaryWriter)
+    Friend Sub 猊(requestCode As Byte, callCode As Byte, writer As BinaryWriter)
         If RunOptionLocalPiece Then
             If 嬌 Then
-                WriteUsInt7(writer, FORMATTER_Dual)
+                燬(writer, FORMATTER_Dual)
             ElseIf 嬋 Then
-                WriteUsInt7(writer, FORMATTER_SOAP)
+                燬(writer, FORMATTER_SOAP)
             Else
-                WriteUsInt7(writer, FORMATTER_Binary)
+                燬(writer, FORMATTER_Binary)
             End If
         End If
-        WriteUsInt7(writer, requestCode)
+        燬(writer, requestCode)
 
         If 論理ラインの実行を1行ずつ詳細に表示する Then
             DOPL.碪("  RequestCode=" + DOPL.誥(CInt(requestCode)))
@@ -116,7 +116,7 @@ Partial Public MustInherit Class FormLclCnt
             WriteUsInt15(writer, CShort(Me.watchAliveInterval))
         End If
 
-        SerializeFormHead(requestCode, writer)
+        豎(requestCode, writer)
 
         If requestCode <> &H3D Then
             If requestCode = &H3F Then
@@ -141,7 +141,7 @@ Partial Public MustInherit Class FormLclCnt
                     DOPL.碪("  FocusedIndex=" + DOPL.誥(疔))
                 End If
 
-                WriteUsInt7(writer, CByte(Mode))
+                燬(writer, CByte(Mode))
                 If 論理ラインの実行を1行ずつ詳細に表示する Then
                     DOPL.碪("  CurrentMode=" + DOPL.誥(Mode))
                 End If
@@ -152,7 +152,7 @@ Partial Public MustInherit Class FormLclCnt
                 End If
 
                 If ((寞 And (&H10 Or &H80)) <> 0) Then
-                    WriteUsInt7(writer, CByte(寶))
+                    燬(writer, CByte(寶))
                     If 論理ラインの実行を1行ずつ詳細に表示する Then
                         DOPL.碪("  ChOprtMode=" + DOPL.誥(寶))
                     End If
@@ -163,7 +163,7 @@ Partial Public MustInherit Class FormLclCnt
                     DOPL.碪("  RecalcDoCheckPx=" + DOPL.誥(學))
                 End If
 
-                WriteSignedInt(writer, 孵)
+                爐(writer, 孵)
                 If 論理ラインの実行を1行ずつ詳細に表示する Then
                     DOPL.碪("  RecalcDoCheckErrorCode=" + DOPL.誥(孵))
                 End If
@@ -185,7 +185,7 @@ Partial Public MustInherit Class FormLclCnt
                 If 寰 Then
                     execFlags += 1
                 End If
-                WriteUsInt7(writer, CByte(execFlags))
+                燬(writer, CByte(execFlags))
                 WriteUsInt15(writer, CShort(ActiveBlockNo + 1))
                 WriteUsInt29(writer, ErrorC + 1)
 
@@ -205,7 +205,7 @@ Partial Public MustInherit Class FormLclCnt
                     WriteStreamString(writer, DerivedOrigin)
                 End If
 
-                If 畧 Then
+                If StatusPending Then
                     If 畤 Is Nothing OrElse DOPL.禹(畤).Length = 0 Then
                         WriteStreamString(writer, String.Empty)
                     Else
@@ -213,12 +213,12 @@ Partial Public MustInherit Class FormLclCnt
                             畆 = True
                         End If
                         WriteStreamString(writer, 畤)
-                        WriteStreamShort(writer, CShort(DOPL.硅(畩)))
-                        WriteStreamShort(writer, CShort(DOPL.礪(畩)))
-                        WriteStreamShort(writer, CShort(DOPL.砠(畩)))
-                        WriteStreamBoolean(writer, 畚)
+                        燔(writer, CShort(DOPL.硅(畩)))
+                        燔(writer, CShort(DOPL.礪(畩)))
+                        燔(writer, CShort(DOPL.砠(畩)))
+                        燠(writer, 畚)
                     End If
-                    Me.畧 = False
+                    Me.StatusPending = False
                 Else
                     WriteStreamString(writer, String.Empty)
                 End If
@@ -248,7 +248,7 @@ Partial Public MustInherit Class FormLclCnt
                     Dim changedItem As ItemBase = Me.nb(index)
                     If changedItem.嗷 Then
                         WriteUsInt29(writer, changedItem.CpPx + 1)
-                        WriteUsInt7(writer, changedItem.嘖)
+                        燬(writer, changedItem.嘖)
                         changedItem.嗷 = False
                     End If
                 Next index
@@ -275,11 +275,11 @@ Partial Public MustInherit Class FormLclCnt
             End If
         End If
 
-        SerializeFormBody(requestCode, writer)
+        豐(requestCode, writer)
     End Sub
 
 
-    Friend Sub DeSerializeLclCnt(requestCode As Byte, callCode As Byte, msgStream As MemoryStream, reader As BinaryReader)
+    Friend Sub 猗(requestCode As Byte, callCode As Byte, msgStream As MemoryStream, reader As BinaryReader)
         If requestCode <> &H3F Then
             'POINT 20070427 Piece関連
             '以下の2件を追加
@@ -297,7 +297,7 @@ Partial Public MustInherit Class FormLclCnt
                 Throw New WorkFrameException("88824,DeSerializeLclCnt")
             End If
 
-            Dim newMode As Integer = ReadUsInt7(reader)
+            Dim newMode As Integer = 燧(reader)
             Select Case Me.baseFB.RequestResponseCode
                 Case &H58, &H59, &H5A
                     If Me.Mode <> newMode Then
@@ -333,7 +333,7 @@ Partial Public MustInherit Class FormLclCnt
             End If
 
             If ((寞 And (&H10 Or &H80)) <> 0) Then
-                Me.寶 = ReadUsInt7(reader)
+                Me.寶 = 燧(reader)
                 If 論理ラインの実行を1行ずつ詳細に表示する Then
                     DOPL.碪("  ChOprtMode=" + DOPL.誥(寶))
                 End If
@@ -343,7 +343,7 @@ Partial Public MustInherit Class FormLclCnt
             If 論理ラインの実行を1行ずつ詳細に表示する Then
                 DOPL.碪("  RecalcDoCheckPx=" + DOPL.誥(學))
             End If
-            Me.孵 = ReadSignedInt(reader)
+            Me.孵 = 燼(reader)
             If 論理ラインの実行を1行ずつ詳細に表示する Then
                 DOPL.碪("  RecalcDoCheckErrorCode=" + DOPL.誥(孵))
             End If
@@ -358,20 +358,20 @@ Partial Public MustInherit Class FormLclCnt
                 DOPL.碪("  ebodyFilledRows=" + DOPL.誥(LastEDe))
             End If
 
-            Dim execFlags As Integer = ReadUsInt7(reader)
+            Dim execFlags As Integer = 燧(reader)
             Me.ExplicitExec = (execFlags >= 2)
             Me.寰 = (execFlags Mod 2 = 1)
 
             Me.ActiveBlockNo = ReadUsInt15(reader) - 1
             Me.ErrorC = ReadUsInt29(reader) - 1
-            Me.Caption = ReadStreamString(reader)
+            Me.Caption = 熄(reader)
             Me.CloseCode = ReadUsInt15(reader) - 1
             Me.崗 = ReadUsInt15(reader) - 1
             Me.崕 = ReadUsInt15(reader) - 1
-            Me.DerivedOrigin = ReadStreamString(reader)
+            Me.DerivedOrigin = 熄(reader)
 
             ' 論理にて色および網掛け修飾の設定を行っていない場合は何もしない
-            Dim statusText As String = ReadStreamString(reader)
+            Dim statusText As String = 熄(reader)
             If statusText.Length > 0 Then
                 Me.畤 = statusText
                 Dim red As Integer = ReadStreamShort(reader)
@@ -405,7 +405,7 @@ Partial Public MustInherit Class FormLclCnt
             itemIndex = ReadUsInt29(reader) - 1
             Do Until itemIndex = -1
                 Dim item As ItemBase = Me.nb(itemIndex)
-                item.SetCLs(ReadUsInt7(reader))
+                item.SetCLs(燧(reader))
                 item.踉()
                 itemIndex = ReadUsInt29(reader) - 1
             Loop
@@ -425,12 +425,12 @@ Partial Public MustInherit Class FormLclCnt
             End If
         End If
 
-        DeSerializeForm(requestCode, reader, msgStream)
+        豕(requestCode, reader, msgStream)
     End Sub
 
 
     ' 以下全てSerialize機能を実現させるためのprivate関数群
-    Friend Sub WriteStreamObject(writer As BinaryWriter, value As Object)
+    Friend Sub 爰(writer As BinaryWriter, value As Object)
         If value Is Nothing Then
             WriteUsInt29(writer, 0)
         ElseIf TypeOf value Is Byte() Then
@@ -455,7 +455,7 @@ Partial Public MustInherit Class FormLclCnt
         End If
     End Sub
 
-    Friend Function ReadStreamObject(reader As BinaryReader) As Object
+    Friend Function 爬(reader As BinaryReader) As Object
         Dim result As Object
         Dim length As Integer = ReadUsInt29(reader)
         If length = 0 Then
@@ -513,7 +513,7 @@ Partial Public MustInherit Class FormLclCnt
     End Sub
 
     ' Int32eger32bit を書き込む
-    Friend Sub WriteSignedInt(writer As BinaryWriter, value As Int32)
+    Friend Sub 爐(writer As BinaryWriter, value As Int32)
         Dim work As Int64
         If value >= 0 Then
             work = (2L * value)
@@ -536,7 +536,7 @@ Partial Public MustInherit Class FormLclCnt
 
 
     ' WrpDecimal を書き込む
-    Friend Sub WriteWrpDecimal(writer As BinaryWriter, value As Object)
+    Friend Sub 爍(writer As BinaryWriter, value As Object)
         If value Is Nothing Then
             WriteStreamByte(writer, &HB0)
         Else
@@ -631,7 +631,7 @@ Partial Public MustInherit Class FormLclCnt
     End Function
 
     ' Int32eger32bit を読み込む
-    Friend Function ReadSignedInt(reader As BinaryReader) As Int32
+    Friend Function 燼(reader As BinaryReader) As Int32
         Dim total As Long = 0
         Dim factor As Long = 1
         Do While factor <= 268435456L
@@ -659,7 +659,7 @@ Partial Public MustInherit Class FormLclCnt
     End Function
 
     ' WrpDecimal を読み込む
-    Friend Function ReadWrpDecimal(reader As BinaryReader) As WrpDecimal
+    Friend Function 燵(reader As BinaryReader) As WrpDecimal
         Dim digits As StringBuilder = New StringBuilder(40)
 
         Dim positive As Boolean
@@ -760,17 +760,17 @@ Partial Public MustInherit Class FormLclCnt
 
     <EditorBrowsable(EditorBrowsableState.Never)>
     Protected Function DeSerializeObject(reader As BinaryReader) As Object
-        Return ReadStreamObject(reader)
+        Return 爬(reader)
     End Function
 
     <EditorBrowsable(EditorBrowsableState.Never)>
     Protected Sub Serialize(writer As BinaryWriter, value As Object)
-        WriteStreamObject(writer, value)
+        爰(writer, value)
     End Sub
 
 
     ' unsigned integer 7bit を読み込む
-    Friend Function ReadUsInt7(reader As BinaryReader) As Byte
+    Friend Function 燧(reader As BinaryReader) As Byte
         Dim value As Byte = ReadStreamByte(reader)
         If value >= &H80 OrElse value < 0 Then
             Throw New WorkFrameException("43260,ReadUsInt7")
@@ -779,7 +779,7 @@ Partial Public MustInherit Class FormLclCnt
     End Function
 
     ' unsigned integer 7bit を書き込む
-    Friend Sub WriteUsInt7(writer As BinaryWriter, value As Byte)
+    Friend Sub 燬(writer As BinaryWriter, value As Byte)
         If value >= &H80 OrElse value < 0 Then
             Throw New WorkFrameException("43210,WriteUsInt7")
         End If
@@ -795,7 +795,7 @@ Partial Public MustInherit Class FormLclCnt
     End Function
 
     ' Boolean を書き込む
-    Friend Sub WriteStreamBoolean(writer As BinaryWriter, value As Boolean)
+    Friend Sub 燠(writer As BinaryWriter, value As Boolean)
         If 嬌 Then
             Serializer.write(writer, ChooseByte(value, CType(1, Byte), CType(0, Byte)))
         Else
@@ -813,7 +813,7 @@ Partial Public MustInherit Class FormLclCnt
     End Sub
 
     ' 2byte を書き込む
-    Friend Sub WriteStreamShort(writer As BinaryWriter, value As Short)
+    Friend Sub 燔(writer As BinaryWriter, value As Short)
         If 嬌 Then
             Serializer.write(writer, value)
         Else
@@ -920,7 +920,7 @@ Partial Public MustInherit Class FormLclCnt
     '/// </summary>
     '/// <param name="reader"></param>
     '/// <returns></returns>
-    Friend Function ReadStreamString(reader As BinaryReader) As String
+    Friend Function 熄(reader As BinaryReader) As String
         If 嬌 Then
             Return Serializer.readString(reader)
         End If
@@ -977,10 +977,10 @@ Partial Public MustInherit Class FormLclCnt
                 End If
             Loop
             If node Is Nothing Then
-                WriteUsInt7(pm_writer, CByte(bits))
+                燬(pm_writer, CByte(bits))
                 Exit Do
             Else
-                WriteUsInt7(pm_writer, CByte(bits + 64))
+                燬(pm_writer, CByte(bits + 64))
             End If
         Loop
 
@@ -1000,7 +1000,7 @@ Partial Public MustInherit Class FormLclCnt
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Function DeSerializeFlag(pm_reader As BinaryReader) As Boolean()
         Do
-            Dim packed As Byte = ReadUsInt7(pm_reader)
+            Dim packed As Byte = 燧(pm_reader)
             Dim bits As Int32 = packed
 
             Dim index As Integer
@@ -1066,7 +1066,7 @@ Partial Public MustInherit Class FormLclCnt
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Sub Serialize(pm_writer As BinaryWriter, pm_Boolean As Boolean)
         If flagCursor Is Nothing OrElse flagCursor.Value Then
-            WriteStreamBoolean(pm_writer, pm_Boolean)
+            燠(pm_writer, pm_Boolean)
         End If
         If flagCursor IsNot Nothing Then
             flagCursor = flagCursor.NextNode
@@ -1097,7 +1097,7 @@ Partial Public MustInherit Class FormLclCnt
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Sub Serialize(pm_writer As BinaryWriter, pm_Short As Short)
         If flagCursor Is Nothing OrElse flagCursor.Value Then
-            WriteStreamShort(pm_writer, pm_Short)
+            燔(pm_writer, pm_Short)
         End If
         If flagCursor IsNot Nothing Then
             flagCursor = flagCursor.NextNode
@@ -1127,17 +1127,17 @@ Partial Public MustInherit Class FormLclCnt
 
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Function DeSerializeDecimal(pm_reader As BinaryReader) As Decimal
-        Return Decimal.Parse(ReadStreamString(pm_reader))
+        Return Decimal.Parse(熄(pm_reader))
     End Function
 
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Function DeSerializeDate(pm_reader As BinaryReader) As DateTime
-        Return DOPL.纛(ReadStreamString(pm_reader))
+        Return DOPL.纛(熄(pm_reader))
     End Function
 
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Function DeSerializeString(pm_reader As BinaryReader) As String
-        Return ReadStreamString(pm_reader)
+        Return 熄(pm_reader)
     End Function
 
     <EditorBrowsable(EditorBrowsableState.Never)>

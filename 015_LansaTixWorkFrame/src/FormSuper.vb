@@ -341,7 +341,7 @@ Public MustInherit Class FormSuper
 					FormHookOption += hookBit
 			End Select
 
-			疳(hookIndex) = hookBit
+			FormHookBits(hookIndex) = hookBit
 			hookBit = hookBit * 2
 			hookIndex += 1
 		End While
@@ -356,7 +356,7 @@ Public MustInherit Class FormSuper
 					ItemHookOption += itemBit
 			End Select
 
-			痂(itemIndex) = itemBit
+			ItemHookBits(itemIndex) = itemBit
 			itemBit = itemBit * 2
 		Next
 	End Sub
@@ -681,9 +681,9 @@ Public MustInherit Class FormSuper
 
 	Public Function ChOprtLater(ByVal pm_Mode As Integer) As Boolean
 		疚("ChOprtLater")
-		If Not (瘤) AndAlso Not (InRelCheckHookMethod) AndAlso Not (瘢) Then
+		If Not (InCursorHook) AndAlso Not (InRelCheckHookMethod) AndAlso Not (瘢) Then
 			If 孀 Then
-				If Not (瘡) Then
+				If Not (InDriver) Then
 					赭()
 					Throw New WorkFrameException("｢フックメソッド Response または Check 類または RelCheck 類または Derived 類の中でないので使用できません (ChOprtLater)｣")
 				End If
@@ -2331,7 +2331,7 @@ Public MustInherit Class FormSuper
 				If Not noOrigin Then
 					If Not RecalcMode AndAlso Not DerivedByInitVal AndAlso DerivedOrigin IsNot Nothing AndAlso DerivedOrigin.Length <> 0 Then
 						result = True
-					ElseIf RecalcMode AndAlso Not DerivedByInitVal AndAlso 疱 Then
+					ElseIf RecalcMode AndAlso Not DerivedByInitVal AndAlso InRecalcInit Then
 						result = True
 					ElseIf 寰 Then
 						result = True
@@ -2376,7 +2376,7 @@ Public MustInherit Class FormSuper
 				If Not noOrigin Then
 					If Not RecalcMode AndAlso Not DerivedByInitVal AndAlso DerivedOrigin IsNot Nothing AndAlso DerivedOrigin.Length <> 0 Then
 						Pn = True
-					ElseIf RecalcMode AndAlso Not DerivedByInitVal AndAlso 疱 Then
+					ElseIf RecalcMode AndAlso Not DerivedByInitVal AndAlso InRecalcInit Then
 						Pn = True
 					ElseIf 寰 Then
 						Pn = True
@@ -2408,7 +2408,7 @@ Public MustInherit Class FormSuper
 
 	Public Sub BackToLocalWith(ByVal rm_Object As Object)
 		疚("BackToLocalWith")
-		If Not (瘤) AndAlso Not (InRelCheckHookMethod) Then
+		If Not (InCursorHook) AndAlso Not (InRelCheckHookMethod) Then
 			Throw New WorkFrameException("｢フックメソッド Check 類または RelCheck 類の中でないので無効 (BackToLocalWith)｣")
 		End If
 
@@ -2417,7 +2417,7 @@ Public MustInherit Class FormSuper
 
 	Public Sub Beep()
 		If Not (IsCentralFormBase()) Then
-			疸()
+			HookStatus()
 		End If
 	End Sub
 
@@ -2556,10 +2556,10 @@ Public MustInherit Class FormSuper
 		嬖 = pm_Flags Mod 2 = 1
 		pm_Flags \= 2
 		pm_Flags \= 2
-		痿 = pm_Flags Mod 2 = 1
+		RunOptionInitValue = pm_Flags Mod 2 = 1
 		pm_Flags \= 2
 		孕 = pm_Flags Mod 2 = 1
-		痃 = pm_Low + 1073741824L * pm_High
+		FormOptionCode = pm_Low + 1073741824L * pm_High
 	End Sub
 
 	Protected Sub jk(ByVal pm_Flags As Integer)
@@ -2654,7 +2654,7 @@ Public MustInherit Class FormSuper
 		If Not (pm_Value.HasValue) Then
 			rh = Nothing
 		Else
-			rh = New WrpDecimal(pm_Value)
+			rh = New WrpDecimal(pm_Value.Value)
 		End If
 	End Function
 
@@ -2662,7 +2662,7 @@ Public MustInherit Class FormSuper
 		If Not (pm_Value.HasValue) Then
 			ri = Nothing
 		Else
-			ri = New WrpInteger(pm_Value)
+			ri = New WrpInteger(pm_Value.Value)
 		End If
 	End Function
 
@@ -2670,7 +2670,7 @@ Public MustInherit Class FormSuper
 		If Not (pm_Value.HasValue) Then
 			rj = Nothing
 		Else
-			rj = New WrpBoolean(pm_Value)
+			rj = New WrpBoolean(pm_Value.Value)
 		End If
 	End Function
 
@@ -4214,7 +4214,7 @@ Public MustInherit Class FormSuper
 		甞(ro_hi, pm_Status)
 		nb(pm_Px).Incoherent = True
 
-		If 痿 Then
+		If RunOptionInitValue Then
 			If relcheck_enabled AndAlso spk <> "-"c Then
 				踈()
 			End If
