@@ -613,9 +613,9 @@ Public MustInherit Class ItemSuper
         ' length and typing is in progress.
         If Val Is Nothing Then
             If MaxL1 = 0 AndAlso AllowF > 0 AndAlso Not ZapNo0 Then
-                FormatNumber = 嚏.MkS(AllowF)
+                FormatNumber = 嚏.堡(AllowF)
             Else
-                FormatNumber = 嚏.MkS(MaxL1)
+                FormatNumber = 嚏.堡(MaxL1)
             End If
         ElseIf TypeOf Val Is WrpDecimal OrElse TypeOf Val Is WrpInteger OrElse TypeOf Val Is WrpBoolean OrElse TypeOf Val Is String Then
             Dim Temp As String
@@ -675,14 +675,14 @@ Public MustInherit Class ItemSuper
                     Temp = FormSuper.RightWid(DateStr, MaxL1)
                     TmpLen = FormSuper.LenWid(Temp)
                     If TmpLen < MaxL1 Then
-                        Temp = 嚏.MkS(MaxL1 - TmpLen) & Temp
+                        Temp = 嚏.堡(MaxL1 - TmpLen) & Temp
                     End If
                 Else
                     '左寄せ
                     Temp = FormSuper.LeftWid(DateStr, MaxL1)
                     TmpLen = FormSuper.LenWid(Temp)
                     If TmpLen < MaxL1 Then
-                        Temp = Temp & 嚏.MkS(MaxL1 - TmpLen)
+                        Temp = Temp & 嚏.堡(MaxL1 - TmpLen)
                     End If
                 End If
                 Return Temp
@@ -698,7 +698,7 @@ Public MustInherit Class ItemSuper
                     ' Without ZapNo0, AllowF blanks are appended, so spaces being typed stay
                     ' visible.
                     If FormatChr Is Nothing OrElse FormatChr.Length = 0 OrElse ZapNo0 = False Then
-                        If ZapNo0 = False Then Temp = Temp & 嚏.MkS(AllowF)
+                        If ZapNo0 = False Then Temp = Temp & 嚏.堡(AllowF)
                     Else
                         If 嚆 = 1 OrElse 嚆 = 6 Then
                             If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
@@ -710,9 +710,9 @@ Public MustInherit Class ItemSuper
                     TmpLen = FormSuper.LenWid(Temp)
                     If TmpLen < MaxL1 Then
                         If 嚀 = 1 Then
-                            Return 嚏.MkS(MaxL1 - TmpLen) & Temp
+                            Return 嚏.堡(MaxL1 - TmpLen) & Temp
                         Else
-                            Return Temp & 嚏.MkS(MaxL1 - TmpLen)
+                            Return Temp & 嚏.堡(MaxL1 - TmpLen)
                         End If
                     ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                         If Debugging >= 2 Then
@@ -752,13 +752,13 @@ Public MustInherit Class ItemSuper
                     ' Debugging clips them afterwards, keeping the right-hand characters.
                     If 嚀 = 1 Then
                         If TmpLen < MaxL1 Then
-                            Temp = 嚏.MkS(MaxL1 - TmpLen) & Temp
+                            Temp = 嚏.堡(MaxL1 - TmpLen) & Temp
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             OverFlw = True
                         End If
                     Else
                         If TmpLen < MaxL1 Then
-                            Temp = Temp & 嚏.MkS(MaxL1 - TmpLen)
+                            Temp = Temp & 嚏.堡(MaxL1 - TmpLen)
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             OverFlw = True
                             Temp = FormSuper.LeftWid(Temp, MaxL1)
@@ -877,7 +877,7 @@ Public MustInherit Class ItemSuper
                         TmpLen = FormSuper.LenWid(Temp)
 
                         If TmpLen < MaxL1 Then
-                            Temp = 嚏.MkS(MaxL1 - TmpLen) & Temp
+                            Temp = 嚏.堡(MaxL1 - TmpLen) & Temp
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             BackOverFlow = True
                         End If
@@ -914,7 +914,7 @@ Public MustInherit Class ItemSuper
                         ' again.
                         Dim SwapTemp As String
                         If TmpLen < MaxL1 Then
-                            SwapTemp = Temp & 嚏.MkS(MaxL1 - TmpLen)
+                            SwapTemp = Temp & 嚏.堡(MaxL1 - TmpLen)
                         ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                             SwapTemp = FormSuper.LeftWid(Temp, MaxL1)
                         Else
@@ -932,7 +932,7 @@ Public MustInherit Class ItemSuper
                                 Temp = FormBase.FormatAndRound(New WrpDecimal(SwapTemp), NormalizeFormat(FormatChr))
                                 TmpLen = FormSuper.LenWid(Temp)
                                 If TmpLen < MaxL1 Then
-                                    Temp = Temp & 嚏.MkS(MaxL1 - TmpLen)
+                                    Temp = Temp & 嚏.堡(MaxL1 - TmpLen)
                                 ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                                     BackOverFlow = True
                                     Temp = FormSuper.LeftWid(Temp, MaxL1)
@@ -953,7 +953,7 @@ Public MustInherit Class ItemSuper
                 End If
             End If
         Else
-            Return DOPL.LeftStr(Val.ToString() & 嚏.MkS(MaxL1), MaxL1)
+            Return DOPL.LeftStr(Val.ToString() & 嚏.堡(MaxL1), MaxL1)
         End If
     End Function
 
@@ -1177,7 +1177,7 @@ Public MustInherit Class ItemSuper
         End If
 
         If 嚀 = 1 AndAlso FormSuper.LenWid(TempD) < MaxLength Then
-            Temp = 嚏.MkS(CType(MaxLength - FormSuper.LenWid(TempD), Integer)) & TempD
+            Temp = 嚏.堡(CType(MaxLength - FormSuper.LenWid(TempD), Integer)) & TempD
         Else
             Temp = TempD
         End If
