@@ -231,7 +231,7 @@ Public NotInheritable Class ItemBase
     Friend Sub setforset(ByVal pmVal As Object)
         ' Storing is refused while 嚏.瘧 is set. 疇 is held True only for the duration of the
         ' store.
-        If 嚏.瘧 Then
+        If 嚏.ZeroFlag Then
             Throw New WorkFrameException("｢Init フックメソッドの中なので使用できません (setValue)｣")
         End If
         嚏.疇 = True

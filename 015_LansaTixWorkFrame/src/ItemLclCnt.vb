@@ -34,7 +34,7 @@ Public MustInherit Class ItemLclCnt
         Dim TpString As String
 
 
-        嚏.爨(writer, CpPx + 1)
+        嚏.WriteUsInt29(writer, CpPx + 1)
 
         ' 形式データの出力
         If 嚏.嫗 = False Then
@@ -46,10 +46,10 @@ Public MustInherit Class ItemLclCnt
             End If
             嚏.燬(writer, CByte(嘲))
             If (嘲 And 2) = 2 Then
-                嚏.熾(writer, NullToEmpty(FormatChr))
+                嚏.WriteStreamString(writer, NullToEmpty(FormatChr))
             End If
             If (嘲 And 4) = 4 Then
-                嚏.爛(writer, CType(MaxLength + 1, Short))
+                嚏.WriteUsInt15(writer, CType(MaxLength + 1, Short))
             End If
             If (嘲 And 8) = 8 Then
                 嚏.爐(writer, KeyInOkClass)
@@ -71,14 +71,14 @@ Sejo:
                 Else
                     TpString = CStr(cuVal)
                 End If
-                嚏.熾(writer, NullToEmpty(TpString))
+                嚏.WriteStreamString(writer, NullToEmpty(TpString))
                 Dim sExString As String
                 If exVal Is Nothing Then
                     sExString = String.Empty
                 Else
                     sExString = CStr(exVal)
                 End If
-                嚏.熾(writer, NullToEmpty(sExString))
+                嚏.WriteStreamString(writer, NullToEmpty(sExString))
 
             Case BasicDataTypeE.Int, BasicDataTypeE.Lng
                 ' TpString is used only for the trace output.
@@ -165,15 +165,15 @@ Sejo:
         ' below the 4096, 8192 and 16384 flag bits, and all flags set gives 32316, which still
         ' fits a Short. Example: 1, 2, 3, 4 gives 922.
         shrt = shrt + ((9 * 9 * 9) * Modified + (9 * 9) * StatusC + 9 * 嚔 + ExStatus)
-        嚏.爛(writer, CType(shrt, Short))
+        嚏.WriteUsInt15(writer, CType(shrt, Short))
         ' Flags are tested from the highest down and the optional fields are written in this
         ' order; 垓 reads them back in the same order.
         If shrt >= 16384 Then  'TpStrの出力
-            嚏.熾(writer, NullToEmpty(TpStr))
+            嚏.WriteStreamString(writer, NullToEmpty(TpStr))
             shrt = shrt - 16384
         End If
         If shrt >= 8192 Then  '售の出力
-            嚏.熾(writer, NullToEmpty(RelCheckList))
+            嚏.WriteStreamString(writer, NullToEmpty(RelCheckList))
             shrt = shrt - 8192
         End If
         If shrt >= 4096 Then  '噬の出力
@@ -183,9 +183,9 @@ Sejo:
 
         ' 反復属性の出力
         ri = 嚏.getRI(嚏.GetQxFromPx(CpPx))
-        嚏.爨(writer, (ri.呰 And (&HFF00)) + (啝 And (&HFF)))
+        嚏.WriteUsInt29(writer, (ri.呰 And (&HFF00)) + (啝 And (&HFF)))
 
-        If FormLclCnt.爲 Then
+        If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then
             DOPL.碪("  iH(" + DOPL.誥(CpPx) + ")=" + FormatTrace(TpString))
         End If
     End Sub
@@ -209,7 +209,7 @@ Sejo:
                 FormatChr = 嚏.熄(reader)
             End If
             If (嘲 And 4) = 4 Then
-                MaxLength = CType(嚏.燹(reader) - 1, Short)
+                MaxLength = CType(嚏.ReadUsInt15(reader) - 1, Short)
             End If
             If (嘲 And 8) = 8 Then
                 KeyInOkClass = CType(嚏.燼(reader), Short)
@@ -289,7 +289,7 @@ Sejo:
         ' データ状態の復旧
 
         Dim shrt As Integer
-        shrt = 嚏.燹(reader)
+        shrt = 嚏.ReadUsInt15(reader)
         If shrt >= 16384 Then  'TpStrの復旧
             Me.TpStr = 嚏.熄(reader)
             shrt = shrt - 16384
@@ -319,7 +319,7 @@ Sejo:
 
         ' 反復属性の復旧
         Dim ac As Integer
-        ac = 嚏.燿(reader)
+        ac = 嚏.ReadUsInt29(reader)
         ri = 嚏.getRI(嚏.GetQxFromPx(CpPx))
         ' Only the high byte of ri.呰 is replaced; its own low byte is kept.
         ri.呰 = (ac And (&HFF00)) + (ri.呰 And (&HFF))
@@ -327,7 +327,7 @@ Sejo:
 
         踝()
 
-        If FormLclCnt.爲 Then
+        If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then
             DOPL.碪("  ItemHolder(" + DOPL.誥(CpPx) + ")=" + FormatTrace(TpStr))
         End If
         Incoherent = False
