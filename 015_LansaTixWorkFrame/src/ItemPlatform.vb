@@ -34,7 +34,7 @@ Public MustInherit Class ItemPlatform
 		tmp = DOPL.FirstChar()
 		Do While ((tmp IsNot Nothing) AndAlso (tmp.Length <> 0))
 			Dim ch As Char = DOPL.LeftChar(tmp)
-			If (嚏.InpAttrCharCheck(ch, KeyInOkClass) AndAlso (ch <> Chr(0))) Then
+			If (嚏.錮(ch, KeyInOkClass) AndAlso (ch <> Chr(0))) Then
 				' Under input class 78 a full-width space is stored as two half-width spaces.
 				If ((ch = "　"c) AndAlso (KeyInOkClass = 78)) Then
 					framBuf += "  "
@@ -93,8 +93,8 @@ Public MustInherit Class ItemPlatform
 			Next
 
 			嚴 = 中
-			嚏.WP_SetText(ctl, PutData)
-			嚏.WP_setSelectedTextBoxRange(ctl, maxLengthPri, 嚏.EDIT_CURSOR_NONE)
+			嚏.SetControlText(ctl, PutData)
+			嚏.幃(ctl, maxLengthPri, 嚏.濮)
 		Else
 			'カンマや小数点の削除
 			If ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
@@ -108,7 +108,7 @@ Public MustInherit Class ItemPlatform
 			Dim swBufFore As String
 			Dim swBufRear As String = System.String.Empty
 			Dim lenCnt As Integer
-			If (嚏.DBCSKeyInType = True) Then
+			If (嚏.孀 = True) Then
 				If (嚆 = 1) OrElse (嚆 = 6) OrElse (嚆 = 5) Then
 					' Text after the cursor plus the fixed length is kept only when that length is
 					' 2 or more.
@@ -120,7 +120,7 @@ Public MustInherit Class ItemPlatform
 			End If
 
 			'開始位置形成
-			If (嚏.DBCSKeyInType = True) Then
+			If (嚏.孀 = True) Then
 				swBufFore = DOPL.ＬＭＩＤ(DOPL.GetText(CType(ctl, Control)), DOPL.SS_GetLeftCursorPosition(ctl))
 			Else
 				swBufFore = System.String.Empty
@@ -134,7 +134,7 @@ Public MustInherit Class ItemPlatform
 				If framBuf Is Nothing OrElse framBuf.Length = 0 Then
 					wchar = " "c
 				Else
-					If (wchar = " "c) OrElse (wchar = Chr(0)) OrElse 嚏.InpAttrCharCheck(wchar, KeyInOkClass) Then
+					If (wchar = " "c) OrElse (wchar = Chr(0)) OrElse 嚏.錮(wchar, KeyInOkClass) Then
 						wchar = DOPL.LeftChar(framBuf)
 						framBuf = DOPL.ＭＩＤ(framBuf, 2)
 					End If
@@ -158,8 +158,8 @@ Public MustInherit Class ItemPlatform
 				End If
 			Next
 			嚴 = 中
-			嚏.WP_SetText(ctl, FormSuper.LeftWid(swBufFore & swBufRear, maxLengthPri))
-			嚏.WP_setSelectedTextBoxRange(ctl, 0, 嚏.EDIT_CURSOR_NONE)
+			嚏.SetControlText(ctl, FormSuper.LeftWid(swBufFore & swBufRear, maxLengthPri))
+			嚏.幃(ctl, 0, 嚏.濮)
 		End If
 	End Sub
 

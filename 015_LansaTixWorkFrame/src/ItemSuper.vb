@@ -549,7 +549,7 @@ Public MustInherit Class ItemSuper
         ElseIf TypeOf Val Is String Then
             TempValue = CalculateCharacterCasing(CStr(Val))
         ElseIf TypeOf Val Is Decimal OrElse TypeOf Val Is Integer OrElse TypeOf Val Is Boolean Then
-            TempValue = 嚏.ConvertNumericToString(Val)
+            TempValue = 嚏.娉(Val)
         Else
             TempValue = Val
         End If
@@ -627,7 +627,7 @@ Public MustInherit Class ItemSuper
                 If DOPL.InStrPos(CStr(Val), " ") > 0 Then
                     If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(CStr(Val)) > MaxL1 Then
                         If Debugging >= 2 Then
-                            嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                         End If
                         Return FormSuper.LeftWid(CStr(Val), MaxL1)
                     Else
@@ -668,7 +668,7 @@ Public MustInherit Class ItemSuper
                 End If
                 DateStr = CalculateCharacterCasing(DateStr)
                 If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(DateStr) > MaxL1 AndAlso Debugging >= 2 Then
-                    嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
                 If 嚀 = 1 Then
                     '右寄せ
@@ -716,7 +716,7 @@ Public MustInherit Class ItemSuper
                         End If
                     ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                         If Debugging >= 2 Then
-                            嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                         End If
                         If 嚀 = 1 Then
                             Return FormSuper.RightWid(Temp, MaxL1)
@@ -768,7 +768,7 @@ Public MustInherit Class ItemSuper
                     If Debugging >= 1 Then
                         If OverFlw OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
                             If Debugging >= 2 Then
-                                嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                                嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                             End If
                             Return FormSuper.RightWid(Temp, MaxL1)
                         End If
@@ -944,7 +944,7 @@ Public MustInherit Class ItemSuper
                     If Debugging >= 1 Then
                         If BackOverFlow OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
                             If Debugging >= 2 Then
-                                嚏.ShowMsgBox(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                                嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                             End If
                             Return FormSuper.RightWid(Temp, MaxL1)
                         End If
@@ -1050,7 +1050,7 @@ Public MustInherit Class ItemSuper
             CmpVal = cuVal
         Else
             CmpVal = NewVal
-            CmpVal = 嚏.ConvertNumericToString(NewVal)
+            CmpVal = 嚏.娉(NewVal)
         End If
         If 嚏.嬲 Then
             CmpVal = 嚏.RoundValueByFormat(DirectCast(Me, ItemBase), CmpVal)
@@ -1666,10 +1666,10 @@ Public MustInherit Class ItemSuper
             Throw New WorkFrameException("｢FormBase のメソッド InOutModeN に移行してください (InOutMode2)｣")
         End If
 
-        If 嚏.InOutMode2Q(ps_InOutString) = False Then
+        If 嚏.壗(ps_InOutString) = False Then
             Throw New WorkFrameException("｢パラメタの入出の値 '" & ps_InOutString & "' の誤り (InOutModeItem)｣")
         End If
-        嚏.InOutMode2(CpPx, ps_InOutString)
+        嚏.壑(CpPx, ps_InOutString)
     End Sub
 
     ''' <summary>
@@ -1678,7 +1678,7 @@ Public MustInherit Class ItemSuper
     ''' </summary>
     Friend Function 呶(ByVal OldItem As ItemBase) As Boolean
         啝 = OldItem.啝
-        嚏.MoveOCForGrid(CpPx, CpPx)
+        嚏.齎(CpPx, CpPx)
         Dim RetlCode As Boolean
         ' A loaded item (status 8) that has a value keeps its own state, and False is
         ' returned. List items are always restored.
@@ -1711,11 +1711,11 @@ Public MustInherit Class ItemSuper
             FormatChr = OldItem.FormatChr
             噫 = OldItem.噫
             Dim OpenBlk As Integer
-            OpenBlk = 嚏.BlkOfItem(CpPx)
+            OpenBlk = 嚏.贄(CpPx)
             If OpenBlk >= 0 Then
                 '項目を埋め込むブロックを確定し、埋め込む
-                嚏.BlockX(OpenBlk, OldItem)
-                嚏.RefreshBlock(OpenBlk, OpenBlk, 0)
+                嚏.贏(OpenBlk, OldItem)
+                嚏.贍(OpenBlk, OpenBlk, 0)
             End If
             ' Listeners are notified only when either side is at status 5 or below.
             If StatusC <= 5 OrElse OldItem.StatusC <= 5 Then
