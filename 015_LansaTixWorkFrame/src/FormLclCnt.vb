@@ -248,7 +248,7 @@ Partial Public MustInherit Class FormLclCnt
                     Dim changedItem As ItemBase = Me.nb(index)
                     If changedItem.嗷 Then
                         WriteUsInt29(writer, changedItem.CpPx + 1)
-                        燬(writer, changedItem.嘖)
+                        燬(writer, changedItem.Palettes)
                         changedItem.嗷 = False
                     End If
                 Next index
@@ -406,7 +406,7 @@ Partial Public MustInherit Class FormLclCnt
             Do Until itemIndex = -1
                 Dim item As ItemBase = Me.nb(itemIndex)
                 item.SetCLs(燧(reader))
-                item.踉()
+                item.NotifyStatusChanged()
                 itemIndex = ReadUsInt29(reader) - 1
             Loop
 

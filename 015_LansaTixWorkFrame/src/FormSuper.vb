@@ -789,7 +789,7 @@ Public MustInherit Class FormSuper
 				tpText = "0"
 			End If
 		Else '文字属性
-			tpValue = item.咨(CStr(pm_Value))
+			tpValue = item.CalculateCharacterCasing(CStr(pm_Value))
 			tpText = CStr(tpValue)
 			If item.嚀 = 1 AndAlso item.MaxLength > 0 AndAlso LenWid(tpText) > item.MaxLength Then
 				tpValue = RightWid(tpText, item.MaxLength)
@@ -801,7 +801,7 @@ Public MustInherit Class FormSuper
 
 			If item.嚆 = 1 OrElse item.嚆 = 6 Then
 				If item.FormatChr IsNot Nothing AndAlso item.FormatChr.Length <> 0 Then
-					Dim formatted As String = item.哂(DOPL.禹(tpText))
+					Dim formatted As String = item.FormatCHelper(DOPL.禹(tpText))
 					tpValue = na(formatted)
 				End If
 			End If
@@ -986,7 +986,7 @@ Public MustInherit Class FormSuper
 
 		tpValue = sy
 		If TypeOf tpValue Is String Then
-			tpValue = item.咨(CStr(tpValue))
+			tpValue = item.CalculateCharacterCasing(CStr(tpValue))
 		End If
 		If RecalcMode AndAlso 媼 AndAlso item.唹(item.cuVal, tpValue) Then
 			If item.StatusC <> oldStatusC OrElse item.嚔 <> oldStatusBase OrElse item.ExStatus <> oldExStatus Then
@@ -1247,9 +1247,9 @@ Public MustInherit Class FormSuper
 
 				If DOPL.祓(婬, 8) = "1"c Then
 					If (item.AutoEnter And 256) = 256 Then
-						item.噎(512)
+						item.SetIFc(512)
 					Else
-						item.嗹(65023)
+						item.AndIFc(65023)
 					End If
 				End If
 				If DOPL.祓(婬, 9) = "1"c AndAlso item.噫 < 0 Then
@@ -1596,17 +1596,17 @@ Public MustInherit Class FormSuper
 		If cText.Length = 3 Then
 			Select Case aText.Chars(0)
 				Case "1"c, "R"c, "Q"c
-					item.嘛 = 68
+					item.iImeMode = 68
 				Case Else
-					item.嘛 = DOPL.謔(DOPL.祓(cText, 2))
+					item.iImeMode = DOPL.謔(DOPL.祓(cText, 2))
 			End Select
 			rep.吽 = DOPL.謔(DOPL.祓(cText, 3))
 		Else
 			Select Case aText.Chars(0)
 				Case "1"c, "R"c, "Q"c
-					item.嘛 = 68
+					item.iImeMode = 68
 				Case Else
-					item.嘛 = 79
+					item.iImeMode = 79
 			End Select
 			rep.吽 = 45
 		End If
@@ -3246,7 +3246,7 @@ Public MustInherit Class FormSuper
 					專 = I
 				End If
 			Else
-				Select Case AZ.唳(Mode)
+				Select Case AZ.GetInOutModeOfMode(Mode)
 					Case 1, 3
 					Case Else
 						Continue For
@@ -3344,7 +3344,7 @@ Public MustInherit Class FormSuper
 			result = 0
 		Else
 			If getRI(GetQxFromPx(pm_Px)).吼 <> 88 AndAlso AZ.TypeA <> 79 AndAlso AZ.TypeA <> 114 Then
-				If AZ.唳(1) >= 2 OrElse AZ.唳(4) >= 2 Then
+				If AZ.GetInOutModeOfMode(1) >= 2 OrElse AZ.GetInOutModeOfMode(4) >= 2 Then
 					If AZ.StatusC >= 2 Then
 						Dim oldValue As Object = AZ.踵()
 						AZ.咆 = AZ.咐
@@ -3353,7 +3353,7 @@ Public MustInherit Class FormSuper
 						AZ = nb(pm_Px) '再代入
 						If Not (IsCentralFormBase()) OrElse AZ.cuVal IsNot Nothing OrElse AZ.StatusC <> AZ.ExStatus OrElse AZ.ExStatus <> AZ.喙 Then
 							AZ.Incoherent = True
-							AZ.踉()
+							AZ.NotifyStatusChanged()
 						End If
 						If amulate <> CheckCode Then
 							Throw New WorkFrameException("71797,RecalcDoCheck")
@@ -4036,7 +4036,7 @@ Public MustInherit Class FormSuper
 				Dim targetItem As ItemBase = nb(PJ) '元位置
 				Dim sourceItem As ItemBase = nb(px3 + J) '先位置
 
-				If sourceItem.StatusC <> 8 OrElse sourceItem.哢(sourceItem.cuVal) OrElse sourceItem.哇() Then
+				If sourceItem.StatusC <> 8 OrElse sourceItem.哢(sourceItem.cuVal) OrElse sourceItem.IsListItem() Then
 					'データ項目の値の移動
 					targetItem.cuVal = sourceItem.cuVal
 					targetItem.Incoherent = True
@@ -4053,7 +4053,7 @@ Public MustInherit Class FormSuper
 					If px_xxx >= 0 Then
 						贏(px_xxx, sourceItem)
 						贍(px_xxx, px_xxx, 0)
-						targetItem.踉()
+						targetItem.NotifyStatusChanged()
 					End If
 				Else
 					If sourceItem.StatusC < 1 OrElse sourceItem.StatusC >= 6 Then
@@ -4080,7 +4080,7 @@ Public MustInherit Class FormSuper
 				Dim targetItem As ItemBase = nb(PJ) '元位置
 				Dim sourceItem As ItemBase = nb(px3 + J) '先位置
 
-				If sourceItem.StatusC <> 8 OrElse sourceItem.哢(sourceItem.cuVal) OrElse sourceItem.哇() Then
+				If sourceItem.StatusC <> 8 OrElse sourceItem.哢(sourceItem.cuVal) OrElse sourceItem.IsListItem() Then
 					'データ項目の値の移動
 					targetItem.cuVal = sourceItem.cuVal
 					targetItem.Incoherent = True
@@ -4097,7 +4097,7 @@ Public MustInherit Class FormSuper
 					If px_xxx >= 0 Then
 						贏(px_xxx, sourceItem)
 						贍(px_xxx, px_xxx, 0)
-						targetItem.踉()
+						targetItem.NotifyStatusChanged()
 					End If
 				Else
 					If sourceItem.StatusC < 1 OrElse sourceItem.StatusC >= 6 Then
