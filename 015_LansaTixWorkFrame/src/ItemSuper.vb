@@ -577,11 +577,11 @@ Public MustInherit Class ItemSuper
             Dim RecalcModeOfThis As Boolean
             ' The outer value is put back after the refresh, so a derivation started inside an
             ' editor update keeps that state.
-            RecalcModeOfThis = 嚏.InEditorUpdate
-            嚏.InEditorUpdate = True
+            RecalcModeOfThis = 嚏.疇
+            嚏.疇 = True
             RefreshEditor()
             'エディタからputValueが呼ばれる可能性がある
-            嚏.InEditorUpdate = RecalcModeOfThis
+            嚏.疇 = RecalcModeOfThis
             SetInitialStatusX()
 
             ' A derived error becomes STATUS_Error and is counted in ErrorC. Any status other
