@@ -6,6 +6,15 @@ Public Class FixedSListBox2
 
     ReadOnly FixedSize As System.Drawing.Size
 
+    ''' <summary>
+    ''' A list Width characters wide and Height rows high; its rows come from AddItem.
+    ''' </summary>
+    Public Sub New(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal Title As String, ByVal Width As Integer, ByVal Height As Integer)
+        MyBase.New()
+        FixedSize = New System.Drawing.Size(Width, Height)
+        InitializeSlistBox(FB, Title)
+    End Sub
+
     Protected Overrides Function GetSize() As System.Drawing.Size
         Return FixedSize
     End Function

@@ -11,6 +11,12 @@ Public MustInherit Class MainKeyItem
     Public Const ADDING_DATA_ALREADY_EXISTS As Integer = 1
     Public Const SPECIFIED_DATA_NOT_FOUND As Integer = 2
     Public Const SOME_SQL_EXCEPTION As Integer = 999
+    ''' <summary>
+    ''' A check that ends without error returns msEND; msNEW is the mode in which a new key is
+    ''' entered (append).
+    ''' </summary>
+    Public Const msEND As Integer = 0
+    Public Const msNEW As Integer = LansaTix.WorkFrame.FormSuper.MODE_Append
 #End Region
 
 #Region "Local Variables"
@@ -46,6 +52,21 @@ Public MustInherit Class MainKeyItem
         SlistWindow.ShowDialog()
 
         Return SlistWindow
+    End Function
+
+    ''' <summary>
+    ''' Turns the result of a key lookup into the check's code: in mode 1 (append) a key that
+    ''' exists gives ADDING_DATA_ALREADY_EXISTS, in mode 2 (select) a key that does not gives
+    ''' SPECIFIED_DATA_NOT_FOUND; otherwise msEND.
+    ''' </summary>
+    Protected Function CheckExist(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal Exists As Boolean) As Integer
+        Dim Mode As Integer = CType(FB, LansaTix.WorkFrame.FormSuper).Mode
+        If Mode = 1 AndAlso Exists Then
+            Return ADDING_DATA_ALREADY_EXISTS
+        ElseIf Mode = 2 AndAlso Not Exists Then
+            Return SPECIFIED_DATA_NOT_FOUND
+        End If
+        Return msEND
     End Function
 #End Region
 

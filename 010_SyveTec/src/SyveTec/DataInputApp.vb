@@ -20,6 +20,11 @@ Public MustInherit Class DataInputApp
     Protected EBodyTable As RDBMultiObject
     Protected RequireToRefreshList As Boolean = False   'データの更新に伴い一覧の更新が必要かどうか
 
+    ''' <summary>
+    ''' TransferFromDB of a screen without body rows returns BOTTOM: success (1), as Current does.
+    ''' </summary>
+    Public Const BOTTOM As Integer = 1
+
     'サーバURL
     Private ServerURL As String
 

@@ -1,144 +1,5 @@
 Imports SyveTec
 
-Namespace Hanbai
-Friend Class HanbaiMsgLib : Inherits Ae_MsgL0
-
-    Shared NewLine As String = System.Environment.NewLine
-
-    Friend Sub New(ByVal pm_fB As LansaTix.WorkFrame.FormBase)
-        MyBase.New(pm_fB)
-    End Sub
-
-    Friend Overrides Sub AE_StartUp(ByVal fB As LansaTix.WorkFrame.FormBase)
-        ServerURL = SyveTec.ServerInfo.GetRemotingServerURL
-        ' With no configured URL, a local test address is used, so startup never continues with an
-        ' empty URL.
-        If ServerURL Is Nothing OrElse ServerURL.Length = 0 Then
-            'テスト用の初期値を入力
-            ServerURL = "http://localhost:8080/REMOTING"
-        End If
-
-        '通信に使用するコンポーネントの配置先アセンブリの指定
-        Ae_MsgL0.CommunicatorAssemblyName = "LansaTix.Remoting8Sample"
-        Dim DIApp As SyveTec.DataInputApp = CType(fB.myFormHook, DataInputApp)
-        ' The URL is set on both the shared field and DataInputApp before base startup runs, so
-        ' both hold the same address from the start.
-        DIApp.SetServerURL(Ae_MsgL0.ServerURL)
-
-        MyBase.AE_StartUp(fB)
-    End Sub
-
-    Friend Overrides Function AE_Log(ByVal fB As LansaTix.WorkFrame.FormBase, ByVal pm_LogCode As Integer _
-                                     , ByVal pm_ex As System.Exception, ByVal pm_LogMsg As String) As Integer
-        'Webサーバに接続できないなどHTTPプロトコル上の例外が発生した際に、httpエラーの詳細を表示します。
-        '正常動作時や、他の種類の例外が発生したときは、全てAe_MsgL0のメッセージ表示機能を使用します。
-        If TypeOf pm_ex Is System.Net.WebException Then
-
-            Dim mg_sbMsg As New System.Text.StringBuilder
-
-            Dim mg_curException As Exception = pm_ex
-            ' Walks the InnerException chain from outermost to innermost, so the first line is the
-            ' exception that was caught.
-            While Not mg_curException Is Nothing
-
-
-                mg_sbMsg.Append(mg_curException.GetType.FullName).Append(NewLine)
-                mg_sbMsg.Append(" 「").Append(mg_curException.Message).Append("」").Append(NewLine)
-
-                mg_curException = mg_curException.InnerException
-            End While
-
-
-            Dim httpEx As Net.WebException = CType(pm_ex, Net.WebException)
-            mg_sbMsg.Append(NewLine)
-            ' This is the configured URL. The responding server's URI is added below, and it can
-            ' differ after a redirect.
-            mg_sbMsg.Append("接続先のURL: ").Append(ServerURL).Append(NewLine)
-
-            ' Response is Nothing when no reply arrived, for example on a refused connection. Then
-            ' only the exception chain and the configured URL are shown.
-            Dim res As Net.WebResponse = httpEx.Response
-            If Not res Is Nothing Then
-                If Not res.ResponseUri Is Nothing Then
-                    mg_sbMsg.Append("応答サーバ: ").Append(res.ResponseUri.AbsoluteUri).Append(NewLine)
-                End If
-                If TypeOf res Is Net.HttpWebResponse Then
-                    Dim httpRes As Net.HttpWebResponse = CType(res, Net.HttpWebResponse)
-                    ' CInt gives the numeric code, for example 404, instead of the enum name.
-                    mg_sbMsg.Append("HTTP ステータス: ").Append(CInt(httpRes.StatusCode)).Append(NewLine)
-                End If
-                If Not res.Headers Is Nothing Then
-                    Dim msg_hKey, mg_hVal As String
-                    For Each msg_hKey In res.Headers.AllKeys
-                        mg_hVal = res.Headers.Item(msg_hKey)
-                        mg_sbMsg.Append(msg_hKey).Append(": ").Append(mg_hVal).Append(NewLine)
-                    Next
-                End If
-            End If
-
-            CType(fB, LansaTix.WorkFrame.FormPlatform).ShowException("Webサーバ通信時にエラー発生", mg_sbMsg.ToString)
-
-            '補足：発生した例外ハンドラ内部で例外が発生すると、呼び出し元スタック＝例外発生時のコンテキストが失われます。
-
-            Return 0
-        End If
-
-        Return MyBase.AE_Log(fB, pm_LogCode, pm_ex, pm_LogMsg)
-    End Function
-
-    ''' <summary>
-    ''' Returns True only when the user did not choose OK on one of the four prompts. False comes
-    ''' back after OK, or for ENDCM on the menu form, or from the base for every other code.
-    ''' </summary>
-    Friend Overrides Function AE_MsgLibrary(ByVal fB As LansaTix.WorkFrame.FormBase, ByVal pm_MsgCode As String, ByVal pm_AdditionalMsg As String) As Boolean
-        ' Codes match case-insensitively. pm_MsgCode must not be Nothing, or ToUpper throws.
-        Dim mg_MsgCodeUPPER As String = pm_MsgCode.ToUpper
-        Select Case mg_MsgCodeUPPER
-            Case "APPEND"
-                ' APPEND and UPDATE add DefaultButton2, so Enter picks Cancel and a slip is not
-                ' saved by accident. APPENDC and DELETECM leave OK as the default.
-                If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(CType(fB, LansaTix.WorkFrame.DriverSuper).myForm _
-                        , "データを確定してデータベースに新規登録します。", MsgBoxStyle.OkCancel Or _
-                        MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
-                        <> MsgBoxResult.Ok Then
-                    Return True
-                End If
-            Case "APPENDC"
-                If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(CType(fB, LansaTix.WorkFrame.DriverSuper).myForm _
-                        , "追加モードに移行します。", MsgBoxStyle.OkCancel Or _
-                        MsgBoxStyle.Information, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
-                        <> MsgBoxResult.Ok Then
-                    Return True
-                End If
-            Case "DELETECM"
-                If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(CType(fB, LansaTix.WorkFrame.DriverSuper).myForm _
-                        , "表示中のデータをデータベースから削除します。", MsgBoxStyle.OkCancel Or _
-                        MsgBoxStyle.Information, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
-                        <> MsgBoxResult.Ok Then
-                    Return True
-                End If
-            Case "UPDATE"
-                If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(CType(fB, LansaTix.WorkFrame.DriverSuper).myForm _
-                        , "データを確定してデータベースを更新します。", MsgBoxStyle.OkCancel Or _
-                        MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
-                        <> MsgBoxResult.Ok Then
-                    Return True
-                End If
-            Case Else
-                ' ENDCM on a form whose name starts with fr_appmenu, in any case, returns False
-                ' without showing the base message. Every other code goes to the base library.
-                If mg_MsgCodeUPPER.Equals("ENDCM") AndAlso CType(fB, LansaTix.WorkFrame.DriverSuper).myForm.Name.ToLower.StartsWith("fr_appmenu") Then
-                    Return False
-                End If
-                Return MyBase.AE_MsgLibrary(fB, pm_MsgCode, pm_AdditionalMsg)
-        End Select
-
-        Return False
-    End Function
-
-End Class
-End Namespace
-
 Namespace Hanbai.Item
 Public Class ランク : Inherits SyveTec.InteractiveItem
 
@@ -182,6 +43,21 @@ Public Class ランク : Inherits SyveTec.InteractiveItem
         Return True
     End Function
 
+    ''' <summary>
+    ''' The ランク stored on the customer, or Nothing when the code matches no customer.
+    ''' </summary>
+    Public Function Derived(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal 得意先コード As String) As String
+        Dim commonS As Common = CType(FB.getCommon, Common)
+        If commonS.得意先マスタ.FetchQuick(得意先コード) = False Then
+            Return Nothing
+        End If
+        Return commonS.得意先マスタ.Data.Getランク
+    End Function
+
+    Public Interface Common
+        ReadOnly Property 得意先マスタ() As 得意先マスタ
+    End Interface
+
 End Class
 
 Public Class 伝票区分 : Inherits SyveTec.InteractiveItem
@@ -224,7 +100,7 @@ Public Class 伝票区分 : Inherits SyveTec.InteractiveItem
     Public Function InitValLC(ByVal 伝票区分 As LansaTix.WorkFrame.WrpInteger, ByVal FB As LansaTix.WorkFrame.FormBase) As LansaTix.WorkFrame.WrpInteger
         ' Only append mode supplies 売上 (11). Other modes hand back the loaded value unchanged,
         ' including Nothing.
-        If FB.Mode = Cst_Mode.MODE_APPEND Then
+        If FB.Mode = LansaTix.WorkFrame.FormSuper.MODE_Append Then
             Return INIT_VAL
         Else
             Return 伝票区分
@@ -304,7 +180,7 @@ Public Class 伝票日付 : Inherits SyveTec.DateItem
     Friend InitialDateStr As String = Date.Now.ToString("yyyy-MM-dd")
 
     Public Function InitValLC(ByVal FB As LansaTix.WorkFrame.FormBase) As String
-        If FB.Mode = Cst_Mode.MODE_APPEND Then
+        If FB.Mode = LansaTix.WorkFrame.FormSuper.MODE_Append Then
             Return InitialDateStr
         Else
             ' Outside append mode the framework's loaded value is used, not today's date.
@@ -318,67 +194,6 @@ Public Class 伝票日付 : Inherits SyveTec.DateItem
             "初期値としてシステム日付が表示されます。", _
             "西暦 4 桁 - 月 2 桁 - 日 2 桁 のフォーマットで入力して下さい。", _
             "（ 例：2002-04-05 ） "}
-
-        Return True
-    End Function
-
-End Class
-
-Public Class 単位 : Inherits SyveTec.InteractiveItem
-    Public Function Open(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
-
-        HelpSentence = New String(1) {"単位を入力して下さい。", _
-                "計数単位の名称を入力して下さい。全角文字で２文字、いわゆる半角文字で 4 文字まで入力できます。"}
-
-        Return True
-    End Function
-End Class
-
-Public Class 商品コード : Inherits SyveTec.InteractiveItem
-    Public Const SHO_CODE_NOT_FOUND As Integer = 1020
-
-    Public Function Response(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal Cd_Error As Integer) As Boolean
-        Select Case Cd_Error
-            Case SHO_CODE_NOT_FOUND
-                DisplayMessage(FB, "商品コードが見つかりませんでした。")
-        End Select
-
-        Return True
-    End Function
-
-    ' スモールリストオブジェクトへの参照をメンバとする
-    Private SlistWindow As 商品コードSlist
-    ' 呼び出し用メソッド
-    Public Function Slist(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal CT_商品コード As System.Windows.Forms.Control _
-        ) As String
-        ' The first call builds the list. Later calls refresh it with UpdateList, so codes added
-        ' since the last call appear.
-        If SlistWindow Is Nothing Then
-            SlistWindow = New 商品コードSlist(FB)
-        Else
-            SlistWindow.UpdateList(FB)
-        End If
-
-        SlistWindow.SetTargetControl(CT_商品コード)
-        SlistWindow.ShowDialog()
-
-        Return SlistWindow.GetSelectedValue
-    End Function
-    Public Function Open(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
-
-        HelpSentence = New String(2) {"商品コードを入力して下さい。", "販売した商品のコードを入力します。", _
-            "コードがわからない時は、［ 候補 ］ボタンをクリックして一覧を表示してから選択して下さい。"}
-
-        Return True
-    End Function
-
-End Class
-
-Public Class 商品名称 : Inherits SyveTec.InteractiveItem
-    Public Function Open(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
-
-        HelpSentence = New String(1) {"商品名称を入力して下さい。", _
-            "商品の名称を入力して下さい。いわゆる全角文字で 15 文字まで入力できます。"}
 
         Return True
     End Function
@@ -427,6 +242,21 @@ Public Class 得意先コード : Inherits SyveTec.InteractiveItem
         Return True
     End Function
 
+    ''' <summary>
+    ''' 0 when the customer exists, TOK_CODE_NOT_FOUND when the code matches no customer.
+    ''' </summary>
+    Public Function Check(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal 得意先コード As String) As Integer
+        Dim commonS As Common = CType(FB.getCommon, Common)
+        If commonS.得意先マスタ.FetchQuick(得意先コード) = False Then
+            Return TOK_CODE_NOT_FOUND
+        End If
+        Return 0
+    End Function
+
+    Public Interface Common
+        ReadOnly Property 得意先マスタ() As 得意先マスタ
+    End Interface
+
 End Class
 
 Public Class 得意先名称 : Inherits SyveTec.InteractiveItem
@@ -437,6 +267,21 @@ Public Class 得意先名称 : Inherits SyveTec.InteractiveItem
 
         Return True
     End Function
+
+    ''' <summary>
+    ''' The 得意先名称 stored on the customer, or Nothing when the code matches no customer.
+    ''' </summary>
+    Public Function Derived(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal 得意先コード As String) As String
+        Dim commonS As Common = CType(FB.getCommon, Common)
+        If commonS.得意先マスタ.FetchQuick(得意先コード) = False Then
+            Return Nothing
+        End If
+        Return commonS.得意先マスタ.Data.Get得意先名称
+    End Function
+
+    Public Interface Common
+        ReadOnly Property 得意先マスタ() As 得意先マスタ
+    End Interface
 
 End Class
 
@@ -458,6 +303,21 @@ Public Class 支払日 : Inherits SyveTec.Hinichi
 
         Return True
     End Function
+
+    ''' <summary>
+    ''' The 支払日 stored on the customer, or Nothing when the code matches no customer.
+    ''' </summary>
+    Public Function Derived(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal 得意先コード As String) As LansaTix.WorkFrame.WrpInteger
+        Dim commonS As Common = CType(FB.getCommon, Common)
+        If commonS.得意先マスタ.FetchQuick(得意先コード) = False Then
+            Return Nothing
+        End If
+        Return commonS.得意先マスタ.Data.Get支払日
+    End Function
+
+    Public Interface Common
+        ReadOnly Property 得意先マスタ() As 得意先マスタ
+    End Interface
 
 End Class
 
@@ -521,6 +381,21 @@ Public Class 支払月区分 : Inherits SyveTec.InteractiveItem
 
         Return True
     End Function
+
+    ''' <summary>
+    ''' The 支払月区分 stored on the customer, or Nothing when the code matches no customer.
+    ''' </summary>
+    Public Function Derived(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal 得意先コード As String) As LansaTix.WorkFrame.WrpInteger
+        Dim commonS As Common = CType(FB.getCommon, Common)
+        If commonS.得意先マスタ.FetchQuick(得意先コード) = False Then
+            Return Nothing
+        End If
+        Return commonS.得意先マスタ.Data.Get支払月区分
+    End Function
+
+    Public Interface Common
+        ReadOnly Property 得意先マスタ() As 得意先マスタ
+    End Interface
 
 End Class
 

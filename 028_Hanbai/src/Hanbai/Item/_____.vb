@@ -82,6 +82,21 @@ Namespace Hanbai.Item
         End Function
 #End Region
 
+        ''' <summary>
+        ''' The 税期間区分 stored on the customer, or Nothing when the code matches no customer.
+        ''' </summary>
+        Public Function Derived(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal 得意先コード As String) As WrpInteger
+            Dim commonS As Common = CType(FB.getCommon, Common)
+            If commonS.得意先マスタ.FetchQuick(得意先コード) = False Then
+                Return Nothing
+            End If
+            Return commonS.得意先マスタ.Data.Get税期間区分
+        End Function
+
+        Public Interface Common
+            ReadOnly Property 得意先マスタ() As 得意先マスタ
+        End Interface
+
     End Class
     '*
     '* 消費税率マスタメンテの、消費税区分名称仮想Rule
