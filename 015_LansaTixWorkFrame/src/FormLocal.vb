@@ -141,7 +141,7 @@ Public MustInherit Class FormLocal
         猊(requestCode, requestCode, writer)
 
         If ShowTransferDataSize Then
-            疵("■■ 転送バイト数 (上り) : " & DOPL.誥(DOPL.硼(sendStream)))
+            DebugOut("■■ 転送バイト数 (上り) : " & DOPL.誥(DOPL.硼(sendStream)))
         End If
         writer.Close()
 
@@ -240,7 +240,7 @@ Public MustInherit Class FormLocal
                         Case 91, 92, 93, 94, 95, 96
                             If Not 猜 Then
                                 猜 = True
-                                watchAliveInterval = 燹(brd)  ' WatchAlive発行間隔
+                                watchAliveInterval = ReadUsInt15(brd)  ' WatchAlive発行間隔
                                 StartWatchTimer()
                             End If
                     End Select
@@ -304,7 +304,7 @@ Public MustInherit Class FormLocal
                         If message IsNot Nothing AndAlso message.Length <> 0 Then
 
                             If DOPL.秕(message, "EmergencyExit") > 0 Then
-                                燿(brd)
+                                ReadUsInt29(brd)
                                 猗(rCode, requestCode, ms, brd)
                                 Select Case requestCode
                                     Case 61
@@ -329,7 +329,7 @@ Public MustInherit Class FormLocal
 
                                 FormPlatform.帑(errForm, "例外発生 - " & MyTitle)
                                 鑼(errForm.璞, "処置のされていない例外がセントラル側で発生しました。")
-                                鑼(errForm.璧, message)
+                                鑼(errForm.txtDetail, message)
                                 Dim answer As DialogResult = DialogResult.None
                                 Select Case 瓊(5, Nothing, message)
                                     Case 0
@@ -351,11 +351,11 @@ Public MustInherit Class FormLocal
                                     nn()
                                 End If
                             Else
-                                DOPL.諄(errForm.璋, False)
-                                鑼(errForm.瑶, "停止(&Q)")
+                                DOPL.諄(errForm.btnSkip, False)
+                                鑼(errForm.btnStop, "停止(&Q)")
                                 FormPlatform.帑(errForm, "")
                                 鑼(errForm.璞, "セントラル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。")
-                                鑼(errForm.璧, message)
+                                鑼(errForm.txtDetail, message)
                                 If 瓊(3, Nothing, message) = 0 Then
                                     ModalFlag = True
                                     errForm.ShowDialog(CType(myForm, IWin32Window))
@@ -376,7 +376,7 @@ Public MustInherit Class FormLocal
                         Throw New WorkFrameException("58485,ToCentralToGetResponse")
                 End Select
 
-                Dim formBaseIdFromCentral As Integer = 燿(brd) - 1
+                Dim formBaseIdFromCentral As Integer = ReadUsInt29(brd) - 1
                 Select Case rCode
                     Case 88, 89, 90, 91, 92, 93, 94, 95, 96
                         If formBaseIdFromCentral <> FormBaseId Then
@@ -620,10 +620,10 @@ Public MustInherit Class FormLocal
 
     Protected Function nu(ByVal name As String, ByVal index As Integer, ByVal defaultValue As String) As String
         狆 = 300
-        犂 = String.Empty
-        牾 = name
-        牴 = index
-        牘 = defaultValue
+        PieceKey1 = String.Empty
+        PieceKey2 = name
+        PieceNo = index
+        PieceName = defaultValue
         RequestCentral(63)
         If resultText Is Nothing OrElse resultText.Length = 0 Then
             屆 = True
@@ -809,18 +809,18 @@ Public MustInherit Class FormLocal
 
         Select Case responseCode
             Case 88, 89, 90, 91
-                岾 = CShort((燹(reader) - 1))
+                岾 = CShort((ReadUsInt15(reader) - 1))
                 Select Case 岾
                     Case 1
                         峅 = 燼(reader)
                     Case 4
-                        岷 = 熕(reader)
+                        岷 = ReadStreamLong(reader)
                     Case 10
                         岶 = 熄(reader)
                     Case 11
                         岶 = Nothing
                     Case 3
-                        岼 = 熹(reader)
+                        岼 = ReadStreamBoolean(reader)
                     Case 21
                         岻 = Nothing
                     Case 20
@@ -833,19 +833,19 @@ Public MustInherit Class FormLocal
                 End Select
             Case 92
                 默 = 熄(reader)
-                獏 = 燿(reader)
+                獏 = ReadUsInt29(reader)
                 獎 = 熄(reader)
                 猾 = 爬(reader)
             Case 93
                 猩 = 熄(reader)
             Case 94
-                猴 = (燿(reader) - 1)
+                猴 = (ReadUsInt29(reader) - 1)
                 猝 = 爬(reader)
             Case 95
-                postInputResult = 熹(reader)
+                postInputResult = ReadStreamBoolean(reader)
             Case 96
                 postFileKind = 燧(reader)
-                postFileLine = 燿(reader)
+                postFileLine = ReadUsInt29(reader)
             Case Else
                 Throw New WorkFrameException("72887,DeSerializePostHelper")
 
@@ -858,8 +858,8 @@ Public MustInherit Class FormLocal
             宀 = 爬(reader)
         End If
 
-        崋 = 燹(reader)
-        Dim propertyCode As Byte = 燗(reader)
+        崋 = ReadUsInt15(reader)
+        Dim propertyCode As Byte = ReadStreamByte(reader)
         While propertyCode <> &H0
             Dim objectControlPair As String = 熄(reader)
             Dim ht_obj As Object = 灑(objectControlPair)
@@ -918,11 +918,11 @@ Public MustInherit Class FormLocal
                     End If
                 End While
             End If
-            propertyCode = 燗(reader)
+            propertyCode = ReadStreamByte(reader)
         End While
 
         If DOPL.碚(stream) <> DOPL.碌(stream) Then
-            SessionId = 熨(reader)
+            SessionId = ReadStreamInteger(reader)
             ' 04/03/08 VB移植
             '   38 LOGIC DEFECT
             '   処置：ロジック変更
@@ -939,14 +939,14 @@ Public MustInherit Class FormLocal
     Friend Overrides Sub 豎(ByVal requestCode As Byte, ByVal writer As IO.BinaryWriter)
 
         If requestCode = 61 Then
-            熾(writer, 煬)
-            熾(writer, 煖)
-            熾(writer, 煌)
+            WriteStreamString(writer, 煬)
+            WriteStreamString(writer, 煖)
+            WriteStreamString(writer, 煌)
         Else
             If parentFB IsNot Nothing AndAlso parentFB.SessionId >= 0 Then
-                燉(writer, baseFB.SessionId)
+                WriteStreamInteger(writer, baseFB.SessionId)
             ElseIf SessionId >= 0 Then
-                燉(writer, SessionId)
+                WriteStreamInteger(writer, SessionId)
             End If
         End If
     End Sub
@@ -965,9 +965,9 @@ Public MustInherit Class FormLocal
                 WriteMethodCode(writer)
                 燔(writer, 犲)
                 If 犢 Is Nothing Then
-                    熾(writer, String.Empty)
+                    WriteStreamString(writer, String.Empty)
                 Else
-                    熾(writer, 犢)
+                    WriteStreamString(writer, 犢)
                 End If
             Case 16
                 WriteMethodCode(writer)
@@ -996,7 +996,7 @@ Public MustInherit Class FormLocal
                 燔(writer, 牆)
                 燠(writer, 牀)
                 燔(writer, 爿)
-                爨(writer, 爼)
+                WriteUsInt29(writer, 爼)
             Case 73
                 燠(writer, 犹)
                 燠(writer, 犧)
@@ -1006,13 +1006,13 @@ Public MustInherit Class FormLocal
                 燠(writer, 牀)
                 燔(writer, 爿)
                 燠(writer, 婉)
-                If FormLclCnt.爲 Then DOPL.碪("  recalcingBunch=" & DOPL.誥(CInt(牋)))
-                If FormLclCnt.爲 Then DOPL.碪("  *(lineno)=" & DOPL.誥(CInt(牆)))
+                If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then DOPL.碪("  recalcingBunch=" & DOPL.誥(CInt(牋)))
+                If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then DOPL.碪("  *(lineno)=" & DOPL.誥(CInt(牆)))
             Case 66
-                熾(writer, 爻)
+                WriteStreamString(writer, 爻)
             Case 82
                 燠(writer, 閭 OrElse 閨)
-                爨(writer, 猥)
+                WriteUsInt29(writer, 猥)
             Case 83
                 燠(writer, 閭 OrElse 閨)
                 燠(writer, 猯)
@@ -1038,7 +1038,7 @@ Public MustInherit Class FormLocal
         If 狆 Mod 100 <> 0 Then
             Throw New WorkFrameException("71810,WriteMethodCode")
         End If
-        爛(writer, CShort((狆 \ 100)))
+        WriteUsInt15(writer, CShort((狆 \ 100)))
     End Sub
 
 End Class

@@ -189,11 +189,11 @@ Partial Public MustInherit Class FormLocalOrOp
             If 閠 = CLOSE_Deny Then
                 畴(110)
             Else
-                疊(110)
+                ResetForbiddenCursor(110)
             End If
         Else
             閠 = -1
-            疊(110)
+            ResetForbiddenCursor(110)
         End If
 
         If 閠 = 0 Then
@@ -236,18 +236,18 @@ Partial Public MustInherit Class FormLocalOrOp
             ' The closing record is written only when 嫐 is set, 婬 starts with "1" and has "1"
             ' at position 5, and MainFormObj from position 4 matches 瑁.
             If 嫐 AndAlso DOPL.祟(婬) = "1"c AndAlso DOPL.祓(婬, 5) = "1"c Then
-                If DOPL.諠(MainFormObj, 4).Equals(ForAi21.瑁) Then
+                If DOPL.諠(MainFormObj, 4).Equals(ForAi21.ParentWindowName) Then
                     ' These four values are read from myForm while it is still shown, before
                     ' Fadeout and Hide.
-                    ForAi21.瑟 = FormPlatform.澣(myForm)
-                    ForAi21.琿 = FormPlatform.潛(myForm)
-                    ForAi21.瑕 = FormPlatform.潯(myForm)
-                    ForAi21.琺 = FormPlatform.濆(myForm)
+                    ForAi21.ParentWidth = FormPlatform.澣(myForm)
+                    ForAi21.ParentHeight = FormPlatform.潛(myForm)
+                    ForAi21.ParentLeft = FormPlatform.潯(myForm)
+                    ForAi21.ParentTop = FormPlatform.濆(myForm)
                     ' The key is ten spaces. 瑰 is used both to build 瑜 and to write it.
-                    ForAi21.瑰 = DOPL.諢(" "c, 10)
-                    ForAi21.瑙 = ForAi21.瑯()
-                    ForAi21.瑜 = ForAi21.珞(ForAi21.瑰, ForAi21.瑙, ForAi21.瑟, ForAi21.琿, ForAi21.瑕, ForAi21.琺)
-                    ForAi21.琥(ForAi21.瑜, ForAi21.瑰)
+                    ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
+                    ForAi21.ParentHandle = ForAi21.GetParentWindowHandle()
+                    ForAi21.Create_Bright_Result = ForAi21.珞(ForAi21.Create_Bright_Rectangle_X, ForAi21.ParentHandle, ForAi21.ParentWidth, ForAi21.ParentHeight, ForAi21.ParentLeft, ForAi21.ParentTop)
+                    ForAi21.CheckResult(ForAi21.Create_Bright_Result, ForAi21.Create_Bright_Rectangle_X)
 
                 End If
             End If

@@ -10,7 +10,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
 
 	''' <summary> UNDO処理 </summary>
-	Friend Overrides Sub UndoManager() '3.0B
+	Friend Overrides Sub 跋() '3.0B
 		' Mode 3 allows no row undo; beep and return the cursor to the first position.
 		If Me.Mode = 3 Then
 			Beep()
@@ -79,7 +79,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					' refers to final positions.
 					If PreUndoEPx >= 0 Then
 						DeleteDe(PreUndoEPx)
-						If PreUndoEPx < De Then SetDe(De - 1)
+						If PreUndoEPx < De Then 疆(De - 1)
 					End If
 					InsertDe(UndoDeNo)
 					PreUndoEPx = _PreUndoPx(-1)
@@ -150,7 +150,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				Else
 					If PreUndoPx >= 0 Then
 						DeleteDe(PreUndoPx)
-						If PreUndoPx < De Then SetDe(De - 1)
+						If PreUndoPx < De Then 疆(De - 1)
 					End If
 					InsertDe(UndoEDeNo)
 					PreUndoPx = _PreUndoEPx(-1)
@@ -187,7 +187,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				If NotPossible Then
 					Throw New WorkFrameException("54330,UndoDeHelper") '3.1
 				End If
-				If PreUndoEPx < De Then SetDe(De - 1)
+				If PreUndoEPx < De Then 疆(De - 1)
 			End If
 			InsertDe(UndoDeNo)
 			PreUndoEPx = _PreUndoPx(-1)
@@ -199,7 +199,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				If NotPossible Then
 					Throw New WorkFrameException("54340,UndoDeHelper") '3.1
 				End If
-				If PreUndoPx < De Then SetDe(De - 1)
+				If PreUndoPx < De Then 疆(De - 1)
 			End If
 			InsertDe(UndoEDeNo)
 			PreUndoPx = _PreUndoEPx(-1)
@@ -209,7 +209,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
 
 	''' <summary>Deコピーマネージャ</summary>
-	Friend Overrides Sub CopyDeManager()
+	Friend Overrides Sub 跪()
 		' Mode 3 allows no row copy.
 		If Mode = 3 Then
 			Beep()
@@ -255,7 +255,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			Else
 				If PreUndoEPx >= 0 Then
 					DeleteDe(PreUndoEPx)
-					If PreUndoEPx < De Then SetDe(De - 1)
+					If PreUndoEPx < De Then 疆(De - 1)
 				End If
 				InsertDe(De)
 				CopyDe(De - 1)
@@ -309,7 +309,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			Else
 				If PreUndoPx >= 0 Then
 					DeleteDe(PreUndoPx)
-					If PreUndoPx < De Then SetDe(De - 1)
+					If PreUndoPx < De Then 疆(De - 1)
 				End If
 				InsertDe(De)
 				CopyDe(De - 1)
@@ -345,7 +345,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				If NotPossible Then
 					Throw New WorkFrameException("54350,CopyDeHelper") '3.1
 				End If
-				If PreUndoEPx < De Then SetDe(De - 1)
+				If PreUndoEPx < De Then 疆(De - 1)
 			End If
 			InsertDe(De)
 			CopyDe(De - 1)
@@ -358,7 +358,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				If NotPossible Then
 					Throw New WorkFrameException("54360,CopyDeHelper") '3.1
 				End If
-				If PreUndoPx < De Then SetDe(De - 1)
+				If PreUndoPx < De Then 疆(De - 1)
 			End If
 			InsertDe(De)
 			CopyDe(De - 1)
@@ -385,7 +385,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			ResetDeStatus()
 			If PreUndoEPx >= 0 Then
 				DeleteDe(PreUndoEPx)
-				If PreUndoEPx < De Then SetDe(De - 1)
+				If PreUndoEPx < De Then 疆(De - 1)
 			End If
 			UndoDeOp = 1
 			' The clear is recorded as op 1 for row De so UndoManager can take it back.
@@ -428,7 +428,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			ResetDeStatus()
 			If PreUndoPx >= 0 Then
 				DeleteDe(PreUndoPx)
-				If PreUndoPx < De Then SetDe(De - 1)
+				If PreUndoPx < De Then 疆(De - 1)
 			End If
 			UndoEDeOp = 1
 			UndoEDeNo = De
@@ -471,23 +471,23 @@ Partial Public MustInherit Class FormLocalOrOp
 		''-----* クリア処理
 		NowControlClear = True '3.0C
 		If WorkControl.StatusC < 1 OrElse WorkControl.StatusC >= 6 Then
-			If WorkControl.StatusC <> WorkControl.StatusCPrev Then
+			If WorkControl.StatusC <> WorkControl.嚔 Then
 				Throw New WorkFrameException("10,StatusF") '3.0B
 			End If
 		End If
-		StatusDisplayPx(Px, WorkControl.StatusCPrev)
-		WorkControl.ItemNo = 0
+		StatusDisplayPx(Px, WorkControl.嚔)
+		WorkControl.噬 = 0
 		WorkControl.Modified = Me.Mode
 		' The value before the clear is kept here because cuVal is overwritten with exVal next.
 		' That saved value is what gets queued at the end with status 8.
 		Dim WorkcuVal As Object = WorkControl.cuVal
 		WorkControl.cuVal = WorkControl.exVal
 		WorkControl.Incoherent = True '3.0H
-		WorkControl.SetPta(WorkControl.ExStatus) ' 3.0G Pta
+		WorkControl.嚠(WorkControl.ExStatus) ' 3.0G Pta
 		NowControlClear = False
 		StatusClear(DriverSuper.STATUSCLEAR_AllClear)
 		If InitValStatus >= 4 Then
-			WorkControl.ItemManagerD()
+			WorkControl.咼()
 		End If
 
 		''-----* DeのUNDO処理
@@ -572,7 +572,7 @@ Partial Public MustInherit Class FormLocalOrOp
 		' restored, and an ExStatus of 0 means there is nothing to undo.
 		If WorkControl.StatusC <= 2 Then
 			UndoVal = WorkControl.cuVal
-			UndoStatus = WorkControl.StatusCPrev
+			UndoStatus = WorkControl.嚔
 			RestVal = WorkControl.exVal
 			RestStatus = WorkControl.ExStatus
 		Else
@@ -580,16 +580,16 @@ Partial Public MustInherit Class FormLocalOrOp
 			UndoStatus = WorkControl.ExStatus
 			If UndoStatus = 0 Then Exit Sub
 			RestVal = WorkControl.cuVal
-			RestStatus = WorkControl.StatusCPrev
+			RestStatus = WorkControl.嚔
 		End If
 		' Status 8 marks a cleared value, so the undo is performed as a clear.
 		If UndoStatus = 8 Then
 			ClearRelayout(False, False)
 		Else
 			NowControlClear = True
-			WorkControl.TpStr = WorkControl.FormatValue(UndoVal)
+			WorkControl.TpStr = WorkControl.蹂(UndoVal)
 			ValidateItem(WorkControl, True)
-			WorkControl.RedrawItem()
+			WorkControl.NotifyStatusChanged()
 			NowControlClear = False
 			StatusClear(DriverSuper.STATUSCLEAR_AllClear)
 			PxDe = BodyV * De
@@ -603,7 +603,7 @@ Partial Public MustInherit Class FormLocalOrOp
 		' The other value and status are stored back, so a second undo returns to the state before
 		' the first one.
 		WorkControl.exVal = RestVal
-		WorkControl.UndoSeq = -1
+		WorkControl.喙 = -1
 		WorkControl.ExStatus = RestStatus
 		SetCursor(0)
 	End Sub
@@ -623,10 +623,10 @@ Partial Public MustInherit Class FormLocalOrOp
 			Dim ToItem As ItemBase = Controls(Px)
 			' The source is the same column one row up, BodyV controls back.
 			Dim FromItem As ItemBase = Controls(Px - BodyV)
-			If FromItem.StatusC >= 6 AndAlso ToItem.IsInputable() AndAlso ToItem.IsEnabledItem() Then
+			If FromItem.StatusC >= 6 AndAlso ToItem.啖() AndAlso ToItem.啜() Then
 				NowControlClear = True
 				ToItem.TpStr = FromItem.TpStr
-				ToItem.ConvertTpStr()
+				ToItem.喀()
 				' After conversion the item must still map to Px; otherwise the copy went to the
 				' wrong control.
 				If ToItem.CpPx <> Px Then
@@ -637,7 +637,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					SetListSource(Tx, ListSources(1))
 				End If
 				NowControlClear = False
-				ToItem.ItemManagerD()
+				ToItem.咼()
 			Else
 				Beep()
 			End If
@@ -650,10 +650,10 @@ Partial Public MustInherit Class FormLocalOrOp
 			Else
 				Dim ToItem As ItemBase = Controls(Px)
 				Dim FromItem As ItemBase = Controls(Px - EBodyV)
-				If FromItem.StatusC >= 6 AndAlso ToItem.IsInputable() AndAlso ToItem.IsEnabledItem() Then
+				If FromItem.StatusC >= 6 AndAlso ToItem.啖() AndAlso ToItem.啜() Then
 					NowControlClear = True
 					ToItem.TpStr = FromItem.TpStr
-					ToItem.ConvertTpStr()
+					ToItem.喀()
 					If ToItem.CpPx <> Px Then
 						Throw New WorkFrameException("72805,CopyItemManager")
 					End If
@@ -662,7 +662,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						SetListSource(Tx, ListSources(1))
 					End If
 					NowControlClear = False
-					ToItem.ItemManagerD()
+					ToItem.咼()
 				Else
 					Beep()
 				End If
@@ -710,7 +710,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				Case 67, 73, 75, 86
 					' Only types 67, 73, 75 and 86 that can take focus and lie at a deeper group
 					' level than the start are chosen.
-					If WkItem.CanFocus() AndAlso WkItem.IsEnabledItem() AndAlso WkItem.GroupLevel > BaseLevel Then
+					If WkItem.啅() AndAlso WkItem.啜() AndAlso WkItem.噫 > BaseLevel Then
 						FocusTx(WkTx)
 						Return -1
 					End If
@@ -765,12 +765,12 @@ Partial Public MustInherit Class FormLocalOrOp
 					' The very first control has nothing before it. It is focused if possible;
 					' otherwise the scan stops.
 					If WkPx <= 0 Then
-						If WkItem.CanFocus() AndAlso WkItem.IsEnabledItem() Then
+						If WkItem.啅() AndAlso WkItem.啜() Then
 							FocusTx(WkTx)
 							Return True
 						End If
 						IsTop = True
-					ElseIf Controls(WkPx - 1).GroupLevel < BaseLevel AndAlso WkItem.CanFocus() AndAlso WkItem.IsEnabledItem() Then
+					ElseIf Controls(WkPx - 1).GroupLevel < BaseLevel AndAlso WkItem.啅() AndAlso WkItem.啜() Then
 						FocusTx(WkTx)
 						Return True
 					End If
@@ -828,8 +828,8 @@ Partial Public MustInherit Class FormLocalOrOp
 								Throw New WorkFrameException("31790,SListManager") '3.0A 3.1 Code
 						End Select
 					End If
-					aTempItem.InputOrigin = 2
-					If NoBufClr Then aTempItem.CFE_NoBufAdjust = True '3.0E
+					aTempItem.嚴 = 2
+					If NoBufClr Then aTempItem.圀 = True '3.0E
 
 					' NowControlClear is saved and restored rather than reset, so a caller that
 					' already had it set keeps it.
@@ -837,10 +837,10 @@ Partial Public MustInherit Class FormLocalOrOp
 					NowControlClear = True
 					ExcludePieceNo(Tx, aTempItem)
 					NowControlClear = PreNowControlClear
-					aTempItem.ConvertTpStr()
+					aTempItem.喀()
 					RefreshCursor()
-					Dim VarObject As Object = aTempItem.UpdOrCopyWithCheck(ConvClctoVar(Tx)) '3.0G
-					aTempItem.PreUpdOrCopy = aTempItem.UpdOrCopy '3.0E
+					Dim VarObject As Object = aTempItem.踵(ConvClctoVar(Tx)) '3.0G
+					aTempItem.咆 = aTempItem.咐 '3.0E
 
 					If AutoEnterYenOrWquoted Then
 						If aTempItem.AutoEnter = 1 Then '3.0E
@@ -851,7 +851,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					Else
 						StorageDeclDeAdjust(Px, VarObject, True)
 					End If
-					If NoBufClr Then aTempItem.CFE_NoBufAdjust = False '3.0E
+					If NoBufClr Then aTempItem.圀 = False '3.0E
 				End If
 			Else
 				ExitNum = 0

@@ -989,7 +989,7 @@ Point1:
 
         For i As Integer = 0 To ControlsC - 1
             Dim lb_Item As ItemBase = ItemOf(ControlAt(i))
-            Call lb_Item.SetInOutColor(i)
+            Call lb_Item.囈(i)
         Next
     End Sub
 

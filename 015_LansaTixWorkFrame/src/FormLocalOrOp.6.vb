@@ -209,7 +209,7 @@ Partial Public MustInherit Class FormLocalOrOp
         lio_NewitemBase.囈(li_Row)
 
         lio_OlditemBase = nb(li_OldPx + i)
-        If lio_NewitemBase.唳(Mode) <> lio_OlditemBase.唳(Mode) OrElse _
+        If lio_NewitemBase.GetInOutModeOfMode(Mode) <> lio_OlditemBase.GetInOutModeOfMode(Mode) OrElse _
          lio_NewitemBase.噫 <> lio_OlditemBase.噫 Then
           Select Case lio_OlditemBase.TypeA
             Case 67
@@ -512,7 +512,7 @@ PerformEScrl_Exit:
         lio_NewitemBase.囈(li_Row)
 
         lio_OlditemBase = nb(li_OldPx + i)
-        If lio_NewitemBase.唳(Mode) <> lio_OlditemBase.唳(Mode) OrElse _
+        If lio_NewitemBase.GetInOutModeOfMode(Mode) <> lio_OlditemBase.GetInOutModeOfMode(Mode) OrElse _
          lio_NewitemBase.噫 <> lio_OlditemBase.噫 Then
           Select Case lio_OlditemBase.TypeA
             Case 67

@@ -862,7 +862,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 Else
                     pm_ValueStr = "False"
                 End If
-            ElseIf Bi.哇 Then
+            ElseIf Bi.IsListItem Then
                 pm_ValueStr = "Object"
             Else
                 pm_ValueStr = CStr(pm_Value)
@@ -1020,7 +1020,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     If 鑛 AndAlso pm_Item.GetCLs() Mod 10 = 9 AndAlso Not RecalcMode Then
                         pm_Item.SetCLs(0)
                     End If
-                    pm_Item.踉()
+                    pm_Item.NotifyStatusChanged()
                 End If
             End If
         End If
@@ -1035,10 +1035,10 @@ Partial Public MustInherit Class FormLocalOrOp
             ' With 錻, 踉 runs only when the value changed. Without it, 踉 always runs.
             If 錻 Then
                 If pm_Changed Then     ''値変化時
-                    pm_Item.踉()
+                    pm_Item.NotifyStatusChanged()
                 End If
             Else
-                pm_Item.踉()
+                pm_Item.NotifyStatusChanged()
             End If
         End If
         ''
@@ -1179,7 +1179,7 @@ Partial Public MustInherit Class FormLocalOrOp
     Friend Overrides Sub 賍(ByVal pm_Px As Integer, ByVal pm_CheckCode As Integer)
         Dim Bi As ItemBase
         Bi = nb(pm_Px)
-        Bi.踉()
+        Bi.NotifyStatusChanged()
         If 鍮 Then
             Dim Bi2 As ItemBase
             Bi2 = nb(pm_Px)
