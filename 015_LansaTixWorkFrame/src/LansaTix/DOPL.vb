@@ -24,10 +24,10 @@ Namespace Global.LansaTix
 		Friend Shared ReadOnly EncodingAnsi As System.Text.Encoding = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.InvariantCulture.TextInfo.ANSICodePage)
 		Friend Shared ReadOnly EncodingUtf16Le As System.Text.Encoding = System.Text.Encoding.GetEncoding(1200)
 		Friend Shared ReadOnly EncodingUtf16Be As System.Text.Encoding = System.Text.Encoding.GetEncoding(1201)
-		Friend Shared ReadOnly EncodingUtf8 As System.Text.Encoding = System.Text.Encoding.GetEncoding(65001)
+		Friend Shared ReadOnly 舫 As System.Text.Encoding = System.Text.Encoding.GetEncoding(65001)
 
 		'クリップボード
-		Friend Shared ClipboardMode As Integer = 0 'デフォルト.変換せず.
+		Friend Shared 舩 As Integer = 0 'デフォルト.変換せず.
 		Friend Const ClipboardToMbcs As Integer = 1 'MBCSで表せる文字のみ取り込む.
 		Friend Const ClipboardToUnicode As Integer = 2 'ラテン文字とMBCSで表せる文字のみ取り込む.
 
@@ -72,10 +72,10 @@ Namespace Global.LansaTix
 		''' NewLine and CrLf hold the same CR LF pair. ReadLine relies on NewLine being exactly two
 		''' characters when it cuts it off.
 		''' </summary>
-		Friend Shared ReadOnly NewLine As String = RepeatChar(ControlChars.Cr, 1) & RepeatChar(ControlChars.Lf, 1)
-		Friend Shared ReadOnly CrLf As String = RepeatChar(ControlChars.Cr, 1) & RepeatChar(ControlChars.Lf, 1)
-		Friend Shared ReadOnly LfString As String = RepeatChar(ControlChars.Lf, 1)
-		Friend Shared ReadOnly TabString As String = RepeatChar(ControlChars.Tab, 1)
+		Friend Shared ReadOnly 脣 As String = 諢(ControlChars.Cr, 1) & 諢(ControlChars.Lf, 1)
+		Friend Shared ReadOnly CrLf As String = 諢(ControlChars.Cr, 1) & 諢(ControlChars.Lf, 1)
+		Friend Shared ReadOnly LfString As String = 諢(ControlChars.Lf, 1)
+		Friend Shared ReadOnly TabString As String = 諢(ControlChars.Tab, 1)
 		Friend Const BackslashString As String = "\"
 		Friend Const SeparatorString As String = "\"
 
@@ -103,8 +103,8 @@ Namespace Global.LansaTix
 		Friend Const DefaultButton2 As MessageBoxDefaultButton = MessageBoxDefaultButton.Button2
 
 		'コントロール関連定数
-		Friend Shared ReadOnly WheelScrollLines As Integer = SystemInformation.MouseWheelScrollLines
-		Friend Shared ReadOnly ScrollEnd As ScrollEventType = ScrollEventType.EndScroll
+		Friend Shared ReadOnly 翡 As Integer = SystemInformation.MouseWheelScrollLines
+		Friend Shared ReadOnly 翔 As ScrollEventType = ScrollEventType.EndScroll
 		Friend Shared ReadOnly ImeOn As ImeMode = ImeMode.On
 		Friend Shared ReadOnly ImeOff As ImeMode = ImeMode.Off
 		Friend Shared ReadOnly CasingNormal As CharacterCasing = CharacterCasing.Normal
@@ -141,7 +141,7 @@ Namespace Global.LansaTix
 				' OpenOutputFile.
 				AssemblyMajorVersion = Reflection.Assembly.GetExecutingAssembly.GetName.Version.Major
 			Catch ex As System.Security.SecurityException
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 				AssemblyMajorVersion = 9
 			End Try
 
@@ -164,7 +164,7 @@ Namespace Global.LansaTix
 
 		End Sub
 
-		Friend Shared Function GetDebugSupportLabel() As String
+		Friend Shared Function 舂() As String
 			'デバッグ支援情報
 			If IsEnglish Then
 				Return "X  Debug support info: "
@@ -178,7 +178,7 @@ Namespace Global.LansaTix
 			' The buffer is 300 NUL characters, and the same size is passed to the call, which
 			' writes the short path into it. A result of zero means the call failed and becomes a
 			' not-found error.
-			Dim buffer As String = RepeatChar(ChrCode(0), 300)
+			Dim buffer As String = 諢(秡(0), 300)
 			Dim result As Integer
 			Dim shortPath As String
 
@@ -198,30 +198,30 @@ Namespace Global.LansaTix
 
 		Private Shared Function OmitTerminator(ByVal text As String) As String
 			Dim index As Integer
-			index = text.IndexOf(ChrCode(0))
+			index = text.IndexOf(秡(0))
 			' IndexOf gives a 0-based position and FindString a 1-based one, so both point at the
 			' same first NUL when index equals FindString minus one. Any disagreement raises
 			' 77598.
-			If index <> FindString(text, RepeatChar(ChrCode(0), 1)) - 1 Then
+			If index <> 秕(text, 諢(秡(0), 1)) - 1 Then
 				Throw New WorkFrameException("77598,OmitTerminator")
 			End If
 
 			' Text with no NUL comes back whole; otherwise everything from the first NUL on is
 			' dropped.
 			If index >= 0 Then
-				Return LeftString(text, index)
+				Return 秬(text, index)
 			End If
 			Return text
 		End Function
 
 		'■指定題名のアプリケーションウィンドウを最前面に表示します。
-		Friend Shared Sub ActivateWindow(ByVal title As String)
+		Friend Shared Sub 誄(ByVal title As String)
 			Dim handle As IntPtr
 			handle = FindWindow(Nothing, title) 'ウィンドウ クラス名=NULL
 			SetForegroundWindow(handle)
 		End Sub
 
-		Friend Shared Sub ActivateWindow(ByVal processId As Integer)
+		Friend Shared Sub 誄(ByVal processId As Integer)
 			AppActivate(processId)
 		End Sub
 
@@ -244,14 +244,14 @@ Namespace Global.LansaTix
 		Friend Shared Function WindowsDirectory() As String
 			' 256 NULs are allocated but only 255 are offered to the call. The result is cut
 			' before the first NUL.
-			Dim windowsDir As String = RepeatChar(ChrCode(0), 256)
+			Dim windowsDir As String = 諢(秡(0), 256)
 			GetWindowsDirectory(windowsDir, 255)
-			windowsDir = LeftString(windowsDir, FindString(windowsDir, RepeatChar(ChrCode(0), 1)) - 1)
+			windowsDir = 秬(windowsDir, 秕(windowsDir, 諢(秡(0), 1)) - 1)
 
 			' A root such as "C:\" loses its backslash, so callers can append "\name", as
 			' PlayStartupSound does.
 			If windowsDir.EndsWith("\") Then
-				Return LeftString(windowsDir, windowsDir.Length - 1)
+				Return 秬(windowsDir, windowsDir.Length - 1)
 			End If
 
 			Return windowsDir
@@ -312,7 +312,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'■Windows Vista/Server 2008またはそれより後のOS上で実行されているか否かを返します.
-		Friend Shared Function IsVistaOrLater() As Boolean
+		Friend Shared Function IsPlainMode() As Boolean
 			If LoadOsVersion() = False Then
 				Return False
 			ElseIf osVersionString.StartsWith("Microsoft Windows NT 7.0") Then
@@ -352,46 +352,46 @@ Namespace Global.LansaTix
 		End Sub
 
 		'■このプロセスを終了します.
-		Friend Shared Sub ExitProcess(ByVal exitCode As Integer)
+		Friend Shared Sub EndApplication(Optional ByVal exitCode As Integer = 0)
 			System.Environment.Exit(exitCode)
 		End Sub
 
 		'■数字列のデータを指定された書式に従った文字列に変換します.
-		Friend Shared Function FormatNumberString(ByVal value As String, ByVal pattern As String) As String
+		Friend Shared Function FormatText(ByVal value As String, ByVal pattern As String) As String
 			' A .NET custom format ending in a decimal point with no digit placeholders after it
 			' prints no point. So the point is stripped from the pattern and appended afterwards.
 			' Example: "1234" with "#,##0." gives "1,234.". Decimal.Parse follows the current
 			' culture and throws on text that is not a number.
 			If pattern.EndsWith(".") Then
 				'書式末尾の小数点を除いて変換し, 小数点を付け直す.
-				Return Decimal.Parse(value).ToString(LeftString(pattern, pattern.Length - 1)) & "."
+				Return Decimal.Parse(value).ToString(秬(pattern, pattern.Length - 1)) & "."
 			End If
 
 			Return Decimal.Parse(value).ToString(pattern)
 		End Function
 
-		Friend Shared Function FormatInteger(ByVal value As Integer, ByVal pattern As String) As String
+		Friend Shared Function Integer_Format_Round(ByVal value As Integer, ByVal pattern As String) As String
 			Return value.ToString(pattern)
 		End Function
 
 		Friend Shared Function FormatDate(ByVal value As Date, ByVal pattern As String) As String
 			Dim pos As Integer
 			'日付書式を変換する.
-			pos = FindString(pattern.ToUpper, "YYYY")
+			pos = 秕(pattern.ToUpper, "YYYY")
 			If pos > 0 Then
-				pattern = LeftString(pattern, pos - 1) & "yyyy" & MidString(pattern, pos + 4)
+				pattern = 秬(pattern, pos - 1) & "yyyy" & 諠(pattern, pos + 4)
 			End If
 			' With pos at the start of the year, pos+5 is the slot after one separator and pos+4
 			' the slot right after the year. The separated form is tested first.
-			If MidString(pattern, pos + 5, 2).Equals("mm") Then
-				pattern = LeftString(pattern, pos + 4) & "MM" & MidString(pattern, pos + 7)
-			ElseIf MidString(pattern, pos + 4, 2).Equals("mm") Then
-				pattern = LeftString(pattern, pos + 3) & "MM" & MidString(pattern, pos + 6)
+			If 諠(pattern, pos + 5, 2).Equals("mm") Then
+				pattern = 秬(pattern, pos + 4) & "MM" & 諠(pattern, pos + 7)
+			ElseIf 諠(pattern, pos + 4, 2).Equals("mm") Then
+				pattern = 秬(pattern, pos + 3) & "MM" & 諠(pattern, pos + 6)
 			End If
-			pos = FindString(pattern.ToUpper, "DD")
+			pos = 秕(pattern.ToUpper, "DD")
 
 			If pos > 0 Then
-				pattern = LeftString(pattern, pos - 1) & "dd" & MidString(pattern, pos + 2)
+				pattern = 秬(pattern, pos - 1) & "dd" & 諠(pattern, pos + 2)
 			End If
 
 			Dim result As String
@@ -406,14 +406,14 @@ Namespace Global.LansaTix
 				' of the rest of the pattern, and the first four characters are then cut off.
 				' Example: 2000-12-24 with "ggee/MM/dd" gives era 4 and year 12, so "平" & "12" &
 				' "/12/24" = "平12/12/24".
-				text = MidString("明大昭平令", calendar.GetEra(value), 1) & calendar.GetYear(value).ToString("D2") & MidString(value.ToString("yyyy" & MidString(pattern, 5)), 5)
+				text = 諠("明大昭平令", calendar.GetEra(value), 1) & calendar.GetYear(value).ToString("D2") & 諠(value.ToString("yyyy" & 諠(pattern, 5)), 5)
 				result = text
 			ElseIf pattern.ToLower.StartsWith("gggee") Then
 				Dim calendar As New System.Globalization.JapaneseCalendar
 				Dim text As String
 				' Here each era takes two characters, so era n starts at 2n-1; era 4 starts at 7
 				' and gives "平成". "D2" pads the era year, so year 1 shows as "01".
-				text = MidString("明治大正昭和平成令和", 2 * calendar.GetEra(value) - 1, 2) & calendar.GetYear(value).ToString("D2") & MidString(value.ToString("yyyy" & MidString(pattern, 6)), 5)
+				text = 諠("明治大正昭和平成令和", 2 * calendar.GetEra(value) - 1, 2) & calendar.GetYear(value).ToString("D2") & 諠(value.ToString("yyyy" & 諠(pattern, 6)), 5)
 				result = text
 			Else
 				result = value.ToString(pattern)
@@ -427,25 +427,25 @@ Namespace Global.LansaTix
 		''DOPL.FormatDateString("20001224", "YYYY/MM/DD", True) 'return "2000/12/24"
 		'(備考)
 		'(1)日付として解釈できない文字列はそのまま返します.
-		Friend Shared Function FormatDateString(ByVal value As String, ByVal pattern As String, ByVal sortable As Boolean) As String
+		Friend Shared Function EditDate(ByVal value As String, ByVal pattern As String, ByVal sortable As Boolean) As String
 			Dim pos As Integer
 			If value Is Nothing OrElse value.Length = 0 Then Return String.Empty
 
 			' This is the same token conversion as FormatDate, which runs it again on the
 			' converted pattern without changing it.
-			pos = FindString(pattern.ToUpper, "YYYY")
+			pos = 秕(pattern.ToUpper, "YYYY")
 			If pos > 0 Then
-				pattern = LeftString(pattern, pos - 1) & "yyyy" & MidString(pattern, pos + 4)
+				pattern = 秬(pattern, pos - 1) & "yyyy" & 諠(pattern, pos + 4)
 			End If
-			If MidString(pattern, pos + 5, 2).Equals("mm") Then
-				pattern = LeftString(pattern, pos + 4) & "MM" & MidString(pattern, pos + 7)
-			ElseIf MidString(pattern, pos + 4, 2).Equals("mm") Then
-				pattern = LeftString(pattern, pos + 3) & "MM" & MidString(pattern, pos + 6)
+			If 諠(pattern, pos + 5, 2).Equals("mm") Then
+				pattern = 秬(pattern, pos + 4) & "MM" & 諠(pattern, pos + 7)
+			ElseIf 諠(pattern, pos + 4, 2).Equals("mm") Then
+				pattern = 秬(pattern, pos + 3) & "MM" & 諠(pattern, pos + 6)
 			End If
-			pos = FindString(pattern.ToUpper, "DD")
+			pos = 秕(pattern.ToUpper, "DD")
 
 			If pos > 0 Then
-				pattern = LeftString(pattern, pos - 1) & "dd" & MidString(pattern, pos + 2)
+				pattern = 秬(pattern, pos - 1) & "dd" & 諠(pattern, pos + 2)
 			End If
 
 			' A value IsDateString accepts can still fail in ToDate or in formatting; like a
@@ -455,7 +455,7 @@ Namespace Global.LansaTix
 					Dim parsed As Date = ToDate(value)
 					Return FormatDate(parsed, pattern)
 				Catch ex As System.Exception
-					DebugLog(ex.ToString)
+					碪(ex.ToString)
 					Return value
 				End Try
 			Else
@@ -498,7 +498,7 @@ Namespace Global.LansaTix
 		'■出力ファイルをオープンします.
 		'(備考) (1)その後の書き込みは、この関数の戻り値である開かれたファイルの情報を
 		'示すデータオブジェクトを利用して行います.
-		Friend Shared Function OpenOutputFile(ByVal path As String) As OpenedOutputFile
+		Friend Shared Function 誡(ByVal path As String) As OpenedOutputFile
 			' FileModeCreate truncates an existing file.
 			Return OpenOutputFile(path, FileModeCreate, OutputEncoding, False)
 		End Function
@@ -595,7 +595,7 @@ Namespace Global.LansaTix
 		End Sub
 
 		'■出力ファイルをクローズします.
-		Friend Shared Sub CloseOutputFile(ByVal file As OpenedOutputFile)
+		Friend Shared Sub 羣(ByVal file As OpenedOutputFile)
 			Dim current As OpenedOutputFile
 			If file Is Nothing Then
 				Throw New WorkFrameException("77820,FileOutputClose")
@@ -648,7 +648,7 @@ Namespace Global.LansaTix
 		'■テキストファイルのデータを「改行」までの長さまで読み込んで返します.
 		'(備考)
 		'(1)改行は読み込み動作の結果の文字列には現れない.
-		Friend Shared Function ReadLine(ByVal file As OpenedInputFile) As String
+		Friend Shared Function 羞(ByVal file As OpenedInputFile) As String
 			'CRLFとLFの2つの改行に対応する.
 			If file.Remainder Is Nothing Then
 				' The StreamReader reads ahead in blocks, so the stream position does not show how
@@ -661,10 +661,10 @@ Namespace Global.LansaTix
 					Dim rest As String = file.Reader.ReadToEnd
 					' One trailing CR LF or LF is dropped so the final line break does not yield
 					' an extra empty line.
-					If rest.EndsWith(NewLine) Then
-						file.Remainder = LeftString(rest, rest.Length - 2)
+					If rest.EndsWith(脣) Then
+						file.Remainder = 秬(rest, rest.Length - 2)
 					ElseIf rest.EndsWith(LfString) Then
-						file.Remainder = LeftString(rest, rest.Length - 1)
+						file.Remainder = 秬(rest, rest.Length - 1)
 					Else
 						file.Remainder = rest
 					End If
@@ -673,17 +673,17 @@ Namespace Global.LansaTix
 			ElseIf file.Remainder.Length > 0 Then
 				'保持した残りから1行を取り出す.
 				Dim rest As String = file.Remainder
-				Dim crLfPos As Integer = FindString(rest, NewLine)
-				Dim lfPos As Integer = FindString(rest, LfString)
+				Dim crLfPos As Integer = 秕(rest, 脣)
+				Dim lfPos As Integer = 秕(rest, LfString)
 				' When CR LF is the first break, its LF sits one place after the CR, so crLfPos <
 				' lfPos. Otherwise a lone LF comes first and wins. Example: "a" CR LF "b" returns
 				' "a" and leaves "b".
 				If crLfPos > 0 AndAlso crLfPos < lfPos Then
-					file.Remainder = MidString(rest, crLfPos + 2)
-					Return LeftString(rest, crLfPos - 1)
+					file.Remainder = 諠(rest, crLfPos + 2)
+					Return 秬(rest, crLfPos - 1)
 				ElseIf lfPos > 0 Then
-					file.Remainder = MidString(rest, lfPos + 1)
-					Return LeftString(rest, lfPos - 1)
+					file.Remainder = 諠(rest, lfPos + 1)
+					Return 秬(rest, lfPos - 1)
 				Else
 					' Text with no break is the last line; the empty Remainder then marks the end
 					' of the file.
@@ -696,7 +696,7 @@ Namespace Global.LansaTix
 			End If
 		End Function
 
-		Friend Shared Sub WriteLine(ByVal file As OpenedOutputFile, ByVal text As String)
+		Friend Shared Sub 誑(ByVal file As OpenedOutputFile, ByVal text As String)
 			file.Writer.WriteLine(text)
 		End Sub
 
@@ -726,9 +726,9 @@ Namespace Global.LansaTix
 				' exception message otherwise.
 				System.IO.File.Delete(path)
 			Catch ex As System.IO.FileNotFoundException
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			Catch ex As System.IO.DirectoryNotFoundException
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			Catch ex As System.Exception
 				message = ex.Message
 			End Try
@@ -745,7 +745,7 @@ Namespace Global.LansaTix
 					System.IO.File.SetAttributes(path, System.IO.File.GetAttributes(path) And Not System.IO.FileAttributes.ReadOnly)
 				End If
 			Catch ex As System.Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			End Try
 		End Sub
 
@@ -756,7 +756,7 @@ Namespace Global.LansaTix
 				' A missing or unreadable path gives False.
 				result = (System.IO.File.GetAttributes(path) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly
 			Catch ex As System.Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			End Try
 			Return result
 		End Function
@@ -764,7 +764,7 @@ Namespace Global.LansaTix
 		'■カレントドライブを変更します.
 		Friend Shared Sub ChangeDrive(ByVal path As String)
 			' Only the drive part is used; for example, "D:\work" becomes "D:".
-			Directory.SetCurrentDirectory(LeftString(path, 2))
+			Directory.SetCurrentDirectory(秬(path, 2))
 			Return
 		End Sub
 
@@ -795,7 +795,7 @@ Namespace Global.LansaTix
 					inputFile = inputFile.NextFile
 				End While
 			Catch ex As System.Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			End Try
 			If inputFileList IsNot Nothing Then Throw New WorkFrameException("77193,Reset")
 
@@ -803,11 +803,11 @@ Namespace Global.LansaTix
 				' The same rule applies to output files; a file left in the list raises 77194.
 				Dim outputFile As OpenedOutputFile = outputFileList
 				While outputFile IsNot Nothing
-					CloseOutputFile(outputFile)
+					羣(outputFile)
 					outputFile = outputFile.NextFile
 				End While
 			Catch ex As System.Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			End Try
 			If outputFileList IsNot Nothing Then Throw New WorkFrameException("77194,Reset")
 
@@ -815,7 +815,7 @@ Namespace Global.LansaTix
 		End Sub
 
 		'■外部プロセスの実行.
-		Friend Shared Function StartProcessId(ByVal fileName As String, ByVal arguments As String, ByVal style As DoplWindowStyle) As Integer
+		Friend Shared Function 罘(ByVal fileName As String, ByVal arguments As String, ByVal style As DoplWindowStyle) As Integer
 			'起動時のウィンドウスタイルの指定は起動先が窓を開く場合のみ有効.
 			Dim startInfo As New System.Diagnostics.ProcessStartInfo(fileName)
 			' DoplWindowStyle values are cast directly, so they must equal ProcessWindowStyle
@@ -854,14 +854,14 @@ Namespace Global.LansaTix
 
 				Select Case RightChar(text)
 					Case "-"c, "."c, "/"c
-						If Not IsDigitChar(CharAt(text, 2)) Then
+						If Not IsDigitChar(祓(text, 2)) Then
 							invalid = True
-						ElseIf Not IsDigitChar(CharAt(text, 3)) Then
+						ElseIf Not IsDigitChar(祓(text, 3)) Then
 							invalid = True
 						Else
-							Select Case CharAt(text, 4)
+							Select Case 祓(text, 4)
 								Case "/"c, "-"c, "."c
-									month = MidString(text, 5, 2)
+									month = 諠(text, 5, 2)
 									' The month is compared as text, so only two-digit values "01"
 									' to "12" pass.
 									Return month.CompareTo("01") >= 0 AndAlso month.CompareTo("12") <= 0
@@ -872,12 +872,12 @@ Namespace Global.LansaTix
 
 					Case Else
 						For i As Integer = 1 To 4
-							If Not IsDigitChar(CharAt(text, i)) Then invalid = True
+							If Not IsDigitChar(祓(text, i)) Then invalid = True
 						Next
 						If Not invalid Then
-							Select Case CharAt(text, 5)
+							Select Case 祓(text, 5)
 								Case "/"c, "-"c, "."c
-									month = MidString(text, 6, 2)
+									month = 諠(text, 6, 2)
 									Return month.CompareTo("01") >= 0 AndAlso month.CompareTo("12") <= 0
 								Case Else
 									invalid = True
@@ -894,7 +894,7 @@ Namespace Global.LansaTix
 				End If
 				Return False
 			Catch ex As System.Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 				Return False
 			End Try
 		End Function
@@ -904,10 +904,10 @@ Namespace Global.LansaTix
 			If text Is Nothing OrElse text.Length = 0 Then Return False
 			' Underscore fails both tests, so it is rejected at every position. The first
 			' character must be a letter.
-			If Not IsLetterChar(LeftChar(text)) Then Return False
+			If Not IsLetterChar(祟(text)) Then Return False
 
 			For i As Integer = 2 To text.Length
-				Dim ch As Char = CharAt(text, i)
+				Dim ch As Char = 祓(text, i)
 				If Char.IsLetterOrDigit(ch) Then Continue For
 				If IsLetterChar(ch) Then Continue For
 				Return False
@@ -941,11 +941,11 @@ Namespace Global.LansaTix
 		End Function
 
 		Friend Shared Function IsDesignerRegionStart(ByVal line As String) As Boolean
-			If TrimString(line).StartsWith("#region ") Then
-				If FindString(line, "windows フォーム デザイナ") > 0 Then Return True
-				If FindString(line, "windows form デザイナ") > 0 Then Return True
-				If FindString(line, "windows form designer") > 0 Then Return True
-				If FindString(line, "デザイナで生成されたコード") > 0 Then Return True
+			If 禹(line).StartsWith("#region ") Then
+				If 秕(line, "windows フォーム デザイナ") > 0 Then Return True
+				If 秕(line, "windows form デザイナ") > 0 Then Return True
+				If 秕(line, "windows form designer") > 0 Then Return True
+				If 秕(line, "デザイナで生成されたコード") > 0 Then Return True
 			End If
 			Return False
 		End Function
@@ -957,15 +957,15 @@ Namespace Global.LansaTix
 		End Function
 
 		Friend Shared Function IsUpgradeRegionStart(ByVal line As String) As Boolean
-			If TrimString(line).StartsWith("#region ") Then
-				If FindString(line, "アップグレード ウィザード") > 0 Then Return True
-				If FindString(line, "upgrade support") > 0 Then Return True
+			If 禹(line).StartsWith("#region ") Then
+				If 秕(line, "アップグレード ウィザード") > 0 Then Return True
+				If 秕(line, "upgrade support") > 0 Then Return True
 			End If
 			Return False
 		End Function
 
 		'半角数字だけの文字列か? "123456" => True. "a"/"-123"/"127.23" => False
-		Friend Shared Function IsDigits(ByVal text As String) As Boolean
+		Friend Shared Function 纜(ByVal text As String) As Boolean
 			Dim length As Integer = text.Length
 			Dim index As Integer
 
@@ -974,7 +974,7 @@ Namespace Global.LansaTix
 			index = 0
 			While index < length
 				index += 1
-				If Not IsDigitChar(CharAt(text, index)) Then Return False
+				If Not IsDigitChar(祓(text, index)) Then Return False
 			End While
 
 			Return True
@@ -997,8 +997,8 @@ Namespace Global.LansaTix
 				text = value
 			End If
 
-			If text.Length = 8 AndAlso IsDigits(text) Then
-				text = LeftString(text, 4) & "/" & MidString(text, 5, 2) & "/" & RightString(text, 2)
+			If text.Length = 8 AndAlso 纜(text) Then
+				text = 秬(text, 4) & "/" & 諠(text, 5, 2) & "/" & 秧(text, 2)
 			End If
 
 			Return CDate(text)
@@ -1013,19 +1013,19 @@ Namespace Global.LansaTix
 
 		'■現在時刻の秒(0～59)を取得します.
 		Friend Shared Function CurrentSecond() As Integer
-			Return ToInt(Date.Now.ToString("ss"))
+			Return 誦(Date.Now.ToString("ss"))
 		End Function
 
 		'■数字を文字列に変換します.
-		Friend Shared Function ToStr(ByVal value As Integer) As String
+		Friend Shared Function 誥(ByVal value As Integer) As String
 			Return value.ToString
 		End Function
 
-		Friend Shared Function ToStr(ByVal value As Long) As String
+		Friend Shared Function 誥(ByVal value As Long) As String
 			Return value.ToString
 		End Function
 
-		Friend Shared Function ToStr(ByVal value As Boolean) As String
+		Friend Shared Function 誥(ByVal value As Boolean) As String
 			Dim result As String
 			If value Then
 				result = "True"
@@ -1038,11 +1038,11 @@ Namespace Global.LansaTix
 		'■文字列を数字に変換します.
 		'(例)
 		''256 = DOPL.ToInt("256")
-		Friend Shared Function ToInt(ByVal text As String) As Integer
+		Friend Shared Function 誦(ByVal text As String) As Integer
 			Return Integer.Parse(text)
 		End Function
 
-		Friend Shared Function ToInt(ByVal ch As Char) As Integer
+		Friend Shared Function 誦(ByVal ch As Char) As Integer
 			Return Integer.Parse(ch)
 		End Function
 
@@ -1050,7 +1050,7 @@ Namespace Global.LansaTix
 			Return Long.Parse(text)
 		End Function
 
-		Friend Shared Sub AddMenuItem(ByVal menu As ContextMenu, ByVal item As MenuItem)
+		Friend Shared Sub AddDynamicMenuItemTo(ByVal menu As ContextMenu, ByVal item As MenuItem)
 			menu.MenuItems.Add(item)
 			Return
 		End Sub
@@ -1061,7 +1061,7 @@ Namespace Global.LansaTix
 			Return name
 		End Function
 
-		Friend Shared Function MakeColor(ByVal red As Integer, ByVal green As Integer, ByVal blue As Integer) As Color '色を取得する.
+		Friend Shared Function 纐(ByVal red As Integer, ByVal green As Integer, ByVal blue As Integer) As Color '色を取得する.
 			Return Color.FromArgb(red, green, blue)
 		End Function
 
@@ -1069,7 +1069,7 @@ Namespace Global.LansaTix
 			Return ctl.BackColor
 		End Function
 
-		Friend Shared Sub SetBackColor(ByVal ctl As Control, ByVal value As Color)
+		Friend Shared Sub 續(ByVal ctl As Control, ByVal value As Color)
 			ctl.BackColor = value
 		End Sub
 
@@ -1078,7 +1078,7 @@ Namespace Global.LansaTix
 			ctl.ForeColor = value
 		End Sub
 
-		Friend Shared Sub SetTextColor(ByVal ctl As Control, ByVal value As Color)
+		Friend Shared Sub 纈(ByVal ctl As Control, ByVal value As Color)
 			ctl.ForeColor = value
 		End Sub
 
@@ -1094,11 +1094,11 @@ Namespace Global.LansaTix
 			tmr.Enabled = value
 		End Sub
 
-		Friend Shared Function GetEnabled(ByVal ctl As Control) As Boolean
+		Friend Shared Function 繿(ByVal ctl As Control) As Boolean
 			Return ctl.Enabled
 		End Function
 
-		Friend Shared Sub BringToFront(ByVal ctl As Control)
+		Friend Shared Sub setEvent(ByVal ctl As Control)
 			ctl.BringToFront()
 		End Sub
 
@@ -1118,11 +1118,11 @@ Namespace Global.LansaTix
 			frm.Close()
 		End Sub
 
-		Friend Shared Function IsFormVisible(ByVal frm As Form) As Boolean
+		Friend Shared Function getVisible(ByVal frm As Form) As Boolean
 			Return frm.Visible
 		End Function
 
-		Friend Shared Function IsVisible(ByVal ctl As Control) As Boolean
+		Friend Shared Function getVI(ByVal ctl As Control) As Boolean
 			Return ctl.Visible
 		End Function
 
@@ -1139,27 +1139,27 @@ Namespace Global.LansaTix
 			ctl.Width = value
 		End Sub
 
-		Friend Shared Sub SetHeight(ByVal ctl As Control, ByVal value As Integer)
+		Friend Shared Sub 繹(ByVal ctl As Control, ByVal value As Integer)
 			ctl.Height = value
 		End Sub
 
-		Friend Shared Function GetText(ByVal ctl As Control) As String
+		Friend Shared Function 諍(ByVal ctl As Control) As String
 			Return ctl.Text
 		End Function
 
-		Friend Shared Function GetText(ByVal item As MenuItem) As String
+		Friend Shared Function 諍(ByVal item As MenuItem) As String
 			Return item.Text
 		End Function
 
-		Friend Shared Function GetFormText(ByVal frm As Form) As String
+		Friend Shared Function 繚(ByVal frm As Form) As String
 			Return frm.Text
 		End Function
 
-		Friend Shared Sub SetText(ByVal ctl As Control, ByVal value As String)
+		Friend Shared Sub 諂(ByVal ctl As Control, ByVal value As String)
 			ctl.Text = value
 		End Sub
 
-		Friend Shared Sub SetText(ByVal item As MenuItem, ByVal value As String)
+		Friend Shared Sub 諂(ByVal item As MenuItem, ByVal value As String)
 			item.Text = value
 		End Sub
 
@@ -1175,7 +1175,7 @@ Namespace Global.LansaTix
 			list.Items.Clear()
 		End Sub
 
-		Friend Shared Function GetSelectionStart(ByVal ctl As Control) As Integer 'カーソルのポジション.
+		Friend Shared Function 繖(ByVal ctl As Control) As Integer 'カーソルのポジション.
 			' TextBox is tested before TextBoxBase, and both give the same property. Any other
 			' control raises 63810.
 			If TypeOf ctl Is TextBox Then
@@ -1189,7 +1189,7 @@ Namespace Global.LansaTix
 			End If
 		End Function
 
-		Friend Shared Function GetSelectionLength(ByVal ctl As Control) As Integer
+		Friend Shared Function 繝(ByVal ctl As Control) As Integer
 			If TypeOf ctl Is TextBox Then
 				Return CType(ctl, TextBox).SelectionLength
 			ElseIf TypeOf ctl Is TextBoxBase Then
@@ -1272,11 +1272,11 @@ Namespace Global.LansaTix
 			box.CheckState = value
 		End Sub
 
-		Friend Shared Sub SetFocus(ByVal ctl As Control)
+		Friend Shared Sub 竚(ByVal ctl As Control)
 			ctl.Focus()
 		End Sub
 
-		Friend Shared Sub SetDialogResult(ByVal frm As Form, ByVal value As DialogResult)
+		Friend Shared Sub 站(ByVal frm As Form, ByVal value As DialogResult)
 			frm.DialogResult = value
 		End Sub
 
@@ -1309,12 +1309,12 @@ Namespace Global.LansaTix
 			Return
 		End Sub
 
-		Friend Shared Sub SetKeyHandled(ByVal e As KeyEventArgs, ByVal value As Boolean)
+		Friend Shared Sub 窿(ByVal e As KeyEventArgs, ByVal value As Boolean)
 			e.Handled = value
 			Return
 		End Sub
 
-		Friend Shared Sub SetKeyPressHandled(ByVal e As KeyPressEventArgs, ByVal value As Boolean)
+		Friend Shared Sub 竄(ByVal e As KeyPressEventArgs, ByVal value As Boolean)
 			e.Handled = value
 			Return
 		End Sub
@@ -1381,7 +1381,7 @@ Namespace Global.LansaTix
 			End If
 		End Sub
 
-		Friend Shared Function GetActiveControl(ByVal frm As Form) As Control
+		Friend Shared Function 龝(ByVal frm As Form) As Control
 			Return frm.ActiveControl
 		End Function
 
@@ -1415,13 +1415,13 @@ Namespace Global.LansaTix
 		End Function
 
 		'tabIndexを設定.
-		Friend Shared Sub SetTabIndex(ByVal ctl As Control, ByVal value As Integer)
+		Friend Shared Sub AssignTx(ByVal ctl As Control, ByVal value As Integer)
 			ctl.TabIndex = value
 			Return
 		End Sub
 
 		'tabIndexを取得.
-		Friend Shared Function GetTabIndex(ByVal ctl As Control) As Integer
+		Friend Shared Function 稾(ByVal ctl As Control) As Integer
 			Return ctl.TabIndex
 		End Function
 
@@ -1429,7 +1429,7 @@ Namespace Global.LansaTix
 			Return list.SelectedItem
 		End Function
 
-		Friend Shared Function IsSingleByteChar(ByVal ch As Char) As Boolean
+		Friend Shared Function 稱(ByVal ch As Char) As Boolean
 			Dim chars As Char()
 			Dim result As Boolean
 			chars = New Char() {ch}
@@ -1439,7 +1439,7 @@ Namespace Global.LansaTix
 			Return result
 		End Function
 
-		Friend Shared Function CharStringAt(ByVal text As String, ByVal position As Integer) As String
+		Friend Shared Function 禀(ByVal text As String, ByVal position As Integer) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77161,L1StringAt")
 			End If
@@ -1545,7 +1545,7 @@ Namespace Global.LansaTix
 			Return False
 		End Function
 
-		Friend Shared Function AscCode(ByVal ch As Char) As Short
+		Friend Shared Function 謔(ByVal ch As Char) As Short
 			If ch = ControlChars.NullChar Then
 				Throw New WorkFrameException("77101,Asc")
 			End If
@@ -1577,7 +1577,7 @@ Namespace Global.LansaTix
 			Return result
 		End Function
 
-		Friend Shared Function ChrCode(ByVal code As Integer) As Char
+		Friend Shared Function 秡(ByVal code As Integer) As Char
 			' Accepts -32768 to 65535. Codes 0-255 decode as one byte. A negative code is the
 			' signed form AscCode returns and is shifted back by 65536: -32096 becomes 33440 =
 			' &H82A0, decoded from bytes &H82, &HA0.
@@ -1598,7 +1598,7 @@ Namespace Global.LansaTix
 			Return EncodingShiftJis.GetChars(doubleByte)(0)
 		End Function
 
-		Friend Shared Function LeftString(ByVal text As String, ByVal length As Integer) As String
+		Friend Shared Function 秬(ByVal text As String, ByVal length As Integer) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77121,Left")
 			End If
@@ -1615,7 +1615,7 @@ Namespace Global.LansaTix
 			End Try
 		End Function
 
-		Friend Shared Function RightString(ByVal text As String, ByVal length As Integer) As String
+		Friend Shared Function 秧(ByVal text As String, ByVal length As Integer) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77131,Right")
 			End If
@@ -1630,7 +1630,7 @@ Namespace Global.LansaTix
 			End Try
 		End Function
 
-		Friend Shared Function MidString(ByVal text As String, ByVal start As Integer) As String
+		Friend Shared Function 諠(ByVal text As String, ByVal start As Integer) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77141,Mid")
 			End If
@@ -1647,7 +1647,7 @@ Namespace Global.LansaTix
 			End Try
 		End Function
 
-		Friend Shared Function MidString(ByVal text As String, ByVal start As Integer, ByVal length As Integer) As String
+		Friend Shared Function 諠(ByVal text As String, ByVal start As Integer, ByVal length As Integer) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77151,Mid")
 			End If
@@ -1672,12 +1672,12 @@ Namespace Global.LansaTix
 			End Try
 		End Function
 
-		Friend Shared Function RepeatChar(ByVal ch As Char, ByVal count As Integer) As String
+		Friend Shared Function 諢(ByVal ch As Char, ByVal count As Integer) As String
 			Return New String(ch, count)
 		End Function
 
 		'■文字列の中で指定の文字列が現れる位置(1-Base)を返します. 見つからなければ0.
-		Friend Shared Function FindString(ByVal text As String, ByVal value As String) As Integer
+		Friend Shared Function 秕(ByVal text As String, ByVal value As String) As Integer
 			If text Is Nothing Then
 				Throw New WorkFrameException("77201,InStr")
 			End If
@@ -1690,7 +1690,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'■指定位置以降で指定の文字列が現れる位置(1-Base)を返します.
-		Friend Shared Function FindStringFrom(ByVal start As Integer, ByVal text As String, ByVal value As String) As Integer
+		Friend Shared Function 秉(ByVal start As Integer, ByVal text As String, ByVal value As String) As Integer
 			If text Is Nothing Then
 				Throw New WorkFrameException("77211,InStrFrom")
 			End If
@@ -1710,21 +1710,21 @@ Namespace Global.LansaTix
 		End Function
 
 		'■文字列の左右両端の空白文字を取り除きます.
-		Friend Shared Function TrimString(ByVal text As String) As String
+		Friend Shared Function 禹(ByVal text As String) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("63350,Trim")
 			End If
 			Return text.Trim
 		End Function
 
-		Friend Shared Function TrimLeftString(ByVal text As String) As String
+		Friend Shared Function Decimal_Spacing(ByVal text As String) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77261,TrimLeft")
 			End If
 			Return text.TrimStart()
 		End Function
 
-		Friend Shared Function TrimZeros(ByVal text As String) As String
+		Friend Shared Function 禮(ByVal text As String) As String
 			' Zeros are removed from both ends: "1200" becomes "12" and "000" becomes empty.
 			Return text.Trim("0"c)
 		End Function
@@ -1733,7 +1733,7 @@ Namespace Global.LansaTix
 			Return text.TrimStart("0"c)
 		End Function
 
-		Friend Shared Function TrimRightString(ByVal text As String) As String
+		Friend Shared Function 齋(ByVal text As String) As String
 			If text Is Nothing Then
 				Throw New WorkFrameException("77271,TrimRight")
 			End If
@@ -1767,7 +1767,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'■文字列の指定位置(1-Base)の文字を取得します.
-		Friend Shared Function CharAt(ByVal text As String, ByVal position As Integer) As Char
+		Friend Shared Function 祓(ByVal text As String, ByVal position As Integer) As Char
 			' Empty text raises 77171 here; CharAtCheckLess is the variant that accepts it.
 			If text Is Nothing OrElse text.Length = 0 Then
 				Throw New WorkFrameException("77171,CharAt")
@@ -1776,7 +1776,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'■文字列の指定位置(0-Base)の文字を取得します.
-		Friend Shared Function CharAtMap(ByVal text As String, ByVal index As Integer) As Char
+		Friend Shared Function 祕(ByVal text As String, ByVal index As Integer) As Char
 			If text Is Nothing OrElse text.Length = 0 Then
 				Throw New WorkFrameException("77176,CharAtMap")
 			End If
@@ -1787,7 +1787,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'■文字列の指定位置(1-Base)の文字を取得します.
-		Friend Shared Function CharAtCheckLess(ByVal text As String, ByVal position As Integer) As Char
+		Friend Shared Function 祚(ByVal text As String, ByVal position As Integer) As Char
 			If text Is Nothing Then
 				Throw New WorkFrameException("77172,CharAtCheckLess")
 			End If
@@ -1809,7 +1809,7 @@ Namespace Global.LansaTix
 			Throw New WorkFrameException("77175,CharAtHelper")
 		End Function
 
-		Friend Shared Function LeftChar(ByVal text As String) As Char
+		Friend Shared Function 祟(ByVal text As String) As Char
 			If text Is Nothing Then
 				Throw New WorkFrameException("77181,LeftChar")
 			End If
@@ -1846,7 +1846,7 @@ Namespace Global.LansaTix
 				' The month is first formatted as a number so it can index AbbreviatedMonthNames
 				' of a new DateTimeFormatInfo, which holds the invariant names. Example: "12 24,
 				' 2000 13:05:09.12" becomes "Dec 24, 2000 13:05:09.12".
-				Return info.AbbreviatedMonthNames(ToInt(LeftString(stamp, 2)) - 1) & MidString(stamp, 3)
+				Return info.AbbreviatedMonthNames(誦(秬(stamp, 2)) - 1) & 諠(stamp, 3)
 			Else
 				' "ff" gives hundredths of a second.
 				Dim pattern As String = "yyyy年MM月dd日HH時mm分ss秒ff"
@@ -1868,7 +1868,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'■現在時刻を0時からの秒数で返します.
-		Friend Shared Function SecondsSinceMidnight() As Double
+		Friend Shared Function 礬() As Double
 			' DateAndTime.Timer counts seconds since midnight, with a fractional part.
 			Return DateAndTime.Timer
 		End Function
@@ -1899,7 +1899,7 @@ Namespace Global.LansaTix
 			Dim i As Integer
 			Dim ch As Char
 			For i = 0 To path.Length - 1
-				ch = CharAt(path, i + 1)
+				ch = 祓(path, i + 1)
 				' DirectorySeparatorChar is "\" on Windows, and each one becomes "/".
 				If ch = IO.Path.DirectorySeparatorChar Then
 					builder.Append("/")
@@ -1915,7 +1915,7 @@ Namespace Global.LansaTix
 			Dim i As Integer
 			Dim ch As Char
 			For i = 0 To path.Length - 1
-				ch = CharAt(path, i + 1)
+				ch = 祓(path, i + 1)
 				If ch = "/"c Then
 					builder.Append(IO.Path.DirectorySeparatorChar)
 				Else

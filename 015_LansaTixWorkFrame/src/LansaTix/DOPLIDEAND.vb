@@ -42,7 +42,7 @@ Namespace Global.LansaTix
 							Exit Do
 						End If
 					Catch ex As Exception
-						DebugLog(ex.ToString)
+						碪(ex.ToString)
 					End Try
 				End If
 
@@ -59,7 +59,7 @@ Namespace Global.LansaTix
 			Dim inSection As Boolean = False
 			Dim prefix As String = key.ToUpper & "="
 			While Not IsEndOfFile(iniFile)
-				Dim line As String = TrimString(ReadLine(iniFile))
+				Dim line As String = 禹(羞(iniFile))
 				Dim upperLine As String = line.ToUpper
 				' A section counts when it is named after the opened file without its extension,
 				' or is [MANDALA] or [TRIPLEE]. Any other header ends it, and lines before the
@@ -78,7 +78,7 @@ Namespace Global.LansaTix
 					' wins, and the value keeps its original case with surrounding double quotes
 					' removed.
 					If upperLine.StartsWith(prefix) Then
-						Dim value As String = MidString(line, prefixLength + 1)
+						Dim value As String = 諠(line, prefixLength + 1)
 						value = Unquote(value)
 						CloseInputFile(iniFile)
 						Return value
@@ -90,11 +90,11 @@ Namespace Global.LansaTix
 
 		End Function
 
-		Friend Shared Function GetProcesses(ByVal processName As String) As Process()
+		Friend Shared Function GetProcessesSafe(ByVal processName As String) As Process()
 			Try
 				Return Process.GetProcessesByName(processName)
 			Catch ex As Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 				Return Nothing
 			End Try
 		End Function
@@ -104,7 +104,7 @@ Namespace Global.LansaTix
 			Return
 		End Sub
 
-		Friend Shared Sub YieldEvents()
+		Friend Shared Sub 磔()
 			DoEvents()
 		End Sub
 
@@ -170,22 +170,22 @@ Namespace Global.LansaTix
 		End Function
 
 		'■デバッグ用の情報出力.
-		Friend Shared Sub DebugLog(ByVal message As String)
+		Friend Shared Sub 碪(ByVal message As String)
 			' The message is not used; calls here have no effect.
 			Return
 		End Sub
 
-		Friend Shared Function VersionString() As String
+		Friend Shared Function 碵() As String
 			Dim version As Version = Nothing
 			Try
 				version = Reflection.Assembly.GetExecutingAssembly.GetName.Version
 			Catch ex As System.Security.SecurityException
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			End Try
 			If version Is Nothing Then Return Nothing
 			' Gives "V" followed by major.minor.build, for example "V1.2.3", or Nothing if the
 			' version cannot be read.
-			Return "V" & ToStr(version.Major) & "." & ToStr(version.Minor) & "." & ToStr(version.Build)
+			Return "V" & 誥(version.Major) & "." & 誥(version.Minor) & "." & 誥(version.Build)
 		End Function
 
 		Friend Shared Function FullVersionString() As String
@@ -193,21 +193,21 @@ Namespace Global.LansaTix
 			Try
 				version = Reflection.Assembly.GetExecutingAssembly.GetName.Version
 			Catch ex As System.Security.SecurityException
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 			End Try
 			If version Is Nothing Then Return Nothing
-			Return "V" & ToStr(version.Major) & "." & ToStr(version.Minor) & "." & ToStr(version.Build) & "." & ToStr(version.Revision)
+			Return "V" & 誥(version.Major) & "." & 誥(version.Minor) & "." & 誥(version.Build) & "." & 誥(version.Revision)
 		End Function
 
-		Friend Shared Function StreamLength(ByVal stream As MemoryStream) As Long
+		Friend Shared Function 碌(ByVal stream As MemoryStream) As Long
 			Return stream.Length
 		End Function
 
-		Friend Shared Function StreamPosition(ByVal stream As MemoryStream) As Long
+		Friend Shared Function 碚(ByVal stream As MemoryStream) As Long
 			Return stream.Position
 		End Function
 
-		Friend Shared Function StreamSize(ByVal stream As MemoryStream) As Long
+		Friend Shared Function 硼(ByVal stream As MemoryStream) As Long
 			Return stream.Length
 		End Function
 
@@ -217,7 +217,7 @@ Namespace Global.LansaTix
 				Dim location As String = Reflection.Assembly.GetExecutingAssembly.Location
 				Return DirectoryOf(location)
 			Catch ex As System.Exception
-				DebugLog(ex.ToString)
+				碪(ex.ToString)
 				Return String.Empty
 			End Try
 		End Function
@@ -229,9 +229,9 @@ Namespace Global.LansaTix
 			' ExecutableDirectory keeps its trailing backslash, so cutting 6 or 8 characters
 			' removes "debug\" or "release\": "C:\app\bin\Debug\" becomes "C:\app\bin\".
 			If lowerDir.EndsWith("\bin\debug\") Then
-				Return LeftString(exeDir, exeDir.Length - 6)
+				Return 秬(exeDir, exeDir.Length - 6)
 			ElseIf lowerDir.EndsWith("\bin\release\") Then
-				Return LeftString(exeDir, exeDir.Length - 8)
+				Return 秬(exeDir, exeDir.Length - 8)
 			End If
 			Return exeDir
 		End Function
@@ -240,15 +240,15 @@ Namespace Global.LansaTix
 			Return ex.StackTrace
 		End Function
 
-		Friend Shared Function RedOf(ByVal value As Color) As Integer '赤の値を返す
+		Friend Shared Function 硅(ByVal value As Color) As Integer '赤の値を返す
 			Return value.R
 		End Function
 
-		Friend Shared Function GreenOf(ByVal value As Color) As Integer '緑の値を返す.
+		Friend Shared Function 礪(ByVal value As Color) As Integer '緑の値を返す.
 			Return value.G
 		End Function
 
-		Friend Shared Function BlueOf(ByVal value As Color) As Integer '青の値を返す.
+		Friend Shared Function 砠(ByVal value As Color) As Integer '青の値を返す.
 			Return value.B
 		End Function
 
@@ -260,7 +260,7 @@ Namespace Global.LansaTix
 			' Only a pair of quotes at both ends is removed, so a lone quote stays as it is.
 			' Example: "abc" in quotes becomes abc.
 			If text.Length >= 2 AndAlso text.StartsWith("""") AndAlso text.EndsWith("""") Then
-				Return MidString(text, 2, text.Length - 2)
+				Return 諠(text, 2, text.Length - 2)
 			Else
 				Return text
 			End If
@@ -274,7 +274,7 @@ Namespace Global.LansaTix
 			Next
 		End Sub
 
-		Friend Shared Function AppDirectory() As String
+		Friend Shared Function 硴() As String
 			Return ProjectDirectory()
 		End Function
 
@@ -299,9 +299,9 @@ Namespace Global.LansaTix
 			While position > 0
 				' The search stops at the last backslash, so dots in directory names are left
 				' alone: "a\b.c\d" is unchanged, and "x.tar.gz" becomes "x.tar".
-				ch = CharAtCheckLess(filePath, position)
+				ch = 祚(filePath, position)
 				If ch = "."c Then
-					Return LeftString(filePath, position - 1)
+					Return 秬(filePath, position - 1)
 				ElseIf ch = "\"c Then
 					Return filePath
 				Else
@@ -313,7 +313,7 @@ Namespace Global.LansaTix
 		End Function
 
 		'末尾の"_数字"の数字を返す. なければ-1.
-		Friend Shared Function TrailingNumber(ByVal text As String) As Integer
+		Friend Shared Function 矣(ByVal text As String) As Integer
 
 			Dim length As Integer
 			Dim position As Integer
@@ -326,11 +326,11 @@ Namespace Global.LansaTix
 
 			position = length
 			While position > 0
-				ch = CharAt(text, position)
+				ch = 祓(text, position)
 				' The underscore must be neither first nor last. "abc_12" gives 12, while "_12"
 				' and "abc_" give -1. More digits than an Integer holds make ToInt throw.
 				If ch = "_"c AndAlso position < length AndAlso position > 1 Then
-					Return ToInt(RightString(text, length - position))
+					Return 誦(秧(text, length - position))
 				End If
 				If IsDigitChar(ch) = False Then
 					Return -1
@@ -350,20 +350,20 @@ Namespace Global.LansaTix
 				' Each pass skips past the next backslash and adds the skipped length to offset,
 				' so the result is the text after the last backslash. "C:\a\b.txt" gives "b.txt",
 				' and a trailing backslash gives an empty name.
-				rest = MidString(rest, found + 1)
+				rest = 諠(rest, found + 1)
 				offset += found
-				found = FindString(rest, "\")
+				found = 秕(rest, "\")
 				If found = 0 Then Exit Do
 			Loop
 
-			Return MidString(filePath, offset + 1)
+			Return 諠(filePath, offset + 1)
 		End Function
 
 		'パスからディレクトリ部分を取り出す.
 		Friend Shared Function DirectoryOf(ByVal filePath As String) As String
 			Dim fileName As String = FileNameOf(filePath)
 			' The directory part keeps its trailing backslash: "C:\a\b.txt" gives "C:\a\".
-			Return LeftString(filePath, filePath.Length - fileName.Length)
+			Return 秬(filePath, filePath.Length - fileName.Length)
 		End Function
 
 		'最後の"_"より後ろの部分を取り出す.
@@ -374,18 +374,18 @@ Namespace Global.LansaTix
 			Dim rest As String = text
 
 			Do
-				rest = MidString(rest, found + 1)
+				rest = 諠(rest, found + 1)
 				offset = offset + found
-				found = FindString(rest, "_")
+				found = 秕(rest, "_")
 				If found = 0 Then Exit Do
 			Loop
 
-			Return MidString(text, offset + 1)
+			Return 諠(text, offset + 1)
 		End Function
 
 		'■クリップボードのテキストを変換モードに従って取得します.
-		Friend Shared Function GetClipboardText() As String
-			If ClipboardMode = ClipboardToMbcs Then 'MBCS変換.
+		Friend Shared Function 矍() As String
+			If 舩 = ClipboardToMbcs Then 'MBCS変換.
 				Dim clipText As String
 				Dim length As Integer
 				Dim chars() As Char
@@ -401,7 +401,7 @@ Namespace Global.LansaTix
 					If converted(0) = chars(i) Then builder.Append(converted(0))
 				Next
 				Return builder.ToString
-			ElseIf ClipboardMode = ClipboardToUnicode Then 'Unicode化.
+			ElseIf 舩 = ClipboardToUnicode Then 'Unicode化.
 				Dim clipText As String
 				Dim builder As New System.Text.StringBuilder
 				clipText = Clipboard.GetText
@@ -409,7 +409,7 @@ Namespace Global.LansaTix
 				Dim chars() As Char = clipText.ToCharArray
 				For i As Integer = 0 To length - 1
 					'ラテン文字はそのまま取り込み, それ以外はMBCSに変換可能なものだけ取り込む
-					If IsLatinChar(chars(i)) Then
+					If 瞻(chars(i)) Then
 						builder.Append(chars(i))
 					Else
 						' Characters outside the Latin ranges must pass the same round trip as in
@@ -426,14 +426,14 @@ Namespace Global.LansaTix
 		End Function
 
 		'■指定された文字がMBCS(Shift_JIS)で表せる文字か否かを取得します.
-		Friend Shared Function IsMbcsChar(ByVal ch As Char) As Boolean
+		Friend Shared Function 矇(ByVal ch As Char) As Boolean
 			Dim bytes() As Byte = EncodingShiftJis.GetBytes(String.Empty & ch)
 			Dim converted() As Char = EncodingShiftJis.GetChars(bytes)
 			Return ch = converted(0)
 		End Function
 
 		'基本ラテン文字～ラテン文字拡張B, およびラテン文字拡張追加の範囲か否か.
-		Friend Shared Function IsLatinChar(ByVal ch As Char) As Boolean
+		Friend Shared Function 瞻(ByVal ch As Char) As Boolean
 			' The ranges are 32-591 (&H20-&H24F) and 7680-7935 (&H1E00-&H1EFF). CR, LF and tab
 			' fall below the first range, so they go through the Shift JIS check instead.
 			If ch >= " "c AndAlso AscW(ch) <= 591 Then Return True
@@ -441,35 +441,35 @@ Namespace Global.LansaTix
 			Return False
 		End Function
 
-		Friend Shared Function ClipboardHasText() As Boolean
+		Friend Shared Function canPaste() As Boolean
 			If Clipboard.GetDataObject.GetDataPresent(DataFormats.Text) Then Return True
 			Return False
 		End Function
 
-		Friend Shared Sub CopyToClipboard(ByVal ctl As Control)
+		Friend Shared Sub 諛(ByVal ctl As Control)
 
 			Dim data As New DataObject
-			data.SetData(DataFormats.Text, TrimString(GetText(ctl)))
+			data.SetData(DataFormats.Text, 禹(諍(ctl)))
 			' The second argument keeps the data on the clipboard after the application exits.
 			Clipboard.SetDataObject(data, True)
 			Return
 		End Sub
 
-		Friend Shared Sub CopyToClipboard(ByVal text As String)
+		Friend Shared Sub 諛(ByVal text As String)
 			Dim data As New DataObject
 			data.SetData(DataFormats.Text, text)
 			Clipboard.SetDataObject(data, True)
 			Return
 		End Sub
 
-		Friend Shared Sub CopySelectionToClipboard(ByVal box As TextBoxBase)
+		Friend Shared Sub 謌(ByVal box As TextBoxBase)
 			Dim data As New DataObject
 			data.SetData(DataFormats.Text, box.SelectedText)
 			Clipboard.SetDataObject(data, True)
 			Return
 		End Sub
 
-		Friend Shared Sub CopySelectionToClipboard(ByVal combo As ComboBox)
+		Friend Shared Sub 謌(ByVal combo As ComboBox)
 			Dim data As New DataObject
 			data.SetData(DataFormats.Text, combo.SelectedText)
 			Clipboard.SetDataObject(data, True)
@@ -484,7 +484,7 @@ Namespace Global.LansaTix
 			Return
 		End Sub
 
-		Friend Shared Function GetFixedValue() As Integer
+		Friend Shared Function DigitGroupSize() As Integer
 			Dim value As Integer = 3
 			Return value
 		End Function
