@@ -544,70 +544,70 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    InitValueAllDriver
     '**************************************************
-    Protected Overridable Function InitValueAllDriver() As Boolean
+    Protected Overridable Function gn() As Boolean
         Return True
     End Function
 
     '**************************************************
     '*    AccumulateDriver
     '**************************************************
-    Protected Overridable Function AccumulateDriver() As Boolean
+    Protected Overridable Function gg() As Boolean
         Return True
     End Function
 
     '**************************************************
     '*    SetStatusColorDriver (非推奨)
     '**************************************************
-    Protected Overridable Function SetStatusColorDriver() As Integer
+    Protected Overridable Function gh() As Integer
         Return 5
     End Function
 
     '**************************************************
     '*    Tablet Select Driver
     '**************************************************
-    Protected Overridable Function TabletSelectDriver() As Boolean
+    Protected Overridable Function gw() As Boolean
         Return True
     End Function
 
     '**************************************************
     '*    TabletNextDriver
     '**************************************************
-    Protected Overridable Function TabletNextDriver() As Integer
+    Protected Overridable Function gs() As Integer
         Return 0
     End Function
 
     '**************************************************
     '*    TabletPrevDriver
     '**************************************************
-    Protected Overridable Function TabletPrevDriver() As Integer
+    Protected Overridable Function gt() As Integer
         Return 0
     End Function
 
     '**************************************************
     '*    RightButtonDriver
     '**************************************************
-    Protected Overridable Function RightButtonDriver() As Boolean
+    Protected Overridable Function gz() As Boolean
         Return True
     End Function
 
     '**************************************************
     '*    OkButtonDriver
     '**************************************************
-    Protected Overridable Function OkButtonDriver() As Boolean
+    Protected Overridable Function gj() As Boolean
         Return True
     End Function
 
     '**************************************************
     '*    ReturnDriver
     '**************************************************
-    Protected Overridable Function ReturnDriver() As Integer
+    Protected Overridable Function gl() As Integer
         Return 0
     End Function
 
     '**************************************************
     '*    PrepareStatusDriver
     '**************************************************
-    Protected Overridable Function PrepareStatusDriver() As Boolean
+    Protected Overridable Function gk() As Boolean
         Return True
     End Function
 
@@ -661,14 +661,14 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    CheckDriver with Allecho at 1stPiece of the driver end.
     '**************************************************
-    Protected Overridable Function CheckDriverAllEcho() As Boolean
+    Protected Overridable Function gb() As Boolean
         Return True
     End Function
 
     '**************************************************
     '*    MenuDriver (BdAux)
     '**************************************************
-    Protected Overridable Function MenuDriver() As Integer
+    Protected Overridable Function gr() As Integer
         Return 0
     End Function
     '**************************************************
