@@ -724,7 +724,7 @@ Partial Public MustInherit Class FormLclCnt
         Dim index As Integer
         For index = 0 To length - 1
             Dim ch As Char = source.Chars(index)
-            If DOPL.罍(ch) OrElse ch = "."c Then
+            If DOPL.IsDigitChar(ch) OrElse ch = "."c Then
                 buffer(count) = ch
                 count += 1
                 started = True
@@ -1042,7 +1042,7 @@ Partial Public MustInherit Class FormLclCnt
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Sub Serialize(pm_writer As BinaryWriter, ps_DateTime As DateTime)
         If flagCursor Is Nothing OrElse flagCursor.Value Then
-            WriteStreamString(pm_writer, DOPL.膰(ps_DateTime, "yyyy/MM/dd"))
+            WriteStreamString(pm_writer, DOPL.FormatDate(ps_DateTime, "yyyy/MM/dd"))
         End If
         If flagCursor IsNot Nothing Then
             flagCursor = flagCursor.NextNode
@@ -1132,7 +1132,7 @@ Partial Public MustInherit Class FormLclCnt
 
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Function DeSerializeDate(pm_reader As BinaryReader) As DateTime
-        Return DOPL.纛(熄(pm_reader))
+        Return DOPL.ToDate(熄(pm_reader))
     End Function
 
     <EditorBrowsable(EditorBrowsableState.Never)>

@@ -3082,7 +3082,7 @@ Public MustInherit Class FormSuper
 			Dim head As String = DOPL.秬(smrBuffer, separatorPos - 1)
 			Dim totalLength As Integer = smrBuffer.Length
 			If totalLength > separatorPos Then
-				smrBuffer = DOPL.禳(DOPL.秧(smrBuffer, totalLength - separatorPos))
+				smrBuffer = DOPL.Decimal_Spacing(DOPL.秧(smrBuffer, totalLength - separatorPos))
 			ElseIf totalLength = separatorPos Then
 				smrBuffer = String.Empty
 			Else
@@ -3678,7 +3678,7 @@ Public MustInherit Class FormSuper
 		For C = 0 To mag_length - 1
 			Dim dou As Char = charString(C)
 			If DOPL.矇(dou) Then
-				dar_length2 += DOPL.艙.GetByteCount(CStr(dou))
+				dar_length2 += DOPL.EncodingShiftJis.GetByteCount(CStr(dou))
 			ElseIf DOPL.舩 = 2 AndAlso DOPL.瞻(dou) Then
 				dar_length2 += 1
 			ElseIf Char.IsHighSurrogate(dou) Then
@@ -3788,12 +3788,12 @@ Public MustInherit Class FormSuper
 
 	Public Function IsDateString(ByVal ps_DateString As String) As Boolean
 		Dim result As Boolean
-		If DOPL.网(ps_DateString) Then
+		If DOPL.IsDateString(ps_DateString) Then
 			If 孀 Then
 				result = True
 			Else
 				Try
-					Dim formatted As String = DOPL.膰(Date.Parse(ps_DateString), "yyyy/MM/dd")
+					Dim formatted As String = DOPL.FormatDate(Date.Parse(ps_DateString), "yyyy/MM/dd")
 					If ps_DateString.EndsWith("日") Then
 						If DOPL.諠(ps_DateString, ps_DateString.Length - 2, 2).Equals(DOPL.秧(formatted, 2)) Then
 							result = True
@@ -3818,11 +3818,11 @@ Public MustInherit Class FormSuper
 	End Function
 
 	Public Shared Function CVDate(ByVal ps_DateString As String) As Date
-		CVDate = DOPL.纛(ps_DateString)
+		CVDate = DOPL.ToDate(ps_DateString)
 	End Function
 
 	Public Shared Function FormatDate(ByVal pm_DateTime As Date, ByVal ps_Style As String) As String
-		FormatDate = DOPL.膰(pm_DateTime, ps_Style)
+		FormatDate = DOPL.FormatDate(pm_DateTime, ps_Style)
 	End Function
 
 	Friend Function 墫(ByVal pm_Row As Integer) As Boolean
