@@ -511,7 +511,7 @@ Public MustInherit Class DriverLocalOrOp
         m += "複数の項目に関係する処理 " + ComLib.舮(ae_code) + " の中で次の例外が発生しました。"
       End If
       m += DOPL.脣 + DOPL.脣 + e.Message
-      m += DOPL.脣 + DOPL.脣 + DOPL.碎(e)
+      m += DOPL.脣 + DOPL.脣 + DOPL.StackTraceOf(e)
       Call SafeAbortProcess(e, m)
     End If
 
@@ -525,7 +525,7 @@ Public MustInherit Class DriverLocalOrOp
          MyTitle.Equals("ｅｅｅ.net") OrElse _
          MyTitle.StartsWith("各画面のファンクションキー") Then
 
-        DOPL.諄(dlgBox.btnSkip, False)
+        DOPL.SetVisible(dlgBox.btnSkip, False)
         SetControlText(dlgBox.btnStop, "停止(&Q)")
         FormPlatform.帑(dlgBox, "")
         If RunOptionLocalPiece Then
@@ -587,7 +587,7 @@ Public MustInherit Class DriverLocalOrOp
       疥(209)
       ke()
     Catch ee As System.Exception
-      Dim msg As String = ee.Message + DOPL.脣 + DOPL.碎(ee)
+      Dim msg As String = ee.Message + DOPL.脣 + DOPL.StackTraceOf(ee)
       Do
         Try
           msg += DOPL.脣 + "このプログラムを AE_Exit によって停止させようとしましたが､ 停止させることができません。"
@@ -603,7 +603,7 @@ Public MustInherit Class DriverLocalOrOp
 
     End Try
 
-    疊(209)
+    ResetForbiddenCursor(209)
 
   End Sub
 
@@ -925,13 +925,13 @@ Public MustInherit Class DriverLocalOrOp
     Try
       疥(202)
       Dim savedPx As Integer = Px
-      瘡 = True
+      InDriver = True
       If 嬶 OrElse 婉 Then
         iu(3)
       Else
         iu(2)
       End If
-      瘡 = False
+      InDriver = False
       If Px <> savedPx Then
         Throw New WorkFrameException("6150,DerivedPx")
       End If
@@ -946,9 +946,9 @@ Public MustInherit Class DriverLocalOrOp
       疥(202)
       Dim savedPx As Integer = Px
       DerivedByInitVal = True
-      瘡 = True
+      InDriver = True
       iu(3)
-      瘡 = False
+      InDriver = False
       DerivedByInitVal = False
       If Px <> savedPx Then
         Throw New WorkFrameException("6160,DerivedPx")
@@ -1189,7 +1189,7 @@ Public MustInherit Class DriverLocalOrOp
 
   Friend Function IsInputAssistTarget(ByVal pm_TextBox As System.Windows.Forms.TextBox, ByVal pm_Item As ItemBase) As Boolean
     If pm_Item.TypeA = 67 AndAlso pm_Item.嚀 = 0 AndAlso pm_Item.嚆 = 1 Then
-      If pm_Item.嘛 = 45 OrElse pm_Item.嘛 = 68 Then
+      If pm_Item.iImeMode = 45 OrElse pm_Item.iImeMode = 68 Then
         If Not pm_Item.嚊 AndAlso Tx >= 0 Then
           If pm_TextBox.ImeMode.Equals(System.Windows.Forms.ImeMode.Off) OrElse pm_TextBox.ImeMode.Equals(System.Windows.Forms.ImeMode.Disable) Then
             Return True
@@ -2386,20 +2386,20 @@ Public MustInherit Class DriverLocalOrOp
         ri.咏 = False
         ri.呵 = 0
         ri.呟 = "MandaLearninGuInput_" & ri.吁() & "_" & DOPL.誥(CInt(nb(娜(qx1)).MaxLength)) & ".txt"
-        Dim inFile As DOPL.OpenedInputFile = DOPL.誨(DOPL.硴() & ri.呟)
+        Dim inFile As DOPL.OpenedInputFile = DOPL.OpenInputFile(DOPL.硴() & ri.呟)
         If inFile Is Nothing Then
           Continue For
         End If
         Dim firstLine As String = DOPL.羞(inFile)
         If firstLine.StartsWith("KeywordVersion:") Then
-          Do While ri.呵 < 1000 AndAlso Not DOPL.羝(inFile)
+          Do While ri.呵 < 1000 AndAlso Not DOPL.IsEndOfFile(inFile)
             ri.咎(ri.呵) = DOPL.羞(inFile)
             ri.呵 += 1
           Loop
         ElseIf DebugConfig Then
           豁(myForm, DOPL.舂() & "InputAssist のためのファイル " & DOPL.硴() & ri.呟 & " の内容が異常です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
         End If
-        DOPL.羯(inFile)
+        DOPL.CloseInputFile(inFile)
       Next
     End If
   End Sub

@@ -529,7 +529,7 @@ Partial Public MustInherit Class FormPlatform
     Protected Overrides Function n1() As String
         ' Sets the program paths and the standard colours, then returns the string from
         ' DOPL.碵.
-        myPath = DOPL.碆()
+        myPath = DOPL.ExecutableDirectory()
         MyBinPath = DOPL.硴()
         灣(1) = DriverSuper.瘍
         灣(2) = DriverSuper.瘋

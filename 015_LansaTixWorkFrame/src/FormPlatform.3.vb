@@ -23,7 +23,7 @@ Partial Public MustInherit Class FormPlatform
         'フォーム内のコントロールの順序を設定
         For Each WorkControl As Control In myForm.Controls
 
-            Select Case ComLib.蕈(DOPL.getControlTypeName(WorkControl))
+            Select Case ComLib.蕈(DOPL.GetControlName(WorkControl))
                 Case 1, 3, 5, 7
                 Case Else
                     DOPL.setBackTx(WorkControl, wkControlsC)
@@ -98,7 +98,7 @@ Partial Public MustInherit Class FormPlatform
         '---------------------------------
         ' 背景色
         '---------------------------------
-        DOPL.setBackColor(CursorRest, System.Drawing.SystemColors.Window)
+        DOPL.續(CursorRest, System.Drawing.SystemColors.Window)
 
         '---------------------------------
         ' カーソルの表示形状／文字色
@@ -116,7 +116,7 @@ Partial Public MustInherit Class FormPlatform
         CursorRest.RightToLeft = RightToLeft.No
 
         setPosition(CursorRest, 17, 27)
-        DOPL.setBackTx(CursorRest, ControlsC)
+        DOPL.AssignTx(CursorRest, ControlsC)
 
         setText(CursorRest, String.Empty)
 
@@ -273,7 +273,7 @@ Partial Public MustInherit Class FormPlatform
                     Z = MaxBLenI(X)
                 Else
                     Dim rate As Integer
-                    rate = DOPL.GetPiece(arg_PieceSabun)
+                    rate = DOPL.誦(arg_PieceSabun)
 
                     If KEY Then
                         Dim pVistaBai As Integer
@@ -329,7 +329,7 @@ Partial Public MustInherit Class FormPlatform
 
             If DebugConfig Then
                 If MaxDspC <> MaxDsp Then
-                    ShowMessageBox(myForm, DOPL.GetComServerName() & "フォーム " & MainFormObj & " に十分なスペースがないために､ ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    ShowMessageBox(myForm, DOPL.舂() & "フォーム " & MainFormObj & " に十分なスペースがないために､ ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
 
@@ -401,7 +401,7 @@ Partial Public MustInherit Class FormPlatform
                     Z = MaxBLenEI(X)
                 Else
                     Dim rate As Integer
-                    rate = DOPL.GetPiece(arg_PieceSabun)
+                    rate = DOPL.誦(arg_PieceSabun)
 
                     If KEY Then
                         Dim pVistaBai As Integer
@@ -456,7 +456,7 @@ Partial Public MustInherit Class FormPlatform
 
             If DebugConfig Then
                 If MaxEDspC <> MaxEDsp Then
-                    ShowMessageBox(myForm, DOPL.GetComServerName() & "フォーム " & MainFormObj & " に十分なスペースがないために､ 拡張ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    ShowMessageBox(myForm, DOPL.舂() & "フォーム " & MainFormObj & " に十分なスペースがないために､ 拡張ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
 
@@ -652,10 +652,10 @@ Partial Public MustInherit Class FormPlatform
             '透過色をYellowに設定
             BackColors(9) = Color.Yellow
 
-            If DOPL.GetCharEBakAlfa(STINFO) = "1"c AndAlso DOPL.GetCharEBakRitu(STINFO, 4) = "1"c AndAlso ForAi21.Create_Bright_Step = 0 Then
+            If DOPL.祟(STINFO) = "1"c AndAlso DOPL.祓(STINFO, 4) = "1"c AndAlso ForAi21.Create_Bright_Step = 0 Then
 
-                ForAi21.Create_Bright_Rectangle_X = DOPL.FillString(" "c, 10)
-                ForAi21.Create_Bright_Rectangle_Y = DOPL.FillString(" "c, 15)
+                ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
+                ForAi21.Create_Bright_Rectangle_Y = DOPL.諢(" "c, 15)
 
                 ForAi21.Create_Bright_Result = ForAi21.CreateBrightscreen(ForAi21.Create_Bright_Rectangle_X, ForAi21.Create_Bright_Rectangle_Y)
 
@@ -670,10 +670,10 @@ Partial Public MustInherit Class FormPlatform
             FormHeight = getHeight(myForm)
 
             '親ウィンドウに合わせてフォームの位置とサイズを設定する
-            If DOPL.GetCharEBakAlfa(STINFO) = "1"c AndAlso DOPL.GetCharEBakRitu(STINFO, 5) = "1"c Then
-                If ForAi21.ParentWindowName Is Nothing OrElse DOPL.ToTrimString(ForAi21.ParentWindowName).Length = 0 Then
+            If DOPL.祟(STINFO) = "1"c AndAlso DOPL.祓(STINFO, 5) = "1"c Then
+                If ForAi21.ParentWindowName Is Nothing OrElse DOPL.禹(ForAi21.ParentWindowName).Length = 0 Then
                     ForAi21.ParentHandle = ForAi21.GetParentWindowHandle()
-                    ForAi21.Create_Bright_Rectangle_X = DOPL.FillString(" "c, 10)
+                    ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
                     ForAi21.Create_Bright_Result = ForAi21.GetWindowRectangle(ForAi21.Create_Bright_Rectangle_X, ForAi21.ParentHandle, ForAi21.ParentWidth, ForAi21.ParentHeight, ForAi21.ParentLeft, ForAi21.ParentTop)
                     ForAi21.CheckResult(ForAi21.Create_Bright_Result, ForAi21.Create_Bright_Rectangle_X)
                     If ForAi21.Create_Bright_Result = 0 Then
@@ -685,7 +685,7 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             'システムメニューの削除
-            If DOPL.GetCharEBakRitu(STINFO, 7) = "1"c Then
+            If DOPL.祓(STINFO, 7) = "1"c Then
 
                 Dim SysMenu As Integer
                 SysMenu = DOPL.GetSystemMenu(myForm.Handle, 0)
@@ -819,7 +819,7 @@ Partial Public MustInherit Class FormPlatform
 
         Try
             Dim ConsoleRet As Char
-            ConsoleRet = DOPL.GetCharAt(LoadString, 46)
+            ConsoleRet = DOPL.祕(LoadString, 46)
             If RunOptionLocalPiece AndAlso ConsoleRet = "C"c Then
                 ConsoleGroup(5100, DOPL.getVisible(myForm))
             ElseIf ConsoleRet = "L"c Then
@@ -830,14 +830,14 @@ Partial Public MustInherit Class FormPlatform
 
             If Not DOPL.getVisible(myForm) Then
 
-                ConsoleRet = DOPL.GetCharAt(LoadString, 40)
+                ConsoleRet = DOPL.祕(LoadString, 40)
                 If RunOptionLocalPiece AndAlso ConsoleRet = "C"c Then
                     ConsoleEvent(5200)
                 ElseIf ConsoleRet = "L"c Then
                     LocalFormClosed()
                 End If
 
-                Select Case DOPL.GetCharAt(LoadString, 47)
+                Select Case DOPL.祕(LoadString, 47)
                     Case "L"c
                         LocalFormFocusOut()
                     Case Else
@@ -892,7 +892,7 @@ Partial Public MustInherit Class FormPlatform
                                 myForm.ShowInTaskbar = False
                                 myForm.ShowInTaskbar = True
                             Catch ex1 As Exception
-                                DOPL.Log(ex1.ToString)
+                                DOPL.碪(ex1.ToString)
                             End Try
                         End If
                     ElseIf WorkModeOrPartialMode = 2 Then
@@ -900,7 +900,7 @@ Partial Public MustInherit Class FormPlatform
                         Try
                             ChangeCurrentUserInterface()
                         Catch ex1 As Exception
-                            DOPL.Log(ex1.ToString)
+                            DOPL.碪(ex1.ToString)
                         End Try
                     End If
                 End If
@@ -1002,7 +1002,7 @@ Partial Public MustInherit Class FormPlatform
 
             End If
 
-            ConsoleRet = DOPL.GetCharAt(LoadString, 43)
+            ConsoleRet = DOPL.祕(LoadString, 43)
             If RunOptionLocalPiece AndAlso ConsoleRet = "C"c Then
                 ConsoleEvent(5000)
             ElseIf ConsoleRet = "L"c Then
@@ -1084,7 +1084,7 @@ Partial Public MustInherit Class FormPlatform
 
         If STINFO_1A AndAlso WindowUnMovable Then
             If pre_background_LB IsNot Nothing Then
-                DOPL.setBackColor(pre_background_LB, pre_background_color_lb)
+                DOPL.續(pre_background_LB, pre_background_color_lb)
 
                 If fore_change Then
                     DOPL.setForeColor(pre_background_LB, pre_foreground_color_lb)
@@ -1095,7 +1095,7 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             If pre_background_CS IsNot Nothing Then
-                DOPL.setBackColor(pre_background_CS, pre_background_color)
+                DOPL.續(pre_background_CS, pre_background_color)
 
                 If fore_change Then
                     DOPL.setForeColor(pre_background_CS, pre_foreground_color)
@@ -1108,7 +1108,7 @@ Partial Public MustInherit Class FormPlatform
             If BrightOn Then
 
                 BrightOn = False
-                Select Case DOPL.GetCharAt(LoadString, 48)
+                Select Case DOPL.祕(LoadString, 48)
                     Case "L"c
                         DeviceAttributesChanged()
                 End Select
@@ -1124,7 +1124,7 @@ Partial Public MustInherit Class FormPlatform
             '共通部分の取り出し
             HalfTransparent()
 
-            SetItemBackColor(arg_Tx, DriverSuper.NormalBackColor)
+            SetItemBackColor(arg_Tx, DriverSuper.痰)
 
             If WindowUnMovable Then
                 Dim RepI As RepItem
@@ -1132,13 +1132,13 @@ Partial Public MustInherit Class FormPlatform
 
 
                 If Not RepI.LB Is Nothing _
-                AndAlso DOPL.getBInstalled(RepI.LB) _
-                AndAlso DOPL.getEnabled(RepI.LB) Then
+                AndAlso DOPL.getVI(RepI.LB) _
+                AndAlso DOPL.繿(RepI.LB) Then
 
                     If Not back_color_lb.Equals(pre_background_color_lb) Then
 
                         DOPL.setEvent(RepI.LB)
-                        DOPL.setBackColor(RepI.LB, back_color_lb)
+                        DOPL.續(RepI.LB, back_color_lb)
 
                     End If
 
@@ -1155,14 +1155,14 @@ Partial Public MustInherit Class FormPlatform
                 End If
 
                 If Not RepI.CS Is Nothing _
-                  AndAlso DOPL.getBInstalled(RepI.CS) _
-                  AndAlso DOPL.getEnabled(RepI.CS) Then
+                  AndAlso DOPL.getVI(RepI.CS) _
+                  AndAlso DOPL.繿(RepI.CS) Then
 
 
                     If Not back_color_cs.Equals(pre_background_color) Then
 
                         DOPL.setEvent(RepI.CS)
-                        DOPL.setBackColor(RepI.CS, back_color_cs)
+                        DOPL.續(RepI.CS, back_color_cs)
 
                     End If
 
@@ -1185,7 +1185,7 @@ Partial Public MustInherit Class FormPlatform
                 LbLabel = RepI.LB
                 CsButton = RepI.CS
 
-                Select Case DOPL.GetCharAt(LoadString, 48)
+                Select Case DOPL.祕(LoadString, 48)
                     Case "L"c
                         DeviceAttributesChanged()
                 End Select
@@ -1204,7 +1204,7 @@ Partial Public MustInherit Class FormPlatform
             controlC = GetControlByTx(Tx)
             If controlC.DroppedDown Then
                 controlC.DroppedDown = False
-                DOPL.setBackColor(controlC, DriverSuper.NormalBackColor)
+                DOPL.續(controlC, DriverSuper.痰)
             Else
                 controlC.DroppedDown = True
                 SetCBXBackColors(controlC)
@@ -1225,7 +1225,7 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub myForm_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
         If processingEvent Then
-            DOPL.ClearKeyEvent(e, True)
+            DOPL.窿(e, True)
             Return
         End If
 
@@ -1240,10 +1240,10 @@ Partial Public MustInherit Class FormPlatform
             aregoro = False
 
             'Key対応
-            If KEY AndAlso (Not DOPL.getBInstalled(myForm)) Then
+            If KEY AndAlso (Not DOPL.getVI(myForm)) Then
 
                 'ファンクションキーを消す
-                DOPL.ClearKeyEvent(e, True)
+                DOPL.窿(e, True)
                 eventNestCount = saveNestCount
 
                 Return

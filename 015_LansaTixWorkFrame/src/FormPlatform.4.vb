@@ -74,7 +74,7 @@ Partial Public MustInherit Class FormPlatform
                 PxDe = BodyV * De
                 PxEDe = EBodyV * De
                 If Me.Operable AndAlso Not Prohibited Then
-                    Dim Nm As String = DOPL.getID(CType(sender, Control))
+                    Dim Nm As String = DOPL.GetControlName(CType(sender, Control))
                     SetSenderName(Nm)
                     Me.ExecEvent(109)
                 End If
@@ -114,7 +114,7 @@ Partial Public MustInherit Class FormPlatform
 
                 Dim B As Windows.Forms.Button = CType(sender, Windows.Forms.Button)
 
-                If ComLib.蕈(DOPL.getID(B)) = 10 Then
+                If ComLib.蕈(DOPL.GetControlName(B)) = 10 Then
                     EH_Any(sender, Nothing)
                 End If
 
@@ -238,7 +238,7 @@ Partial Public MustInherit Class FormPlatform
                         DOPL.setVisible(mnuRelInf, False)
                         DOPL.setVisible(mnuMaster, False)
                         DOPL.setVisible(mnuCopy, True)
-                        Dim HasText As Boolean = Not (DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length = 0)
+                        Dim HasText As Boolean = Not (DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length = 0)
                         DOPL.setVisible(mnuCopy, HasText)
                         DOPL.setVisible(mnuCut, False)
                         DOPL.setVisible(mnuPaste, True)
@@ -259,15 +259,15 @@ Partial Public MustInherit Class FormPlatform
                         ' MenuQx indexes the flag strings, and a negative value hides Help, lookup
                         ' list, related info and master. The flags are upper-cased first, so a
                         ' lower-case letter also switches an item on.
-                        Dim MenuQx As Integer = GetQx(DOPL.getTag(DOPL.getSourceControl(ctxMenu)))
+                        Dim MenuQx As Integer = GetQx(DOPL.稾(DOPL.getSourceControl(ctxMenu)))
 
                         'ヘルプ
-                        If MenuQx >= 0 AndAlso DOPL.getChar(HelpFlags.ToUpper(), MenuQx) = "H"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(HelpFlags.ToUpper(), MenuQx) = "H"c Then
                             DOPL.setVisible(mnuHelp, True)
                             ' Help is enabled only when the right-clicked control is the current
                             ' field. Any of the three help buttons that exists and is disabled
                             ' then turns it off; none of them can turn it back on.
-                            DOPL.setEnabled(mnuHelp, DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx)
+                            DOPL.setEnabled(mnuHelp, DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx)
                             If ButtonHelp IsNot Nothing AndAlso Not DOPL.getVI(ButtonHelp) Then
                                 DOPL.setEnabled(mnuHelp, False)
                             ElseIf ButtonHelpToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonHelpToolStrip) Then
@@ -280,7 +280,7 @@ Partial Public MustInherit Class FormPlatform
                         End If
 
                         '検索リスト
-                        If MenuQx >= 0 AndAlso DOPL.getChar(SListFlags.ToUpper(), MenuQx) = "S"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(SListFlags.ToUpper(), MenuQx) = "S"c Then
                             ' The lookup list is offered only on TextBox sources. To be enabled it
                             ' needs bSListEnabled, a Mode other than 3 unless bFreeEdit is set,
                             ' and the source item must be the current item.
@@ -293,14 +293,14 @@ Partial Public MustInherit Class FormPlatform
                                 ElseIf ButtonSListPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonSListPicture) Then
                                     DOPL.setEnabled(mnuSList, False)
                                 ElseIf bSListEnabled AndAlso (bFreeEdit OrElse Mode <> 3) Then
-                                    Dim SPx As Integer = GetPx(DOPL.getTag(DOPL.getSourceControl(ctxMenu)))
+                                    Dim SPx As Integer = GetPx(DOPL.稾(DOPL.getSourceControl(ctxMenu)))
                                     If SPx = Px Then
                                         Dim SItem As ItemBase = getItemBase(SPx)
                                         ' Writable items in input mode qualify. In free edit, an
                                         ' item that only allows default writing also qualifies.
-                                        If SItem.IsWritable() AndAlso SItem.onInputMode() Then
+                                        If SItem.啖() AndAlso SItem.啜() Then
                                             DOPL.setEnabled(mnuSList, True)
-                                        ElseIf bFreeEdit AndAlso SItem.AllowDefaultWrite() AndAlso SItem.onInputMode() Then
+                                        ElseIf bFreeEdit AndAlso SItem.啗() AndAlso SItem.啜() Then
                                             DOPL.setEnabled(mnuSList, True)
                                         Else
                                             DOPL.setEnabled(mnuSList, False)
@@ -319,9 +319,9 @@ Partial Public MustInherit Class FormPlatform
                         End If
 
                         '関連情報
-                        If MenuQx >= 0 AndAlso DOPL.getChar(RelInfFlags.ToUpper(), MenuQx) = "H"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(RelInfFlags.ToUpper(), MenuQx) = "H"c Then
                             DOPL.setVisible(mnuRelInf, True)
-                            DOPL.setEnabled(mnuRelInf, DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx)
+                            DOPL.setEnabled(mnuRelInf, DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx)
                             If ButtonRelInf IsNot Nothing AndAlso Not DOPL.getVI(ButtonRelInf) Then
                                 DOPL.setEnabled(mnuRelInf, False)
                             ElseIf ButtonRelInfToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonRelInfToolStrip) Then
@@ -334,9 +334,9 @@ Partial Public MustInherit Class FormPlatform
                         End If
 
                         'マスター
-                        If MenuQx >= 0 AndAlso DOPL.getChar(MasterFlags.ToUpper(), MenuQx) = "H"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(MasterFlags.ToUpper(), MenuQx) = "H"c Then
                             DOPL.setVisible(mnuMaster, True)
-                            DOPL.setEnabled(mnuMaster, DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx)
+                            DOPL.setEnabled(mnuMaster, DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx)
                             If ButtonMaster IsNot Nothing AndAlso Not DOPL.getVI(ButtonMaster) Then
                                 DOPL.setEnabled(mnuMaster, False)
                             ElseIf ButtonMasterToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonMasterToolStrip) Then
@@ -357,11 +357,11 @@ Partial Public MustInherit Class FormPlatform
                         Else
                             ' Whitespace-only text counts as empty. Check boxes and radio buttons
                             ' never get Copy.
-                            DOPL.setEnabled(mnuCopy, Not (DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length = 0))
+                            DOPL.setEnabled(mnuCopy, Not (DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length = 0))
                         End If
 
                         DOPL.setVisible(mnuCommand6, True)
-                        If DOPL.getTag(DOPL.getSourceControl(ctxMenu)) <> Tx Then
+                        If DOPL.稾(DOPL.getSourceControl(ctxMenu)) <> Tx Then
                             DOPL.setEnabled(mnuCommand6, False)
                         ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.CheckBox Then
                             DOPL.setEnabled(mnuCommand6, False)
@@ -370,7 +370,7 @@ Partial Public MustInherit Class FormPlatform
                         Else
                             ' The source must be the current field, with non-blank text and
                             ' GetBodyCount(Tx) above 0.
-                            DOPL.setEnabled(mnuCommand6, DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length <> 0 AndAlso GetBodyCount(Tx) > 0)
+                            DOPL.setEnabled(mnuCommand6, DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 AndAlso GetBodyCount(Tx) > 0)
                         End If
 
                         '切り取り
@@ -379,17 +379,17 @@ Partial Public MustInherit Class FormPlatform
                             DOPL.setEnabled(mnuCut, False)
                         ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.RadioButton Then
                             DOPL.setEnabled(mnuCut, False)
-                        ElseIf DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
+                        ElseIf DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
                             Dim CanCut As Boolean = False
                             ' Px stands for the source's item here, which holds because the tag
                             ' was checked to equal Tx. Outside free edit the item must also not be
                             ' ReadOnlyField.
-                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
                                 Dim CutItem As ItemBase = getItemBase(Px)
-                                If CutItem.IsWritable() AndAlso CutItem.onInputMode() Then
+                                If CutItem.啖() AndAlso CutItem.啜() Then
                                     If bFreeEdit Then
                                         CanCut = True
-                                    ElseIf Not CutItem.ReadOnlyField Then
+                                    ElseIf Not CutItem.嚊 Then
                                         CanCut = True
                                     End If
                                 End If
@@ -404,14 +404,14 @@ Partial Public MustInherit Class FormPlatform
                             DOPL.setEnabled(mnuCommand10, False)
                         ElseIf TypeOf DOPL.getSourceControl(ctxMenu) Is Windows.Forms.RadioButton Then
                             DOPL.setEnabled(mnuCommand10, False)
-                        ElseIf DOPL.trimText(DOPL.getText(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
+                        ElseIf DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
                             Dim CanCommand10 As Boolean = False
-                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx AndAlso GetBodyCount(Tx) > 0 Then
+                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx AndAlso GetBodyCount(Tx) > 0 Then
                                 Dim C10Item As ItemBase = getItemBase(Px)
-                                If C10Item.IsWritable() AndAlso C10Item.onInputMode() Then
+                                If C10Item.啖() AndAlso C10Item.啜() Then
                                     If bFreeEdit Then
                                         CanCommand10 = True
-                                    ElseIf Not C10Item.ReadOnlyField Then
+                                    ElseIf Not C10Item.嚊 Then
                                         CanCommand10 = True
                                     End If
                                 End If
@@ -426,12 +426,12 @@ Partial Public MustInherit Class FormPlatform
                         Dim CanPaste As Boolean = False
                         ' Paste also needs DOPL.canPaste(); unlike Cut, it does not need existing
                         ' text.
-                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
                             Dim PasteItem As ItemBase = getItemBase(Px)
-                            If PasteItem.IsWritable() AndAlso PasteItem.onInputMode() Then
+                            If PasteItem.啖() AndAlso PasteItem.啜() Then
                                 If bFreeEdit Then
                                     CanPaste = True
-                                ElseIf Not PasteItem.ReadOnlyField Then
+                                ElseIf Not PasteItem.嚊 Then
                                     CanPaste = True
                                 End If
                             End If
@@ -440,12 +440,12 @@ Partial Public MustInherit Class FormPlatform
 
                         DOPL.setVisible(mnuCommand33, True)
                         Dim CanCommand33 As Boolean = False
-                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
                             Dim C33Item As ItemBase = getItemBase(Px)
-                            If C33Item.IsWritable() AndAlso C33Item.onInputMode() Then
+                            If C33Item.啖() AndAlso C33Item.啜() Then
                                 If bFreeEdit Then
                                     CanCommand33 = True
-                                ElseIf Not C33Item.ReadOnlyField Then
+                                ElseIf Not C33Item.嚊 Then
                                     CanCommand33 = True
                                 End If
                             End If
@@ -455,15 +455,15 @@ Partial Public MustInherit Class FormPlatform
                         '削除
                         DOPL.setVisible(mnuDelete, True)
                         Dim CanDelete As Boolean = False
-                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
                             Dim DelItem As ItemBase = getItemBase(Px)
                             ' Delete does not depend on text. In free edit it needs IsWritable,
                             ' otherwise AllowModify, and input mode in both cases.
                             If bFreeEdit Then
-                                If DelItem.IsWritable() AndAlso DelItem.onInputMode() Then
+                                If DelItem.啖() AndAlso DelItem.啜() Then
                                     CanDelete = True
                                 End If
-                            ElseIf DelItem.AllowModify() AndAlso DelItem.onInputMode() Then
+                            ElseIf DelItem.啅() AndAlso DelItem.啜() Then
                                 CanDelete = True
                             End If
                         End If
@@ -471,13 +471,13 @@ Partial Public MustInherit Class FormPlatform
 
                         DOPL.setVisible(mnuCommand44, True)
                         Dim CanCommand44 As Boolean = False
-                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                        If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
                             Dim C44Item As ItemBase = getItemBase(Px)
                             If bFreeEdit Then
-                                If C44Item.IsWritable() AndAlso C44Item.onInputMode() Then
+                                If C44Item.啖() AndAlso C44Item.啜() Then
                                     CanCommand44 = True
                                 End If
-                            ElseIf C44Item.AllowModify() AndAlso C44Item.onInputMode() Then
+                            ElseIf C44Item.啅() AndAlso C44Item.啜() Then
                                 CanCommand44 = True
                             End If
                         End If
@@ -509,7 +509,7 @@ Partial Public MustInherit Class FormPlatform
                     ' On the current field, the lookup list goes through ExecCommand(42). For
                     ' another field, a tag from 0 to ControlsC - 1 opens the list there directly;
                     ' any other tag is ignored.
-                    Dim STx As Integer = DOPL.getTag(DOPL.getSourceControl(ctxMenu))
+                    Dim STx As Integer = DOPL.稾(DOPL.getSourceControl(ctxMenu))
                     If STx = Tx Then
                         ExecCommand(42)
                     ElseIf STx >= 0 AndAlso STx < ControlsC Then
@@ -521,27 +521,27 @@ Partial Public MustInherit Class FormPlatform
                     ExecCommand(28)
                 ElseIf sender Is mnuCopy Then
                     Try
-                        DOPL.copyText(DOPL.getSourceControl(ctxMenu))
+                        DOPL.諛(DOPL.getSourceControl(ctxMenu))
                     Catch CopyEx As Exception
-                        DOPL.showError(CopyEx.ToString())
+                        DOPL.碪(CopyEx.ToString())
                     End Try
                 ElseIf sender Is mnuCut Then
                     ' Cut copies the text, then runs the same ExecCommand(5) and SetCursor(0) as
                     ' Delete.
                     Try
-                        DOPL.copyText(DOPL.getSourceControl(ctxMenu))
+                        DOPL.諛(DOPL.getSourceControl(ctxMenu))
                     Catch CutEx As Exception
-                        DOPL.showError(CutEx.ToString())
+                        DOPL.碪(CutEx.ToString())
                     End Try
                     ExecCommand(5)
                     SetCursor(0)
                 ElseIf sender Is mnuPaste Then
                     ' The checks made when the menu was built are repeated, because the clipboard
                     ' or field state can change between opening the menu and clicking.
-                    If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.getTag(DOPL.getSourceControl(ctxMenu)) = Tx Then
+                    If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
                         Dim PItem As ItemBase = getItemBase(Px)
-                        If PItem.IsWritable() AndAlso PItem.onInputMode() Then
-                            PItem.Paste(CType(GetControl(Tx), TextBoxBase))
+                        If PItem.啖() AndAlso PItem.啜() Then
+                            PItem.嚶(CType(GetControl(Tx), TextBoxBase))
                         End If
                     End If
                 ElseIf sender Is mnuDelete Then
@@ -563,7 +563,7 @@ Partial Public MustInherit Class FormPlatform
                     If Not bFreeEdit AndAlso DOPL.hasShortcut(MI, Shortcut.F4) AndAlso Tx >= 0 AndAlso TypeOf GetControl(Tx) Is ComboBox Then
                         Dim CBo As ComboBox = CType(GetControl(Tx), ComboBox)
                         If CBo.DroppedDown Then
-                            DOPL.sendKeyTo(CBo, DriverSuper.瘉)
+                            DOPL.續(CBo, DriverSuper.瘉)
                         Else
                             CBo.DroppedDown = True
                             OnComboDropDown(CBo)
@@ -588,7 +588,7 @@ Partial Public MustInherit Class FormPlatform
                 If Not bFreeEdit AndAlso TMI.ShortcutKeys = Keys.F4 AndAlso Tx >= 0 AndAlso TypeOf GetControl(Tx) Is ComboBox Then
                     Dim CBo As ComboBox = CType(GetControl(Tx), ComboBox)
                     If CBo.DroppedDown Then
-                        DOPL.sendKeyTo(CBo, DriverSuper.瘉)
+                        DOPL.續(CBo, DriverSuper.瘉)
                     Else
                         CBo.DroppedDown = True
                         OnComboDropDown(CBo)
@@ -700,11 +700,11 @@ Partial Public MustInherit Class FormPlatform
     Private Sub Page_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' While locked, every key is swallowed.
         If LockObject IsNot Nothing Then
-            DOPL.setHandled(e, True)
+            DOPL.窿(e, True)
             Exit Sub
         End If
         If ModActive Then
-            DOPL.setHandled(e, True)
+            DOPL.窿(e, True)
             Exit Sub
         End If
 
@@ -717,7 +717,7 @@ Partial Public MustInherit Class FormPlatform
             KeyDownMode = Mode
 
             If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
-                DOPL.setHandled(e, True)
+                DOPL.窿(e, True)
                 kHandling = SavedHandling
                 Exit Sub
             End If
@@ -728,7 +728,7 @@ Partial Public MustInherit Class FormPlatform
             Dim ShiftState As Integer = CInt(e.KeyData) \ 65536
             ' The key is marked handled only when HandleKeyDown says it took it.
             If HandleKeyDown(e.KeyCode, ShiftState) Then
-                DOPL.setHandled(e, True)
+                DOPL.窿(e, True)
             End If
 
         Catch excpt As Exception
@@ -742,7 +742,7 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub Page_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         If LockObject IsNot Nothing Then
-            DOPL.setHandled(e, True)
+            DOPL.窿(e, True)
             Exit Sub
         End If
         ' Unlike KeyDown, a key press during ModActive is left unhandled.
@@ -754,7 +754,7 @@ Partial Public MustInherit Class FormPlatform
         Try
 
             If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
-                DOPL.setHandled(e, True)
+                DOPL.窿(e, True)
                 kHandling = SavedHandling
                 Exit Sub
             End If
@@ -762,9 +762,9 @@ Partial Public MustInherit Class FormPlatform
             ' Every key press that gets this far is marked handled; outside Mode 3 the cursor also
             ' moves with SetCursor(1).
             If Mode = 3 Then
-                DOPL.setHandled(e, True)
+                DOPL.窿(e, True)
             Else
-                DOPL.setHandled(e, True)
+                DOPL.窿(e, True)
                 SetCursor(1)
             End If
 
@@ -795,7 +795,7 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             Dim CB As Windows.Forms.CheckBox = CType(sender, Windows.Forms.CheckBox)
-            Dim CTx As Integer = DOPL.getTag(CB)
+            Dim CTx As Integer = DOPL.稾(CB)
             CursorSet = False
             Dim CPx As Integer = GetPx(CTx)
             Dim CItem As ItemBase = getItemBase(CPx)
@@ -855,12 +855,12 @@ Partial Public MustInherit Class FormPlatform
 
                 ' The item is cleared before TpStr is set, so no earlier content reaches
                 ' getContent.
-                CItem.Clear()
+                CItem.咼()
                 CItem.TpStr = S
                 CursorDirection = 1
                 bSkipCheck = False
                 CurrentCursorDirection = 9
-                X = CItem.getContent()
+                X = CItem.踵()
                 supply(CPx, X, False)
 
                 ' The follow-up runs only when CheckCode is 0 after supply. AutoEnter bit 1 enters
@@ -872,7 +872,7 @@ Partial Public MustInherit Class FormPlatform
                     If bAutoMove Then
                         AdvanceField(CTx)
                     Else
-                        CItem.AfterCheck(CTx)
+                        CItem.囈(CTx)
                     End If
                 End If
 
@@ -921,9 +921,9 @@ Partial Public MustInherit Class FormPlatform
             ' editing.
             Dim Tx As Integer
             If TypeOf C Is Windows.Forms.RadioButton Then
-                Tx = DOPL.getTag(C)
+                Tx = DOPL.稾(C)
             Else
-                Tx = DOPL.getTag(C)
+                Tx = DOPL.稾(C)
             End If
 
             If Tx < 0 Then
@@ -951,7 +951,7 @@ Partial Public MustInherit Class FormPlatform
             Px = GetPx(Tx)
 
             ' In a sub-window, clicks on fields that are not in input mode are ignored.
-            If Me.IsSubWindow AndAlso Not getItemBase(Px).onInputMode() Then
+            If Me.IsSubWindow AndAlso Not getItemBase(Px).啜() Then
                 kHandling = SavedHandling
                 Exit Sub
             End If
@@ -986,7 +986,7 @@ Partial Public MustInherit Class FormPlatform
                     ButtonClick = True
 
                     Dim iKey, sPreTx, sPrePx As Integer
-                    iKey = DOPL.getIndexOf(DOPL.getID(C))
+                    iKey = DOPL.矣(DOPL.GetControlName(C))
                     sPreTx = Me.Tx
                     sPrePx = Me.Px
 
@@ -998,12 +998,12 @@ Partial Public MustInherit Class FormPlatform
 
                     Dim RBItem As ItemBase = getItemBase(Me.Px)
 
-                    RBItem.Clear()
+                    RBItem.咼()
                     ' The clicked button's index within its group becomes the item's text value.
-                    RBItem.TpStr = DOPL.getIDString(iKey)
+                    RBItem.TpStr = DOPL.誥(iKey)
                     CursorDirection = 1
                     Me.CurrentCursorDirection = 9
-                    Dim X As Object = RBItem.getContent()
+                    Dim X As Object = RBItem.踵()
                     supply(Me.Px, X, False)
 
                     'Par Control
@@ -1025,7 +1025,7 @@ Partial Public MustInherit Class FormPlatform
 
                 ' Link actions run only outside free edit, and only for items that do not allow
                 ' default writing.
-                If Not bFreeEdit AndAlso Not getItemBase(Px).AllowDefaultWrite() Then
+                If Not bFreeEdit AndAlso Not getItemBase(Px).啗() Then
 
                     ' 10000 leaves fields outside the body ranges unlimited. In the body ranges
                     ' the limit is the last row minus its compensation, compared with De as it was
@@ -1065,7 +1065,7 @@ Partial Public MustInherit Class FormPlatform
                         PxDe = BodyV * De
                         PxEDe = EBodyV * De
                         Qx = GetQx(Me.Tx)
-                        Flag = DOPL.getChar(LinkFlags, Qx)
+                        Flag = DOPL.祕(LinkFlags, Qx)
 
                         ' Link flags are case-sensitive here. G calls CallLocal, and only when
                         ' RunOptionLocalPiece is set; g runs event 17. CShort throws

@@ -318,7 +318,7 @@ EH_Return:
                 ButtonClick = False
             ElseIf TypeOf cnt Is RadioButton Then
                 Tx = DOPL.稾(cnt)
-                濶 = Tx - DOPL.矣(DOPL.纓(cnt))
+                濶 = Tx - DOPL.矣(DOPL.GetControlName(cnt))
                 ButtonClick = False
             Else
                 Tx = DOPL.稾(cnt)
@@ -615,61 +615,61 @@ EH_Return:
         If 鐚 Then
             If enable Then
                 If Not ButtonSList Is Nothing Then
-                    DOPL.誣(ButtonSList, DOPL.祕(z4, GetQxFromPx(Px)) = "S"c)
+                    DOPL.SetEnabled(ButtonSList, DOPL.祕(z4, GetQxFromPx(Px)) = "S"c)
                 ElseIf Not ButtonSListToolStrip Is Nothing Then
                     貘(ButtonSListToolStrip, DOPL.祕(z4, GetQxFromPx(Px)) = "S"c)
                 ElseIf Not ButtonSListPicture Is Nothing Then
-                    DOPL.誣(ButtonSListPicture, DOPL.祕(z4, GetQxFromPx(Px)) = "S"c)
+                    DOPL.SetEnabled(ButtonSListPicture, DOPL.祕(z4, GetQxFromPx(Px)) = "S"c)
                 End If
                 If Not ButtonHelp Is Nothing Then
-                    DOPL.誣(ButtonHelp, DOPL.祕(zq.ToUpper, GetQxFromPx(Px)) = "H"c)
+                    DOPL.SetEnabled(ButtonHelp, DOPL.祕(zq.ToUpper, GetQxFromPx(Px)) = "H"c)
                 ElseIf Not ButtonHelpToolStrip Is Nothing Then
                     貘(ButtonHelpToolStrip, DOPL.祕(zq.ToUpper, GetQxFromPx(Px)) = "H"c)
                 ElseIf Not ButtonHelpPicture Is Nothing Then
-                    DOPL.誣(ButtonHelpPicture, DOPL.祕(zq.ToUpper, GetQxFromPx(Px)) = "H"c)
+                    DOPL.SetEnabled(ButtonHelpPicture, DOPL.祕(zq.ToUpper, GetQxFromPx(Px)) = "H"c)
                 End If
                 If Not ButtonMaster Is Nothing Then
-                    DOPL.誣(ButtonMaster, DOPL.祕(zv.ToUpper, GetQxFromPx(Px)) = "M"c)
+                    DOPL.SetEnabled(ButtonMaster, DOPL.祕(zv.ToUpper, GetQxFromPx(Px)) = "M"c)
                 ElseIf Not ButtonMasterToolStrip Is Nothing Then
                     貘(ButtonMasterToolStrip, DOPL.祕(zv.ToUpper, GetQxFromPx(Px)) = "M"c)
                 ElseIf Not ButtonMasterPicture Is Nothing Then
-                    DOPL.誣(ButtonMasterPicture, DOPL.祕(zv.ToUpper, GetQxFromPx(Px)) = "M"c)
+                    DOPL.SetEnabled(ButtonMasterPicture, DOPL.祕(zv.ToUpper, GetQxFromPx(Px)) = "M"c)
                 End If
                 If Not ButtonRelInf Is Nothing Then
-                    DOPL.誣(ButtonRelInf, DOPL.祕(zt.ToUpper, GetQxFromPx(Px)) = "R"c)
+                    DOPL.SetEnabled(ButtonRelInf, DOPL.祕(zt.ToUpper, GetQxFromPx(Px)) = "R"c)
                 ElseIf Not ButtonRelInfToolStrip Is Nothing Then
                     貘(ButtonRelInfToolStrip, DOPL.祕(zt.ToUpper, GetQxFromPx(Px)) = "R"c)
                 ElseIf Not ButtonRelInfPicture Is Nothing Then
-                    DOPL.誣(ButtonRelInfPicture, DOPL.祕(zt.ToUpper, GetQxFromPx(Px)) = "R"c)
+                    DOPL.SetEnabled(ButtonRelInfPicture, DOPL.祕(zt.ToUpper, GetQxFromPx(Px)) = "R"c)
                 End If
             Else
                 If Not ButtonSList Is Nothing Then
-                    DOPL.誣(ButtonSList, False)
+                    DOPL.SetEnabled(ButtonSList, False)
                 ElseIf Not ButtonSListToolStrip Is Nothing Then
                     貘(ButtonSListToolStrip, False)
                 ElseIf Not ButtonSListPicture Is Nothing Then
-                    DOPL.誣(ButtonSListPicture, False)
+                    DOPL.SetEnabled(ButtonSListPicture, False)
                 End If
                 If Not ButtonHelp Is Nothing Then
-                    DOPL.誣(ButtonHelp, False)
+                    DOPL.SetEnabled(ButtonHelp, False)
                 ElseIf Not ButtonHelpToolStrip Is Nothing Then
                     貘(ButtonHelpToolStrip, False)
                 ElseIf Not ButtonHelpPicture Is Nothing Then
-                    DOPL.誣(ButtonHelpPicture, False)
+                    DOPL.SetEnabled(ButtonHelpPicture, False)
                 End If
                 If Not ButtonMaster Is Nothing Then
-                    DOPL.誣(ButtonMaster, False)
+                    DOPL.SetEnabled(ButtonMaster, False)
                 ElseIf Not ButtonMasterToolStrip Is Nothing Then
                     貘(ButtonMasterToolStrip, False)
                 ElseIf Not ButtonMasterPicture Is Nothing Then
-                    DOPL.誣(ButtonMasterPicture, False)
+                    DOPL.SetEnabled(ButtonMasterPicture, False)
                 End If
                 If Not ButtonRelInf Is Nothing Then
-                    DOPL.誣(ButtonRelInf, False)
+                    DOPL.SetEnabled(ButtonRelInf, False)
                 ElseIf Not ButtonRelInfToolStrip Is Nothing Then
                     貘(ButtonRelInfToolStrip, False)
                 ElseIf Not ButtonRelInfPicture Is Nothing Then
-                    DOPL.誣(ButtonRelInfPicture, False)
+                    DOPL.SetEnabled(ButtonRelInfPicture, False)
                 End If
             End If
         End If
@@ -686,9 +686,9 @@ EH_Return:
         If 鏤 Then
             If Not ButtonAppendC Is Nothing Then
                 If 孀 Then
-                    DOPL.誣(ButtonAppendC, True)
+                    DOPL.SetEnabled(ButtonAppendC, True)
                 Else
-                    DOPL.誣(ButtonAppendC, Not Mode = 1)
+                    DOPL.SetEnabled(ButtonAppendC, Not Mode = 1)
                 End If
             ElseIf Not ButtonAppendCToolStrip Is Nothing Then
                 If 孀 Then
@@ -698,66 +698,66 @@ EH_Return:
                 End If
             ElseIf Not ButtonAppendCPicture Is Nothing Then
                 If 孀 Then
-                    DOPL.誣(ButtonAppendCPicture, True)
+                    DOPL.SetEnabled(ButtonAppendCPicture, True)
                 Else
-                    DOPL.誣(ButtonAppendCPicture, Not Mode = 1)
+                    DOPL.SetEnabled(ButtonAppendCPicture, Not Mode = 1)
                 End If
             End If
             If Not ButtonSelectCm Is Nothing Then
-                DOPL.誣(ButtonSelectCm, Not Mode = 2)
+                DOPL.SetEnabled(ButtonSelectCm, Not Mode = 2)
             ElseIf Not ButtonSelectCmToolStrip Is Nothing Then
                 貘(ButtonSelectCmToolStrip, Not Mode = 2)
             ElseIf Not ButtonSelectCmPicture Is Nothing Then
-                DOPL.誣(ButtonSelectCmPicture, Not Mode = 2)
+                DOPL.SetEnabled(ButtonSelectCmPicture, Not Mode = 2)
             End If
             If Not ButtonIndicate Is Nothing Then
-                DOPL.誣(ButtonIndicate, Mode = 4)
+                DOPL.SetEnabled(ButtonIndicate, Mode = 4)
             ElseIf Not ButtonIndicateToolStrip Is Nothing Then
                 貘(ButtonIndicateToolStrip, Mode = 4)
             ElseIf Not ButtonIndicatePicture Is Nothing Then
-                DOPL.誣(ButtonIndicatePicture, Mode = 4)
+                DOPL.SetEnabled(ButtonIndicatePicture, Mode = 4)
             End If
             If Not ButtonUpdateC Is Nothing Then
-                DOPL.誣(ButtonUpdateC, Mode = 3)
+                DOPL.SetEnabled(ButtonUpdateC, Mode = 3)
             ElseIf Not ButtonUpdateCToolStrip Is Nothing Then
                 貘(ButtonUpdateCToolStrip, Mode = 3)
             ElseIf Not ButtonUpdateCPicture Is Nothing Then
-                DOPL.誣(ButtonUpdateCPicture, Mode = 3)
+                DOPL.SetEnabled(ButtonUpdateCPicture, Mode = 3)
             End If
             If Not ButtonDeleteCm Is Nothing Then
-                DOPL.誣(ButtonDeleteCm, Mode = 4)
+                DOPL.SetEnabled(ButtonDeleteCm, Mode = 4)
             ElseIf Not ButtonDeleteCmToolStrip Is Nothing Then
                 貘(ButtonDeleteCmToolStrip, Mode = 4)
             ElseIf Not ButtonDeleteCmPicture Is Nothing Then
-                DOPL.誣(ButtonDeleteCmPicture, Mode = 4)
+                DOPL.SetEnabled(ButtonDeleteCmPicture, Mode = 4)
             End If
             If Not ButtonFirst Is Nothing Then
-                DOPL.誣(ButtonFirst, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonFirst, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonFirstToolStrip Is Nothing Then
                 貘(ButtonFirstToolStrip, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonFirstPicture Is Nothing Then
-                DOPL.誣(ButtonFirstPicture, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonFirstPicture, Mode = 3 OrElse Mode = 4)
             End If
             If Not ButtonNextCm Is Nothing Then
-                DOPL.誣(ButtonNextCm, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonNextCm, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonNextCmToolStrip Is Nothing Then
                 貘(ButtonNextCmToolStrip, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonNextCmPicture Is Nothing Then
-                DOPL.誣(ButtonNextCmPicture, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonNextCmPicture, Mode = 3 OrElse Mode = 4)
             End If
             If Not ButtonPrev Is Nothing Then
-                DOPL.誣(ButtonPrev, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonPrev, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonPrevToolStrip Is Nothing Then
                 貘(ButtonPrevToolStrip, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonPrevPicture Is Nothing Then
-                DOPL.誣(ButtonPrevPicture, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonPrevPicture, Mode = 3 OrElse Mode = 4)
             End If
             If Not ButtonLast Is Nothing Then
-                DOPL.誣(ButtonLast, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonLast, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonLastToolStrip Is Nothing Then
                 貘(ButtonLastToolStrip, Mode = 3 OrElse Mode = 4)
             ElseIf Not ButtonLastPicture Is Nothing Then
-                DOPL.誣(ButtonLastPicture, Mode = 3 OrElse Mode = 4)
+                DOPL.SetEnabled(ButtonLastPicture, Mode = 3 OrElse Mode = 4)
             End If
         End If
     End Sub

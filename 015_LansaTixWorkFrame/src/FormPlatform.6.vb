@@ -561,7 +561,7 @@ Partial Public MustInherit Class FormPlatform
                     ' The number taken from the control's name is subtracted from myPx to reach
                     ' the group's item, and that same number is stored as the value. A button with
                     ' index 2 at myPx 12 stores 2 on item 10.
-                    Dim myRbIdx As Integer = DOPL.矣(DOPL.纓(CTL))
+                    Dim myRbIdx As Integer = DOPL.矣(DOPL.GetControlName(CTL))
                     pitm = nb(myPx - myRbIdx)
                     豢(myPx - myRbIdx, WrpInteger.valueOf(myRbIdx), False)
                     校 = True                            ' DOLeave項目チェック 済 
@@ -713,9 +713,9 @@ Partial Public MustInherit Class FormPlatform
                 ' Captions are dragged before the Operable check, so caption text can be dragged
                 ' even when updates are not allowed. DoDragDrop does not return until the drag
                 ' ends.
-                If DOPL.纓(myC).StartsWith("Ed_ItemAbbr_") AndAlso DOPL.諍(CType(myC, Control)) IsNot Nothing AndAlso DOPL.禹(DOPL.諍(CType(myC, Control))).Length <> 0 Then '項目の項目名称
+                If DOPL.GetControlName(myC).StartsWith("Ed_ItemAbbr_") AndAlso DOPL.諍(CType(myC, Control)) IsNot Nothing AndAlso DOPL.禹(DOPL.諍(CType(myC, Control))).Length <> 0 Then '項目の項目名称
                     myC.DoDragDrop(DOPL.齋(DOPL.諍(CType(myC, Control))), DragDropEffects.Move Or DragDropEffects.Scroll)
-                ElseIf DOPL.纓(myC).StartsWith("Bd_ItemAbbr_") AndAlso DOPL.諍(CType(myC, Control)) IsNot Nothing AndAlso DOPL.禹(DOPL.諍(CType(myC, Control))).Length <> 0 Then '行見出しTextBox
+                ElseIf DOPL.GetControlName(myC).StartsWith("Bd_ItemAbbr_") AndAlso DOPL.諍(CType(myC, Control)) IsNot Nothing AndAlso DOPL.禹(DOPL.諍(CType(myC, Control))).Length <> 0 Then '行見出しTextBox
                     myC.DoDragDrop(DOPL.齋(DOPL.諍(CType(myC, Control))), DragDropEffects.Move Or DragDropEffects.Scroll)
                 End If
 

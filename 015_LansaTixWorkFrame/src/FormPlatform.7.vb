@@ -498,7 +498,7 @@ Partial Public MustInherit Class FormPlatform
         Try
             ' The name is compared in lower case, so any casing of vs_scrl matches. vs_scrl
             ' also drives 賈 when 鐺 is True, while vs_escrl drives only 賈.
-            If DOPL.纓(DirectCast(sender, ScrollBar)).ToLower.Equals("vs_scrl") Then
+            If DOPL.GetControlName(DirectCast(sender, ScrollBar)).ToLower.Equals("vs_scrl") Then
                 ' When ScrlEndScroll is True, only events whose Type equals DOPL.翔 get
                 ' through; otherwise every scroll event is handled.
                 If Not ScrlEndScroll OrElse e.Type = DOPL.翔 Then
@@ -522,7 +522,7 @@ Partial Public MustInherit Class FormPlatform
                     End If
                 End If
                 '--------------------------
-            ElseIf DOPL.纓(DirectCast(sender, ScrollBar)).ToLower.Equals("vs_escrl") Then
+            ElseIf DOPL.GetControlName(DirectCast(sender, ScrollBar)).ToLower.Equals("vs_escrl") Then
                 If Not EScrlEndScroll OrElse e.Type = DOPL.翔 Then
                     '未確定状態のアイテムを確定します。
                     If IsCurrentItemIncomplete() Then
@@ -779,7 +779,7 @@ Partial Public MustInherit Class FormPlatform
     End Function
 
     Friend Function 濂(ByVal index As Integer) As String
-        Dim b As String = DOPL.纓(闌(index))
+        Dim b As String = DOPL.GetControlName(闌(index))
         Return b
     End Function
 
@@ -932,7 +932,7 @@ Partial Public MustInherit Class FormPlatform
         Dim flag As Integer
         ' True only when DOPL.繿, TabStop and DOPL.繩 are all True; flag 1 converts to True and
         ' 0 to False.
-        If Not (DOPL.繿(ctl) AndAlso 后(ctl) AndAlso DOPL.繩(ctl)) Then
+        If Not (DOPL.繿(ctl) AndAlso 后(ctl) AndAlso DOPL.getVI(ctl)) Then
             flag = 0
         Else
             flag = 1
@@ -976,7 +976,7 @@ Partial Public MustInherit Class FormPlatform
     End Function
 
     Private Function 喉(ByVal index As Integer) As Boolean
-        Dim b As Boolean = DOPL.繩(闌(index))
+        Dim b As Boolean = DOPL.getVI(闌(index))
         Return b
     End Function
 
@@ -1033,7 +1033,7 @@ Partial Public MustInherit Class FormPlatform
     End Sub
 
     Friend Sub 廈(ByVal index As Integer, ByVal value As Boolean)
-        DOPL.誣(闌(index), value)
+        DOPL.SetEnabled(闌(index), value)
     End Sub
 
     Friend Shared Sub 貘(ByVal stripItem As System.Windows.Forms.ToolStripItem, ByVal value As Boolean)

@@ -193,7 +193,7 @@ Partial Public MustInherit Class FormPlatform
 	End Sub
 
 	Friend Sub 前更新項目移動設定(ByVal itmN As Integer, ByVal flg As Boolean)
-		DOPL.諄(闌(itmN), flg)
+		DOPL.SetVisible(闌(itmN), flg)
 	End Sub
 	Friend Overrides Sub 賁(ByVal itmN As Integer, ByVal flag As Boolean)
 		Dim tx As Integer = 贄(itmN)
@@ -216,7 +216,7 @@ Partial Public MustInherit Class FormPlatform
 	End Function
 
 	Public Sub Renew()
-		If DOPL.繼(myForm) Then
+		If DOPL.getVisible(myForm) Then
 			Throw New WorkFrameException("｢フォームがアクティブなので処理できません (Renew)｣")
 		End If
 		拘 = True
@@ -251,7 +251,7 @@ Partial Public MustInherit Class FormPlatform
 			Throw New WorkFrameException("43990,StatusClearHelper")
 		End If
 		If Not 賢 Is Nothing Then
-			If 畫(statusColor) OrElse statusColor.Equals(鍵()) Then
+			If IsStatusClearColor(statusColor) OrElse statusColor.Equals(鍵()) Then
 				遣(String.Empty)
 			End If
 		End If
@@ -309,7 +309,7 @@ Partial Public MustInherit Class FormPlatform
 							ExceptStr = DOPL.諠(except.Message, rightParenthesisPosition + 1)
 							Exit For
 						Case Else
-							If Not DOPL.罍(c) Then
+							If Not DOPL.IsDigitChar(c) Then
 								Exit For
 							End If
 					End Select
@@ -318,7 +318,7 @@ Partial Public MustInherit Class FormPlatform
 		End If
 
 		Dim myExceptionForm As New ExceptionForm(Me)
-		DOPL.諄(myExceptionForm.btnSkip, False)
+		DOPL.SetVisible(myExceptionForm.btnSkip, False)
 		鑼(myExceptionForm.btnStop, "停止(&Q)")
 		SetFmText(myExceptionForm, "")
 		If RunOptionLocalPiece Then
@@ -329,9 +329,9 @@ Partial Public MustInherit Class FormPlatform
 
 		Dim ExceptDetail As String
 		If ExceptStr.EndsWith("。") Then
-			ExceptDetail = ExceptStr & HandlerSupport & "。" & DOPL.脣 & DOPL.脣 & DOPL.碎(except)
+			ExceptDetail = ExceptStr & HandlerSupport & "。" & DOPL.脣 & DOPL.脣 & DOPL.StackTraceOf(except)
 		Else
-			ExceptDetail = "異常状態 " & ExceptStr & " が発生しました" & HandlerSupport & "。" & DOPL.脣 & DOPL.脣 & DOPL.碎(except)
+			ExceptDetail = "異常状態 " & ExceptStr & " が発生しました" & HandlerSupport & "。" & DOPL.脣 & DOPL.脣 & DOPL.StackTraceOf(except)
 		End If
 		鑼(myExceptionForm.txtDetail, ExceptDetail)
 
@@ -471,7 +471,7 @@ Partial Public MustInherit Class FormPlatform
 			End If
 			Dim px As Integer = 鑷(I)
 			Dim item As ItemBase = nb(px)
-			item.踉()
+			item.NotifyStatusChanged()
 		Next
 	End Sub
 
@@ -501,7 +501,7 @@ Partial Public MustInherit Class FormPlatform
 
 		Dim myExceptionForm As New ExceptionForm(Me)
 
-		DOPL.諄(myExceptionForm.btnSkip, False)
+		DOPL.SetVisible(myExceptionForm.btnSkip, False)
 		鑼(myExceptionForm.btnStop, "停止(&Q)")
 
 		If ps_MessageHeader.Length = 0 Then
@@ -518,7 +518,7 @@ Partial Public MustInherit Class FormPlatform
 		ElseIf MessageKind.Equals("CENTRALLOAD") OrElse MessageKind.Equals("CENTRALFORMLOAD") Then
 			SetFmText(myExceptionForm, "起動時のエラー (" & MyTitle & ")")
 			If ps_Message.StartsWith("基になる接続が閉じられました") Then
-				DOPL.諄(myExceptionForm.btnNotepad, False)
+				DOPL.SetVisible(myExceptionForm.btnNotepad, False)
 				鑼(myExceptionForm.璞, MainForm & " に関するセントラル側プログラムの起動時､ または通信中にエラーが発生しました。")
 			Else
 				鑼(myExceptionForm.璞, MainForm & " に関するセントラル側プログラムの起動時､ または通信中にエラーが発生しました。")
@@ -741,13 +741,13 @@ Partial Public MustInherit Class FormPlatform
 					Result = False
 					Beep()
 				ElseIf NextTrueee Then
-					Result = sc = " "c OrElse sc = "\"c OrElse sc = "."c OrElse DOPL.罍(sc) OrElse sc = "-"c
+					Result = sc = " "c OrElse sc = "\"c OrElse sc = "."c OrElse DOPL.IsDigitChar(sc) OrElse sc = "-"c
 				ElseIf NOP = ","c Then
-					Result = DOPL.罍(sc)
+					Result = DOPL.IsDigitChar(sc)
 				ElseIf NOP = "."c Then
-					Result = sc = " "c OrElse sc = "\"c OrElse DOPL.罍(sc) OrElse sc = "-"c
-				ElseIf DOPL.罍(NOP) Then
-					Result = DOPL.罍(sc) OrElse PrevTrue OrElse sc = "\"c OrElse sc = " "c OrElse sc = "."c OrElse sc = "-"c
+					Result = sc = " "c OrElse sc = "\"c OrElse DOPL.IsDigitChar(sc) OrElse sc = "-"c
+				ElseIf DOPL.IsDigitChar(NOP) Then
+					Result = DOPL.IsDigitChar(sc) OrElse PrevTrue OrElse sc = "\"c OrElse sc = " "c OrElse sc = "."c OrElse sc = "-"c
 					If Me.鍠 Then
 						Result = Result OrElse (sc = ","c)
 					End If
@@ -817,10 +817,10 @@ Partial Public MustInherit Class FormPlatform
 
 		If Not 航 Then
 			航 = True
-			DOPL.纔(蚋, 蛩)
-			DOPL.纔(蚋, 蛬)
-			DOPL.纔(蚋, 権)
-			DOPL.纔(蚋, 牽)
+			DOPL.AddDynamicMenuItemTo(蚋, 蛩)
+			DOPL.AddDynamicMenuItemTo(蚋, 蛬)
+			DOPL.AddDynamicMenuItemTo(蚋, 権)
+			DOPL.AddDynamicMenuItemTo(蚋, 牽)
 		End If
 	End Sub
 End Class

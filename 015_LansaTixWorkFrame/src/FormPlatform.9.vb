@@ -302,7 +302,7 @@ Partial Public MustInherit Class FormPlatform
 
         Catch ex As Exception
 
-            DOPL.WriteExceptionLogLineText(ex.ToString)
+            DOPL.碪(ex.ToString)
 
         End Try
 
@@ -318,7 +318,7 @@ Partial Public MustInherit Class FormPlatform
 
         Catch ex As Exception
 
-            DOPL.WriteExceptionLogLineText(ex.ToString)
+            DOPL.碪(ex.ToString)
 
         End Try
 
@@ -479,7 +479,7 @@ Partial Public MustInherit Class FormPlatform
 
     End Function
 
-    Friend Overrides Sub SetItemStates(ByVal fromTx As Integer, ByVal toTx As Integer, ByVal mode As Integer)
+    Friend Overrides Sub 贍(ByVal fromTx As Integer, ByVal toTx As Integer, ByVal mode As Integer)
 
         ' A negative bound on either side does nothing. The range fromTx to toTx is inclusive.
         If fromTx < 0 OrElse toTx < 0 Then
@@ -509,9 +509,9 @@ Partial Public MustInherit Class FormPlatform
             ' reapplies enabling from the current state.
             Select Case mode
                 Case 1
-                    t.ResetState()
+                    t.啣()
                 Case 2
-                    t.RestoreState()
+                    t.啌()
                 Case 3
             End Select
 
@@ -523,12 +523,12 @@ Partial Public MustInherit Class FormPlatform
                 ' For R and r the control itself stays disabled, and the check control follows
                 ' IsEnabled.
                 EnableControl(C, False)
-                EnableCheckControl(C, t.IsEnabled())
+                EnableCheckControl(C, t.啗())
             ElseIf t.TypeA = Asc("K"c) Then
-                EnableCheckControl(C, t.IsEnabled())
+                EnableCheckControl(C, t.啗())
             Else
                 ' Other items are enabled only when both enabled and input-allowed.
-                EnableControl(C, t.IsEnabled() AndAlso t.IsInputAllowed())
+                EnableControl(C, t.啗() AndAlso t.啜())
             End If
         Next
 
@@ -558,8 +558,8 @@ Partial Public MustInherit Class FormPlatform
 
         If OwnerId = -1 OrElse FormBaseId = -1 Then
 
-            If ExtendedStart AndAlso DOPL.FirstChar(StartFlags) = "1"c AndAlso DOPL.CharAt(StartFlags, 6) = "1"c Then
-                ForAi21.Create_Bright_Rectangle_X = DOPL.RepeatChar(" "c, 10)
+            If ExtendedStart AndAlso DOPL.祟(StartFlags) = "1"c AndAlso DOPL.祓(StartFlags, 6) = "1"c Then
+                ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
                 ForAi21.ParentHandle = ForAi21.GetParentWindowHandle()
                 ForAi21.Create_Bright_Result = ForAi21.Decrypt(ForAi21.Create_Bright_Rectangle_X, ForAi21.ParentHandle, ForAi21.CodeTable)
                 ForAi21.CheckResult(ForAi21.Create_Bright_Result, ForAi21.Create_Bright_Rectangle_X)
@@ -583,7 +583,7 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             If FormBaseId = -1 Then
-                DOPL.ProcessMessages()
+                DOPL.DoEvents()
             End If
 
         ElseIf RunOptionLocalPiece Then
@@ -610,9 +610,9 @@ Partial Public MustInherit Class FormPlatform
 
         ' AlignKind 0 is left and 1 is right. LeftAlignOverride forces left for DataKind 1
         ' even when AlignKind is 1. Any other AlignKind throws.
-        If t.AlignKind = 0 OrElse (LeftAlignOverride AndAlso t.DataKind = 1) Then
+        If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
             GetTextAlign = HorizontalAlignment.Left
-        ElseIf t.AlignKind = 1 Then
+        ElseIf t.嚀 = 1 Then
             GetTextAlign = HorizontalAlignment.Right
         Else
             Throw New WorkFrameException("59110,getAlign")
@@ -629,9 +629,9 @@ Partial Public MustInherit Class FormPlatform
         ' becomes MiddleRight.
         If current = ContentAlignment.BottomLeft OrElse current = ContentAlignment.BottomRight OrElse current = ContentAlignment.BottomCenter Then
 
-            If t.AlignKind = 0 OrElse (LeftAlignOverride AndAlso t.DataKind = 1) Then
+            If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
                 GetTextAlign = ContentAlignment.BottomLeft
-            ElseIf t.AlignKind = 1 Then
+            ElseIf t.嚀 = 1 Then
                 GetTextAlign = ContentAlignment.BottomRight
             Else
                 Throw New WorkFrameException("59120,getAlign")
@@ -639,9 +639,9 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf current = ContentAlignment.MiddleLeft OrElse current = ContentAlignment.MiddleRight OrElse current = ContentAlignment.MiddleCenter Then
 
-            If t.AlignKind = 0 OrElse (LeftAlignOverride AndAlso t.DataKind = 1) Then
+            If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
                 GetTextAlign = ContentAlignment.MiddleLeft
-            ElseIf t.AlignKind = 1 Then
+            ElseIf t.嚀 = 1 Then
                 GetTextAlign = ContentAlignment.MiddleRight
             Else
                 Throw New WorkFrameException("59120,getAlign")
@@ -649,9 +649,9 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf current = ContentAlignment.TopLeft OrElse current = ContentAlignment.TopRight OrElse current = ContentAlignment.TopCenter Then
 
-            If t.AlignKind = 0 OrElse (LeftAlignOverride AndAlso t.DataKind = 1) Then
+            If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
                 GetTextAlign = ContentAlignment.TopLeft
-            ElseIf t.AlignKind = 1 Then
+            ElseIf t.嚀 = 1 Then
                 GetTextAlign = ContentAlignment.TopRight
             Else
                 Throw New WorkFrameException("59120,getAlign")
@@ -839,11 +839,11 @@ Partial Public MustInherit Class FormPlatform
 
                 ' A backslash at C + 1 moves the position one right. A comma at C then moves
                 ' it one left.
-                If DOPL.CharAt(text, C + 1) = "\"c Then
+                If DOPL.祓(text, C + 1) = "\"c Then
                     C = C + 1
                 End If
 
-                If DOPL.CharAt(text, C) = ","c Then
+                If DOPL.祓(text, C) = ","c Then
                     C = C - 1
                 End If
                 AdjustCursorPosition = C
@@ -1137,7 +1137,7 @@ Partial Public MustInherit Class FormPlatform
         ''' </summary>
         Friend Sub New(ByVal pm_control As Control)
             Target = pm_control
-            PreviousEnabled = DOPL.GetEnabled(pm_control)
+            PreviousEnabled = DOPL.繿(pm_control)
         End Sub
 
         Friend Sub New(ByVal pm_control As ToolStripItem)

@@ -395,7 +395,7 @@ Partial Public MustInherit Class FormPlatform
         If LbButton22 Is Nothing Then
             Return Nothing
         Else
-            Return DOPL.GetText(LbButton22)
+            Return DOPL.諍(LbButton22)
         End If
     End Function
 
@@ -421,7 +421,7 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub SetLbButtonColor(ByVal value As System.Drawing.Color)
         If LbButton22 IsNot Nothing Then
-            DOPL.SetColor(LbButton22, value)
+            DOPL.纈(LbButton22, value)
         End If
     End Sub
 
@@ -492,7 +492,7 @@ Partial Public MustInherit Class FormPlatform
             AddHandler btn.MouseUp, AddressOf CmButton_MouseUp
             ' Uppercasing lets "cm_SList" or "CM_SLIST" in the designer map to the same field
             ' and table key.
-            Dim btnName As String = DOPL.GetName(btn).ToUpper()
+            Dim btnName As String = DOPL.GetControlName(btn).ToUpper()
             ' A second control with the same name replaces the field set by the first. Names
             ' outside this list get no field but still go into the table below.
             If btnName.Equals("CM_SLIST") Then
@@ -538,7 +538,7 @@ Partial Public MustInherit Class FormPlatform
             AddHandler pic.Click, AddressOf CmButton_Click
             AddHandler pic.MouseDown, AddressOf CmButton_MouseDown
             AddHandler pic.MouseUp, AddressOf CmButton_MouseUp
-            Dim picName As String = DOPL.GetName(pic).ToUpper()
+            Dim picName As String = DOPL.GetControlName(pic).ToUpper()
             If picName.Equals("CM_SLIST") Then
                 ButtonSListPicture = pic
             ElseIf picName.Equals("CM_HELP") Then
