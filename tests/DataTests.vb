@@ -2,73 +2,97 @@ Imports LansaTix.WorkFrame
 Imports Xunit
 
 ''' <summary>
-''' The data layer (010 SyveTec RDB* and the Hanbai table classes) against MariaDB, through the
-''' OleDb stand-in: needs the database of the README's "Database" section.
+''' The data layer (010: SyveTec's DataInputApp and RDB* classes, the Hanbai table classes) against
+''' MariaDB through the OleDb stand-in. Needs the database of the README's "Database" section.
 ''' </summary>
 Public Class DataTests
-    Private ReadOnly App As New SyveTec.DataApp()
+
+    ''' <summary>
+    ''' The data half of the product master screen (as 008's ShoMasterMnt) without its form: what
+    ''' TransferToDB would take from the form is set in Entry, and TransferFromDB shows the code.
+    ''' </summary>
+    Private Class ProductApp
+        Inherits Hanbai.HanbaiDataInputApp
+        Public ReadOnly Record As Hanbai.商品マスタ
+        Public Entry As String()
+        Public Shown As String
+
+        Public Sub New()
+            OpenALcl(Nothing)
+            Record = New Hanbai.商品マスタ(Me)
+            MainTable = Record
+        End Sub
+
+        Protected Overrides Sub TransferToDB(ByVal fb As FormBase)
+            Record.Data.Set商品コード(Entry(0))
+            Record.Data.Set商品名称(Entry(1))
+            Record.Data.Set単位("個")
+            Record.Data.Set税率コード(New WrpInteger(1))
+            Record.Data.Set数量入力可否区分(New WrpInteger(1))
+            Record.Data.Set単価A(New WrpDecimal(Decimal.Parse(Entry(2))))
+        End Sub
+
+        Protected Overrides Function TransferFromDB(ByVal fb As FormBase) As Integer
+            Shown = Record.Data.Get商品コード & " " & Record.Data.Get商品名称
+            Return BOTTOM
+        End Function
+
+        Public Function Add(ByVal ParamArray values As String()) As Integer
+            Entry = values
+            Return Append(Nothing)
+        End Function
+    End Class
+
+    Private ReadOnly App As New ProductApp()
 
     Public Sub New()
-        App.OpenALcl(Nothing)
         For Each code As String In {"TS000001", "TS000002", "TS000003"}
-            Dim rec As New Hanbai.商品マスタ(App)
-            If rec.FetchQuick(code) Then rec.Delete()
+            If App.Record.FetchQuick(code) Then App.Record.Delete()
         Next
     End Sub
 
-    Private Function Insert商品(ByVal code As String, ByVal name As String, ByVal price As Decimal) As Hanbai.商品マスタ
-        Dim rec As New Hanbai.商品マスタ(App)
-        rec.Data.Set商品コード(code)
-        rec.Data.Set商品名称(name)
-        rec.Data.Set単位("個")
-        rec.Data.Set税率コード(New WrpInteger(1))
-        rec.Data.Set数量入力可否区分(New WrpInteger(1))
-        rec.Data.Set単価A(New WrpDecimal(price))
-        rec.Insert()
-        Return rec
-    End Function
-
     <Fact>
-    Public Sub ProductIsInsertedFetchedNavigatedUpdatedAndDeleted()
-        Insert商品("TS000001", "テスト一", 100D)
-        Insert商品("TS000002", "テスト二", 250.5D)
-        Insert商品("TS000003", "テスト三", 300D)
+    Public Sub ProductIsAddedFetchedNavigatedUpdatedAndDeleted()
+        Assert.Equal(5, App.Add("TS000001", "テスト一", "100"))
+        Assert.Equal(5, App.Add("TS000002", "テスト二", "250.5"))
+        Assert.Equal(5, App.Add("TS000003", "テスト三", "300"))
 
-        Dim rec As New Hanbai.商品マスタ(App)
-        Assert.True(rec.Fetch(SyveTec.IndexInfo.NewInstance("TS000002")))
-        Assert.Equal("テスト二", rec.Data.Get商品名称)
-        Assert.Equal(250.5D, rec.Data.Get単価A.DecimalV)
-        Assert.Null(rec.Data.Get単価B)
+        Assert.True(App.Record.Fetch(SyveTec.IndexInfo.NewInstance("TS000002")))
+        Assert.Equal(250.5D, App.Record.Data.Get単価A.DecimalV)
+        Assert.Null(App.Record.Data.Get単価B)
+        Assert.Equal(1, App.NextFh(Nothing))
+        Assert.Equal("TS000003 テスト三", App.Shown)
+        Assert.Equal(1, App.Prev(Nothing))
+        Assert.Equal(1, App.Prev(Nothing))
+        Assert.Equal("TS000001 テスト一", App.Shown)
 
-        Assert.True(rec.FetchNext())
-        Assert.Equal("TS000003", rec.Data.Get商品コード)
-        Assert.True(rec.FetchPrev())
-        Assert.True(rec.FetchPrev())
-        Assert.Equal("TS000001", rec.Data.Get商品コード)
+        App.Entry = {"TS000001", "O'Neil", "120"}
+        Assert.Equal(1, App.Update(Nothing))
+        Assert.True(App.Record.FetchQuick("TS000001"))
+        Assert.Equal("O'Neil", App.Record.Data.Get商品名称)
+        Assert.Equal(120D, App.Record.Data.Get単価A.DecimalV)
 
-        rec.Data.Set商品名称("O'Neil")
-        rec.Update()
-        Dim again As New Hanbai.商品マスタ(App)
-        Assert.True(again.FetchQuick("TS000001"))
-        Assert.Equal("O'Neil", again.Data.Get商品名称)
-
-        again.Delete()
-        Assert.False(New Hanbai.商品マスタ(App).FetchQuick("TS000001"))
+        Assert.Equal(1, App.Delete(Nothing))
+        Assert.False(App.Record.FetchQuick("TS000001"))
     End Sub
 
     <Fact>
     Public Sub DuplicateKeyFailsWithIntegrityStateAndRollsBack()
-        Insert商品("TS000001", "テスト一", 100D)
+        Assert.Equal(5, App.Add("TS000001", "テスト一", "100"))
+        ' The steps of DataInputApp.Append, whose message box needs a form.
         Dim conn As SyveTec.RDBConnection = App.GetConnection()
         conn.BeginTransaction()
-        Insert商品("TS000002", "テスト二", 200D)
+        App.Record.Data.Set商品コード("TS000002")
+        App.Record.Data.Set商品名称("テスト二")
+        App.Record.Insert()
+        App.Record.Data.Set商品コード("TS000001")
         ' The stand-in's OleDbException (its name is also the framework's, so it is read late-bound).
-        Dim ex As Object = Record.Exception(Sub() Insert商品("TS000001", "重複", 1D))
+        Dim ex As Object = Record.Exception(Sub() App.Record.Insert())
         Assert.Equal("System.Data.OleDb.OleDbException", ex.GetType().FullName)
-        ' DataInputApp.Append reads the last error's SQLState: class 23 is its duplicate-key case.
+        ' Append reads the last error's SQLState: class 23 is its duplicate-key case.
         Assert.StartsWith("23", CStr(ex.Errors(ex.Errors.Count - 1).SQLState))
         conn.Rollback()
-        Assert.False(New Hanbai.商品マスタ(App).FetchQuick("TS000002"))
-        Assert.True(New Hanbai.商品マスタ(App).FetchQuick("TS000001"))
+        Assert.False(App.Record.FetchQuick("TS000002"))
+        Assert.True(App.Record.FetchQuick("TS000001"))
     End Sub
 End Class
