@@ -46,6 +46,36 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     End Function
 
     '-----
+    Protected Overridable Function h5() As Boolean
+        Dim pvr_Exit As Boolean = True
+        Return pvr_Exit
+    End Function
+
+    '-----
+    Protected Overridable Function jf() As Boolean
+        Dim pvr_Exit As Boolean = True
+        Return pvr_Exit
+    End Function
+
+    '-----
+    Protected Overridable Function je() As Boolean
+        Dim pvr_Exit As Boolean = True
+        Return pvr_Exit
+    End Function
+
+    '-----
+    Protected Overridable Function h4() As Boolean
+        Dim pvr_Exit As Boolean = True
+        Return pvr_Exit
+    End Function
+
+    '-----
+    Protected Overridable Function h3() As Boolean
+        Dim pvr_Exit As Boolean = True
+        Return pvr_Exit
+    End Function
+
+    '-----
     Protected Overridable Function h1(ByVal a_evtName As String) As Boolean
         ' The default True matches what 盒 returns when 痙 is set or the hook throws.
         Dim pvr_Exit As Boolean = True
@@ -117,14 +147,14 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
         End If
         ' The console copy is written only when 瓊 returns 0. The message is stored in
         ' CentralHookException below in every case.
-        If 瓊(1, ex, _
-         str + DOPL.脣 + ex.Message + DOPL.脣 + DOPL.碎(ex)) = 0 Then
+        If k2(1, ex, _
+         str + DOPL.脣 + ex.Message + DOPL.脣 + DOPL.StackTraceOf(ex)) = 0 Then
             Console.WriteLine(str)
             Console.WriteLine(ex.Message)
-            Console.WriteLine(DOPL.碎(ex))
+            Console.WriteLine(DOPL.StackTraceOf(ex))
         End If
         str += DOPL.脣 + DOPL.脣 + ex.Message
-        str += DOPL.脣 + DOPL.脣 + DOPL.碎(ex)
+        str += DOPL.脣 + DOPL.脣 + DOPL.StackTraceOf(ex)
         If CentralHookException Is Nothing OrElse CentralHookException.Length = 0 Then
             CentralHookException = str
         Else
@@ -160,9 +190,9 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
             Try
                 疥(202)
                 Dim pvvp_d1 As Integer = Px
-                瘡 = True
+                InDriver = True
                 iu(3)
-                瘡 = False
+                InDriver = False
                 ' The hook must leave Px as it found it. The check throws inside the Try, so a
                 ' moved Px is reported through k1 with code 202 rather than reaching the caller.
                 If Px <> pvvp_d1 Then
@@ -188,7 +218,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
         ' "-" at position Qx.
         Dim pvvp_ok As Boolean = Not (孀 AndAlso 畛)
         If 痙 Then Exit Sub
-        If 痿 Then
+        If RunOptionInitValue Then
             If pvvp_ok AndAlso DOPL.祕(zl, Qx) <> "-"c Then
                 疼 = True
                 Try
@@ -197,9 +227,9 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                     ' DerivedByInitVal and 瘡 are True only around iu(3), and both are set back
                     ' afterwards on the normal path.
                     DerivedByInitVal = True
-                    瘡 = True
+                    InDriver = True
                     iu(3)
-                    瘡 = False
+                    InDriver = False
                     DerivedByInitVal = False
                     If Px <> pvvp_d1 Then
                         Throw New WorkFrameException("6040,DerivedRelCheckDriver44")
@@ -251,7 +281,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 ' When a hook fails, WorkBool gets True, the same value the default hooks return.
                 WorkBool = True
             End Try
-            疊(138)
+            ResetForbiddenCursor(138)
         End If
         ' 痙 is tested again so the second hook is skipped if 痙 became set during the first one.
         If 痙 Then Exit Sub
@@ -263,7 +293,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 k1(33, ex)
                 WorkBool = True
             End Try
-            疊(33)
+            ResetForbiddenCursor(33)
         End If
     End Sub
 

@@ -140,8 +140,8 @@ Public MustInherit Class FormCentral
         ' does anything above 1440 (one day). A negative value is kept, and IsLocalAlive treats it
         ' as disabled.
         Dim sval As String = System.Configuration.ConfigurationManager.AppSettings("WatchAliveInterval")
-        If Not sval Is Nothing AndAlso DOPL.IsIntegerText(sval) Then
-            watchAliveInterval = DOPL.ToInteger(sval)
+        If Not sval Is Nothing AndAlso DOPL.纜(sval) Then
+            watchAliveInterval = DOPL.誦(sval)
         Else
             watchAliveInterval = 0
         End If
@@ -171,7 +171,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Sub 讀(ByVal p_ItemNumber As Integer, ByVal p_PointVal As Short)
-        getItem(p_ItemNumber).setPointHelper(Nothing, p_PointVal)
+        nb(p_ItemNumber).setPointHelper(Nothing, p_PointVal)
     End Sub
 
     ''' <summary>
@@ -180,25 +180,25 @@ Public MustInherit Class FormCentral
     ''' </summary>
     Friend Overrides Function 譽(ByVal p_onlyMsg As String) As Boolean
         If Not I_CentralSideLead Then
-            Return centralBooleanResponse
+            Return 猯
         End If
         If ifFinishing Then
-            Return centralBooleanResponse
+            Return 猯
         End If
         ' The message goes out as the code 93 payload. The client's yes/no comes back with code 83
         ' and is read into centralBooleanResponse.
-        pop_onlyMsg = p_onlyMsg
+        猩 = p_onlyMsg
         baseFB.CentralLeadResponse = True
         baseFB.RequestResponseCode = 93
         invokeLocalSide(BG_JUMP_TO_CLIENT_HOOK)
-        Return centralBooleanResponse
+        Return 猯
     End Function
 
     ' アプリケーションを停止するメソッド
     Public Overrides Sub EmergencyExit()
         ' Always throws; exp_invokedEmergencyExit is set first, so the flag survives the
         ' exception.
-        checkUserMethod("EmergencyExit")
+        疚("EmergencyExit")
         exp_invokedEmergencyExit = True
         Throw New WorkFrameException("EmergencyExit")
     End Sub
@@ -207,7 +207,7 @@ Public MustInherit Class FormCentral
     ' RecalcAll
 
     Public Overrides Sub RecalcAll()
-        checkUserMethod("RecalcAll")
+        疚("RecalcAll")
         ' In Recalc mode the call is rejected unless InitInternalRecalcMode is set. In that case
         ' it goes on, with a debug warning when DebugConfig is on.
         If RecalcMode Then
@@ -215,7 +215,7 @@ Public MustInherit Class FormCentral
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcAll)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcAll が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcAll が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -226,7 +226,7 @@ Public MustInherit Class FormCentral
         ' Guards against nesting: any Recalc method called while this flag is set throws.
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 0) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 0) = "R"c Then
             ' recalcFlags enables each part by position, compared upper-case: 0 all, 1 header, 2
             ' tail, 3 body, 4 extended body. Without an R in the slot the call does nothing.
             RecalcAllHelper(False)
@@ -238,13 +238,13 @@ Public MustInherit Class FormCentral
     ' RecalcHd
 
     Public Overrides Sub RecalcHd()
-        checkUserMethod("RecalcHd")
+        疚("RecalcHd")
         If RecalcMode Then
             If Not InitInternalRecalcMode Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcHd)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcHd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcHd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -254,7 +254,7 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 1) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 1) = "R"c Then
             RecalcHdHelper()
         End If
         '
@@ -264,13 +264,13 @@ Public MustInherit Class FormCentral
     ' RecalcBd
 
     Public Overrides Sub RecalcBd()
-        checkUserMethod("RecalcBd")
+        疚("RecalcBd")
         If RecalcMode Then
             If Not InitInternalRecalcMode Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcBd)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcBd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcBd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -280,7 +280,7 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 3) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 3) = "R"c Then
             RecalcBdHelper()
         End If
         '
@@ -290,13 +290,13 @@ Public MustInherit Class FormCentral
     ' RecalcBdDe
 
     Public Overrides Sub RecalcBdDe()
-        checkUserMethod("RecalcBdDe")
+        疚("RecalcBdDe")
         If RecalcMode Then
             If Not InitInternalRecalcMode Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcBdDe)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcBdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcBdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -311,7 +311,7 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 3) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 3) = "R"c Then
             RecalcBdDeHelper()
         End If
         '
@@ -321,13 +321,13 @@ Public MustInherit Class FormCentral
     ' RecalcEd
 
     Public Overrides Sub RecalcEd()
-        checkUserMethod("RecalcEd")
+        疚("RecalcEd")
         If RecalcMode Then
             If Not InitInternalRecalcMode Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcEd)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcEd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcEd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -337,7 +337,7 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 4) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 4) = "R"c Then
             RecalcEdHelper()
         End If
         '
@@ -346,13 +346,13 @@ Public MustInherit Class FormCentral
 
     ' RecalcEdDe
     Public Overrides Sub RecalcEdDe()
-        checkUserMethod("RecalcEdDe")
+        疚("RecalcEdDe")
         If RecalcMode Then
             If Not InitInternalRecalcMode Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcEdDe)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcEdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcEdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -367,7 +367,7 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 4) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 4) = "R"c Then
             RecalcEdDeHelper()
         End If
         '
@@ -376,13 +376,13 @@ Public MustInherit Class FormCentral
 
     ' RecalcTl
     Public Overrides Sub RecalcTl()
-        checkUserMethod("RecalcTl")
+        疚("RecalcTl")
         If RecalcMode Then
             If Not InitInternalRecalcMode Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcTl)｣")
             Else
                 If DebugConfig Then
-                    CType(Me, FormBase).MsgBox(DOPL.DebugPrefix() + "セントラル側でメソッド RecalcTl が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    CType(Me, FormBase).MsgBox(DOPL.舂() + "セントラル側でメソッド RecalcTl が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
         End If
@@ -392,7 +392,7 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.CharAt(recalcFlags.ToUpper(), 2) = "R"c Then
+        If DOPL.祕(recalcFlags.ToUpper(), 2) = "R"c Then
             RecalcTlHelper()
         End If
         '
@@ -410,13 +410,13 @@ Public MustInherit Class FormCentral
         Dim msg2 As String = e.Message
         If Not msg Is Nothing Then
             '
-            Dim i As Integer = DOPL.IndexOfText(e.Message, ",")
+            Dim i As Integer = DOPL.秕(e.Message, ",")
             If i > 0 Then
                 For j As Integer = 1 To i
-                    Dim ch As Char = DOPL.CharAtPos(e.Message, j)
+                    Dim ch As Char = DOPL.祓(e.Message, j)
                     If ch = ","c Then
-                        tail = " (" + DOPL.LeftText(e.Message, i - 1) + ")"
-                        msg = DOPL.MidText(e.Message, i + 1)
+                        tail = " (" + DOPL.秬(e.Message, i - 1) + ")"
+                        msg = DOPL.諠(e.Message, i + 1)
                         If msg.EndsWith("。") Then
                             msg2 = "セントラル側で発生した異常ですが､ " + msg
                         Else
@@ -424,7 +424,7 @@ Public MustInherit Class FormCentral
                         End If
                         Exit For
                     End If
-                    If DOPL.IsBlankChar(ch) Then
+                    If DOPL.IsDigitChar(ch) Then
                         Continue For
                     End If
                     Exit For
@@ -432,14 +432,14 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If showExceptionMessage(3, e, msg2 + DOPL.CrLf + DOPL.GetExceptionDetail(e)) = 0 Then
+        If showExceptionMessage(3, e, msg2 + DOPL.CrLf + DOPL.StackTraceOf(e)) = 0 Then
             ' Reached when showExceptionMessage returns 0; the message and detail then also go to
             ' the console.
             Console.WriteLine(msg2)
-            Console.WriteLine(DOPL.GetExceptionDetail(e))
+            Console.WriteLine(DOPL.StackTraceOf(e))
         End If
         '
-        msg2 = msg2 + DOPL.CrLf + DOPL.CrLf + DOPL.GetExceptionDetail(e)
+        msg2 = msg2 + DOPL.CrLf + DOPL.CrLf + DOPL.StackTraceOf(e)
         ' The detail is added to the text queued for the client, placed in front of earlier
         ' entries as in jumpToCentralHook.
         If CentralHookException Is Nothing OrElse _
@@ -451,9 +451,9 @@ Public MustInherit Class FormCentral
     End Sub
 
     Protected Overrides Function n1() As String
-        myPath = DOPL.GetStartupPath()
-        MyBinPath = DOPL.GetBinPath()
-        Dim gn As String = DOPL.GetAssemblyFileName()
+        myPath = DOPL.ExecutableDirectory()
+        MyBinPath = DOPL.硴()
+        Dim gn As String = DOPL.碵()
         Return gn
     End Function
 
@@ -524,7 +524,7 @@ Public MustInherit Class FormCentral
                     Throw New WorkFrameException("｢インスタンス """ + formSerialNo + """ の作成ができません｣")
                 End If
                 '
-                preParentFBId = readInteger(pm_reader) - 1
+                preParentFBId = ReadUsInt29(pm_reader) - 1
                 If preParentFBId >= 0 Then    ' セントラル画面側
                     newFB.setParentFB(getTheDescendantAtTheTime(preParentFBId).myFormBase)
                 ElseIf preParentFBId = -1 Then       ' ローカル画面側
@@ -550,83 +550,83 @@ Public MustInherit Class FormCentral
                 newFB.InformAssembly(informedAssembly)
 
             Case 62
-                srRequestCode = readHookCode(pm_reader)
+                狆 = readHookCode(pm_reader)
             Case 64
-                srRequestCode = readHookCode(pm_reader)
+                狆 = readHookCode(pm_reader)
             Case 11
-                srRequestCode = readHookCode(pm_reader)
+                狆 = readHookCode(pm_reader)
             Case 12
-                srRequestCode = readHookCode(pm_reader)
-                centralItemNumber = readInt16(pm_reader)
-                centralItemValueBuff = readString(pm_reader)
+                狆 = readHookCode(pm_reader)
+                犲 = ReadStreamShort(pm_reader)
+                犢 = 熄(pm_reader)
             Case 16
-                srRequestCode = readHookCode(pm_reader)
-                centralPx = readInt32(pm_reader)
-                centralSubFlag = readBoolean(pm_reader)
-                centralIndex = readInt16(pm_reader)
+                狆 = readHookCode(pm_reader)
+                狃 = 燼(pm_reader)
+                牀 = ReadStreamBoolean(pm_reader)
+                爿 = ReadStreamShort(pm_reader)
             Case 13
-                srRequestCode = readHookCode(pm_reader)
-                centralItemNumber = readInt16(pm_reader)
-                centralSwitch = readBoolean(pm_reader)
-                centralRecalcMode = readBoolean(pm_reader)
+                狆 = readHookCode(pm_reader)
+                犲 = ReadStreamShort(pm_reader)
+                犹 = ReadStreamBoolean(pm_reader)
+                犒 = ReadStreamBoolean(pm_reader)
             Case 17
-                srRequestCode = readHookCode(pm_reader)
-                centralPx = readInt32(pm_reader)
+                狆 = readHookCode(pm_reader)
+                狃 = 燼(pm_reader)
             Case 14
-                srRequestCode = readHookCode(pm_reader)
-                centralSwitch = readBoolean(pm_reader)
+                狆 = readHookCode(pm_reader)
+                犹 = ReadStreamBoolean(pm_reader)
             Case 15
-                srRequestCode = readHookCode(pm_reader)
-                centralItemNumber = readInt16(pm_reader)
-                centralItemValue = readObject(pm_reader)
+                狆 = readHookCode(pm_reader)
+                犲 = ReadStreamShort(pm_reader)
+                犖 = 爬(pm_reader)
             Case 71
-                centralItemNumber = readInt16(pm_reader)
+                犲 = ReadStreamShort(pm_reader)
             Case 72
-                recalcingBunch = readByte(pm_reader)
-                recalcLineNo = readInt16(pm_reader)
-                centralSubFlag = readBoolean(pm_reader)
-                centralIndex = readInt16(pm_reader)
-                centralTargetLineNo = readInteger(pm_reader)
+                牋 = 燧(pm_reader)
+                牆 = ReadStreamShort(pm_reader)
+                牀 = ReadStreamBoolean(pm_reader)
+                爿 = ReadStreamShort(pm_reader)
+                爼 = ReadUsInt29(pm_reader)
             Case 73
-                centralSwitch = readBoolean(pm_reader)
-                centralRefreshFlag = readBoolean(pm_reader)
+                犹 = ReadStreamBoolean(pm_reader)
+                犧 = ReadStreamBoolean(pm_reader)
             Case 74
-                recalcingBunch = readByte(pm_reader)
-                recalcLineNo = readInt16(pm_reader)
-                centralSubFlag = readBoolean(pm_reader)
-                centralIndex = readInt16(pm_reader)
-                ifTriggerForSelectiveRecalc = readBoolean(pm_reader)
-                If FormLclCnt.showFormIdHandling Then
-                    DOPL.WriteLog("  recalcingBunch=" + DOPL.ToStr(CInt(recalcingBunch)))
+                牋 = 燧(pm_reader)
+                牆 = ReadStreamShort(pm_reader)
+                牀 = ReadStreamBoolean(pm_reader)
+                爿 = ReadStreamShort(pm_reader)
+                婉 = ReadStreamBoolean(pm_reader)
+                If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then
+                    DOPL.碪("  recalcingBunch=" + DOPL.誥(CInt(牋)))
                 End If
-                If FormLclCnt.showFormIdHandling Then
-                    DOPL.WriteLog("  *(lineno)=" + DOPL.ToStr(CInt(recalcLineNo)))
+                If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then
+                    DOPL.碪("  *(lineno)=" + DOPL.誥(CInt(牆)))
                 End If
             Case 66
-                centralMessage = readString(pm_reader)
+                爻 = 熄(pm_reader)
             Case 82
                 ' Every callback answer starts with the client's finishing flag. Once it is True,
                 ' further callbacks and invokeLocal are refused.
-                ifFinishing = readBoolean(pm_reader)
-                centralRowsResponse = readInteger(pm_reader)
+                ifFinishing = ReadStreamBoolean(pm_reader)
+                猥 = ReadUsInt29(pm_reader)
             Case 83
-                ifFinishing = readBoolean(pm_reader)
-                centralBooleanResponse = readBoolean(pm_reader)
+                ifFinishing = ReadStreamBoolean(pm_reader)
+                猯 = ReadStreamBoolean(pm_reader)
             Case 84
-                ifFinishing = readBoolean(pm_reader)
-                centralPseudoResponseFromWs = readObject(pm_reader)
+                ifFinishing = ReadStreamBoolean(pm_reader)
+                猖 = 爬(pm_reader)
             Case 85
-                ifFinishing = readBoolean(pm_reader)
+                ifFinishing = ReadStreamBoolean(pm_reader)
             Case 86
-                ifFinishing = readBoolean(pm_reader)
+                ifFinishing = ReadStreamBoolean(pm_reader)
             Case 76
             Case 77
             Case 78
                 ' One row index and kind are read and used for both the body and the extended-body
                 ' undo.
-                oldBeforePxDe = readInt16(pm_reader)
+                oldBeforePxDe = ReadStreamShort(pm_reader)
                 oldBeforePxDeE = oldBeforePxDe
-                oldBeforePxDeKind = readInt16(pm_reader)
+                oldBeforePxDeKind = ReadStreamShort(pm_reader)
                 oldBeforePxDeKindE = oldBeforePxDeKind
             Case 79
             Case Else
@@ -634,14 +634,14 @@ Public MustInherit Class FormCentral
         End Select
         ' Every case must consume exactly its payload; leftover bytes mean client and server
         ' disagree on the format.
-        If DOPL.GetPosition(pm_upStream) <> DOPL.GetLength(pm_upStream) Then
+        If DOPL.碚(pm_upStream) <> DOPL.碌(pm_upStream) Then
             Throw New WorkFrameException("76819,DeSerializePostHelper")
         End If
     End Sub
 
     Private Function readHookCode(ByVal pm_reader As BinaryReader) As Short
         ' The hook code travels as one byte in hundreds: byte 23 becomes hook 2300.
-        Dim code As Short = CShort(readCodeByte(pm_reader) * 100)
+        Dim code As Short = CShort(ReadUsInt15(pm_reader) * 100)
         Return code
     End Function
 
@@ -655,7 +655,7 @@ Public MustInherit Class FormCentral
         End If
         ' Every response starts with the queued hook exception text, even an empty one, which is
         ' cleared once written.
-        writeString(pm_writer, CentralHookException)
+        WriteStreamString(pm_writer, CentralHookException)
         CentralHookException = String.Empty
     End Sub
 
@@ -667,39 +667,39 @@ Public MustInherit Class FormCentral
         Select Case pm_RequestCode
             Case 88, 89, 90, 91
                 ' The kind is sent shifted by one, so -1 (no message) goes out as 0.
-                writeInt16(pm_writer, CShort(ch_control_Display + 1))         ' 情報の種類の送信
-                Select Case ch_control_Display
+                WriteUsInt15(pm_writer, CShort(岾 + 1))         ' 情報の種類の送信
+                Select Case 岾
                     Case 1
-                        writeInt32(pm_writer, control_Pointx)
+                        爐(pm_writer, 峅)
                     Case 4
-                        writeValue(pm_writer, control_Value)
+                        WriteStreamLong(pm_writer, 岷)
                     Case 10
-                        writeString(pm_writer, ctl_Hint)
+                        WriteStreamString(pm_writer, 岶)
                     Case 11
                     Case 3
-                        writeBoolean(pm_writer, control_Display)
+                        燠(pm_writer, 岼)
                     Case -1
                     Case 21
                     Case 20
-                        writeObject(pm_writer, ctl_jumpTarget)
+                        爰(pm_writer, 岻)
                     Case Else
                         Throw New WorkFrameException("76886,SerializePostHelper")
                 End Select
             Case 92
-                writeString(pm_writer, saved_hn)
-                writeInteger(pm_writer, saved_ItemNumber)
-                writeString(pm_writer, saved_PieceId)
-                writeObject(pm_writer, saved_value)
+                WriteStreamString(pm_writer, 默)
+                WriteUsInt29(pm_writer, 獏)
+                WriteStreamString(pm_writer, 獎)
+                爰(pm_writer, 猾)
             Case 93
-                writeString(pm_writer, pop_onlyMsg)
+                WriteStreamString(pm_writer, 猩)
             Case 94
-                writeInteger(pm_writer, saved_no + 1)
-                writeObject(pm_writer, saved_rmItem)
+                WriteUsInt29(pm_writer, 猴 + 1)
+                爰(pm_writer, 猝)
             Case 95
-                writeBoolean(pm_writer, saved_prevow)
+                燠(pm_writer, saved_prevow)
             Case 96
-                writeByte(pm_writer, saved_priority)
-                writeInteger(pm_writer, saved_myId)
+                燬(pm_writer, saved_priority)
+                WriteUsInt29(pm_writer, saved_myId)
             Case Else
                 Throw New WorkFrameException("76887,SerializePostHelper")
         End Select
@@ -707,24 +707,24 @@ Public MustInherit Class FormCentral
         ' response code 91, once per hook.
         If sendHookValue AndAlso (pm_RequestCode = 91) Then
             sendHookValue = False
-            writeObject(pm_writer, hookReturnValue)
+            爰(pm_writer, 宀)
         End If
         '
-        writeInt16(pm_writer, resultStatus)
+        WriteUsInt15(pm_writer, 崋)
         ' Reset after writing, so a status never carries over into the next response.
-        resultStatus = 0
+        崋 = 0
         Dim pb As FormSuper.PropertyBlock = getNextPropertyBlock()
         ' Queued property changes are drained here; kind 0 ends the list.
         Do While (Not pb Is Nothing)
-            writePropertyKind(pm_writer, pb.ch_pty)
-            writeString(pm_writer, pb.tmpVal)
+            WriteStreamByte(pm_writer, pb.埆)
+            WriteStreamString(pm_writer, pb.埒)
             pb = getNextPropertyBlock()
         Loop
-        writePropertyKind(pm_writer, 0)   ' None を書く
+        WriteStreamByte(pm_writer, 0)   ' None を書く
         '
         If requestSessionId >= 0 Then
             ' Written only for a request that carried a session id of 0 or more.
-            writeInt64(pm_writer, requestSessionId)
+            WriteStreamInteger(pm_writer, requestSessionId)
         End If
         '
     End Sub
@@ -750,17 +750,17 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Sub setNoToShowMessage()
-        ch_control_Display = -1
+        岾 = -1
     End Sub
 
     Friend Sub setResultToShowMessage(ByVal p_Pointx As Integer)
-        ch_control_Display = 1
-        control_Pointx = p_Pointx
+        岾 = 1
+        峅 = p_Pointx
     End Sub
 
     Friend Sub setResultToShowMessage(ByVal p_Visible As Boolean)
-        ch_control_Display = 3
-        control_Display = p_Visible
+        岾 = 3
+        岼 = p_Visible
     End Sub
 
     ''' <summary>
@@ -769,10 +769,10 @@ Public MustInherit Class FormCentral
     ''' </summary>
     Friend Sub setResultToShowMessage(ByVal pm_str As String)
         If pm_str Is Nothing Then
-            ch_control_Display = 11
+            岾 = 11
         Else
-            ch_control_Display = 10
-            ctl_Hint = pm_str
+            岾 = 10
+            岶 = pm_str
         End If
     End Sub
 
@@ -781,10 +781,10 @@ Public MustInherit Class FormCentral
     ''' </summary>
     Friend Sub setJumpTargetToShowMessage(ByVal pm_target As Object)
         If pm_target Is Nothing Then
-            ch_control_Display = 21
+            岾 = 21
         Else
-            ch_control_Display = 20
-            ctl_jumpTarget = pm_target
+            岾 = 20
+            岻 = pm_target
         End If
     End Sub
 
@@ -994,15 +994,15 @@ Public MustInherit Class FormCentral
                     wr = New BinaryWriter(ms)
                     Select Case focusRcv
                         Case BG_DEFINE_CENTRAL_HOOK
-                            centralSideBgFB.Serialize(92, centralSideRequestCode, wr)
+                            centralSideBgFB.猊(92, centralSideRequestCode, wr)
                         Case BG_JUMP_TO_CLIENT_HOOK
-                            centralSideBgFB.Serialize(93, centralSideRequestCode, wr)
+                            centralSideBgFB.猊(93, centralSideRequestCode, wr)
                         Case BG_INVOKE_LOCAL
-                            centralSideBgFB.Serialize(94, centralSideRequestCode, wr)
+                            centralSideBgFB.猊(94, centralSideRequestCode, wr)
                         Case BG_SET_REAL_SESSION_ID
-                            centralSideBgFB.Serialize(95, centralSideRequestCode, wr)
+                            centralSideBgFB.猊(95, centralSideRequestCode, wr)
                         Case BG_SET_THREAD_PRIORITY
-                            centralSideBgFB.Serialize(96, centralSideRequestCode, wr)
+                            centralSideBgFB.猊(96, centralSideRequestCode, wr)
                         Case Else
                             watchAliveFlag = True
                             Throw New WorkFrameException("676435,request")
@@ -1077,15 +1077,15 @@ Public MustInherit Class FormCentral
     ''' </summary>
     Friend Overrides Function 贇(ByVal hn As String, ByVal p_ItemNumber As Integer, ByVal p_PieceId As String, ByVal p_Piece As Object) As Integer
         '
-        saved_hn = hn
-        saved_ItemNumber = p_ItemNumber
-        saved_PieceId = p_PieceId
-        saved_value = p_Piece
+        默 = hn
+        獏 = p_ItemNumber
+        獎 = p_PieceId
+        猾 = p_Piece
         '
         baseFB.CentralLeadResponse = True
         baseFB.RequestResponseCode = 92
         invokeLocalSide(BG_DEFINE_CENTRAL_HOOK)
-        Return centralRowsResponse
+        Return 猥
     End Function
 
     ''' <summary>
@@ -1201,7 +1201,7 @@ Public MustInherit Class FormCentral
                 baseFB.centralSideBGThread.Abort()
                 baseFB.ifTerminatedCentralSideBGThread = True
             Catch ex As Exception
-                DOPL.WriteLog(ex.ToString())
+                DOPL.碪(ex.ToString())
             End Try
         End If
     End Sub
@@ -1213,15 +1213,15 @@ Public MustInherit Class FormCentral
     ''' </summary>
     Private Function getTargetFB(ByVal pm_RequestCode As Byte, ByVal pm_reader As BinaryReader) As FormBase
         If pm_RequestCode = 63 Then
-            itemSerialNo = readString(pm_reader)
-            formSerialNo = readString(pm_reader)
+            itemSerialNo = 熄(pm_reader)
+            formSerialNo = 熄(pm_reader)
         End If
         targetFBId = -1
         If pm_RequestCode <> 65 Then
-            targetFBId = readInteger(pm_reader) - 1
+            targetFBId = ReadUsInt29(pm_reader) - 1
         End If
-        If FormLclCnt.showFormIdHandling Then
-            DOPL.WriteLog("  FormBaseId=" + DOPL.ToStr(FormBaseId))
+        If FormLclCnt.論理ラインの実行を1行ずつ詳細に表示する Then
+            DOPL.碪("  FormBaseId=" + DOPL.誥(FormBaseId))
         End If
         Dim tgtFB As FormBase
         ' Code 63 always targets this form, which then creates the child.
@@ -1236,8 +1236,8 @@ Public MustInherit Class FormCentral
                         Throw New WorkFrameException("576405,getTargetFB")
                     End If
             End Select
-        ElseIf Not getTheDescendantAtTheTime(targetFBId).myFormBase Is Nothing Then
-            tgtFB = getTheDescendantAtTheTime(targetFBId).myFormBase
+        ElseIf Not getTheDescendantAtTheTime(targetFBId).墻 Is Nothing Then
+            tgtFB = getTheDescendantAtTheTime(targetFBId).墻
             If targetFBId <> tgtFB.FormBaseId Then
                 Throw New WorkFrameException("576415,getTargetFB")
             End If
@@ -1278,7 +1278,7 @@ Public MustInherit Class FormCentral
         ' Always returns a buffer, except for callback answers 82 to 86, which return Nothing. An
         ' exception becomes a short error response holding code 91 and the hook exception text,
         ' without status or property blocks.
-        resultStatus = 0
+        崋 = 0
         Dim bufferStream As MemoryStream
         Try
             Dim writer As BinaryWriter
@@ -1293,7 +1293,7 @@ Public MustInherit Class FormCentral
                 syncDisplay()
                 initializeCommon()
             Else
-                DeSerialize(pm_RequestCode, centralSideRequestCode, pm_upStream, pm_reader)
+                猗(pm_RequestCode, centralSideRequestCode, pm_upStream, pm_reader)
                 ' Closing the BinaryReader also closes the underlying stream.
                 pm_reader.Close()
                 ' Code 63 only creates a form, so the received Px does not set focus.
@@ -1331,7 +1331,7 @@ Public MustInherit Class FormCentral
                 If pm_RequestCode < 19 Then
                     ' Hook requests (codes below 19) answer with the request code plus the hook
                     ' code: request 12 with hook 2300 answers as 2312.
-                    baseFB.RequestResponseCode = CShort(pm_RequestCode + srRequestCode)
+                    baseFB.RequestResponseCode = CShort(pm_RequestCode + 狆)
                 Else
                     baseFB.RequestResponseCode = pm_RequestCode
                 End If
@@ -1349,10 +1349,10 @@ Public MustInherit Class FormCentral
                         fStopw.Reset()
                         fStopw.Start()
                         invokeHookMethod(pm_RequestCode)
-                        If srRequestCode = 2300 Then
+                        If 狆 = 2300 Then
                             countOfCheck += 1
                             durationOfCheck += fStopw.ElapsedMilliseconds
-                        ElseIf srRequestCode = 100 Then
+                        ElseIf 狆 = 100 Then
                             countOfAppend += 1
                             durationOfAppend += fStopw.ElapsedMilliseconds
                         End If
@@ -1360,20 +1360,20 @@ Public MustInherit Class FormCentral
                     Case 71
                         ' centralItemNumber packs two flags: a value of 2 or more turns on recOn,
                         ' and an odd value turns on recoverMode. 3 sets both, 1 only recoverMode.
-                        Dim recOn As Boolean = (centralItemNumber >= 2)
-                        Dim recoverMode As Boolean = ((centralItemNumber Mod 2) = 1)
+                        Dim recOn As Boolean = (犲 >= 2)
+                        Dim recoverMode As Boolean = ((犲 Mod 2) = 1)
                         returnAllHookJump(recOn, recoverMode)
                     Case 72
-                        Select Case recalcingBunch
+                        Select Case 牋
                             ' recalcingBunch 2 and 3 name a single row of the body or extended
                             ' body; 12 and 13 name the whole part.
                             Case 2
-                                beginLineOperation(recalcLineNo)
-                                recalcBdRows(centralTargetLineNo, centralIndex)
+                                beginLineOperation(牆)
+                                recalcBdRows(爼, 爿)
                                 endLineOperation()
                             Case 3
-                                beginLineOperation(recalcLineNo)
-                                recalcEdRows(centralTargetLineNo, centralIndex)
+                                beginLineOperation(牆)
+                                recalcEdRows(爼, 爿)
                                 endLineOperation()
                             Case 12
                                 RecalcFromBdCMB()
@@ -1383,17 +1383,17 @@ Public MustInherit Class FormCentral
                                 Throw New WorkFrameException("576437,requestHelper")
                         End Select
                     Case 73
-                        If DOPL.CharAt(recalcFlags, 0) <> "R"c Then
+                        If DOPL.祕(recalcFlags, 0) <> "R"c Then
                             Throw New WorkFrameException("576438,requestHelper")
                         End If
-                        Dim tmp26 As Integer = RecalcAllHelper(centralSwitch)
-                        If centralRefreshFlag Then
+                        Dim tmp26 As Integer = RecalcAllHelper(犹)
+                        If 犧 Then
                             syncDisplay()
                         End If
                         setResultToShowMessage(tmp26)
                     Case 74
                         Dim tmp27 As Integer = 0
-                        Select Case recalcingBunch
+                        Select Case 牋
                             Case 1
                                 tmp27 = RecalcHdHelper()
                                 setResultToShowMessage(tmp27)
@@ -1401,12 +1401,12 @@ Public MustInherit Class FormCentral
                                 tmp27 = RecalcTlHelper()
                                 setResultToShowMessage(tmp27)
                             Case 2
-                                beginLineOperation(recalcLineNo)
+                                beginLineOperation(牆)
                                 tmp27 = RecalcBdDeHelper()
                                 setResultToShowMessage(tmp27)
                                 endLineOperation()
                             Case 3
-                                beginLineOperation(recalcLineNo)
+                                beginLineOperation(牆)
                                 tmp27 = RecalcEdDeHelper()
                                 setResultToShowMessage(tmp27)
                                 endLineOperation()
@@ -1419,7 +1419,7 @@ Public MustInherit Class FormCentral
                             Case Else
                                 Throw New WorkFrameException("576439,requestHelper")
                         End Select
-                        ifTriggerForSelectiveRecalc = False
+                        婉 = False
                     Case 76
                         跌()
                         setResultToShowMessage(0)
@@ -1454,18 +1454,18 @@ Public MustInherit Class FormCentral
             writer = New BinaryWriter(bufferStream)
             ' Written with the code a hook may have chosen, then reset to 91 for the next
             ' response.
-            Serialize(responseServiceCode, centralSideRequestCode, writer)
+            猊(responseServiceCode, centralSideRequestCode, writer)
             responseServiceCode = 91
             If ShowTransferDataSize Then
-                logBuffer("■■ 転送バイト数 (下り) : " + DOPL.ToStr(DOPL.GetSize(bufferStream)))
+                logBuffer("■■ 転送バイト数 (下り) : " + DOPL.誥(DOPL.硼(bufferStream)))
             End If
             writer.Close()
         Catch e As Exception
             ni(e)
             bufferStream = New MemoryStream(1024)
             Dim errWriter As New BinaryWriter(bufferStream)
-            writeByte(errWriter, 91)
-            writeString(errWriter, CentralHookException)
+            燬(errWriter, 91)
+            WriteStreamString(errWriter, CentralHookException)
             CentralHookException = String.Empty
             errWriter.Close()
         End Try
@@ -1482,12 +1482,12 @@ Public MustInherit Class FormCentral
     ''' Linear search of the root's descendant list; Nothing when no entry has that sufid.
     ''' </summary>
     Private Function getTheDescendantAtTheTime(ByVal i As Integer) As FormSuper.descendantList
-        Dim dscnd As FormSuper.descendantList = baseFB.descendant
+        Dim dscnd As FormSuper.descendantList = baseFB.壓
         Do While dscnd IsNot Nothing
-            If dscnd.sufid = i Then
+            If dscnd.墸 = i Then
                 Return dscnd
             End If
-            dscnd = dscnd.nextDescendant
+            dscnd = dscnd.墮
         Loop
         Return Nothing
     End Function
@@ -1497,9 +1497,9 @@ Public MustInherit Class FormCentral
         Qx = GetQxFromPx(Px)
         PxDe = BodyV * De
         PxEDe = EBodyV * De
-        Dim hookCode As Short = srRequestCode
+        Dim hookCode As Short = 狆
         If hookCode = 2300 Then
-            Dim hookNo As Short = centralItemNumber
+            Dim hookNo As Short = 犲
             Dim flag1 As Boolean = False
             ' Bits 8192 and 4096 of the item number are flags and are stripped before use: 12293
             ' gives item 5 with both flags set.
@@ -1516,7 +1516,7 @@ Public MustInherit Class FormCentral
             If Px = -1 Then
                 Throw New WorkFrameException("76411,invokeHookMethod")
             End If
-            Dim kindChar As Char = DOPL.CharAt(itemKindFlags, GetQxFromPx(Px))
+            Dim kindChar As Char = DOPL.祕(itemKindFlags, GetQxFromPx(Px))
             If kindChar = "="c Then
                 Throw New WorkFrameException("76412,invokeHookMethod")
             End If
@@ -1524,30 +1524,30 @@ Public MustInherit Class FormCentral
             ' The client's text is converted by item kind, and an empty text gives Nothing. Kind
             ' 21 accepts only "True" and "False". Kind 31 calls no hook but still sends
             ' hookReturnValue.
-            Select Case getItem(Px).ItemKind
+            Select Case nb(Px).ItemKind
                 Case 1, 3, 5, 6, 7
-                    value = toItemValue(centralItemValueBuff)
+                    value = toItemValue(犢)
                     setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
                 Case 10
-                    If centralItemValueBuff Is Nothing OrElse centralItemValueBuff.Length = 0 Then
+                    If 犢 Is Nothing OrElse 犢.Length = 0 Then
                         value = Nothing
                     Else
-                        value = WrpInteger.valueOf(DOPL.ToInteger(centralItemValueBuff))
+                        value = WrpInteger.valueOf(DOPL.ToInteger(犢))
                     End If
                     setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
                 Case 12, 14
-                    If centralItemValueBuff Is Nothing OrElse centralItemValueBuff.Length = 0 Then
+                    If 犢 Is Nothing OrElse 犢.Length = 0 Then
                         value = Nothing
                     Else
-                        value = New WrpDecimal(centralItemValueBuff)
+                        value = New WrpDecimal(犢)
                     End If
                     setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
                 Case 21
-                    If centralItemValueBuff Is Nothing OrElse centralItemValueBuff.Length = 0 Then
+                    If 犢 Is Nothing OrElse 犢.Length = 0 Then
                         value = Nothing
-                    ElseIf centralItemValueBuff.Equals("True") Then
+                    ElseIf 犢.Equals("True") Then
                         value = New WrpBoolean(True)
-                    ElseIf centralItemValueBuff.Equals("False") Then
+                    ElseIf 犢.Equals("False") Then
                         value = New WrpBoolean(False)
                     Else
                         Throw New WorkFrameException("76414,invokeHookMethod")
@@ -1561,49 +1561,49 @@ Public MustInherit Class FormCentral
             sendHookValue = True
         ElseIf hookCode = 4700 Then
         ElseIf hookCode = 4100 Then
-            Qx = centralItemNumber
-            hookSwitch = centralSwitch
+            Qx = 犲
+            hookSwitch = 犹
             ' The client's Recalc mode applies only while the hook runs; the form's own mode is
             ' put back afterwards.
             Dim saveMode As Boolean = RecalcMode
-            RecalcMode = centralRecalcMode
-            doItemEnter()
+            RecalcMode = 犒
+            盧()
             RecalcMode = saveMode
             setResultToShowMessage(0)
         ElseIf hookCode = 4600 Then
-            Qx = centralItemNumber
-            hookSwitch = centralSwitch
+            Qx = 犲
+            hookSwitch = 犹
             Dim saveMode As Boolean = RecalcMode
-            RecalcMode = centralRecalcMode
-            doItemLeave()
+            RecalcMode = 犒
+            盥()
             RecalcMode = saveMode
             setResultToShowMessage(0)
         ElseIf hookCode = 3600 Then
-            Qx = centralItemNumber
-            hookSwitch = centralSwitch
+            Qx = 犲
+            hookSwitch = 犹
             Dim saveMode As Boolean = RecalcMode
-            RecalcMode = centralRecalcMode
-            doItemLeave()
+            RecalcMode = 犒
+            盥()
             RecalcMode = saveMode
             setResultToShowMessage(0)
         ElseIf hookCode = 2500 Then
-            doEsc()
+            讒()
         ElseIf hookCode = 2600 Then
             ' The change is applied on the row centralPx points to; focus and row offsets are
             ' restored afterwards.
-            Qx = GetQxFromPx(centralPx)
+            Qx = GetQxFromPx(狃)
             Dim saveDe As Integer = De
             Dim saveDe2 As Integer = De2
             Dim savePxDe As Integer = PxDe
             Dim savePxEDe As Integer = PxEDe
-            If centralPx < BodyPx Then
+            If 狃 < BodyPx Then
                 De = 0
                 De2 = -1
-            ElseIf centralPx < EBodyPx Then
-                De = (centralPx - BodyPx) \ BodyV
+            ElseIf 狃 < EBodyPx Then
+                De = (狃 - BodyPx) \ BodyV
                 De2 = De
-            ElseIf centralPx < TailPx Then
-                De = (centralPx - EBodyPx) \ EBodyV
+            ElseIf 狃 < TailPx Then
+                De = (狃 - EBodyPx) \ EBodyV
                 De2 = De
             Else
                 De = 0
@@ -1611,27 +1611,27 @@ Public MustInherit Class FormCentral
             End If
             PxDe = BodyV * De
             PxEDe = EBodyV * De
-            Dim itm As ItemBase = getItem(centralPx)
-            applyItemIndex(itm, centralIndex)
-            getItem(centralPx).Incoherent = True
-            recalcAfterItemChange()
+            Dim itm As ItemBase = nb(狃)
+            甞(itm, 爿)
+            nb(狃).Incoherent = True
+            踈()
             De = saveDe
             De2 = saveDe2
             PxDe = savePxDe
             PxEDe = savePxEDe
         ElseIf hookCode = 2800 Then
-            doSetPointJumpByCenter()
+            盖()
         ElseIf hookCode = 3000 Then
-            Dim msg_hint As String = tryKeyBack()
+            Dim msg_hint As String = 讙()
             If msg_hint Is Nothing Then
                 setResultToShowMessage(String.Empty)
             Else
                 setResultToShowMessage(msg_hint)
             End If
         ElseIf hookCode = 3100 Then
-            doDataChanged()
+            讚()
         ElseIf hookCode = 3400 Then
-            Dim hintText As String = getHintText(CInt(centralItemNumber), De)
+            Dim hintText As String = 谺(CInt(犲), De)
             If hintText Is Nothing Then
                 setResultToShowMessage(String.Empty)
             Else
@@ -1640,49 +1640,49 @@ Public MustInherit Class FormCentral
         ElseIf hookCode = 300 Then
             Throw New WorkFrameException("76455,invokeHookMethod")
         ElseIf hookCode = 400 Then
-            doClickEx()
+            譫()
         ElseIf hookCode = 1200 Then
             Throw New WorkFrameException("74755,invokeHookMethod")
         ElseIf hookCode = 1500 Then
-            doItemGotFocus()
+            譚()
         ElseIf hookCode = 1900 Then
-            doLostFocus()
+            盍()
         ElseIf hookCode = 5100 Then
-            doActivate(centralSwitch)
+            讌(犹)
         ElseIf hookCode = 5200 Then
-            doDeactivate()
+            譟()
         ElseIf hookCode = 5000 Then
-            doRefresh()
+            讎()
         ElseIf hookCode = 100 Then
-            Dim tmp10 As Integer = getDisplayStatusEx()
+            Dim tmp10 As Integer = 鯲()
             setResultToShowMessage(tmp10)
         ElseIf hookCode = 200 Then
-            Dim tmp11 As Boolean = queryProhibitToOpenForm(centralSwitch, p_code)
+            Dim tmp11 As Boolean = 鰺(犹, p_code)
             setResultToShowMessage(tmp11)
             ' Unless the status is 106, the response goes out as code 90.
-            If resultStatus = 106 Then
+            If 崋 = 106 Then
             Else
                 responseServiceCode = 90
             End If
         ElseIf hookCode = 600 Then
-            Dim tmp12 As Integer = getUndefinedColumn()
+            Dim tmp12 As Integer = 鯡()
             setResultToShowMessage(tmp12)
         ElseIf hookCode = 4300 Then
-            Dim tmp13 As Boolean = standingUpByEnterHandy()
+            Dim tmp13 As Boolean = 鯔()
             setResultToShowMessage(tmp13)
         ElseIf hookCode = 700 Then
-            execRecalcMonitor()
+            讓()
         ElseIf hookCode = 1000 Then
-            Dim tmp15 As Boolean = initRecalc(centralSwitch)
+            Dim tmp15 As Boolean = 鯤(犹)
             ' Status 104 from initRecalc ends the request with its result. Otherwise rows are sent
             ' only when there are rows and transfer minimization is on; status 120 tells the
             ' client none were sent.
-            If resultStatus = 104 Then
+            If 崋 = 104 Then
                 setResultToShowMessage(tmp15)
             Else
-                prepareRecalc()
+                鯢()
                 If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                    resultStatus = 120
+                    崋 = 120
                 Else
                     setResultToShowMessage(getRowsForTransit())
                     syncDisplay()
@@ -1690,83 +1690,83 @@ Public MustInherit Class FormCentral
                 responseServiceCode = 89
             End If
         ElseIf hookCode = 4900 Then
-            Dim tmp16 As Boolean = standUpByRecalc()
-            resultStatus = 104
+            Dim tmp16 As Boolean = 鯣()
+            崋 = 104
             setResultToShowMessage(tmp16)
         ElseIf hookCode = 1100 Then
-            Dim tmp17 As Integer = recalcMonitorJumpToStartRow()
+            Dim tmp17 As Integer = 鯒()
             setResultToShowMessage(tmp17)
         ElseIf hookCode = 900 Then
             ' Each navigation hook returns only a status when there are no rows or transfer
             ' minimization is off: 116 first, 118 next, 120 current, 119 previous, 117 last.
             ' Otherwise it sends the rows.
-            doNavigateFirst()
+            皺()
             If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                resultStatus = 116
+                崋 = 116
             Else
                 setResultToShowMessage(getRowsForTransit())
                 syncDisplay()
             End If
         ElseIf hookCode = 1400 Then
-            doNavigateNext()
+            鯰()
             If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                resultStatus = 118
+                崋 = 118
             Else
                 setResultToShowMessage(getRowsForTransit())
                 syncDisplay()
             End If
         ElseIf hookCode = 500 Then
-            doNavigateCurrent()
+            盂()
             If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                resultStatus = 120
+                崋 = 120
             Else
                 setResultToShowMessage(getRowsForTransit())
                 syncDisplay()
             End If
         ElseIf hookCode = 1600 Then
-            doNavigatePrev()
+            鯱()
             If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                resultStatus = 119
+                崋 = 119
             Else
                 setResultToShowMessage(getRowsForTransit())
                 syncDisplay()
             End If
         ElseIf hookCode = 1300 Then
-            doNavigateLast()
+            鰕()
             If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                resultStatus = 117
+                崋 = 117
             Else
                 setResultToShowMessage(getRowsForTransit())
                 syncDisplay()
             End If
         ElseIf hookCode = 1700 Then
-            Dim tmp18 As Integer = getBodyAggregate()
+            Dim tmp18 As Integer = 鯑()
             setResultToShowMessage(tmp18)
         ElseIf hookCode = 1800 Then
-            Dim tmp19 As Integer = getEBodyAggregate()
+            Dim tmp19 As Integer = 鯏()
             setResultToShowMessage(tmp19)
         ElseIf hookCode = 2000 Then
-            Dim tmp21 As Integer = getTailAggregate()
+            Dim tmp21 As Integer = 鯆()
             setResultToShowMessage(tmp21)
         ElseIf hookCode = 4800 Then
-            Dim tmp22 As Integer = tryValidate()
+            Dim tmp22 As Integer = 鮹()
             ' Status 105 from tryValidate returns its result without running validateAll.
-            If resultStatus = 105 Then
+            If 崋 = 105 Then
                 setResultToShowMessage(tmp22)
             Else
-                Dim tmp23 As Boolean = validateAll()
+                Dim tmp23 As Boolean = 鯊()
                 setResultToShowMessage(tmp23)
             End If
         ElseIf hookCode = 2100 Then
-            Dim tmp24 As Boolean = initJump(centralSwitch)
+            Dim tmp24 As Boolean = 闖(犹)
             ' Status 121 from initJump ends the request with its result; otherwise the response
             ' goes out as code 88.
-            If resultStatus = 121 Then
+            If 崋 = 121 Then
                 setResultToShowMessage(tmp24)
             Else
-                prepareJump()
+                闔()
                 If LastDe = 0 OrElse Not I_TransitCntSaver Then
-                    resultStatus = 120
+                    崋 = 120
                 Else
                     setResultToShowMessage(getRowsForTransit())
                     syncDisplay()
@@ -1774,13 +1774,13 @@ Public MustInherit Class FormCentral
                 responseServiceCode = 88
             End If
         ElseIf hookCode = 4200 Then
-            Dim optChar As Char = DOPL.CharAt(optionFlags, 41)
-            Dim hookRtn As Object = execHookEx(optChar, centralItemValue, CInt(centralItemNumber))
+            Dim optChar As Char = DOPL.祕(optionFlags, 41)
+            Dim hookRtn As Object = 譯(optChar, 犖, CInt(犲))
             setJumpTargetToShowMessage(hookRtn)
         ElseIf hookCode = 3500 Then
             ' Runs the item hook as if focus were at centralPx, then restores Qx, Px and the focus
             ' row.
-            Dim tgtPx As Integer = centralPx
+            Dim tgtPx As Integer = 狃
             Dim tgtQx As Integer = GetQxFromPx(tgtPx)
             Dim saveQx As Integer = Qx
             Dim savePx As Integer = Px
@@ -1797,7 +1797,7 @@ Public MustInherit Class FormCentral
             End If
             PxDe = BodyV * De
             PxEDe = EBodyV * De
-            doItemHook(tgtQx)
+            讖(tgtQx)
             Qx = saveQx
             Px = savePx
             De = saveDe
@@ -1873,13 +1873,13 @@ Public MustInherit Class FormCentral
         End Select
         '
         Do While j < loopTo
-            Dim itm As ItemBase = getItem(j)
+            Dim itm As ItemBase = nb(j)
             Select Case p_diffDe
                 Case 3
                 Case 1
-                    itm.extendedSetEnable()
+                    itm.啣()
                 Case 2
-                    itm.extendedClearEnable()
+                    itm.啌()
                 Case Else
             End Select
             j = (j + 1)
@@ -1887,7 +1887,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Public Function invokeLocal(ByVal pm_RmObject As Object) As Object
-        checkUserMethod("invokeLocal")
+        疚("invokeLocal")
         If I_TransitCntSaver AndAlso inNavigationHook Then
             Throw New WorkFrameException("｢転送回数最少化の指定がされているので､ フックメソッド Current, Nexth, Prev, First, Last の中では使用できません (invokeLocal)｣")
         End If
@@ -1922,16 +1922,16 @@ Public MustInherit Class FormCentral
             PxDe = BodyV * De
             PxEDe = EBodyV * De
             '
-            saved_no = p_no
+            猴 = p_no
             ' The item number saved above is sent as saved_no + 1, so the -1 passed by invokeLocal
             ' becomes 0 on the wire.
-            saved_rmItem = rm_item
+            猝 = rm_item
             baseFB.CentralLeadResponse = True
             baseFB.RequestResponseCode = 94
             invokeLocalSide(BG_INVOKE_LOCAL)
 
             ' Filled from the code 84 answer read while invokeLocalSide waited.
-            rtn = centralPseudoResponseFromWs
+            rtn = 猖
         Else
             Throw New WorkFrameException("｢セントラル側主導機能が使用できません (invokeLocal)｣")
         End If
@@ -1962,7 +1962,7 @@ Public MustInherit Class FormCentral
                 Dim tgtLn As Integer = BodyPx + (BodyV * MaxDe)
                 Dim k As Integer
                 For k = 0 To BodyV - 1 Step 1
-                    getItem(tgtLn + k).Incoherent = True
+                    nb(tgtLn + k).Incoherent = True
                 Next k
             End If
             NewFocusDe = keepLastDe(-1)
@@ -1999,7 +1999,7 @@ Public MustInherit Class FormCentral
                 Dim tgtLn As Integer = EBodyPx + (EBodyV * MaxEDe)
                 Dim k As Integer
                 For k = 0 To EBodyV - 1 Step 1
-                    getItem(tgtLn + k).Incoherent = True
+                    nb(tgtLn + k).Incoherent = True
                 Next k
             End If
             NewFocusDeE = keepLastEDe(-1)
@@ -2052,12 +2052,12 @@ Public MustInherit Class FormCentral
             PxEDe = EBodyV * De
             ' Outside statuses 1 to 5, the current status must equal the last one before the new
             ' row takes it.
-            If getItem(Px).StatusC < 1 OrElse getItem(Px).StatusC >= 6 Then
-                If getItem(Px).StatusC <> getItem(Px).StatusCLast Then
+            If nb(Px).StatusC < 1 OrElse nb(Px).StatusC >= 6 Then
+                If nb(Px).StatusC <> nb(Px).StatusCLast Then
                     Throw New WorkFrameException("23,StatusF")
                 End If
             End If
-            setItemStatus(2, getItem(Px).StatusCLast)
+            setItemStatus(2, nb(Px).StatusCLast)
             newDe = False
             If De >= LastHde Then   ' 新しい行の挿入 (追加に等しい)
                 NewFocusDe = De
@@ -2087,12 +2087,12 @@ Public MustInherit Class FormCentral
             newDe = True
             PxDe = BodyV * De
             PxEDe = EBodyV * De
-            If getItem(Px).StatusC < 1 OrElse getItem(Px).StatusC >= 6 Then
-                If getItem(Px).StatusC <> getItem(Px).StatusCLast Then
+            If nb(Px).StatusC < 1 OrElse nb(Px).StatusC >= 6 Then
+                If nb(Px).StatusC <> nb(Px).StatusCLast Then
                     Throw New WorkFrameException("33,StatusF")
                 End If
             End If
-            setItemStatusE(2, getItem(Px).StatusCLast)
+            setItemStatusE(2, nb(Px).StatusCLast)
             newDe = False
             If De >= LastHdeE Then   ' 新しい行の挿入 (追加に等しい)
                 NewFocusDeE = De
@@ -2212,7 +2212,7 @@ Public MustInherit Class FormCentral
             Dim j As Integer
             For j = 0 To BodyV - 1 Step 1
                 Dim tgtLn As Integer = spx + j
-                getItem(tgtLn).duplicate()
+                nb(tgtLn).duplicate()
             Next j
 
             NewFocusDe = -1
@@ -2254,7 +2254,7 @@ Public MustInherit Class FormCentral
             Dim j As Integer
             For j = 0 To EBodyV - 1 Step 1
                 Dim tgtLn As Integer = spx + j
-                getItem(tgtLn).duplicate()
+                nb(tgtLn).duplicate()
             Next j
 
             NewFocusDeE = -1
@@ -2309,34 +2309,34 @@ Public MustInherit Class FormCentral
     ''' The selective-recalc trigger is set only for this helper call and cleared afterwards.
     ''' </summary>
     Private Function recalcBdWithTrigger(ByVal p_f As Boolean) As Integer
-        ifTriggerForSelectiveRecalc = p_f
+        婉 = p_f
         Dim Rtn As Integer
         Rtn = RecalcBdHelper()
-        ifTriggerForSelectiveRecalc = False
+        婉 = False
         Return Rtn
     End Function
 
     Private Function recalcEdWithTrigger(ByVal p_f As Boolean) As Integer
-        ifTriggerForSelectiveRecalc = p_f
+        婉 = p_f
         Dim Rtn As Integer
         Rtn = RecalcEdHelper()
-        ifTriggerForSelectiveRecalc = False
+        婉 = False
         Return Rtn
     End Function
 
     Private Function recalcBdDeWithTrigger(ByVal p_f As Boolean) As Integer
-        ifTriggerForSelectiveRecalc = p_f
+        婉 = p_f
         Dim Rtn As Integer
         Rtn = RecalcBdDeHelper()
-        ifTriggerForSelectiveRecalc = False
+        婉 = False
         Return Rtn
     End Function
 
     Private Function recalcEdDeWithTrigger(ByVal p_f As Boolean) As Integer
-        ifTriggerForSelectiveRecalc = p_f
+        婉 = p_f
         Dim Rtn As Integer
         Rtn = RecalcEdDeHelper()
-        ifTriggerForSelectiveRecalc = False
+        婉 = False
         Return Rtn
     End Function
 

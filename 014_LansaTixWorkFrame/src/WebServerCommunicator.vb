@@ -191,7 +191,7 @@ Public Class WebServerCommunicator
     ''' @return ＨＴＴＰレスポンスに書き込むべきバイト配列
     Public Function UpDownBytes(ByVal pm_upBytes() As Byte) As Byte()
         If serverVersion Is Nothing Then
-            serverVersion = DOPL.膰(DateTime.Now, "yyyy/MM/dd HH:mm:ss")
+            serverVersion = DOPL.FormatDate(DateTime.Now, "yyyy/MM/dd HH:mm:ss")
         End If
 
         Dim down() As Byte

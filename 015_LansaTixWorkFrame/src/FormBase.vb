@@ -216,10 +216,10 @@ Public MustInherit Class FormBase
         lp_ItemBase.cuVal = tmpval
 
         ' TpStr is rebuilt from the new cuVal, so it must come after the assignment above.
-        lp_ItemBase.TpStr = lp_ItemBase.FormatString(lp_ItemBase.cuVal, 0, True)
-        lp_ItemBase.PrevExStatus = lp_ItemBase.ExStatus
+        lp_ItemBase.TpStr = lp_ItemBase.蹂(lp_ItemBase.cuVal, 0, True)
+        lp_ItemBase.喙 = lp_ItemBase.ExStatus
         lp_ItemBase.ExStatus = lp_ItemBase.StatusC
-        lp_ItemBase.RePuri()
+        lp_ItemBase.RefreshEditor()
         AddIQ(lp_ItemBase)
 
     End Sub
@@ -240,8 +240,8 @@ Public MustInherit Class FormBase
 
         If TypeOf pm_value Is WrpDecimal OrElse TypeOf pm_value Is WrpInteger OrElse _
             TypeOf pm_value Is WrpBoolean OrElse TypeOf pm_value Is String Then
-            Dim lp_Str As String = pm_ItemBase.FormatString(pm_value)
-            result = pm_ItemBase.StrType(lp_Str)
+            Dim lp_Str As String = pm_ItemBase.蹂(pm_value)
+            result = pm_ItemBase.踵(lp_Str)
         Else
             result = pm_value
         End If
@@ -259,9 +259,9 @@ Public MustInherit Class FormBase
         Dim result As Object
 
         If RoundByFormatFlg Then
-            result = RoundValueByFormat(pm_ItemBase, pm_ItemBase.ValueFromString(ConvInputString(ps_Value)))
+            result = RoundValueByFormat(pm_ItemBase, pm_ItemBase.踵(ConvInputString(ps_Value)))
         Else
-            result = pm_ItemBase.ValueFromString(ConvInputString(ps_Value))
+            result = pm_ItemBase.踵(ConvInputString(ps_Value))
         End If
 
         Return result
@@ -399,11 +399,11 @@ Public MustInherit Class FormBase
         If WorkWrpString Is Nothing Then
 
             result = String.Empty
-        ElseIf getMon = True AndAlso WorkItemBase.AlignClass = 1 Then
+        ElseIf getMon = True AndAlso WorkItemBase.嚀 = 1 Then
             result = DOPL.Decimal_Spacing(WorkWrpString)
 
-        ElseIf getPAD = True AndAlso WorkItemBase.AlignClass = 0 Then
-            result = DOPL.DeleteWhiteSpace(WorkWrpString)
+        ElseIf getPAD = True AndAlso WorkItemBase.嚀 = 0 Then
+            result = DOPL.齋(WorkWrpString)
         Else
             result = WorkWrpString
 
@@ -437,11 +437,11 @@ Public MustInherit Class FormBase
 
         If WorkWrpString Is Nothing Then
             result = String.Empty
-        ElseIf getMon = True AndAlso WorkItemBase.AlignClass = 1 Then
+        ElseIf getMon = True AndAlso WorkItemBase.嚀 = 1 Then
             result = DOPL.Decimal_Spacing(WorkWrpString)
 
-        ElseIf getPAD = True AndAlso WorkItemBase.AlignClass = 0 Then
-            result = DOPL.DeleteWhiteSpace(WorkWrpString)
+        ElseIf getPAD = True AndAlso WorkItemBase.嚀 = 0 Then
+            result = DOPL.齋(WorkWrpString)
         Else
             result = WorkWrpString
 
@@ -781,7 +781,7 @@ Public MustInherit Class FormBase
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).ValueFromString(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(ConvInputString(ps_Value)))
 
     End Sub
 
@@ -801,7 +801,7 @@ Public MustInherit Class FormBase
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).ValueFromString(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(ConvInputString(ps_Value)))
 
     End Sub
 
@@ -934,7 +934,7 @@ Public MustInherit Class FormBase
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).ValueFromString(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(ConvInputString(ps_Value)))
 
     End Sub
 
@@ -953,7 +953,7 @@ Public MustInherit Class FormBase
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).ValueFromString(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(ConvInputString(ps_Value)))
 
     End Sub
 
@@ -1086,7 +1086,7 @@ Public MustInherit Class FormBase
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setItemValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).ValueFromString(ConvInputString(ps_Value)))
+        setItemValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(ConvInputString(ps_Value)))
 
     End Sub
 
@@ -1106,7 +1106,7 @@ Public MustInherit Class FormBase
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setItemValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).ValueFromString(ConvInputString(ps_Value)))
+        setItemValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(ConvInputString(ps_Value)))
 
     End Sub
 
@@ -1453,16 +1453,16 @@ Public MustInherit Class FormBase
         lp_ItemBase = GetItemBase_protected(p_Px)
 
         '' データクラスからデータへ
-        lp_DBStr = lp_ItemBase.ItemStr(ps_DBItem)
+        lp_DBStr = lp_ItemBase.CalculateCharacterCasing(ps_DBItem)
         '
-        If lp_ItemBase.IsNumericType() AndAlso _
+        If lp_ItemBase.咬() AndAlso _
             MyHinkan AndAlso _
-            DOPL.FirstChr(conf_ItCtrl) = "1"c Then
+            DOPL.祟(conf_ItCtrl) = "1"c Then
             ' For a numeric item in MyHinkan mode, where the first character of conf_ItCtrl is
             ' "1", the stored string carries no decimal point, so one is inserted here.
             ' tempint starts as the position of the point in FormatChr.
             Dim tempint As Integer
-            tempint = DOPL.PxChr(lp_ItemBase.FormatChr, ".")
+            tempint = DOPL.秕(lp_ItemBase.FormatChr, ".")
             If tempint > 0 Then
                 ' The point's position is moved from the format to a field of MaxLength
                 ' characters so that the number of digits after it stays the same. Example:
@@ -1471,8 +1471,8 @@ Public MustInherit Class FormBase
                 ' the point.
                 tempint = lp_ItemBase.MaxLength - lp_ItemBase.FormatChr.Length + tempint
                 ' A blank stored string is left as it is, so an empty field stays empty.
-                If lp_DBStr IsNot Nothing AndAlso DOPL.ZLSTRIM(lp_DBStr).Length > 0 Then
-                    lp_DBStr = DOPL.ZxStr(lp_DBStr, tempint) & "." & DOPL.ZxxStr(lp_DBStr, tempint + 1)
+                If lp_DBStr IsNot Nothing AndAlso DOPL.禹(lp_DBStr).Length > 0 Then
+                    lp_DBStr = DOPL.秬(lp_DBStr, tempint) & "." & DOPL.諠(lp_DBStr, tempint + 1)
                 End If
             End If
 
@@ -1482,24 +1482,24 @@ Public MustInherit Class FormBase
         ' Otherwise StrType converts the string, the rounding mode goes back to
         ' DefPointRounding, and RoundByFormatFlg may round the value to the format.
         If MyHinkan AndAlso _
-            DOPL.FirstChr(conf_ItCtrl) = "1"c AndAlso lp_ItemBase.FormatChr IsNot Nothing AndAlso lp_ItemBase.FormatChr.Length <> 0 AndAlso lp_ItemBase.TagA Then
-            lp_vDate = lp_ItemBase.FormatAndRound(lp_DBStr)
+            DOPL.祟(conf_ItCtrl) = "1"c AndAlso lp_ItemBase.FormatChr IsNot Nothing AndAlso lp_ItemBase.FormatChr.Length <> 0 AndAlso lp_ItemBase.嚊 Then
+            lp_vDate = lp_ItemBase.咄(lp_DBStr)
         Else
-            lp_vDate = lp_ItemBase.StrType(lp_DBStr)
-            lp_ItemBase.AutoPointRounding = lp_ItemBase.DefPointRounding
+            lp_vDate = lp_ItemBase.踵(lp_DBStr)
+            lp_ItemBase.咆 = lp_ItemBase.咐
             If RoundByFormatFlg Then
                 lp_vDate = RoundValueByFormat(lp_ItemBase, lp_vDate)
             End If
         End If
-        If MyHinkan AndAlso DOPL.FirstChr(conf_ItCtrl) = "1"c Then
+        If MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
             If ps_FormatChr.Equals("1") Then
                 ' Flag "1" always forces IntrByte(2). Other calls use 6, and only when the
                 ' value or the status has changed, so declaring the same value twice leaves
                 ' the status alone.
-                lp_ItemBase.IntrByte(2)
-            ElseIf Not lp_ItemBase.ValueEq(lp_ItemBase.cuVal, lp_vDate) OrElse _
+                lp_ItemBase.嚠(2)
+            ElseIf Not lp_ItemBase.唹(lp_ItemBase.cuVal, lp_vDate) OrElse _
                         lp_ItemBase.StatusC <> 6 Then
-                lp_ItemBase.IntrByte(6)
+                lp_ItemBase.嚠(6)
             End If
 
             If ps_FormatChr.Equals("2") Then
@@ -1511,15 +1511,15 @@ Public MustInherit Class FormBase
                 lp_ItemBase.SetCLs(0)
             End If
             If ps_FormatChr.Equals("3") Then
-                If lp_ItemBase.ItmL_Class >= 0 Then
+                If lp_ItemBase.噫 >= 0 Then
                     ' The shift by 500 marks the item for flag "3". The sign test keeps it
                     ' from being applied twice and lets a later call undo it. Example: 12
                     ' becomes -488 on a call with "3", and the next call without "3" brings it
                     ' back to 12.
-                    lp_ItemBase.ItmL_Class -= 500S
+                    lp_ItemBase.噫 -= 500S
                 End If
-            ElseIf lp_ItemBase.ItmL_Class < 0 Then
-                lp_ItemBase.ItmL_Class += 500S
+            ElseIf lp_ItemBase.噫 < 0 Then
+                lp_ItemBase.噫 += 500S
             End If
 
             ' Flag "4" records this position in fFocusItemQx. Later calls without "4" do not
@@ -1542,7 +1542,7 @@ Public MustInherit Class FormBase
                     End If
                     SetCsQxAry(p_Px, Not ps_FormatChr.Equals("5"))
                     Call IoRvP(4)
-                ElseIf DOPL.ChrAt(conf_ItCtrl, 8) = "1"c Then
+                ElseIf DOPL.祓(conf_ItCtrl, 8) = "1"c Then
                     ' When the eighth character of conf_ItCtrl is "1", body items are marked
                     ' one row at a time and IoRvP(4) is not called here.
                     If Not ps_FormatChr.Equals("5") Then
@@ -1601,9 +1601,9 @@ Public MustInherit Class FormBase
         Else
             ' Outside MyHinkan mode the caller's p_ErrID becomes the status, again only when
             ' the value or status differs. The public overloads without pm_ErrID pass 6.
-            If Not lp_ItemBase.ValueEq(lp_ItemBase.cuVal, lp_vDate) OrElse _
+            If Not lp_ItemBase.唹(lp_ItemBase.cuVal, lp_vDate) OrElse _
                 lp_ItemBase.StatusC <> p_ErrID Then
-                lp_ItemBase.IntrByte(p_ErrID)
+                lp_ItemBase.嚠(p_ErrID)
             End If
         End If
         ' cuVal is replaced only after the ValueEq checks above, because they need the old
@@ -1612,7 +1612,7 @@ Public MustInherit Class FormBase
         ' Incoherent is left True. In this class only SetStaticAttributesHt_protected sets it
         ' back to False.
         lp_ItemBase.Incoherent = True
-        lp_ItemBase.TpStr = lp_ItemBase.FormatString(lp_ItemBase.cuVal)
+        lp_ItemBase.TpStr = lp_ItemBase.蹂(lp_ItemBase.cuVal)
         If lp_ItemBase.TypeA <> 86 Then
             AddIQ(lp_ItemBase)
         End If
@@ -1744,20 +1744,20 @@ Public MustInherit Class FormBase
 
         lp_ItemBase = GetItemBase_protected(p_Px)
 
-        lp_vDate = lp_ItemBase.StrType(ps_DBItem)
-        lp_ItemBase.AutoPointRounding = lp_ItemBase.DefPointRounding
+        lp_vDate = lp_ItemBase.踵(ps_DBItem)
+        lp_ItemBase.咆 = lp_ItemBase.咐
         If RoundByFormatFlg Then
             lp_vDate = RoundValueByFormat(lp_ItemBase, lp_vDate)
         End If
-        If Not lp_ItemBase.ValueEq(lp_ItemBase.cuVal, lp_vDate) OrElse lp_ItemBase.StatusC <> 8 Then
-            lp_ItemBase.IntrByte(6)
+        If Not lp_ItemBase.唹(lp_ItemBase.cuVal, lp_vDate) OrElse lp_ItemBase.StatusC <> 8 Then
+            lp_ItemBase.嚠(6)
         End If
-        lp_ItemBase.ProtectClass = 0
+        lp_ItemBase.噬 = 0
         ' cuVal is replaced only after the ValueEq check, because that check needs the old
         ' value.
         lp_ItemBase.cuVal = lp_vDate
         lp_ItemBase.Incoherent = True
-        lp_ItemBase.TpStr = lp_ItemBase.FormatString(lp_ItemBase.cuVal)
+        lp_ItemBase.TpStr = lp_ItemBase.蹂(lp_ItemBase.cuVal)
         If lp_ItemBase.TypeA <> 86 Then AddIQ(lp_ItemBase)
 
         ''宣言メソッドの中を抜けることを宣言する (呼出し前の DeclareSubFlg に戻す)
@@ -1933,7 +1933,7 @@ Public MustInherit Class FormBase
 
         ' An empty item reads as 0, so RD cannot tell an empty item from zero;
         ' getValueNullable can.
-        If lp_ItemBase.IsNull(lp_ItemBase.cuVal) Then
+        If lp_ItemBase.哢(lp_ItemBase.cuVal) Then
             result = 0D
         Else
             result = DirectCast(lp_ItemBase.cuVal, WrpDecimal).DecimalV
@@ -1984,7 +1984,7 @@ Public MustInherit Class FormBase
         lp_ItemBase = GetItemBase_protected(p_Px)
 
         ' An empty item reads as 0 here as well.
-        If lp_ItemBase.IsNull(lp_ItemBase.cuVal) Then
+        If lp_ItemBase.哢(lp_ItemBase.cuVal) Then
             result = 0
         Else
             result = DirectCast(lp_ItemBase.cuVal, WrpInteger).intValue()
@@ -2046,8 +2046,8 @@ Public MustInherit Class FormBase
             Max = getRI(GetQxFromPx(p_Px)).呷
         End If
 
-        If lp_ItemBase.CSType = 3 Then
-            If lp_ItemBase.IsNull(lp_ItemBase.cuVal) Then
+        If lp_ItemBase.嚆 = 3 Then
+            If lp_ItemBase.哢(lp_ItemBase.cuVal) Then
                 ' Dates are always 8 characters, whatever Max is: blanks when the item is
                 ' empty or not a date, otherwise yyyyMMdd.
                 result = "        "
@@ -2056,12 +2056,12 @@ Public MustInherit Class FormBase
             Else
                 result = DOPL.FormatDate(FormSuper.CVDate(CStr(lp_ItemBase.cuVal)), "yyyyMMdd")
             End If
-        ElseIf lp_ItemBase.IsNull(lp_ItemBase.cuVal) Then
+        ElseIf lp_ItemBase.哢(lp_ItemBase.cuVal) Then
             result = SP(Max)
         Else
             Dim strval As String
             strval = CStr(lp_ItemBase.cuVal)
-            If lp_ItemBase.AlignClass = 1 Then 'Align
+            If lp_ItemBase.嚀 = 1 Then 'Align
                 ' Width is measured with LenWid, not Length. Example: Max 6, right-aligned,
                 ' and a value whose LenWid is 2 give four leading spaces.
                 If FormSuper.LenWid(strval) < Max Then
@@ -2121,7 +2121,7 @@ Public MustInherit Class FormBase
         lp_ItemBase = GetItemBase_protected(p_Px)
 
         ' An empty item reads as False.
-        If lp_ItemBase.IsNull(lp_ItemBase.cuVal) Then
+        If lp_ItemBase.哢(lp_ItemBase.cuVal) Then
             result = False
         Else
             result = DirectCast(lp_ItemBase.cuVal, WrpBoolean).booleanValue()
@@ -2228,12 +2228,12 @@ Public MustInherit Class FormBase
 
         ' Date items (CSType 3) and CSType 7 are tested before the Boolean and numeric checks,
         ' so their CSType always decides the branch.
-        If p_ItemBase.CSType = 3 Then
+        If p_ItemBase.嚆 = 3 Then
             ' In MyHinkan mode, separators are removed and the value is padded on the right to
             ' p_WorkLen, e.g. "12:34:56" becomes "123456".
-            If MyHinkan AndAlso DOPL.FirstChr(conf_ItCtrl) = "1"c Then
+            If MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
 
-                If p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+                If p_ItemBase.哢(p_ItemBase.cuVal) Then
                     If p_ItemBase.KeyInOkClass = 77 Then
                         ' Empty items with KeyInOkClass 77 are filled with Ra_Do of half the
                         ' width, using integer division so 9 gives 4. All other empty items
@@ -2253,17 +2253,17 @@ Public MustInherit Class FormBase
                     End If
                 End If
 
-            ElseIf p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+            ElseIf p_ItemBase.哢(p_ItemBase.cuVal) Then
                 If p_ItemBase.KeyInOkClass = 77 Then
                     result = Ra_Do(p_WorkLen \ 2)
                 Else
                     result = SP(p_WorkLen)
                 End If
-            ElseIf DOPL.FirstChr(CStr(p_ItemBase.cuVal)) = " "c OrElse Not IsDateString(CStr(p_ItemBase.cuVal)) Then
+            ElseIf DOPL.祟(CStr(p_ItemBase.cuVal)) = " "c OrElse Not IsDateString(CStr(p_ItemBase.cuVal)) Then
                 ' A value that starts with a space, or that IsDateString rejects, is written
                 ' exactly as stored, with no padding or formatting.
                 result = CStr(p_ItemBase.cuVal)
-            ElseIf p_ItemBase.AlignClass = 1 AndAlso p_WorkLen > 10 Then
+            ElseIf p_ItemBase.嚀 = 1 AndAlso p_WorkLen > 10 Then
                 ' DateFormat "yyyy/MM/dd" is 10 characters long, so a right-aligned field
                 ' wider than 10 gets the difference as leading spaces; p_WorkLen 12 gives two.
                 ' Narrower fields and left-aligned ones get the bare date.
@@ -2272,10 +2272,10 @@ Public MustInherit Class FormBase
                 result = DOPL.FormatDate(FormSuper.CVDate(CStr(p_ItemBase.cuVal)), DateFormat)
             End If
 
-        ElseIf p_ItemBase.CSType = 7 Then
-            If MyHinkan AndAlso DOPL.FirstChr(conf_ItCtrl) = "1"c Then
+        ElseIf p_ItemBase.嚆 = 7 Then
+            If MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
 
-                If p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+                If p_ItemBase.哢(p_ItemBase.cuVal) Then
                     If p_ItemBase.KeyInOkClass = 77 Then
                         result = Ra_Do(p_WorkLen \ 2)
                     Else
@@ -2295,7 +2295,7 @@ Public MustInherit Class FormBase
                 Throw New WorkFrameException("82940,SdString")
             End If
 
-        ElseIf p_ItemBase.IsBooleanType() Then
+        ElseIf p_ItemBase.咢() Then
 
             ' Booleans are written as one character, "1" or "0", whatever p_WorkLen is.
             If DirectCast(p_ItemBase.cuVal, WrpBoolean).booleanValue() Then
@@ -2304,53 +2304,53 @@ Public MustInherit Class FormBase
                 result = "0"
             End If
 
-        ElseIf p_ItemBase.IsNumericType() Then
+        ElseIf p_ItemBase.咬() Then
 
             ' EdShiftCLs items cannot be written in MyHinkan mode. This case throws 82950
             ' before any formatting is attempted.
-            If p_ItemBase.EdShiftCLs() AndAlso MyHinkan Then
+            If p_ItemBase.啀() AndAlso MyHinkan Then
                 Throw New WorkFrameException("82950,SdString")
             End If
 
-            If p_ItemBase.EdShiftCLs() Then
+            If p_ItemBase.啀() Then
                 ''ｉ域のフォーマットで中の値を求める
-                If p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+                If p_ItemBase.哢(p_ItemBase.cuVal) Then
                     ' An empty EdShiftCLs item is written as a right-aligned "0" only when it
                     ' is right-aligned and MaxLength is over 1. Every other empty case throws
                     ' 82960.
-                    If p_ItemBase.AlignClass = 1 AndAlso p_ItemBase.MaxLength > 1 Then
+                    If p_ItemBase.嚀 = 1 AndAlso p_ItemBase.MaxLength > 1 Then
                         ' Example: p_WorkLen 6 gives five spaces followed by "0".
                         result = SP(p_WorkLen - 1) & "0"
                     Else
                         Throw New WorkFrameException("82960,SdString")
                     End If
-                ElseIf p_ItemBase.AlignClass = 1 Then
-                    If p_ItemBase.IsIntegerType() Then
+                ElseIf p_ItemBase.嚀 = 1 Then
+                    If p_ItemBase.咥() Then
                         Dim tmp As String
-                        tmp = DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())
+                        tmp = DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())
                         ' KeyInOkClass 77 pads with Ra_Do up to half of p_WorkLen, 78 and 86
                         ' measure the value with LenWid, and every other class uses the plain
                         ' string length. Right-aligned values get the padding in front.
                         If p_ItemBase.KeyInOkClass = 77 Then
-                            If DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen \ 2 Then
+                            If DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen \ 2 Then
                                 ' Example: p_WorkLen 10 and a three-character value give
                                 ' Ra_Do(10 \ 2 - 3) = Ra_Do(2) in front of the value.
-                                result = Ra_Do(p_WorkLen \ 2 - DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length) & tmp
+                                result = Ra_Do(p_WorkLen \ 2 - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length) & tmp
                             Else
                                 result = tmp
                             End If
                         ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
-                            If FormSuper.LenWid(DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())) < p_WorkLen Then
-                                result = SP(p_WorkLen - FormSuper.LenWid(DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()))) & tmp
+                            If FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())) < p_WorkLen Then
+                                result = SP(p_WorkLen - FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()))) & tmp
                             Else
                                 result = tmp
                             End If
-                        ElseIf DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen Then
-                            result = SP(p_WorkLen - DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length) & tmp
+                        ElseIf DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen Then
+                            result = SP(p_WorkLen - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length) & tmp
                         Else
                             result = tmp
                         End If
-                    ElseIf p_ItemBase.IsDecimalType() Then
+                    ElseIf p_ItemBase.咸() Then
                         Dim tmp As String
                         tmp = DirectCast(p_ItemBase.cuVal, WrpDecimal).toString()
                         If p_ItemBase.KeyInOkClass = 77 Then
@@ -2374,29 +2374,29 @@ Public MustInherit Class FormBase
                         Throw New WorkFrameException("82970,SdString")
                     End If
 
-                ElseIf p_ItemBase.IsIntegerType() Then
+                ElseIf p_ItemBase.咥() Then
                     ' Left-aligned values follow the same three padding rules, with the
                     ' padding placed after the value.
                     Dim tmp As String
-                    tmp = DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())
+                    tmp = DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())
                     If p_ItemBase.KeyInOkClass = 77 Then
-                        If DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen \ 2 Then
-                            result = tmp & Ra_Do(p_WorkLen \ 2 - DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length)
+                        If DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen \ 2 Then
+                            result = tmp & Ra_Do(p_WorkLen \ 2 - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length)
                         Else
                             result = tmp
                         End If
                     ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
-                        If FormSuper.LenWid(DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())) < p_WorkLen Then
-                            result = tmp & SP(p_WorkLen - FormSuper.LenWid(DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())))
+                        If FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())) < p_WorkLen Then
+                            result = tmp & SP(p_WorkLen - FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())))
                         Else
                             result = tmp
                         End If
-                    ElseIf DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen Then
-                        result = tmp & SP(p_WorkLen - DOPL.StrintF(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length)
+                    ElseIf DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen Then
+                        result = tmp & SP(p_WorkLen - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length)
                     Else
                         result = tmp
                     End If
-                ElseIf p_ItemBase.IsDecimalType() Then
+                ElseIf p_ItemBase.咸() Then
                     Dim tmp As String
                     tmp = DirectCast(p_ItemBase.cuVal, WrpDecimal).toString()
                     If p_ItemBase.KeyInOkClass = 77 Then
@@ -2423,7 +2423,7 @@ Public MustInherit Class FormBase
                     result = String.Empty
                 End If
 
-            ElseIf p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+            ElseIf p_ItemBase.哢(p_ItemBase.cuVal) Then
                 '' データクラスからデータへ
                 '' 画面表示中の処理
                 If p_ItemBase.KeyInOkClass = 77 Then
@@ -2434,7 +2434,7 @@ Public MustInherit Class FormBase
             Else
                 ''フォーマット中の小数点位置を求める
                 Dim i As Integer
-                i = DOPL.PxChr(p_ItemBase.FormatChr, ".")
+                i = DOPL.秕(p_ItemBase.FormatChr, ".")
                 If i > 0 Then
                     ''小数点があるならば
                     ''小数部分の長さの計算
@@ -2442,7 +2442,7 @@ Public MustInherit Class FormBase
 
                     Dim tmp As String
 
-                    If p_ItemBase.IsIntegerType() Then
+                    If p_ItemBase.咥() Then
 
                         ' Both masks give p_WorkLen digits: i before the point and p_WorkLen -
                         ' i after it. The negative mask has one integer zero fewer so the
@@ -2450,39 +2450,39 @@ Public MustInherit Class FormBase
                         ' "##0.00" (point at 4) give i = 7 - 6 + 4 = 5 and the mask
                         ' "00000.00;-0000.00".
                         tmp = FormatAndRound(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue() _
-                            , DOPL.RepeatChr("0"c, i) & "." & DOPL.RepeatChr("0"c, p_WorkLen - i) & ";-" _
-                            & DOPL.RepeatChr("0"c, i - 1) & "." & DOPL.RepeatChr("0"c, p_WorkLen - i))
+                            , DOPL.諢("0"c, i) & "." & DOPL.諢("0"c, p_WorkLen - i) & ";-" _
+                            & DOPL.諢("0"c, i - 1) & "." & DOPL.諢("0"c, p_WorkLen - i))
                     Else
                         tmp = FormatAndRound(DirectCast(p_ItemBase.cuVal, WrpDecimal) _
-                            , DOPL.RepeatChr("0"c, i) & "." & DOPL.RepeatChr("0"c, p_WorkLen - i) & ";-" _
-                            & DOPL.RepeatChr("0"c, i - 1) & "." & DOPL.RepeatChr("0"c, p_WorkLen - i))
+                            , DOPL.諢("0"c, i) & "." & DOPL.諢("0"c, p_WorkLen - i) & ";-" _
+                            & DOPL.諢("0"c, i - 1) & "." & DOPL.諢("0"c, p_WorkLen - i))
 
                     End If
                     ' In both masks the point is the character at position i + 1. Taking up to
                     ' i and from i + 2 drops it, leaving a fixed-width string with an implied
                     ' decimal point.
-                    result = DOPL.Decimal_Spacing(DOPL.ZxStr(tmp, i) & DOPL.ZxxStr(tmp, i + 2))
-                ElseIf p_ItemBase.IsIntegerType() Then
+                    result = DOPL.Decimal_Spacing(DOPL.秬(tmp, i) & DOPL.諠(tmp, i + 2))
+                ElseIf p_ItemBase.咥() Then
                     ' With no point, the whole width is integer digits. The negative section
                     ' again has one zero fewer for the sign, e.g. p_WorkLen 5 gives "00000;
                     ' -0000".
-                    result = DOPL.Decimal_Spacing(FormatAndRound(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue(), DOPL.RepeatChr("0"c, p_WorkLen) & "; -" & DOPL.RepeatChr("0"c, p_WorkLen - 1)))
+                    result = DOPL.Decimal_Spacing(FormatAndRound(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue(), DOPL.諢("0"c, p_WorkLen) & "; -" & DOPL.諢("0"c, p_WorkLen - 1)))
                 Else
-                    result = DOPL.Decimal_Spacing(FormatAndRound(DirectCast(p_ItemBase.cuVal, WrpDecimal), DOPL.RepeatChr("0"c, p_WorkLen) & "; -" & DOPL.RepeatChr("0"c, p_WorkLen - 1)))
+                    result = DOPL.Decimal_Spacing(FormatAndRound(DirectCast(p_ItemBase.cuVal, WrpDecimal), DOPL.諢("0"c, p_WorkLen) & "; -" & DOPL.諢("0"c, p_WorkLen - 1)))
                 End If
             End If
 
-        ElseIf MyHinkan AndAlso DOPL.FirstChr(conf_ItCtrl) = "1"c Then
+        ElseIf MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
 
             ' For other types in MyHinkan mode, the padding rules match the numeric branch:
             ' right-aligned for AlignClass 1, left-aligned otherwise.
-            If p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+            If p_ItemBase.哢(p_ItemBase.cuVal) Then
                 If p_ItemBase.KeyInOkClass = 77 Then
                     result = Ra_Do(p_WorkLen \ 2)
                 Else
                     result = SP(p_WorkLen)
                 End If
-            ElseIf p_ItemBase.AlignClass = 1 Then
+            ElseIf p_ItemBase.嚀 = 1 Then
                 Dim tmp As String
                 tmp = CStr(p_ItemBase.cuVal)
                 If p_ItemBase.KeyInOkClass = 77 Then
@@ -2524,7 +2524,7 @@ Public MustInherit Class FormBase
                 End If
             End If
 
-        ElseIf p_ItemBase.IsNull(p_ItemBase.cuVal) Then
+        ElseIf p_ItemBase.哢(p_ItemBase.cuVal) Then
             ''データクラスからデータへ
             ''画面表示中の処理
             If p_ItemBase.KeyInOkClass = 77 Then
@@ -2532,7 +2532,7 @@ Public MustInherit Class FormBase
             Else
                 result = SP(p_WorkLen)
             End If
-        ElseIf p_ItemBase.AlignClass = 1 Then
+        ElseIf p_ItemBase.嚀 = 1 Then
             ' Outside MyHinkan mode there is no LenWid case, so KeyInOkClass 78 and 86 are
             ' padded by plain length like any other class.
             Dim tmp As String
@@ -2579,7 +2579,7 @@ Public MustInherit Class FormBase
 
         ' ChrAt counts from 1, hence the loop from 1 to Length.
         For i As Integer = 1 To ps_Str.Length
-            Dim ch As Char = DOPL.ChrAt(ps_Str, i)
+            Dim ch As Char = DOPL.祓(ps_Str, i)
             Select Case ch
                 Case "/"c, "-"c, "."c, ":"c, ControlChars.NullChar
                 Case Else
@@ -2892,12 +2892,12 @@ Public MustInherit Class FormBase
         ''  一つのDecimalをフォーマットにしたがってフォーマットして戻す
 
         If ps_FormatChr Is Nothing OrElse _
-            DOPL.ZLSTRIM(ps_FormatChr).Length = 0 Then
+            DOPL.禹(ps_FormatChr).Length = 0 Then
 
             Return pm_Decimal.ToString()
         Else
 
-            Return DOPL.Decimal_Format_Round(pm_Decimal.ToString(), ps_FormatChr)
+            Return DOPL.FormatText(pm_Decimal.ToString(), ps_FormatChr)
         End If
 
     End Function
@@ -2915,13 +2915,13 @@ Public MustInherit Class FormBase
             Return Nothing
 
         ElseIf ps_FormatChr Is Nothing OrElse _
-            DOPL.ZLSTRIM(ps_FormatChr).Length = 0 Then
+            DOPL.禹(ps_FormatChr).Length = 0 Then
 
             Return pm_WrpDecimal.toString()
 
         Else
 
-            Return DOPL.Decimal_Format_Round(pm_WrpDecimal.toString(), ps_FormatChr)
+            Return DOPL.FormatText(pm_WrpDecimal.toString(), ps_FormatChr)
 
         End If
 
@@ -2934,9 +2934,9 @@ Public MustInherit Class FormBase
         ''  一つのIntegerをフォーマットにしたがってフォーマットして戻す
 
         If ps_FormatChr Is Nothing OrElse _
-            DOPL.ZLSTRIM(ps_FormatChr).Length = 0 Then
+            DOPL.禹(ps_FormatChr).Length = 0 Then
 
-            Return DOPL.StrintF(pm_Integer)
+            Return DOPL.誥(pm_Integer)
         Else
 
             Return DOPL.Integer_Format_Round(pm_Integer, ps_FormatChr)
@@ -2956,7 +2956,7 @@ Public MustInherit Class FormBase
             Return Nothing
 
         ElseIf ps_FormatChr Is Nothing OrElse _
-            DOPL.ZLSTRIM(ps_FormatChr).Length = 0 Then
+            DOPL.禹(ps_FormatChr).Length = 0 Then
 
             Return pm_WrpInteger.toString()
 
