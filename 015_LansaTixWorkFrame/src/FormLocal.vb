@@ -38,7 +38,7 @@ Public MustInherit Class FormLocal
 
     Protected MustOverride Function k7(ByVal data As Byte()) As Byte()
 
-    Protected Sub New(ByVal ownerBase As FormBase, ByVal hostForm As Form, ByVal container As ComponentModel.IContainer, ByVal firstControl As Control, ByVal secondControl As Control, ByVal firstScrollBar As VScrollBar, ByVal secondScrollBar As VScrollBar)
+    Protected Sub New(ByVal ownerBase As FormBase, ByVal hostForm As Form, ByVal container As System.ComponentModel.IContainer, ByVal firstControl As Control, ByVal secondControl As Control, ByVal firstScrollBar As VScrollBar, ByVal secondScrollBar As VScrollBar)
         MyBase.New(ownerBase, hostForm, container, firstControl, secondControl, firstScrollBar, secondScrollBar)
         If ownerBase IsNot Nothing Then
             baseComm = ownerBase.baseFB.baseComm

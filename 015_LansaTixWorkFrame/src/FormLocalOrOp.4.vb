@@ -21,25 +21,25 @@ Partial Public MustInherit Class FormLocalOrOp
 		Dim SaveLastDe As Integer
 		' The body list and the E list are handled by two parallel blocks. Each uses the other's
 		' pending-row field: this block keeps PreUndoEPx and the E block keeps PreUndoPx.
-		If HasUndoDe() Then
-			If _PreUndoPx(-1) <> PreUndoEPx Then PreUndoEPx = _PreUndoPx(-1)
-			SetPx(UndoDeNo)
+		If 跟() Then
+			If 墹(-1) <> 崗 Then 崗 = 墹(-1)
+			當(UndoDeNo)
 			' Op 1 is also what ClearDeManager records, so undoing a clear takes this path.
 			If UndoDeOp = 1 Then '追加をUndoする場合はまずDe操作を行う必要がある。
-				If CanInsert(UndoDeNo) AndAlso UndoDeNo <= LastDe Then
+				If 墫(UndoDeNo) AndAlso UndoDeNo <= LastDe Then
 					SaveLastDe = LastDe
 					' When the row to show is the last one counted, LastDe is raised by one so
 					' DeManager can display it. It is put back below if the row still reports
 					' CanInsert.
 					If De = LastDe Then LastDe = LastDe + 1
-					DeManager(UndoDeNo)  '一時的にこのDeを表示する。 
-					If CanInsert(UndoDeNo) Then
+					堽(UndoDeNo)  '一時的にこのDeを表示する。 
+					If 墫(UndoDeNo) Then
 						LastDe = SaveLastDe
 					Else
 						DerivedOrigin = ""
 						RefreshBodyScrl(True) '3.0C
 					End If
-					PreUndoEPx = _PreUndoPx(-1) '3.0C
+					崗 = 墹(-1) '3.0C
 				Else
 					Beep()
 				End If
@@ -47,29 +47,29 @@ Partial Public MustInherit Class FormLocalOrOp
 				' With a pending row present, the count will not grow, so only the row number is
 				' checked. Without one, the restored row adds to LastDe, so capacity against MaxDe
 				' is checked first.
-				If PreUndoEPx >= 0 Then
+				If 崗 >= 0 Then
 					If UndoDeNo >= LastDe Then
 						Beep()
-						UndoDePost()
+						畭()
 						Exit Sub
 					End If
 				Else
 					If LastDe > MaxDe Then '3.0B
-						WorkBool = MessageE("InsertDe")
-						UndoDePost()
+						WorkBool = 譽("InsertDe")
+						畭()
 						Exit Sub
 					End If
 					If UndoDeNo > LastDe Then '3.0B
 						Beep()
-						UndoDePost()
+						畭()
 						Exit Sub
 					End If
 				End If
 				If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
-					UndoDeLocal(UndoDeNo, UndoDeOp) '3.1
-					DeManager(UndoDeNo)
-					If CanInsert(UndoDeNo) Then
-						PreUndoEPx = UndoDeNo
+					譌(UndoDeNo, UndoDeOp) '3.1
+					堽(UndoDeNo)
+					If 墫(UndoDeNo) Then
+						崗 = UndoDeNo
 					Else
 						DerivedOrigin = ""
 					End If
@@ -77,98 +77,98 @@ Partial Public MustInherit Class FormLocalOrOp
 					' Order matters here. The pending row is deleted first, and De steps back one
 					' if that row lay above it. Only then is the row reinserted, so UndoDeNo
 					' refers to final positions.
-					If PreUndoEPx >= 0 Then
-						DeleteDe(PreUndoEPx)
-						If PreUndoEPx < De Then 疆(De - 1)
+					If 崗 >= 0 Then
+						塰(崗)
+						If 崗 < De Then 疆(De - 1)
 					End If
-					InsertDe(UndoDeNo)
-					PreUndoEPx = _PreUndoPx(-1)
-					DeManager(UndoDeNo)
-					If CanInsert(UndoDeNo) Then
-						PreUndoEPx = UndoDeNo
+					塹(UndoDeNo)
+					崗 = 墹(-1)
+					堽(UndoDeNo)
+					If 墫(UndoDeNo) Then
+						崗 = UndoDeNo
 					Else
 						DerivedOrigin = ""
 						RefreshBodyScrl(True) '3.0C
 					End If
 				End If
-				PreUndoEPx = _PreUndoPx(-1) '3.0C
+				崗 = 墹(-1) '3.0C
 			Else
 				Beep()
 			End If
 			' Resetting the op makes a second undo of the same row fall to the beep branch.
 			UndoDeOp = 0 '3.0C
-			UndoDePost()
-			UpdTitleBar()
+			畭()
+			跚()
 		End If
 
-		If HasUndoEDe() Then
+		If 跼() Then
 			' Same sequence as the body block above, using the E-list counters and scroll refresh.
-			If _PreUndoEPx(-1) <> PreUndoPx Then PreUndoPx = _PreUndoEPx(-1)
-			SetPx(UndoEDeNo)
+			If 墅(-1) <> 崕 Then 崕 = 墅(-1)
+			當(UndoEDeNo)
 			If UndoEDeOp = 1 Then '追加をUndoする場合はまずDe操作を行う必要がある。
-				If CanEInsert(UndoEDeNo) AndAlso UndoEDeNo <= LastEDe Then
+				If 墟(UndoEDeNo) AndAlso UndoEDeNo <= LastEDe Then
 					SaveLastDe = LastEDe
 					If De = LastEDe Then LastEDe = LastEDe + 1
-					DeManager(UndoEDeNo)  '一時的にこのDeを表示する。 
-					If CanEInsert(UndoEDeNo) Then
+					堽(UndoEDeNo)  '一時的にこのDeを表示する。 
+					If 墟(UndoEDeNo) Then
 						LastEDe = SaveLastDe
 					Else
 						DerivedOrigin = ""
 						RefreshEBodyScrl(True) '3.0C
 					End If
-					PreUndoPx = _PreUndoEPx(-1) '3.0C
+					崕 = 墅(-1) '3.0C
 				Else
 					Beep()
 				End If
 			ElseIf UndoEDeOp = 2 Then '削除をUndoする場合
-				If PreUndoPx >= 0 Then
+				If 崕 >= 0 Then
 					If UndoEDeNo >= LastEDe Then
 						Beep()
-						UndoDePost()
+						畭()
 						Exit Sub
 					End If
 				Else
 					If LastEDe > MaxEDe Then
-						WorkBool = MessageE("InsertDe")
-						UndoDePost()
+						WorkBool = 譽("InsertDe")
+						畭()
 						Exit Sub
 					End If
 					If UndoEDeNo > LastEDe Then
 						Beep()
-						UndoDePost()
+						畭()
 						Exit Sub
 					End If
 				End If
 				If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
-					UndoDeLocal(UndoEDeNo, UndoEDeOp) '3.1
-					DeManager(UndoEDeNo)
-					If CanEInsert(UndoEDeNo) Then
-						PreUndoPx = UndoEDeNo
+					譌(UndoEDeNo, UndoEDeOp) '3.1
+					堽(UndoEDeNo)
+					If 墟(UndoEDeNo) Then
+						崕 = UndoEDeNo
 					Else
 						DerivedOrigin = ""
 					End If
 				Else
-					If PreUndoPx >= 0 Then
-						DeleteDe(PreUndoPx)
-						If PreUndoPx < De Then 疆(De - 1)
+					If 崕 >= 0 Then
+						塰(崕)
+						If 崕 < De Then 疆(De - 1)
 					End If
-					InsertDe(UndoEDeNo)
-					PreUndoPx = _PreUndoEPx(-1)
-					DeManager(UndoEDeNo)
-					If CanEInsert(UndoEDeNo) Then
-						PreUndoPx = UndoEDeNo
+					塹(UndoEDeNo)
+					崕 = 墅(-1)
+					堽(UndoEDeNo)
+					If 墟(UndoEDeNo) Then
+						崕 = UndoEDeNo
 					Else
 						DerivedOrigin = ""
 						RefreshEBodyScrl(True) '3.0C
 					End If
 				End If
-				PreUndoPx = _PreUndoEPx(-1) '3.0C
+				崕 = 墅(-1) '3.0C
 			Else
 				Beep()
 			End If
 			UndoEDeOp = 0 '3.0C
-			UndoDePost()
-			UpdEListTitleBar()
+			畭()
+			跖()
 		End If
 	End Sub
 
@@ -176,34 +176,34 @@ Partial Public MustInherit Class FormLocalOrOp
 	''' <summary>
 	'''   UNDOワークを確定し, ClrUndoWrk により再利用可能にする。
 	''' </summary>
-	Friend Sub DoneUndoDe()
+	Friend Sub 烙()
 		' This commits the pending undo: delete the placeholder row, then insert the restored row,
 		' then free the undo work.
-		If HasDeleteDe() Then
-			If PreUndoEPx >= 0 Then
-				Dim NotPossible As Boolean = DeleteDe(PreUndoEPx)
+		If 跫() Then
+			If 崗 >= 0 Then
+				Dim NotPossible As Boolean = 塰(崗)
 				' DeleteDe returning True means the row could not be removed. Going on would
 				' insert at a shifted position, so it throws instead.
 				If NotPossible Then
 					Throw New WorkFrameException("54330,UndoDeHelper") '3.1
 				End If
-				If PreUndoEPx < De Then 疆(De - 1)
+				If 崗 < De Then 疆(De - 1)
 			End If
-			InsertDe(UndoDeNo)
-			PreUndoEPx = _PreUndoPx(-1)
-			ClrUndoWrk() 'UNDOワークを初期化可能にする。
+			塹(UndoDeNo)
+			崗 = 墹(-1)
+			塢() 'UNDOワークを初期化可能にする。
 		End If
-		If HasDeleteEDe() Then
-			If PreUndoPx >= 0 Then
-				Dim NotPossible As Boolean = DeleteDe(PreUndoPx)
+		If 跣() Then
+			If 崕 >= 0 Then
+				Dim NotPossible As Boolean = 塰(崕)
 				If NotPossible Then
 					Throw New WorkFrameException("54340,UndoDeHelper") '3.1
 				End If
-				If PreUndoPx < De Then 疆(De - 1)
+				If 崕 < De Then 疆(De - 1)
 			End If
-			InsertDe(UndoEDeNo)
-			PreUndoPx = _PreUndoEPx(-1)
-			ClrUndoWrk() 'UNDOワークを初期化可能にする。
+			塹(UndoEDeNo)
+			崕 = 墅(-1)
+			塢() 'UNDOワークを初期化可能にする。
 		End If
 	End Sub
 
@@ -216,120 +216,120 @@ Partial Public MustInherit Class FormLocalOrOp
 			SetCursor(0)
 			Exit Sub
 		End If
-		If HasDeleteDe() Then
+		If 跫() Then
 			' The source is the row directly above. On the first row, or when the row above still
 			' reports CanInsert, there is nothing to copy.
-			If De = 0 OrElse CanInsert(De - 1) Then
-				WorkBool = MessageE("CopyDe")
+			If De = 0 OrElse 墫(De - 1) Then
+				WorkBool = 譽("CopyDe")
 				Exit Sub
 			End If
 			ResetDeStatus()
-			If _PreUndoPx(-1) <> PreUndoEPx Then PreUndoEPx = _PreUndoPx(-1)
+			If 墹(-1) <> 崗 Then 崗 = 墹(-1)
 			' A pending row is deleted before the insert below, so the row count only grows, and
 			' capacity only matters, when there is none.
-			If PreUndoEPx >= 0 Then
+			If 崗 >= 0 Then
 			Else
 				If LastDe > MaxDe Then '3.0B
-					WorkBool = MessageE("InsertDe") '3.0C
-					UndoDePost()
+					WorkBool = 譽("InsertDe") '3.0C
+					畭()
 					Exit Sub
 				End If
 			End If
 			If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
-				InsertDeLocal() '3.1
+				譏() '3.1
 				' These are the controls of row De. For example, BodyPx 10, BodyV 4 and De 2 give
 				' controls 18 to 21.
 				Dim DePx As Integer = BodyPx + BodyV * De
 				Dim BV As Integer
 				For BV = 0 To BodyV - 1
 					Dim CPx As Integer = DePx + BV
-					Controls(CPx).ItemManagerP() '3.0B p
+					nb(CPx).SetInitialStatusX() '3.0B p
 				Next BV
 				UndoDeOp = 0
 				' The copy consumes any pending undo, so the pending row marker and derived origin
 				' are cleared.
-				PreUndoEPx = -1
+				崗 = -1
 				DerivedOrigin = ""
 				PxDe = BodyV * De
 				PxEDe = EBodyV * De
 			Else
-				If PreUndoEPx >= 0 Then
-					DeleteDe(PreUndoEPx)
-					If PreUndoEPx < De Then 疆(De - 1)
+				If 崗 >= 0 Then
+					塰(崗)
+					If 崗 < De Then 疆(De - 1)
 				End If
-				InsertDe(De)
-				CopyDe(De - 1)
-				DeManager(De) '行を再表示する。
+				塹(De)
+				塒(De - 1)
+				堽(De) '行を再表示する。
 				Dim DePx As Integer = BodyPx + BodyV * De
 				Dim BV As Integer
 				For BV = 0 To BodyV - 1
 					Dim CPx As Integer = DePx + BV
-					Controls(CPx).ItemManagerD() '3.0B d
+					nb(CPx).咼() '3.0B d
 				Next BV
 				UndoDeOp = 0
-				PreUndoEPx = -1
+				崗 = -1
 				DerivedOrigin = ""
 				PxDe = BodyV * De
 				PxEDe = EBodyV * De
 				RefreshBodyScrl(True)
 			End If
-			UndoDePost()
+			畭()
 			' An over-capacity list skips the title update without a message.
 			If LastDe > MaxDe Then Exit Sub 'セーフティつき。
-			UpdTitleBar()
+			跚()
 		End If
-		If HasDeleteEDe() Then
-			If De = 0 OrElse CanEInsert(De - 1) Then
-				WorkBool = MessageE("CopyDe")
+		If 跣() Then
+			If De = 0 OrElse 墟(De - 1) Then
+				WorkBool = 譽("CopyDe")
 				Exit Sub
 			End If
 			ResetDeStatus()
-			If _PreUndoEPx(-1) <> PreUndoPx Then PreUndoPx = _PreUndoEPx(-1)
-			If PreUndoPx >= 0 Then
+			If 墅(-1) <> 崕 Then 崕 = 墅(-1)
+			If 崕 >= 0 Then
 			Else
 				If LastEDe > MaxEDe Then
-					WorkBool = MessageE("InsertDe") '3.0C
-					UndoDePost()
+					WorkBool = 譽("InsertDe") '3.0C
+					畭()
 					Exit Sub
 				End If
 			End If
 			If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
-				InsertDeLocal()
+				譏()
 				Dim DePx As Integer = EBodyPx + EBodyV * De
 				Dim EBV As Integer
 				For EBV = 0 To EBodyV - 1
 					Dim CPx As Integer = DePx + EBV
-					Controls(CPx).ItemManagerP()
+					nb(CPx).SetInitialStatusX()
 				Next EBV
 				UndoEDeOp = 0
-				PreUndoPx = -1
+				崕 = -1
 				DerivedOrigin = ""
 				PxDe = BodyV * De
 				PxEDe = EBodyV * De
 			Else
-				If PreUndoPx >= 0 Then
-					DeleteDe(PreUndoPx)
-					If PreUndoPx < De Then 疆(De - 1)
+				If 崕 >= 0 Then
+					塰(崕)
+					If 崕 < De Then 疆(De - 1)
 				End If
-				InsertDe(De)
-				CopyDe(De - 1)
-				DeManager(De) '行を再表示する。
+				塹(De)
+				塒(De - 1)
+				堽(De) '行を再表示する。
 				Dim DePx As Integer = EBodyPx + EBodyV * De
 				Dim EBV As Integer
 				For EBV = 0 To EBodyV - 1
 					Dim CPx As Integer = DePx + EBV
-					Controls(CPx).ItemManagerD()
+					nb(CPx).咼()
 				Next EBV
 				UndoEDeOp = 0
-				PreUndoPx = -1
+				崕 = -1
 				DerivedOrigin = ""
 				PxDe = BodyV * De
 				PxEDe = EBodyV * De
 				RefreshEBodyScrl(True) '3.0C
 			End If
-			UndoDePost()
+			畭()
 			If LastEDe > MaxEDe Then Exit Sub 'セーフティつき。 Msg不要
-			UpdEListTitleBar()
+			跖()
 		End If
 		' Any row copy resets InitValStatus. SelectManager and AppendManager compare it with Mode
 		' to decide whether to ask for confirmation.
@@ -338,122 +338,122 @@ Partial Public MustInherit Class FormLocalOrOp
 
 
 	''' <summary>Deコピーの補助処理</summary>
-	Friend Sub CopyDeHelper()
-		If HasDeleteDe() Then
-			If PreUndoEPx >= 0 Then
-				Dim NotPossible As Boolean = DeleteDe(PreUndoEPx)
+	Friend Sub 烝()
+		If 跫() Then
+			If 崗 >= 0 Then
+				Dim NotPossible As Boolean = 塰(崗)
 				If NotPossible Then
 					Throw New WorkFrameException("54350,CopyDeHelper") '3.1
 				End If
-				If PreUndoEPx < De Then 疆(De - 1)
+				If 崗 < De Then 疆(De - 1)
 			End If
-			InsertDe(De)
-			CopyDe(De - 1)
-			DeManager(De) '行を再表示する。
-			ClrUndoWrk()
+			塹(De)
+			塒(De - 1)
+			堽(De) '行を再表示する。
+			塢()
 		End If
-		If HasDeleteEDe() Then
-			If PreUndoPx >= 0 Then
-				Dim NotPossible As Boolean = DeleteDe(PreUndoPx)
+		If 跣() Then
+			If 崕 >= 0 Then
+				Dim NotPossible As Boolean = 塰(崕)
 				If NotPossible Then
 					Throw New WorkFrameException("54360,CopyDeHelper") '3.1
 				End If
-				If PreUndoPx < De Then 疆(De - 1)
+				If 崕 < De Then 疆(De - 1)
 			End If
-			InsertDe(De)
-			CopyDe(De - 1)
-			DeManager(De) '行を再表示する。
-			ClrUndoWrk()
+			塹(De)
+			塒(De - 1)
+			堽(De) '行を再表示する。
+			塢()
 		End If
 	End Sub
 
 	''' <summary>Deクリアマネージャ</summary>
-	Private Sub ClearDeManager()
+	Private Sub 献()
 		If Mode = 3 Then
 			Beep()
 			SetCursor(0)
 			Exit Sub
 		End If
 		If RecalcMode Then Exit Sub '3.0F
-		If HasDeleteDe() Then
+		If 跫() Then
 			' A clear is refused while another row operation is still pending undo.
-			If PreUndoEPx >= 0 Then
-				WorkBool = MessageE("ClearDe") '既にDeを操作していたら,ClearDeは禁止
+			If 崗 >= 0 Then
+				WorkBool = 譽("ClearDe") '既にDeを操作していたら,ClearDeは禁止
 				Exit Sub
 			End If
-			If _PreUndoPx(-1) <> PreUndoEPx Then PreUndoEPx = _PreUndoPx(-1)
+			If 墹(-1) <> 崗 Then 崗 = 墹(-1)
 			ResetDeStatus()
-			If PreUndoEPx >= 0 Then
-				DeleteDe(PreUndoEPx)
-				If PreUndoEPx < De Then 疆(De - 1)
+			If 崗 >= 0 Then
+				塰(崗)
+				If 崗 < De Then 疆(De - 1)
 			End If
 			UndoDeOp = 1
 			' The clear is recorded as op 1 for row De so UndoManager can take it back.
 			UndoDeNo = De
-			CopyDe(De)
-			NowControlClear = True '3.0C
+			塒(De)
+			疇 = True '3.0C
 			PxDe = BodyV * De
 			PxEDe = EBodyV * De '3.0B
 			' A status outside 1 to 5 is only accepted if it matches StatusCPrev; otherwise the
 			' item state is inconsistent and this throws.
-			If Controls(Px).StatusC < 1 OrElse Controls(Px).StatusC >= 6 Then
-				If Controls(Px).StatusC <> Controls(Px).StatusCPrev Then
+			If nb(Px).StatusC < 1 OrElse nb(Px).StatusC >= 6 Then
+				If nb(Px).StatusC <> nb(Px).嚔 Then
 					Throw New WorkFrameException("24,StatusF") '3.0B
 				End If
 			End If
-			StatusDisplay(2, Controls(Px).StatusCPrev)
-			NowControlClear = False
+			賚(2, nb(Px).嚔)
+			疇 = False
 			' On the last counted row, the count shrinks only beyond the displayed rows, and the
 			' cursor is placed back on the row. Below MaxDispDe no pending row is kept. Further
 			' down, this row itself becomes the pending row.
 			If De + 1 = LastDe Then
-				PreUndoEPx = -1
-				If LastDe > MaxDispDe Then LastDe = LastDe - 1
+				崗 = -1
+				If LastDe > 壞 Then LastDe = LastDe - 1
 				CursorDirection = 4 '3.0C
 				WorkBool = PutDe(Tx)
-			ElseIf De < MaxDispDe Then
-				PreUndoEPx = -1
+			ElseIf De < 壞 Then
+				崗 = -1
 			Else
-				PreUndoEPx = De
+				崗 = De
 			End If
-			UndoDePost()
+			畭()
 			AdjustScrlCount()
 		End If
-		If HasDeleteEDe() Then
-			If PreUndoPx >= 0 Then
-				WorkBool = MessageE("ClearDe")
+		If 跣() Then
+			If 崕 >= 0 Then
+				WorkBool = 譽("ClearDe")
 				Exit Sub
 			End If
-			If _PreUndoEPx(-1) <> PreUndoPx Then PreUndoPx = _PreUndoEPx(-1)
+			If 墅(-1) <> 崕 Then 崕 = 墅(-1)
 			ResetDeStatus()
-			If PreUndoPx >= 0 Then
-				DeleteDe(PreUndoPx)
-				If PreUndoPx < De Then 疆(De - 1)
+			If 崕 >= 0 Then
+				塰(崕)
+				If 崕 < De Then 疆(De - 1)
 			End If
 			UndoEDeOp = 1
 			UndoEDeNo = De
-			CopyDe(De)
-			NowControlClear = True '3.0C
+			塒(De)
+			疇 = True '3.0C
 			PxDe = BodyV * De
 			PxEDe = EBodyV * De '3.0B
-			If Controls(Px).StatusC < 1 OrElse Controls(Px).StatusC >= 6 Then
-				If Controls(Px).StatusC <> Controls(Px).StatusCPrev Then
+			If nb(Px).StatusC < 1 OrElse nb(Px).StatusC >= 6 Then
+				If nb(Px).StatusC <> nb(Px).嚔 Then
 					Throw New WorkFrameException("34,StatusF") '3.0B
 				End If
 			End If
-			EStatusDisplay(2, Controls(Px).StatusCPrev)
-			NowControlClear = False
+			賽(2, nb(Px).嚔)
+			疇 = False
 			If De + 1 = LastEDe Then
-				PreUndoPx = -1
-				If LastEDe > MaxDispEDe Then LastEDe = LastEDe - 1
+				崕 = -1
+				If LastEDe > 墺 Then LastEDe = LastEDe - 1
 				CursorDirection = 4 '3.0C
 				WorkBool = PutDe(Tx)
-			ElseIf De < MaxDispEDe Then
-				PreUndoPx = -1
+			ElseIf De < 墺 Then
+				崕 = -1
 			Else
-				PreUndoPx = De
+				崕 = De
 			End If
-			UndoDePost()
+			畭()
 			AdjustEScrlCount() '3.0B
 		End If
 		InitValStatus = 0
@@ -462,20 +462,20 @@ Partial Public MustInherit Class FormLocalOrOp
 	''' <summary> FormLocalOrOpのみから呼ばれる </summary>
 	''' <param name="Alt"></param>
 	''' <param name="Help"></param>
-	Private Sub ClearRelayout(ByVal Alt As Boolean, ByVal Help As Boolean) '3.0B 3.0C
+	Private Sub 研(ByVal Alt As Boolean, ByVal Help As Boolean) '3.0B 3.0C
 		' Nothing is cleared in Mode 3 or when Tx lies outside the controls.
 		If Me.Mode = 3 Then Exit Sub
 		If Tx < 0 OrElse Tx >= ControlsC Then Exit Sub
-		Dim WorkControl As ItemBase = Controls(Px)
+		Dim WorkControl As ItemBase = nb(Px)
 
 		''-----* クリア処理
-		NowControlClear = True '3.0C
+		疇 = True '3.0C
 		If WorkControl.StatusC < 1 OrElse WorkControl.StatusC >= 6 Then
 			If WorkControl.StatusC <> WorkControl.嚔 Then
 				Throw New WorkFrameException("10,StatusF") '3.0B
 			End If
 		End If
-		StatusDisplayPx(Px, WorkControl.嚔)
+		塋(Px, WorkControl.嚔)
 		WorkControl.噬 = 0
 		WorkControl.Modified = Me.Mode
 		' The value before the clear is kept here because cuVal is overwritten with exVal next.
@@ -484,7 +484,7 @@ Partial Public MustInherit Class FormLocalOrOp
 		WorkControl.cuVal = WorkControl.exVal
 		WorkControl.Incoherent = True '3.0H
 		WorkControl.嚠(WorkControl.ExStatus) ' 3.0G Pta
-		NowControlClear = False
+		疇 = False
 		StatusClear(DriverSuper.STATUSCLEAR_AllClear)
 		If InitValStatus >= 4 Then
 			WorkControl.咼()
@@ -492,29 +492,29 @@ Partial Public MustInherit Class FormLocalOrOp
 
 		''-----* DeのUNDO処理
 		Dim EmptyDe As Integer
-		If HasDeleteDe() AndAlso CanInsert(De) Then
+		If 跫() AndAlso 墫(De) Then
 			UndoDeOp = 0
 			If De + 1 = LastDe Then
-				PreUndoEPx = -1
-				If LastDe > MaxDispDe Then LastDe = LastDe - 1
+				崗 = -1
+				If LastDe > 壞 Then LastDe = LastDe - 1
 			ElseIf De = LastDe Then
-				PreUndoEPx = -1
-			ElseIf De < MaxDispDe Then
-				PreUndoEPx = -1
+				崗 = -1
+			ElseIf De < 壞 Then
+				崗 = -1
 			Else
-				PreUndoEPx = De
+				崗 = De
 			End If
 			' An empty row found above De is deleted. The pending row index then drops by one
 			' because rows below it shifted up. This early return also skips the E-list part and
 			' the queued input.
 			If AutoDeleteEmptyDe Then
-				EmptyDe = _PreUndoPx(De)
+				EmptyDe = 墹(De)
 				If EmptyDe >= 0 Then
-					DeleteDe(EmptyDe)
+					塰(EmptyDe)
 					If EmptyDe < De Then
 						CursorDirection = 4
 						WorkBool = PutDe(Tx)
-						If PreUndoEPx > EmptyDe Then PreUndoEPx = PreUndoEPx - 1
+						If 崗 > EmptyDe Then 崗 = 崗 - 1
 						AdjustScrlCount()
 						Exit Sub
 					End If
@@ -524,26 +524,26 @@ Partial Public MustInherit Class FormLocalOrOp
 		End If
 
 		''-----* 一覧De のUNDO処理
-		If HasDeleteEDe() AndAlso CanEInsert(De) Then
+		If 跣() AndAlso 墟(De) Then
 			UndoEDeOp = 0
 			If De + 1 = LastEDe Then
-				PreUndoPx = -1
-				If LastEDe > MaxDispEDe Then LastEDe = LastEDe - 1
+				崕 = -1
+				If LastEDe > 墺 Then LastEDe = LastEDe - 1
 			ElseIf De = LastEDe Then
-				PreUndoPx = -1
-			ElseIf De < MaxDispEDe Then
-				PreUndoPx = -1
+				崕 = -1
+			ElseIf De < 墺 Then
+				崕 = -1
 			Else
-				PreUndoPx = De
+				崕 = De
 			End If
 			If AutoDeleteEmptyDe Then
-				EmptyDe = _PreUndoEPx(De)
+				EmptyDe = 墅(De)
 				If EmptyDe >= 0 Then
-					DeleteDe(EmptyDe)
+					塰(EmptyDe)
 					If EmptyDe < De Then
 						CursorDirection = 4
 						WorkBool = PutDe(Tx)
-						If PreUndoPx > EmptyDe Then PreUndoPx = PreUndoPx - 1
+						If 崕 > EmptyDe Then 崕 = 崕 - 1
 						AdjustEScrlCount()
 						Exit Sub
 					End If
@@ -562,12 +562,12 @@ Partial Public MustInherit Class FormLocalOrOp
 	End Sub
 
 	''' <summary>項目の入力値を直前の値に戻す</summary>
-	Private Sub UndoItemManager()
+	Private Sub 硯()
 		Dim UndoVal As Object
 		Dim UndoStatus As Short
 		Dim RestVal As Object
 		Dim RestStatus As Short
-		Dim WorkControl As ItemBase = Controls(Px)
+		Dim WorkControl As ItemBase = nb(Px)
 		' A status of 2 or less undoes to the current value. Otherwise the previous value is
 		' restored, and an ExStatus of 0 means there is nothing to undo.
 		If WorkControl.StatusC <= 2 Then
@@ -584,13 +584,13 @@ Partial Public MustInherit Class FormLocalOrOp
 		End If
 		' Status 8 marks a cleared value, so the undo is performed as a clear.
 		If UndoStatus = 8 Then
-			ClearRelayout(False, False)
+			研(False, False)
 		Else
-			NowControlClear = True
+			疇 = True
 			WorkControl.TpStr = WorkControl.蹂(UndoVal)
-			ValidateItem(WorkControl, True)
+			煥(WorkControl, True)
 			WorkControl.NotifyStatusChanged()
-			NowControlClear = False
+			疇 = False
 			StatusClear(DriverSuper.STATUSCLEAR_AllClear)
 			PxDe = BodyV * De
 			PxEDe = EBodyV * De
@@ -609,22 +609,22 @@ Partial Public MustInherit Class FormLocalOrOp
 	End Sub
 
 	''' <summary>前行の同じ項目の値を複写する</summary>
-	Private Sub CopyItemManager()
+	Private Sub 絹()
 		If Mode = 3 Then
 			Beep()
 			SetCursor(0)
 			Exit Sub
 		End If
-		If HasDeleteDe() Then
-			If De = 0 OrElse CanInsert(De - 1) Then
-				WorkBool = MessageE("CopyItemManager")
+		If 跫() Then
+			If De = 0 OrElse 墫(De - 1) Then
+				WorkBool = 譽("CopyItemManager")
 				Exit Sub
 			End If
-			Dim ToItem As ItemBase = Controls(Px)
+			Dim ToItem As ItemBase = nb(Px)
 			' The source is the same column one row up, BodyV controls back.
-			Dim FromItem As ItemBase = Controls(Px - BodyV)
+			Dim FromItem As ItemBase = nb(Px - BodyV)
 			If FromItem.StatusC >= 6 AndAlso ToItem.啖() AndAlso ToItem.啜() Then
-				NowControlClear = True
+				疇 = True
 				ToItem.TpStr = FromItem.TpStr
 				ToItem.喀()
 				' After conversion the item must still map to Px; otherwise the copy went to the
@@ -632,36 +632,36 @@ Partial Public MustInherit Class FormLocalOrOp
 				If ToItem.CpPx <> Px Then
 					Throw New WorkFrameException("72804,CopyItemManager")
 				End If
-				ValidateItem(ToItem, True)
+				煥(ToItem, True)
 				If ToItem.IsListItem() OrElse ToItem.TypeA = 73 Then
-					SetListSource(Tx, ListSources(1))
+					廂(Tx, ListSources(1))
 				End If
-				NowControlClear = False
+				疇 = False
 				ToItem.咼()
 			Else
 				Beep()
 			End If
 		End If
-		If HasDeleteEDe() Then
+		If 跣() Then
 			' In the E list, row 0 has nothing above it. Row 1 is refused when row 0 still reports
 			' CanEInsert.
-			If De = 0 OrElse (De = 1 AndAlso CanEInsert(0)) Then
-				WorkBool = MessageE("CopyItemManager")
+			If De = 0 OrElse (De = 1 AndAlso 墟(0)) Then
+				WorkBool = 譽("CopyItemManager")
 			Else
-				Dim ToItem As ItemBase = Controls(Px)
-				Dim FromItem As ItemBase = Controls(Px - EBodyV)
+				Dim ToItem As ItemBase = nb(Px)
+				Dim FromItem As ItemBase = nb(Px - EBodyV)
 				If FromItem.StatusC >= 6 AndAlso ToItem.啖() AndAlso ToItem.啜() Then
-					NowControlClear = True
+					疇 = True
 					ToItem.TpStr = FromItem.TpStr
 					ToItem.喀()
 					If ToItem.CpPx <> Px Then
 						Throw New WorkFrameException("72805,CopyItemManager")
 					End If
-					ValidateItem(ToItem, True)
+					煥(ToItem, True)
 					If ToItem.IsListItem() OrElse ToItem.TypeA = 73 Then
-						SetListSource(Tx, ListSources(1))
+						廂(Tx, ListSources(1))
 					End If
-					NowControlClear = False
+					疇 = False
 					ToItem.咼()
 				Else
 					Beep()
@@ -672,7 +672,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
 	''' <summary>次のグループの項目にフォーカスを移す</summary>
 	''' <returns>移した場合 -1, それ以外はグループ末尾のTx</returns>
-	Private Function FocusNextGroupTx(ByVal StartTx As Integer) As Integer
+	Private Function 県(ByVal StartTx As Integer) As Integer
 		Dim EndTx As Integer
 		Dim ResultTx As Integer
 		Dim WkTx As Integer = StartTx
@@ -702,10 +702,10 @@ Partial Public MustInherit Class FormLocalOrOp
 			ResultTx = StartTx
 		End If
 		Dim WkPx As Integer = GetPxFromTx(WkTx)
-		Dim BaseLevel As Integer = Controls(WkPx).GroupLevel
+		Dim BaseLevel As Integer = nb(WkPx).噫
 		For WkTx = WkTx + 1 To EndTx - 1
 			WkPx = GetPxFromTx(WkTx)
-			Dim WkItem As ItemBase = Controls(WkPx)
+			Dim WkItem As ItemBase = nb(WkPx)
 			Select Case WkItem.TypeA
 				Case 67, 73, 75, 86
 					' Only types 67, 73, 75 and 86 that can take focus and lie at a deeper group
@@ -721,7 +721,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
 	''' <summary>前のグループの項目にフォーカスを移す</summary>
 	''' <returns>移した場合 -1, それ以外はグループ先頭のTx</returns>
-	Private Function FocusPrevGroupTx(ByVal StartTx As Integer) As Integer
+	Private Function 肩(ByVal StartTx As Integer) As Integer
 		Dim TopTx As Integer
 		Dim WkTx As Integer = StartTx
 		If TailN > 0 AndAlso WkTx >= TailTx Then
@@ -749,17 +749,17 @@ Partial Public MustInherit Class FormLocalOrOp
 	Private Function FocusUpperGroup(ByVal StartTx As Integer, ByVal TopTx As Integer) As Boolean
 		Dim WkTx As Integer = StartTx
 		Dim WkPx As Integer = GetPxFromTx(WkTx)
-		Dim BaseLevel As Integer = Controls(WkPx).GroupLevel
+		Dim BaseLevel As Integer = nb(WkPx).噫
 		' If the control just before is at a lower level, the search starts there and uses that
 		' level as the base.
-		If WkPx > 0 AndAlso Controls(WkPx - 1).GroupLevel < BaseLevel Then
-			BaseLevel = Controls(WkPx - 1).GroupLevel
+		If WkPx > 0 AndAlso nb(WkPx - 1).噫 < BaseLevel Then
+			BaseLevel = nb(WkPx - 1).噫
 			WkTx = WkTx - 1
 		End If
 		For WkTx = WkTx To TopTx Step -1
 			Dim IsTop As Boolean = False
 			WkPx = GetPxFromTx(WkTx)
-			Dim WkItem As ItemBase = Controls(WkPx)
+			Dim WkItem As ItemBase = nb(WkPx)
 			Select Case WkItem.TypeA
 				Case 67, 73, 75, 86
 					' The very first control has nothing before it. It is focused if possible;
@@ -770,7 +770,7 @@ Partial Public MustInherit Class FormLocalOrOp
 							Return True
 						End If
 						IsTop = True
-					ElseIf Controls(WkPx - 1).GroupLevel < BaseLevel AndAlso WkItem.啅() AndAlso WkItem.啜() Then
+					ElseIf nb(WkPx - 1).噫 < BaseLevel AndAlso WkItem.啅() AndAlso WkItem.啜() Then
 						FocusTx(WkTx)
 						Return True
 					End If
@@ -781,8 +781,8 @@ Partial Public MustInherit Class FormLocalOrOp
 	End Function
 
 	''' <summary>SListManagerCom</summary>
-	Private Sub SListManagerCom()
-		If DOPL.GetEntryType(SListTypes, GetQxFromPx(Px)) = "S"c Then
+	Private Sub 謙()
+		If DOPL.GetEntryType(z4, GetQxFromPx(Px)) = "S"c Then
 			SListCanceled = False
 			sListCom = Nothing
 			SListPx = Me.Px
@@ -790,7 +790,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			NeglectLostFocusCheck = True
 
 			Dim WorkObject As Object = GetEntityManager() '3.0E
-			WorkObject = RunSListCom(SListPx, WorkObject) '3.0E
+			WorkObject = ReformatValue(SListPx, WorkObject) '3.0E
 			NeglectLostFocusCheck = False
 			CursorDirection = 1 '3.0C
 			ChangeSnd = False
@@ -803,7 +803,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				SListPx = -1
 				NowClearingOTBPiece = True '3.0C
 				If Me.Mode <> 3 Then
-					Dim aTempItem As ItemBase = Controls(Px)
+					Dim aTempItem As ItemBase = nb(Px)
 					'----* Object を Valueに変換する
 					If TypeOf WorkObject Is String Then
 						aTempItem.TpStr = CType(WorkObject, String)
@@ -833,23 +833,23 @@ Partial Public MustInherit Class FormLocalOrOp
 
 					' NowControlClear is saved and restored rather than reset, so a caller that
 					' already had it set keeps it.
-					Dim PreNowControlClear As Boolean = NowControlClear
-					NowControlClear = True
-					ExcludePieceNo(Tx, aTempItem)
-					NowControlClear = PreNowControlClear
+					Dim PreNowControlClear As Boolean = 疇
+					疇 = True
+					贏(Tx, aTempItem)
+					疇 = PreNowControlClear
 					aTempItem.喀()
-					RefreshCursor()
-					Dim VarObject As Object = aTempItem.踵(ConvClctoVar(Tx)) '3.0G
+					焙()
+					Dim VarObject As Object = aTempItem.踵(潼(Tx)) '3.0G
 					aTempItem.咆 = aTempItem.咐 '3.0E
 
 					If AutoEnterYenOrWquoted Then
 						If aTempItem.AutoEnter = 1 Then '3.0E
-							StorageDeclDeAdjust(Px, VarObject, True)
+							豢(Px, VarObject, True)
 						Else
-							StorageDeclDeAdjust(Px, VarObject, False)
+							豢(Px, VarObject, False)
 						End If
 					Else
-						StorageDeclDeAdjust(Px, VarObject, True)
+						豢(Px, VarObject, True)
 					End If
 					If NoBufClr Then aTempItem.圀 = False '3.0E
 				End If
@@ -869,27 +869,27 @@ Partial Public MustInherit Class FormLocalOrOp
 
 	''' <summary>Deの消去</summary>
 	''' <returns> 3.0G INTGeneralORSubReturn </returns>
-	Private Function DeleteManager() As Integer
+	Private Function 賢() As Integer
 		' Deleting is only possible from Mode 3 upward. A True result from MessageE cancels and
 		' returns 0.
 		If Mode >= 3 Then
-			If MessageE("DeleteCm") Then Return 0
+			If 譽("DeleteCm") Then Return 0
 			Dim WkInt As Integer
-			Dim EntryType As Char = DOPL.GetEntryType(EntryTypes, 11) '3.1
+			Dim EntryType As Char = DOPL.GetEntryType(za, 11) '3.1
 			''start 1.1.6A
 			If RunOptionLocalPiece AndAlso EntryType = "C"c Then
-				SendCEvent(600) '3.1
-				WkInt = RtnInt
+				謖(600) '3.1
+				WkInt = 峅
 			ElseIf EntryType = "L"c Then
 				Try
-					EnterPosWindowNumber(112)
-					WkInt = Piece112() '3.1
+					nz(112)
+					WkInt = gi() '3.1
 				Catch Exp As System.Exception
-					ComError(112, Exp)
+					k1(112, Exp)
 					' A failing handler counts as 0, which returns 1 with nothing changed.
 					WkInt = 0 '3.0G
 				End Try
-				EntryPosWinRelease(112)
+				畴(112)
 			Else
 				WkInt = 0 '3.0G
 			End If
@@ -898,20 +898,20 @@ Partial Public MustInherit Class FormLocalOrOp
 			PxDe = BodyV * De '3.0A
 			PxEDe = EBodyV * De '3.0A
 			If ClctImagLink Then '3.0D
-				DrgConfineAndLockWindowEvent()
+				遣()
 			End If
 			' The handler result picks the follow-up action: 1 select, 2 depends on AppType, 3
 			' cursor up, 4 row up, and any other value appends.
 			If WkInt = 1 Then
-				Return SelectManager(Mode, False, False) '3.0G
+				Return 軒(Mode, False, False) '3.0G
 			ElseIf WkInt = 2 Then
-				If AppType.Equals("U") OrElse AppType.Equals("EU") Then Return DeUpOverP(False) Else Return CursorUpOver(Mode, -1, False) '3.0G
+				If AppType.Equals("U") OrElse AppType.Equals("EU") Then Return 幻(False) Else Return 蛔(Mode, -1, False) '3.0G
 			ElseIf WkInt = 3 Then
-				Return CursorUpOver(Mode, -1, False) '3.0G
+				Return 蛔(Mode, -1, False) '3.0G
 			ElseIf WkInt = 4 Then
-				Return DeUpOverP(False) '3.0G
+				Return 幻(False) '3.0G
 			Else
-				Return AppendManager(Mode, False)
+				Return 鍵(Mode, False)
 			End If
 		Else
 			Beep() '3.0.63 3.0G
@@ -921,29 +921,29 @@ Partial Public MustInherit Class FormLocalOrOp
 
 
 	''' <summary>選択マネージャ</summary>
-	Private Function SelectManager(ByVal NewMode As Integer, ByVal SelectC As Boolean, ByVal Confirm As Boolean) As Integer
+	Private Function 軒(ByVal NewMode As Integer, ByVal SelectC As Boolean, ByVal Confirm As Boolean) As Integer
 		Dim WkInt As Integer
 		Dim EntryType As Char
 		Dim Rtn As Integer
 		If Mode = 2 Then Return 0
 		' Confirmation is asked only when values changed since the mode began and no advance is in
 		' progress.
-		If Confirm AndAlso InitValStatus <> Mode AndAlso Advancing = 0 AndAlso MessageE("SelectCm") Then Return 0
-		EntryType = DOPL.GetEntryType(EntryTypes, 2)
+		If Confirm AndAlso InitValStatus <> Mode AndAlso 寶 = 0 AndAlso 譽("SelectCm") Then Return 0
+		EntryType = DOPL.GetEntryType(za, 2)
 		If RunOptionLocalPiece AndAlso EntryType = "C"c Then
-			SendCEvent(1700)
-			WkInt = RtnInt
+			謖(1700)
+			WkInt = 峅
 		ElseIf EntryType = "L"c Then
-			PrevFocusCtl = FocusCtl
+			疂 = 疔
 			Try
-				EnterPosWindowNumber(103)
-				WkInt = Piece103()
+				nz(103)
+				WkInt = gu()
 			Catch Exp As System.Exception
-				ComError(103, Exp)
+				k1(103, Exp)
 				' A failing handler falls back to 2, the same result as having no handler.
 				WkInt = 2
 			End Try
-			PosWindowRelease(103)
+			疉(103)
 		Else
 			WkInt = 2
 		End If
@@ -958,54 +958,54 @@ Partial Public MustInherit Class FormLocalOrOp
 		If WkInt = 0 Then
 			Rtn = 0
 		ElseIf WkInt = 1 Then
-			Advancing = 2
+			寶 = 2
 			SetMode(2)
-			If MultiRecordMode AndAlso KeepSelectC Then
-				CmManager(SelectC, False)
+			If 孀 AndAlso 痞 Then
+				跂(SelectC, False)
 			Else
-				CmManager(False, False)
+				跂(False, False)
 			End If
 			Rtn = 1
 		ElseIf WkInt = 2 Then
 			If AppType.Equals("U") OrElse AppType.Equals("EU") Then
-				Rtn = DeUpOver(NewMode, 0, False)
+				Rtn = 蛬(NewMode, 0, False)
 			Else
-				Rtn = CursorUpOver(NewMode, 0, False)
+				Rtn = 蛔(NewMode, 0, False)
 			End If
 		ElseIf WkInt = 3 Then
-			Rtn = CursorUpOver(NewMode, 0, False)
+			Rtn = 蛔(NewMode, 0, False)
 		ElseIf WkInt = 4 Then
-			Rtn = DeUpOver(NewMode, 0, False)
+			Rtn = 蛬(NewMode, 0, False)
 		ElseIf WkInt = 15 Then
-			Rtn = AppendManager(NewMode, True)
+			Rtn = 鍵(NewMode, True)
 		ElseIf AutoSelectAppend AndAlso NewMode = 1 AndAlso Mode = 1 Then
 			' Mode is switched to 2 first because AppendManager returns 0 at once for Mode 1
 			' without AppendC or MultiRecordMode.
 			Mode = 2
-			Rtn = AppendManager(NewMode, False)
+			Rtn = 鍵(NewMode, False)
 		Else
-			Rtn = AppendManager(NewMode, False)
+			Rtn = 鍵(NewMode, False)
 		End If
 		ResetInitValStatus()
-		Advancing = 0
-		ResetADCounter()
+		寶 = 0
+		kj()
 		If Mode = 2 Then ActivateAdvanceKey()
 		Return Rtn
 	End Function
 
 
-	Private Sub DrgConfineAndLockWindowEvent()
-		Dim LocCursor As Char = DOPL.GetEntryType(EntryLocTypes, 10) '3.0D
-		Dim ReturnCodes As Char = DOPL.GetEntryType(EntryTypes, 14) '3.0D
+	Private Sub 遣()
+		Dim LocCursor As Char = DOPL.GetEntryType(zb, 10) '3.0D
+		Dim ReturnCodes As Char = DOPL.GetEntryType(za, 14) '3.0D
 		If LocCursor = "L"c OrElse LocCursor = "M"c Then
-			PrevFocusCtl = FocusCtl
+			疂 = 疔
 			Try
-				EnterEventWindowNumber(11)
-				Piece11() '3.1
+				疥(11)
+				iy() '3.1
 			Catch Exp As System.Exception
-				ComError(11, Exp)
+				k1(11, Exp)
 			End Try
-			PosWindowRelease(11)
+			疉(11)
 		End If
 		If RunOptionLocalPiece Then
 			' Event 1900 goes out when ReturnCodes is C or LocCursor is C or M; otherwise it is
@@ -1015,19 +1015,19 @@ Partial Public MustInherit Class FormLocalOrOp
 			Else
 				GoTo NoSendEventForC
 			End If
-			SendCEvent(1900) '3.1
+			謖(1900) '3.1
 		End If
 NoSendEventForC:
 		If ReturnCodes = "L"c Then
-			PrevFocusCtl = FocusCtl
+			疂 = 疔
 			Try
-				EnterPosWindowNumber(115)
-				WorkBool = Piece115() '3.1
+				nz(115)
+				WorkBool = gw() '3.1
 			Catch Exp As System.Exception
-				ComError(115, Exp)
+				k1(115, Exp)
 				WorkBool = False
 			End Try
-			PosWindowRelease(115)
+			疉(115)
 		ElseIf ReturnCodes = "C"c Then
 		Else
 			' With neither L nor C configured, the result counts as success.
@@ -1039,19 +1039,19 @@ NoSendEventForC:
 	''' <param name="NewMode">Appendしない場合に設定する Mode</param>
 	''' <param name="AppendC">True: 再Appendのとき</param>
 	''' <returns> 1 = FinishAppend </returns>
-	Private Function AppendManager(ByVal NewMode As Integer, ByVal AppendC As Boolean) As Integer
+	Private Function 鍵(ByVal NewMode As Integer, ByVal AppendC As Boolean) As Integer
 		''-----* Append 先行処理
 		Dim AppendMode As Boolean
 		Dim WkInt As Integer
 		' A plain append in Mode 1 does nothing. In Mode 4 with changes, a True result from
 		' MessageE cancels.
-		If Mode = 1 AndAlso Not AppendC AndAlso Not MultiRecordMode Then
+		If Mode = 1 AndAlso Not AppendC AndAlso Not 孀 Then
 			Return 0
-		ElseIf Mode = 4 AndAlso InitValStatus <> Mode AndAlso Advancing = 0 AndAlso MessageE("AppendC") Then
+		ElseIf Mode = 4 AndAlso InitValStatus <> Mode AndAlso 寶 = 0 AndAlso 譽("AppendC") Then
 			myForm.Activate()
 			Return 0
 		End If
-		Advancing = 1
+		寶 = 1
 		If Not SilentBatch Then '3.0H 3.0J
 			Try
 				DOPL.AddRecord(DOPL.CreateRecordSet(myForm)) '3.0J
@@ -1059,11 +1059,11 @@ NoSendEventForC:
 				DOPL.PrintException(Exp.ToString) '3.0J
 			End Try
 		End If
-		If Mode <> 1 OrElse MultiRecordMode OrElse AppendC Then
-			Dim EntryType As Char = DOPL.GetEntryType(EntryTypes, 5) '3.1
+		If Mode <> 1 OrElse 孀 OrElse AppendC Then
+			Dim EntryType As Char = DOPL.GetEntryType(za, 5) '3.1
 			If RunOptionLocalPiece AndAlso EntryType = "C"c Then
-				SendCEventEx(200, AppendC) '3.1
-				AppendMode = RtnBOOL
+				謚(200, AppendC) '3.1
+				AppendMode = 岼
 				' When the handler allows append, CmAppC_F is set and this is not a re-append, the
 				' case depends on entry type 13. If neither type is L, IntBR must be 214; every
 				' other case requires IntBR 106 and throws on anything else.
@@ -1072,12 +1072,12 @@ NoSendEventForC:
 				Else
 					GoTo NoCheckReturnCodesOrTypeX
 				End If
-				If DOPL.GetEntryType(EntryTypes, 13) <> "L"c _
-							 AndAlso DOPL.GetEntryType(EntryLocTypes, 13) <> "L"c Then
+				If DOPL.GetEntryType(za, 13) <> "L"c _
+							 AndAlso DOPL.GetEntryType(zb, 13) <> "L"c Then
 					GoTo CheckIntBR
 				End If
 NoCheckReturnCodesOrTypeX:
-				If IntBR = 106 Then
+				If 崋 = 106 Then
 				Else
 					Throw New WorkFrameException("18810,AppendChkManager") '3.0G
 				End If
@@ -1085,24 +1085,24 @@ NoCheckReturnCodesOrTypeX:
 CheckIntBR:
 				' IntBR 214 is valid only in Mode 1. Both lists are cleared and 1 is returned
 				' without changing Mode.
-				If IntBR = 214 Then
+				If 崋 = 214 Then
 					If Mode <> 1 Then
 						Throw New WorkFrameException("18840,AppendChkManager") '3.0
 					End If
 					''-----* 各 De の Clear 処理
 					If BodyV > 0 Then
-						NowControlClear = True '3.0C
-						ClearMeStatusC(True, True)
-						NowControlClear = False '3.0C
+						疇 = True '3.0C
+						赱(True, True)
+						疇 = False '3.0C
 					End If
 					If EBodyV > 0 Then
-						NowControlClear = True '3.0C
-						ClearMeEStatusC(True, True) '3.0C
-						NowControlClear = False '3.0C
+						疇 = True '3.0C
+						赳(True, True) '3.0C
+						疇 = False '3.0C
 					End If
 					ResetInitValStatus()
-					Advancing = 0
-					ResetADCounter()
+					寶 = 0
+					kj()
 					If Mode = 1 Then ActivateAdvanceKey()
 					myForm.Activate()
 					Return 1
@@ -1111,7 +1111,7 @@ CheckIntBR:
 				End If
 CheckIntBRContinuing:
 			ElseIf EntryType = "L"c Then
-				AppendMode = CheckAppendMode()
+				AppendMode = CallAlterCheck()
 			Else
 				AppendMode = True '3.0C
 			End If
@@ -1123,10 +1123,10 @@ CheckIntBRContinuing:
 		If AppendMode Then
 			SetMode(1) '3.0C
 			If AppendC Then '3.0C
-				WkInt = EndReAppendC() '3.0C
+				WkInt = 弦() '3.0C
 				ReAppendCPostProcess() '3.0C
 			Else
-				CmManager(False, False)
+				跂(False, False)
 				WkInt = 1 '3.0G
 			End If
 		Else
@@ -1134,8 +1134,8 @@ CheckIntBRContinuing:
 			WkInt = 0 '3.0G
 		End If
 		ResetInitValStatus()
-		Advancing = 0
-		ResetADCounter() '3.1
+		寶 = 0
+		kj() '3.1
 		If Mode = 1 Then ActivateAdvanceKey()
 		Return WkInt
 	End Function

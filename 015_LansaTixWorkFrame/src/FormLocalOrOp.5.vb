@@ -385,7 +385,7 @@ Point1:
     End Sub
 
 
-    Private Function FirstManager(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 幻(ByVal pm_FromTo As Boolean) As Integer
 
         Dim ch As Char                              'FirstC が有効か?
 
@@ -505,7 +505,7 @@ Point1:
     End Function
 
 
-    Private Function NextCManager(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 源(ByVal pm_FromTo As Boolean) As Integer
 
         Dim ch As Char                              'NextC が有効か?
 
@@ -582,7 +582,7 @@ Point1:
                 ' When NextC yields no record, the last-record handling runs instead, with
                 ' pm_FromTo False so its suppression test is skipped, and its result is
                 ' returned unchanged. LastManager never calls back into this method.
-                Return LastManager(False)
+                Return 減(False)
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
@@ -608,7 +608,7 @@ Point1:
     ''' Unlike the other managers, this one has no suppression test and does not call
     ''' ItemChainByMode first, so it always runs.
     ''' </summary>
-    Private Function CurrentManager() As Integer
+    Private Function 弦() As Integer
 
         Dim ch As Char                              'CurrentC が有効か?
 
@@ -749,7 +749,7 @@ Point1:
     End Sub
 
 
-    Private Function PrevCManager(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 厳(ByVal pm_FromTo As Boolean) As Integer
 
         Dim ch As Char                              'PrevC が有効か?
 
@@ -829,7 +829,7 @@ Point1:
                 ' When PrevC yields no record, the first-record handling runs instead, with
                 ' pm_FromTo False so its suppression test is skipped. FirstManager never calls
                 ' back into this method.
-                Return FirstManager(False)
+                Return 幻(False)
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
@@ -851,7 +851,7 @@ Point1:
     End Function
 
 
-    Private Function LastManager(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 減(ByVal pm_FromTo As Boolean) As Integer
 
         Dim ch As Char                              'LastC が有効か?
 
