@@ -4261,11 +4261,11 @@ Public MustInherit Class FormSuper
 		End If
 	End Function
 
-	Friend Function 塲(ByVal pm_Count As Integer) As String
+	Friend Function Ra_Do(ByVal pm_Count As Integer) As String
 		If 娶 Then
-			塲 = String.Empty
+			Ra_Do = String.Empty
 		Else
-			塲 = DOPL.諢(ChrW(&H3000), pm_Count)
+			Ra_Do = DOPL.諢(ChrW(&H3000), pm_Count)
 		End If
 	End Function
 
