@@ -23,7 +23,7 @@ Public MustInherit Class ItemPlatform
 	Friend Sub 嚶(ByVal ctl As TextBoxBase)
 
 		'処理には入らない
-		If Not DOPL.開始() Then
+		If Not DOPL.canPaste() Then
 			Exit Sub
 		End If
 
@@ -31,9 +31,9 @@ Public MustInherit Class ItemPlatform
 		Dim framBuf As String = System.String.Empty 'SPC-B
 		Dim tmp As String
 
-		tmp = DOPL.FirstChar()
+		tmp = DOPL.矍()
 		Do While ((tmp IsNot Nothing) AndAlso (tmp.Length <> 0))
-			Dim ch As Char = DOPL.LeftChar(tmp)
+			Dim ch As Char = DOPL.祟(tmp)
 			If (嚏.錮(ch, KeyInOkClass) AndAlso (ch <> Chr(0))) Then
 				' Under input class 78 a full-width space is stored as two half-width spaces.
 				If ((ch = "　"c) AndAlso (KeyInOkClass = 78)) Then
@@ -42,7 +42,7 @@ Public MustInherit Class ItemPlatform
 					framBuf += CStr(ch)
 				End If
 			End If
-			tmp = DOPL.ＭＩＤ(tmp, 2)
+			tmp = DOPL.諠(tmp, 2)
 		Loop
 
 		Dim maxLengthPri As Integer = MaxLength
@@ -67,18 +67,18 @@ Public MustInherit Class ItemPlatform
 							Dim 桁あふれ監査結果 As WrpDecimal = New WrpDecimal(FormSuper.RightWid(framBuf, lenCnt))
 							PutData = FormBase.FormatAndRound(桁あふれ監査結果, FormatChr)
 						ElseIf (咥() = True) Then
-							PutData = FormBase.FormatAndRound(DOPL.CnvNumber(FormSuper.RightWid(framBuf, lenCnt)), FormatChr)
+							PutData = FormBase.FormatAndRound(DOPL.誦(FormSuper.RightWid(framBuf, lenCnt)), FormatChr)
 						Else
 							'数値型以外の場合FORMATしない
 							If ((嚆 = 1) OrElse (嚆 = 6)) AndAlso ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
-								PutData = FormatCHelper(DOPL.ToWideCase(FormSuper.RightWid(framBuf, lenCnt)))
+								PutData = FormatCHelper(DOPL.禹(FormSuper.RightWid(framBuf, lenCnt)))
 							ElseIf (嚆 <> 31) Then
 								PutData = FormSuper.RightWid(framBuf, lenCnt)
 							End If
 						End If
 					Catch ex As Exception
 						'システムに起因する例外の場合、転記中止してエラーを記録
-						DOPL.DLGERR(ex.ToString)
+						DOPL.碪(ex.ToString)
 						' On a formatting error the unformatted slice is used, so the loop still
 						' has a value to measure.
 						PutData = FormSuper.RightWid(framBuf, lenCnt)
@@ -93,7 +93,7 @@ Public MustInherit Class ItemPlatform
 			Next
 
 			嚴 = 中
-			嚏.SetControlText(ctl, PutData)
+			嚏.鑼(ctl, PutData)
 			嚏.幃(ctl, maxLengthPri, 嚏.濮)
 		Else
 			'カンマや小数点の削除
@@ -112,16 +112,16 @@ Public MustInherit Class ItemPlatform
 				If (嚆 = 1) OrElse (嚆 = 6) OrElse (嚆 = 5) Then
 					' Text after the cursor plus the fixed length is kept only when that length is
 					' 2 or more.
-					Dim rearL As Integer = DOPL.SS_TextBox_GetFixedLength(ctl)
+					Dim rearL As Integer = DOPL.繝(ctl)
 					If (rearL >= 2) Then
-						swBufRear = DOPL.ＭＩＤ(DOPL.GetText(CType(ctl, Control)), DOPL.SS_GetLeftCursorPosition(ctl) + rearL + 1)
+						swBufRear = DOPL.諠(DOPL.諍(CType(ctl, Control)), DOPL.繖(ctl) + rearL + 1)
 					End If
 				End If
 			End If
 
 			'開始位置形成
 			If (嚏.孀 = True) Then
-				swBufFore = DOPL.ＬＭＩＤ(DOPL.GetText(CType(ctl, Control)), DOPL.SS_GetLeftCursorPosition(ctl))
+				swBufFore = DOPL.秬(DOPL.諍(CType(ctl, Control)), DOPL.繖(ctl))
 			Else
 				swBufFore = System.String.Empty
 			End If
@@ -129,14 +129,14 @@ Public MustInherit Class ItemPlatform
 			Dim len As Integer = 0
 			' Once the buffer is empty, the remaining positions up to the limit are filled with
 			' spaces.
-			For lenCnt = DOPL.SS_GetLeftCursorPosition(ctl) + 1 To maxLengthPri
+			For lenCnt = DOPL.繖(ctl) + 1 To maxLengthPri
 				Dim wchar As Char = Chr(0)
 				If framBuf Is Nothing OrElse framBuf.Length = 0 Then
 					wchar = " "c
 				Else
 					If (wchar = " "c) OrElse (wchar = Chr(0)) OrElse 嚏.錮(wchar, KeyInOkClass) Then
-						wchar = DOPL.LeftChar(framBuf)
-						framBuf = DOPL.ＭＩＤ(framBuf, 2)
+						wchar = DOPL.祟(framBuf)
+						framBuf = DOPL.諠(framBuf, 2)
 					End If
 				End If
 				If (wchar <> Chr(0)) Then
@@ -158,7 +158,7 @@ Public MustInherit Class ItemPlatform
 				End If
 			Next
 			嚴 = 中
-			嚏.SetControlText(ctl, FormSuper.LeftWid(swBufFore & swBufRear, maxLengthPri))
+			嚏.鑼(ctl, FormSuper.LeftWid(swBufFore & swBufRear, maxLengthPri))
 			嚏.幃(ctl, 0, 嚏.濮)
 		End If
 	End Sub

@@ -169,9 +169,9 @@ Public MustInherit Class ItemSuper
         Qx = 嚏.GetQxFromPx(CpPx)
         RItem = 嚏.getRI(Qx)
         GetCharacterSet = String.Empty
-        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(KeyInOkClass)
-        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(iImeMode)
-        GetCharacterSet = GetCharacterSet & DOPL.ChrOf(RItem.吽)
+        GetCharacterSet = GetCharacterSet & DOPL.秡(KeyInOkClass)
+        GetCharacterSet = GetCharacterSet & DOPL.秡(iImeMode)
+        GetCharacterSet = GetCharacterSet & DOPL.秡(RItem.吽)
     End Function
 
     '******************************************************************************************
@@ -209,7 +209,7 @@ Public MustInherit Class ItemSuper
 
             ' Changes made after the initial image is built mark the item incoherent and
             ' record the matching RPGCHANGE bit.
-            If 嚏.InitialDcImageStatus = False Then
+            If 嚏.嫣 = False Then
                 Incoherent = True
                 嘲 = (嘲 Or RPGCHANGE_MaxLength)
             End If
@@ -228,7 +228,7 @@ Public MustInherit Class ItemSuper
             If mvt_KeyInOkClass = Value Then
                 Return
             End If
-            If 嚏.InitialDcImageStatus = False Then
+            If 嚏.嫣 = False Then
                 Incoherent = True
                 嘲 = (嘲 Or RPGCHANGE_KeyInOkClass)
             End If
@@ -253,7 +253,7 @@ Public MustInherit Class ItemSuper
         ' string.
         If atrFormatChr Is Nothing Then atrFormatChr = String.Empty
         If Not mvt_FormatChr.Equals(atrFormatChr) Then
-            If 嚏.InitialDcImageStatus = False Then
+            If 嚏.嫣 = False Then
                 Incoherent = True
                 嘲 = 嘲 Or RPGCHANGE_FORMATCHR
             End If
@@ -262,13 +262,13 @@ Public MustInherit Class ItemSuper
         End If
         ' This runs on every assignment, even when the format is unchanged. An empty format
         ' leaves the previous numeric flags as they were.
-        If 嚏.UseNewFormat Then
+        If 嚏.嫺 Then
             If 咬() Then
                 If atrFormatChr.Length > 0 Then
                     _useSeparatorNotInFormat = atrFormatChr.StartsWith("\")
                     ' For "#,##0.00" the point is at position 6 of 8, so two characters follow
                     ' it.
-                    Dim pos As Integer = DOPL.InStrPos(atrFormatChr, ".")
+                    Dim pos As Integer = DOPL.秕(atrFormatChr, ".")
                     If pos > 0 Then
                         _NumberOfOmitedCharacters = atrFormatChr.Length - pos
                         _decimalSeparatorInFormat = True
@@ -305,7 +305,7 @@ Public MustInherit Class ItemSuper
     End Sub
 
     Friend Sub 喀()
-        If 嚏.HasErrorHandlerIsActive Then Return
+        If 嚏.娵 Then Return
         StatusC = 1
     End Sub
 
@@ -324,7 +324,7 @@ Public MustInherit Class ItemSuper
         GetCurrentInOutMode = String.Empty
         i1 = 啝
         For i2 = 0 To 3
-            GetCurrentInOutMode = DOPL.IntToStr(i1 Mod 4) & GetCurrentInOutMode
+            GetCurrentInOutMode = DOPL.誥(i1 Mod 4) & GetCurrentInOutMode
             i1 = i1 \ 4
         Next
     End Function
@@ -416,11 +416,11 @@ Public MustInherit Class ItemSuper
     End Sub
 
     Friend Function 啀() As Boolean
-        If 嚏.Paging Then
+        If 嚏.婪 Then
             ' With paging, zero counts as empty only for items in block 1.
-            Return 嚏.ZeroMeansEmpty AndAlso 噫 = 1
+            Return 嚏.婢 AndAlso 噫 = 1
         Else
-            Return 嚏.ZeroMeansEmpty
+            Return 嚏.婢
         End If
     End Function
 
@@ -486,7 +486,7 @@ Public MustInherit Class ItemSuper
             If Val Is Nothing Then
                 Return True
             ElseIf TypeOf Val Is String Then
-                Return DOPL.TrimAll(CStr(Val)).Length = 0
+                Return DOPL.禹(CStr(Val)).Length = 0
             ElseIf TypeOf Val Is WrpInteger Then
                 Return DirectCast(Val, WrpInteger).intValue() = 0
             ElseIf TypeOf Val Is WrpDecimal Then
@@ -499,7 +499,7 @@ Public MustInherit Class ItemSuper
         ElseIf Val Is Nothing Then
             Return True
         ElseIf TypeOf Val Is String Then
-            Return DOPL.TrimAll(CStr(Val)).Length = 0
+            Return DOPL.禹(CStr(Val)).Length = 0
         Else
             Return False
         End If
@@ -523,7 +523,7 @@ Public MustInherit Class ItemSuper
         ' Modes 2 and 4 need a derivation origin unless DerivedCCLCOn is set.
         If ModeOfDerivative = 2 OrElse ModeOfDerivative = 4 Then
             If 嚏.DerivedOrigin Is Nothing OrElse 嚏.DerivedOrigin.Length = 0 Then
-                If 嚏.DerivedCCLCOn = False Then
+                If 嚏.孑 = False Then
                     Throw New WorkFrameException("65120,Derivative")
                 End If
             End If
@@ -594,7 +594,7 @@ Public MustInherit Class ItemSuper
                 嚠(7)
                 NotifyStatusChanged()
             Else
-                If ModeOfDerivative <> 3 AndAlso 嚏.Paging = True Then
+                If ModeOfDerivative <> 3 AndAlso 嚏.婪 = True Then
                     NotifyStatusChanged()
                 End If
             End If
@@ -624,17 +624,17 @@ Public MustInherit Class ItemSuper
             ' For DataFont 3, text with a blank inside is returned untouched and is clipped
             ' only when Debugging is on. Other text is edited as a date with FormatChr.
             If 嚆 = 3 Then
-                If DOPL.InStrPos(CStr(Val), " ") > 0 Then
+                If DOPL.秕(CStr(Val), " ") > 0 Then
                     If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(CStr(Val)) > MaxL1 Then
                         If Debugging >= 2 Then
-                            嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            嚏.豁(嚏.myForm, DOPL.舂() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                         End If
                         Return FormSuper.LeftWid(CStr(Val), MaxL1)
                     Else
                         Return CStr(Val)
                     End If
                 End If
-                If 嚏.KeepRawText Then
+                If 嚏.嬾 Then
                     DateStr = CStr(Val)
                 Else
                     If 嚏.IsDateString(CStr(Val)) Then
@@ -649,11 +649,11 @@ Public MustInherit Class ItemSuper
                             ' fixed prefix. For the two "gg" formats it goes in front of the
                             ' raw text from position 5 or 7. For other formats, a date before
                             ' year 1000 gets a leading "0".
-                            If 嚊 AndAlso DOPL.FirstChar(DateStr) >= "1"c AndAlso DOPL.FirstChar(DateStr) <= "9"c Then
+                            If 嚊 AndAlso DOPL.祟(DateStr) >= "1"c AndAlso DOPL.祟(DateStr) <= "9"c Then
                                 If FormatChr.ToLower().StartsWith("ggee") Then
-                                    DateStr = "明01" & DOPL.MidStr(CStr(Val), 5)
+                                    DateStr = "明01" & DOPL.諠(CStr(Val), 5)
                                 ElseIf FormatChr.ToLower().StartsWith("gggee") Then
-                                    DateStr = "明治01" & DOPL.MidStr(CStr(Val), 7)
+                                    DateStr = "明治01" & DOPL.諠(CStr(Val), 7)
                                 Else
                                     Dim longDate As Date = FormSuper.CVDate(DateStr)
                                     If longDate.CompareTo(DOPL.MakeDate(1000, 1, 1)) < 0 Then
@@ -668,7 +668,7 @@ Public MustInherit Class ItemSuper
                 End If
                 DateStr = CalculateCharacterCasing(DateStr)
                 If Debugging >= 1 AndAlso MaxL1 > 0 AndAlso FormSuper.LenWid(DateStr) > MaxL1 AndAlso Debugging >= 2 Then
-                    嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    嚏.豁(嚏.myForm, DOPL.舂() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
                 If 嚀 = 1 Then
                     '右寄せ
@@ -703,7 +703,7 @@ Public MustInherit Class ItemSuper
                         If 嚆 = 1 OrElse 嚆 = 6 Then
                             If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
                             Else
-                                Temp = FormatCHelper(DOPL.TrimAll(Temp))
+                                Temp = FormatCHelper(DOPL.禹(Temp))
                             End If
                         End If
                     End If
@@ -716,7 +716,7 @@ Public MustInherit Class ItemSuper
                         End If
                     ElseIf MaxL1 > 0 AndAlso TmpLen > MaxL1 Then
                         If Debugging >= 2 Then
-                            嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                            嚏.豁(嚏.myForm, DOPL.舂() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                         End If
                         If 嚀 = 1 Then
                             Return FormSuper.RightWid(Temp, MaxL1)
@@ -728,7 +728,7 @@ Public MustInherit Class ItemSuper
                     End If
                 ElseIf 咥() Then
                     If FormatChr Is Nothing OrElse FormatChr.Length = 0 Then
-                        Temp = DOPL.IntToStr(DirectCast(Val, WrpInteger).intValue())
+                        Temp = DOPL.誥(DirectCast(Val, WrpInteger).intValue())
                         If ZapNo0 Then
                         Else
                             ' AllowF -1000 means only "-" has been typed, so "-" is shown
@@ -738,7 +738,7 @@ Public MustInherit Class ItemSuper
                             End If
                         End If
                     Else
-                        Temp = DOPL.FormatInteger(DirectCast(Val, WrpInteger).intValue(), NormalizeFormat(FormatChr))
+                        Temp = DOPL.Integer_Format_Round(DirectCast(Val, WrpInteger).intValue(), NormalizeFormat(FormatChr))
                         If ZapNo0 = False Then
                             If AllowF = -1000 Then
                                 Temp = "-"
@@ -768,7 +768,7 @@ Public MustInherit Class ItemSuper
                     If Debugging >= 1 Then
                         If OverFlw OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
                             If Debugging >= 2 Then
-                                嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                                嚏.豁(嚏.myForm, DOPL.舂() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                             End If
                             Return FormSuper.RightWid(Temp, MaxL1)
                         End If
@@ -799,11 +799,11 @@ Public MustInherit Class ItemSuper
                                     ' A negative AllowF other than -1000 and -1001 with a zero
                                     ' value rebuilds the typed "-0." text: AllowF -3 shows
                                     ' "-0.00".
-                                    Temp = "-0." & DOPL.Repeat("0"c, 0 - AllowF - 1)
+                                    Temp = "-0." & DOPL.諢("0"c, 0 - AllowF - 1)
                                 ElseIf TmpDcml >= 1 Then
                                     Dim Keta As Integer
                                     Dim DcmlPntPos As Integer
-                                    Keta = DOPL.InStrPos(Temp, ".")
+                                    Keta = DOPL.秕(Temp, ".")
                                     If Keta = 0 Then
                                         DcmlPntPos = 0
                                         Temp = Temp & "."
@@ -811,7 +811,7 @@ Public MustInherit Class ItemSuper
                                         DcmlPntPos = Temp.Length - Keta
                                     End If
                                     If (TmpDcml - 1) > DcmlPntPos Then
-                                        Temp = Temp & DOPL.Repeat("0"c, TmpDcml - DcmlPntPos - 1)
+                                        Temp = Temp & DOPL.諢("0"c, TmpDcml - DcmlPntPos - 1)
                                     End If
                                 End If
                             End If
@@ -821,13 +821,13 @@ Public MustInherit Class ItemSuper
                             Dim DcmlPntPos As Integer
                             ' Only the first ";" section of FormatChr is used to count its
                             ' decimal places: "#,##0.00" gives DcmlPntPos 2.
-                            Chtpos = DOPL.InStrPos(FormatChr, ";")
+                            Chtpos = DOPL.秕(FormatChr, ";")
                             If Chtpos = 0 Then
                                 Format = NormalizeFormat(FormatChr)
                             Else
-                                Format = NormalizeFormat(DOPL.LeftStr(FormatChr, Chtpos - 1))
+                                Format = NormalizeFormat(DOPL.秬(FormatChr, Chtpos - 1))
                             End If
-                            Chtpos = DOPL.InStrPos(Format, ".")
+                            Chtpos = DOPL.秕(Format, ".")
                             If Chtpos = 0 Then
                                 DcmlPntPos = 0
                             Else
@@ -841,7 +841,7 @@ Public MustInherit Class ItemSuper
                                 ElseIf AllowF = -1001 Then
                                     Temp = "-0"
                                 ElseIf AllowF < 0 Then
-                                    Temp = "-0." & DOPL.Repeat("0"c, 0 - AllowF - 1)
+                                    Temp = "-0." & DOPL.諢("0"c, 0 - AllowF - 1)
                                 ElseIf DcmlPntPos = 0 Then
                                 Else
                                     'FormatAndRoundの結果小数部にAllowF分の0を付加するのが基本。
@@ -849,7 +849,7 @@ Public MustInherit Class ItemSuper
 
                                     Temp = DirectCast(Val, WrpDecimal).toString()
                                     Dim TmpPos As Integer
-                                    TmpPos = DOPL.InStrPos(Temp, ".")
+                                    TmpPos = DOPL.秕(Temp, ".")
                                     If TmpPos > 0 Then
                                         TmpPos = Temp.Length - TmpPos
                                     End If
@@ -859,14 +859,14 @@ Public MustInherit Class ItemSuper
                                     ' (AllowF 2), the text is formatted with "#,##0.0".
                                     If TmpDcml <= DcmlPntPos Then
                                         Dim TempStr As String
-                                        TempStr = DOPL.LeftStr(Format, Chtpos - 1 + TmpDcml)
+                                        TempStr = DOPL.秬(Format, Chtpos - 1 + TmpDcml)
                                         Temp = DOPL.FormatText(Temp, TempStr)
                                     Else
                                         ' When the value has more places than the format, the
                                         ' extra digits are cut off as text before rounding:
                                         ' "1.2345" with two places becomes "1.23".
                                         If TmpPos > DcmlPntPos Then
-                                            Temp = FormBase.FormatAndRound(New WrpDecimal(DOPL.LeftStr(Temp, Temp.Length - TmpPos + DcmlPntPos)), Format)
+                                            Temp = FormBase.FormatAndRound(New WrpDecimal(DOPL.秬(Temp, Temp.Length - TmpPos + DcmlPntPos)), Format)
                                         Else
                                             Temp = FormBase.FormatAndRound(DirectCast(Val, WrpDecimal), Format)
                                         End If
@@ -891,11 +891,11 @@ Public MustInherit Class ItemSuper
                             ElseIf AllowF = -1001 Then
                                 Temp = "-0"
                             ElseIf AllowF < 0 AndAlso DirectCast(Val, WrpDecimal).equals(WrpDecimal.valueOf(Decimal.Zero)) Then
-                                Temp = "-0." & DOPL.Repeat("0"c, 0 - AllowF - 1)
+                                Temp = "-0." & DOPL.諢("0"c, 0 - AllowF - 1)
                             ElseIf TmpDcml >= 1 Then
                                 Dim Keta As Integer
                                 Dim DcmlPntPos As Integer
-                                Keta = DOPL.InStrPos(Temp, ".")
+                                Keta = DOPL.秕(Temp, ".")
                                 If Keta = 0 Then
                                     DcmlPntPos = 0
                                     Temp = Temp & "."
@@ -903,7 +903,7 @@ Public MustInherit Class ItemSuper
                                     DcmlPntPos = Temp.Length - Keta
                                 End If
                                 If (TmpDcml - 1) > DcmlPntPos Then
-                                    Temp = Temp & DOPL.Repeat("0"c, TmpDcml - DcmlPntPos - 1)
+                                    Temp = Temp & DOPL.諢("0"c, TmpDcml - DcmlPntPos - 1)
                                 End If
                             End If
                         End If
@@ -944,7 +944,7 @@ Public MustInherit Class ItemSuper
                     If Debugging >= 1 Then
                         If BackOverFlow OrElse (MaxL1 > 0 AndAlso FormSuper.LenWid(Temp) > MaxL1) Then
                             If Debugging >= 2 Then
-                                嚏.豁(嚏.myForm, DOPL.DebugPrefix() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                                嚏.豁(嚏.myForm, DOPL.舂() & "項目 " & 嚏.getRI(嚏.GetQxFromPx(CpPx)).RepItemName & " の SList の戻り値が総括表で指定した項目長をオーバしています。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                             End If
                             Return FormSuper.RightWid(Temp, MaxL1)
                         End If
@@ -953,7 +953,7 @@ Public MustInherit Class ItemSuper
                 End If
             End If
         Else
-            Return DOPL.LeftStr(Val.ToString() & 嚏.堡(MaxL1), MaxL1)
+            Return DOPL.秬(Val.ToString() & 嚏.堡(MaxL1), MaxL1)
         End If
     End Function
 
@@ -966,7 +966,7 @@ Public MustInherit Class ItemSuper
     End Function
 
     Friend Function 蹂(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer) As String
-        If Not 嚏.UseNewFormat Then
+        If Not 嚏.嫺 Then
             Return FormatNumber(Val, AllowF, ZapNo0, Debugging)
         Else
             Return 蹂(Val, AllowF, ZapNo0, Debugging, Nothing)
@@ -975,7 +975,7 @@ Public MustInherit Class ItemSuper
 
     Friend Function 蹂(ByVal Val As Object, ByVal AllowF As Integer, ByVal ZapNo0 As Boolean, ByVal Debugging As Integer, ByVal typeM As String) As String
         ' The older FormatNumber path is also used whenever year adjustment is on.
-        If 嚏.UseNewFormat = False OrElse 嚊 Then
+        If 嚏.嫺 = False OrElse 嚊 Then
             Return FormatNumber(Val, AllowF, ZapNo0, Debugging)
         Else
             If Val Is Nothing Then
@@ -1017,36 +1017,36 @@ Public MustInherit Class ItemSuper
         Dim result As String = String.Empty
         Do While fmt IsNot Nothing AndAlso fmt.Length <> 0
             Dim section As String
-            Dim pos As Integer = DOPL.InStrFrom(2, fmt, ";")
+            Dim pos As Integer = DOPL.秉(2, fmt, ";")
             If pos = 0 Then
                 section = fmt
                 fmt = String.Empty
             Else
-                section = DOPL.LeftStr(fmt, pos - 1)
-                fmt = DOPL.MidStr(fmt, pos)
+                section = DOPL.秬(fmt, pos - 1)
+                fmt = DOPL.諠(fmt, pos)
             End If
-            pos = DOPL.InStrPos(section, ".")
+            pos = DOPL.秕(section, ".")
             If pos > 0 Then
-                Dim intPart As String = DOPL.LeftStr(section, pos)
-                Dim decPart As String = DOPL.MidStr(section, pos + 1)
-                Do While decPart.Length <> 0 AndAlso DOPL.FirstChar(decPart) = "0"c
+                Dim intPart As String = DOPL.秬(section, pos)
+                Dim decPart As String = DOPL.諠(section, pos + 1)
+                Do While decPart.Length <> 0 AndAlso DOPL.祟(decPart) = "0"c
                     intPart = intPart & "0"
-                    decPart = DOPL.MidStr(decPart, 2)
+                    decPart = DOPL.諠(decPart, 2)
                 Loop
-                If decPart.Equals(DOPL.Repeat("#"c, decPart.Length)) Then
-                    section = intPart & DOPL.Repeat("0"c, decPart.Length)
+                If decPart.Equals(DOPL.諢("#"c, decPart.Length)) Then
+                    section = intPart & DOPL.諢("0"c, decPart.Length)
                 End If
             End If
             result = result & section
         Loop
-        Return DOPL.MidStr(result, 2)
+        Return DOPL.諠(result, 2)
     End Function
 
     Friend Sub 哘(ByVal NewVal As Object, ByVal NewExStatus As Short)
         Dim CmpVal As Object
         ' During slip recalculation, an item under relation check keeps its current value and
         ' NewVal is not used.
-        If 嚏.SlipRecalcMode AndAlso 嘸 Then
+        If 嚏.嬪 AndAlso 嘸 Then
             CmpVal = cuVal
         Else
             CmpVal = NewVal
@@ -1063,7 +1063,7 @@ Public MustInherit Class ItemSuper
         ElseIf 咸() Then
             cuVal = 踵(DirectCast(CmpVal, WrpDecimal).toString())
         ElseIf 咥() Then
-            cuVal = 踵(DOPL.IntToStr(DirectCast(CmpVal, WrpInteger).intValue()))
+            cuVal = 踵(DOPL.誥(DirectCast(CmpVal, WrpInteger).intValue()))
         ElseIf IsListItem() Then
             cuVal = CmpVal
         ElseIf 咢() Then
@@ -1108,15 +1108,15 @@ Public MustInherit Class ItemSuper
         ' moves it back up. The result is 1 while the status is 2 or below, and 0 otherwise.
         If Restore = True Then
             Dim TmpPx As Integer
-            TmpPx = RelCheckList.IndexOf(DOPL.ChrOf(PxNbr)) + 1
+            TmpPx = RelCheckList.IndexOf(DOPL.秡(PxNbr)) + 1
             ' The 0-based and 1-based searches must find the same position, or this throws.
-            If TmpPx <> DOPL.InStrPos(RelCheckList, DOPL.Repeat(DOPL.ChrOf(PxNbr), 1)) Then
+            If TmpPx <> DOPL.秕(RelCheckList, DOPL.諢(DOPL.秡(PxNbr), 1)) Then
                 Throw New WorkFrameException("16110,RelCheckFunc")
             End If
 
             ' Only one occurrence is removed, and an unknown Px leaves the list unchanged.
             If TmpPx > 0 Then
-                RelCheckList = DOPL.LeftStr(RelCheckList, TmpPx - 1) & DOPL.MidStr(RelCheckList, TmpPx + 1)
+                RelCheckList = DOPL.秬(RelCheckList, TmpPx - 1) & DOPL.諠(RelCheckList, TmpPx + 1)
             End If
 
             If StatusC >= 3 AndAlso StatusC <= 5 Then
@@ -1137,8 +1137,8 @@ Public MustInherit Class ItemSuper
             End If
         Else
             ' The Px is appended only when it is not already in the list.
-            If RelCheckList.IndexOf(DOPL.ChrOf(PxNbr)) < 0 Then RelCheckList = RelCheckList & DOPL.ChrOf(PxNbr)
-            If RelCheckList.IndexOf(DOPL.ChrOf(PxNbr)) + 1 <> DOPL.InStrPos(RelCheckList, DOPL.Repeat(DOPL.ChrOf(PxNbr), 1)) Then
+            If RelCheckList.IndexOf(DOPL.秡(PxNbr)) < 0 Then RelCheckList = RelCheckList & DOPL.秡(PxNbr)
+            If RelCheckList.IndexOf(DOPL.秡(PxNbr)) + 1 <> DOPL.秕(RelCheckList, DOPL.諢(DOPL.秡(PxNbr), 1)) Then
                 Throw New WorkFrameException("16120,RelCheckFunc")
             End If
             If StatusC >= 6 Then
@@ -1168,9 +1168,9 @@ Public MustInherit Class ItemSuper
         Dim Temp As String, TempD As String
         ' Only numeric text, optionally with a leading "-", goes through FormatText; other
         ' text is kept as it is.
-        If DOPL.IsNumericText(Val) Then
+        If DOPL.纜(Val) Then
             TempD = DOPL.FormatText(Val, FormatChr)
-        ElseIf Val.StartsWith("-") AndAlso DOPL.IsNumericText(DOPL.MidStr(Val, 2)) Then
+        ElseIf Val.StartsWith("-") AndAlso DOPL.纜(DOPL.諠(Val, 2)) Then
             TempD = DOPL.FormatText(Val, FormatChr)
         Else
             TempD = Val
@@ -1215,7 +1215,7 @@ Public MustInherit Class ItemSuper
 
     Friend Shared Function 哈(ByVal lb As String) As Short
         ' Inverse of GetCurrentInOutMode, one character per mode: "3210" gives 228.
-        哈 = CShort(DOPL.ToInt(DOPL.MidChar(lb, 1)) * 64 + DOPL.ToInt(DOPL.MidChar(lb, 2)) * 16 + DOPL.ToInt(DOPL.MidChar(lb, 3)) * 4 + DOPL.ToInt(DOPL.MidChar(lb, 4)))
+        哈 = CShort(DOPL.誦(DOPL.祓(lb, 1)) * 64 + DOPL.誦(DOPL.祓(lb, 2)) * 16 + DOPL.誦(DOPL.祓(lb, 3)) * 4 + DOPL.誦(DOPL.祓(lb, 4)))
     End Function
 
     Friend Function 哄() As Boolean
@@ -1303,7 +1303,7 @@ Public MustInherit Class ItemSuper
         ' Casing is applied before any parsing, so every item type sees cased text; a Nothing
         ' argument throws here.
         cdTstp = CalculateCharacterCasing(cdTpStr)
-        cdTit2 = DOPL.TrimAll(cdTstp)
+        cdTit2 = DOPL.禹(cdTstp)
 
         ' DataFont 3 is parsed as date text. The trimmed copy drives the checks, and the
         ' untrimmed copy is stored when no date is recognised.
@@ -1311,47 +1311,47 @@ Public MustInherit Class ItemSuper
             咐 = 0
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
-            ElseIf 嚏.KeepRawText Then
+            ElseIf 嚏.嬾 Then
                 Return 嚏.na(cdTstp)
-            ElseIf DOPL.InStrPos(cdTit2, " ") > 0 AndAlso 嚏.Paging = False Then
+            ElseIf DOPL.秕(cdTit2, " ") > 0 AndAlso 嚏.婪 = False Then
                 Return 嚏.na(cdTstp)
-            ElseIf 嚀 = 0 AndAlso DOPL.FirstChar(cdTstp) = " "c Then
+            ElseIf 嚀 = 0 AndAlso DOPL.祟(cdTstp) = " "c Then
                 Return 嚏.na(cdTstp)
             Else
                 ' Eight characters are split 4/2/2 with slashes, for example "12345678" gives
                 ' "1234/56/78".
                 If cdTit2.Length = 8 Then
                     For cdIdx = 1 To 8
-                        If Not DOPL.IsDigitChar(DOPL.CharAt(cdTit2, cdIdx)) Then
+                        If Not DOPL.IsDigitChar(DOPL.祓(cdTit2, cdIdx)) Then
                             Exit For
                         End If
                     Next
-                    cdTit2 = DOPL.LeftStr(cdTit2, 4) & "/" & DOPL.MidStr(cdTit2, 5, 2) & "/" & DOPL.RightStr(cdTit2, 2)
-                ElseIf cdTit2.Length = 6 AndAlso DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso 嚏.Paging Then
+                    cdTit2 = DOPL.秬(cdTit2, 4) & "/" & DOPL.諠(cdTit2, 5, 2) & "/" & DOPL.秧(cdTit2, 2)
+                ElseIf cdTit2.Length = 6 AndAlso DOPL.秧(FormatChr, 2).ToUpper().Equals("MM") AndAlso 嚏.婪 Then
                     For cdIdx = 1 To 6
-                        If Not DOPL.IsDigitChar(DOPL.CharAt(cdTit2, cdIdx)) Then
+                        If Not DOPL.IsDigitChar(DOPL.祓(cdTit2, cdIdx)) Then
                             Exit For
                         End If
                     Next
-                    cdTit2 = DOPL.LeftStr(cdTit2, 4) & "/" & DOPL.MidStr(cdTit2, 5, 2)
+                    cdTit2 = DOPL.秬(cdTit2, 4) & "/" & DOPL.諠(cdTit2, 5, 2)
                 ElseIf cdTit2.Length = 9 Then
                     ' Nine characters keep the first three, skip the fourth, and take
                     ' characters five to six and the last two: "abc.de.fg" gives "abc/de/fg".
-                    cdTit2 = DOPL.LeftStr(cdTit2, 3) & "/" & DOPL.MidStr(cdTit2, 5, 2) & "/" & DOPL.RightStr(cdTit2, 2)
+                    cdTit2 = DOPL.秬(cdTit2, 3) & "/" & DOPL.諠(cdTit2, 5, 2) & "/" & DOPL.秧(cdTit2, 2)
                 End If
                 ' The slash form is returned only when re-editing it gives back the same last
                 ' two characters. Otherwise the raw text, trimmed on the right, is stored.
                 If 嚏.IsDateString(cdTit2) Then
-                    If DOPL.RightStr(FormatChr, 2).ToUpper().Equals("MM") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM", False), 2)) AndAlso 嚏.Paging Then
-                        Return 嚏.na(DOPL.TrimRight(cdTit2))
-                    ElseIf DOPL.RightStr(FormatChr, 2).ToUpper().Equals("DD") AndAlso DOPL.RightStr(cdTit2, 2).Equals(DOPL.RightStr(DOPL.EditDate(cdTit2, "yyyy/MM/dd", False), 2)) Then
-                        Return 嚏.na(DOPL.TrimRight(cdTit2))
+                    If DOPL.秧(FormatChr, 2).ToUpper().Equals("MM") AndAlso DOPL.秧(cdTit2, 2).Equals(DOPL.秧(DOPL.EditDate(cdTit2, "yyyy/MM", False), 2)) AndAlso 嚏.婪 Then
+                        Return 嚏.na(DOPL.齋(cdTit2))
+                    ElseIf DOPL.秧(FormatChr, 2).ToUpper().Equals("DD") AndAlso DOPL.秧(cdTit2, 2).Equals(DOPL.秧(DOPL.EditDate(cdTit2, "yyyy/MM/dd", False), 2)) Then
+                        Return 嚏.na(DOPL.齋(cdTit2))
                     Else
-                        Return 嚏.na(DOPL.TrimRight(cdTstp))
+                        Return 嚏.na(DOPL.齋(cdTstp))
                     End If
 
                 Else
-                    Return 嚏.na(DOPL.TrimRight(cdTstp))
+                    Return 嚏.na(DOPL.齋(cdTstp))
                 End If
             End If
 
@@ -1376,7 +1376,7 @@ Public MustInherit Class ItemSuper
                 ' zero lowers it by one. A "." after ordinary digits sets 1, and each later
                 ' digit raises it by one, so "12.30" ends at 3 and "-0.0" ends at -2.
                 For is1 = 1 To keta
-                    ch = DOPL.CharAt(cdTit2, is1)
+                    ch = DOPL.祓(cdTit2, is1)
                     If ch >= "1"c AndAlso ch <= "9"c Then
                         If cdS4 > 0 Then
                             cdS4 = cdS4 + 1
@@ -1416,7 +1416,7 @@ Public MustInherit Class ItemSuper
                         ' and is ignored. "+" replaces cdC2C with "+" but leaves the state at
                         ' 0.
                         If is1 = 1 Then
-                            cdC2C = DOPL.Repeat(ch, 1)
+                            cdC2C = DOPL.諢(ch, 1)
                             If ch = "-"c Then
                                 cdS4 = -1000
                             End If
@@ -1436,15 +1436,15 @@ Public MustInherit Class ItemSuper
                 咐 = CShort(cdS4)
                 If cdw1s Then
                     cdMinus = False
-                    If DOPL.FirstChar(cdC2C) = "-"c Then
+                    If DOPL.祟(cdC2C) = "-"c Then
                         cdMinus = True
                     End If
-                    i9 = DOPL.InStrPos(cdC2C, ".")
+                    i9 = DOPL.秕(cdC2C, ".")
                     ' An integer item has no fraction, so the point is removed with a beep and
                     ' the digits on both sides join: "12.5" becomes 125.
                     If i9 > 0 Then
                         嚏.Beep()
-                        cdC2C = DOPL.LeftStr(cdC2C, i9 - 1) & DOPL.MidStr(cdC2C, i9 + 1)
+                        cdC2C = DOPL.秬(cdC2C, i9 - 1) & DOPL.諠(cdC2C, i9 + 1)
                     End If
                     ' Clips the digit text so it fits in Int32, comparing text of the same
                     ' length with the limit. For "12345678901" the first ten digits
@@ -1454,29 +1454,29 @@ Public MustInherit Class ItemSuper
                     If cdMinus Then
                         If cdC2C.Length >= 12 Then
                             嚏.Beep()
-                            If DOPL.LeftStr(cdC2C, 11).CompareTo("-2147483648") > 0 Then
-                                cdC2C = DOPL.LeftStr(cdC2C, 10)
+                            If DOPL.秬(cdC2C, 11).CompareTo("-2147483648") > 0 Then
+                                cdC2C = DOPL.秬(cdC2C, 10)
                             Else
-                                cdC2C = DOPL.LeftStr(cdC2C, 11)
+                                cdC2C = DOPL.秬(cdC2C, 11)
                             End If
                         ElseIf cdC2C.Length >= 11 AndAlso cdC2C.CompareTo("-2147483648") > 0 Then
                             嚏.Beep()
-                            cdC2C = DOPL.LeftStr(cdC2C, 10)
+                            cdC2C = DOPL.秬(cdC2C, 10)
                         End If
                     Else
                         If cdC2C.Length >= 11 Then
                             嚏.Beep()
-                            If DOPL.LeftStr(cdC2C, 10).CompareTo("2147483648") >= 0 Then
-                                cdC2C = DOPL.LeftStr(cdC2C, 9)
+                            If DOPL.秬(cdC2C, 10).CompareTo("2147483648") >= 0 Then
+                                cdC2C = DOPL.秬(cdC2C, 9)
                             Else
-                                cdC2C = DOPL.LeftStr(cdC2C, 10)
+                                cdC2C = DOPL.秬(cdC2C, 10)
                             End If
                         ElseIf cdC2C.Length >= 10 AndAlso cdC2C.CompareTo("2147483648") >= 0 Then
                             嚏.Beep()
-                            cdC2C = DOPL.LeftStr(cdC2C, 9)
+                            cdC2C = DOPL.秬(cdC2C, 9)
                         End If
                     End If
-                    Return WrpInteger.valueOf(DOPL.ToInt(cdC2C))
+                    Return WrpInteger.valueOf(DOPL.誦(cdC2C))
                 Else
                     ' Text with no digits at all, such as a lone "-", gives zero rather than
                     ' Nothing. AddPosL still holds -1000, so the "-" can stay on screen.
@@ -1493,7 +1493,7 @@ Public MustInherit Class ItemSuper
                 cdC2C = String.Empty
                 keta1 = cdTit2.Length
                 For is1 = 1 To keta1
-                    ch = DOPL.CharAt(cdTit2, is1)
+                    ch = DOPL.祓(cdTit2, is1)
                     If ch >= "1"c AndAlso ch <= "9"c Then
                         If cdS5 > 0 Then
                             cdS5 = cdS5 + 1
@@ -1530,7 +1530,7 @@ Public MustInherit Class ItemSuper
                         End If
                     ElseIf ch = "+"c OrElse ch = "-"c Then
                         If is1 = 1 Then
-                            cdC2C = DOPL.Repeat(ch, 1)
+                            cdC2C = DOPL.諢(ch, 1)
                             If ch = "-"c Then
                                 cdS5 = -1000
                             End If
@@ -1548,28 +1548,28 @@ Public MustInherit Class ItemSuper
                     Dim Long1 As Integer
 
                     Long1 = 0
-                    If DOPL.FirstChar(cdC2C) = "-"c Then Long1 = 1
+                    If DOPL.祟(cdC2C) = "-"c Then Long1 = 1
 
                     ' Limits the text to what Decimal can hold. Text with a point keeps at
                     ' most 28 digits after it, and its total length is held to 30 characters
                     ' after a leading "0." and 29 otherwise. Text without a point keeps 28
                     ' digits. Long1 adds one character for a leading "-".
-                    index = DOPL.InStrPos(cdC2C, ".")
+                    index = DOPL.秕(cdC2C, ".")
                     If index > 0 Then
                         If cdC2C.StartsWith("0.") AndAlso cdC2C.Length >= 31 + Long1 Then
                             嚏.Beep()
-                            cdC2C = DOPL.LeftStr(cdC2C, 30 + Long1)
+                            cdC2C = DOPL.秬(cdC2C, 30 + Long1)
                         ElseIf (cdC2C.StartsWith("0.") = False) AndAlso cdC2C.Length >= 30 + Long1 Then
                             嚏.Beep()
-                            cdC2C = DOPL.LeftStr(cdC2C, 29 + Long1)
+                            cdC2C = DOPL.秬(cdC2C, 29 + Long1)
                         ElseIf cdC2C.Length - index > 28 Then
                             嚏.Beep()
-                            cdC2C = DOPL.LeftStr(cdC2C, index + 28)
+                            cdC2C = DOPL.秬(cdC2C, index + 28)
                         End If
                     Else
                         If cdC2C.Length >= 29 + Long1 Then
                             嚏.Beep()
-                            cdC2C = DOPL.LeftStr(cdC2C, 28 + Long1)
+                            cdC2C = DOPL.秬(cdC2C, 28 + Long1)
                         End If
                     End If
                     Return New WrpDecimal(cdC2C)
@@ -1582,17 +1582,17 @@ Public MustInherit Class ItemSuper
         ElseIf 咢() Then
             If cdTit2 Is Nothing OrElse cdTit2.Length = 0 Then
                 Return Nothing
-            ElseIf DOPL.TrimZero(cdTit2).Length = 0 Then
+            ElseIf DOPL.禮(cdTit2).Length = 0 Then
                 Return New WrpBoolean(False)
             Else
                 Return New WrpBoolean(True)
             End If
-        ElseIf 嚏.UseNewFormat Then
+        ElseIf 嚏.嫺 Then
             咐 = 0
             Return cdTpStr
         Else
             Dim cdTrimmed As String
-            cdTrimmed = DOPL.TrimRight(cdTstp)
+            cdTrimmed = DOPL.齋(cdTstp)
             If cdTrimmed Is Nothing OrElse cdTrimmed.Length = 0 Then
                 咐 = 0
                 ' With KeyInOkClass 77, text that is blank after right trimming still keeps
@@ -1601,19 +1601,19 @@ Public MustInherit Class ItemSuper
                 If KeyInOkClass = 77 Then
                     cdIdx = 0
                     If cdTstp.Length <> 0 Then
-                        Do While AscW(DOPL.CharAt(cdTstp, cdIdx + 1)) = 12288
+                        Do While AscW(DOPL.祓(cdTstp, cdIdx + 1)) = 12288
                             cdIdx = cdIdx + 1
                         Loop
                     End If
                     If cdIdx = 0 Then
                         Return Nothing
                     Else
-                        Return 嚏.na(DOPL.LeftStr(cdTstp, cdIdx))
+                        Return 嚏.na(DOPL.秬(cdTstp, cdIdx))
                     End If
                 Else
                     Return Nothing
                 End If
-            ElseIf 嚏.Paging Then
+            ElseIf 嚏.婪 Then
                 咐 = 0
                 Return 嚏.na(cdTstp)
             Else
@@ -1635,14 +1635,14 @@ Public MustInherit Class ItemSuper
         ' Each "-", ".", "/" or ":" in FormatChr is copied, and every other format character
         ' takes one character of val. "12345678" with "yyyy/MM/dd" gives "1234/56/78".
         For is1 = 1 To FormatChr.Length
-            Dim fc As Char = DOPL.CharAt(FormatChr, is1)
+            Dim fc As Char = DOPL.祓(FormatChr, is1)
             Select Case fc
                 Case "-"c, "."c, "/"c, ":"c
                     If LenSum > 0 Then
                         If Pos = 1 Then
-                            Swk = Swk & DOPL.LeftStr(cdTpStr, LenSum)
+                            Swk = Swk & DOPL.秬(cdTpStr, LenSum)
                         Else
-                            Swk = Swk & DOPL.MidStr(cdTpStr, Pos, LenSum)
+                            Swk = Swk & DOPL.諠(cdTpStr, Pos, LenSum)
                         End If
                     End If
                     Swk = Swk & fc
@@ -1653,7 +1653,7 @@ Public MustInherit Class ItemSuper
             End Select
         Next
         If LenSum > 0 Then
-            Swk = Swk & DOPL.MidStr(cdTpStr, Pos, LenSum)
+            Swk = Swk & DOPL.諠(cdTpStr, Pos, LenSum)
         End If
         Return CStr(嚏.na(Swk))
     End Function
@@ -1662,7 +1662,7 @@ Public MustInherit Class ItemSuper
         嚏.疚("InOutModeItem")
         ' This is refused in raw-text mode. The attribute string must pass InOutMode2Q before
         ' it is applied to this Px.
-        If 嚏.KeepRawText Then
+        If 嚏.嬾 Then
             Throw New WorkFrameException("｢FormBase のメソッド InOutModeN に移行してください (InOutMode2)｣")
         End If
 
@@ -1772,16 +1772,16 @@ Public MustInherit Class ItemSuper
     ''' With a group size of 3, "-1234567.8" becomes "-1,234,567.8".
     ''' </summary>
     Protected Function ReformatDecimal(ByVal value As String) As String
-        Dim pos As Integer = DOPL.InStrPos(value, ".")
+        Dim pos As Integer = DOPL.秕(value, ".")
         Dim sb As New System.Text.StringBuilder()
         If pos = 0 Then
             pos = value.Length + 1
         Else
-            sb.Append(DOPL.MidStr(value, pos))
+            sb.Append(DOPL.諠(value, pos))
         End If
         Dim count As Integer = 0
         Do While pos > 1
-            Dim ch As Char = DOPL.CharAt(value, pos - 1)
+            Dim ch As Char = DOPL.祓(value, pos - 1)
             If DOPL.IsDigitChar(ch) Then
                 If count = DOPL.DigitGroupSize() Then
                     count = 0
