@@ -100,7 +100,7 @@ Public MustInherit Class ItemPlatform
 			If ((FormatChr IsNot Nothing) AndAlso (FormatChr.Length <> 0)) Then
 				' Key mode 3 keeps only as much input as the format's digit part is wide.
 				If (嚆 = 3) Then
-					Dim lp1 As Integer = FormSuper.LenWid(FormBase.FormatDigits(FormatChr))
+					Dim lp1 As Integer = FormSuper.LenWid(FormBase.RemoveDateSeparators(FormatChr))
 					framBuf = FormSuper.LeftWid(framBuf, lp1)
 				End If
 			End If
