@@ -327,7 +327,7 @@ Public MustInherit Class FormLocal
                                     message = DOPL.諠(message, cpos + 1)
                                 End If
 
-                                FormPlatform.帑(errForm, "例外発生 - " & MyTitle)
+                                FormPlatform.SetFmText(errForm, "例外発生 - " & MyTitle)
                                 鑼(errForm.璞, "処置のされていない例外がセントラル側で発生しました。")
                                 鑼(errForm.txtDetail, message)
                                 Dim answer As DialogResult = DialogResult.None
@@ -351,9 +351,9 @@ Public MustInherit Class FormLocal
                                     nn()
                                 End If
                             Else
-                                DOPL.諄(errForm.btnSkip, False)
+                                DOPL.SetVisible(errForm.btnSkip, False)
                                 鑼(errForm.btnStop, "停止(&Q)")
-                                FormPlatform.帑(errForm, "")
+                                FormPlatform.SetFmText(errForm, "")
                                 鑼(errForm.璞, "セントラル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。")
                                 鑼(errForm.txtDetail, message)
                                 If 瓊(3, Nothing, message) = 0 Then
@@ -890,15 +890,15 @@ Public MustInherit Class FormLocal
                     Else
                         If TypeOf ht_ctrl Is Control Then
                             If propertyCode = &H10 Then
-                                DOPL.誣(CType(ht_ctrl, Control), bf)
+                                DOPL.SetEnabled(CType(ht_ctrl, Control), bf)
                             ElseIf propertyCode = &H20 Then
-                                DOPL.諄(CType(ht_ctrl, Control), bf)
+                                DOPL.SetVisible(CType(ht_ctrl, Control), bf)
                             End If
                         ElseIf TypeOf ht_ctrl Is MenuItem Then
                             If propertyCode = &H10 Then
-                                DOPL.誣(CType(ht_ctrl, MenuItem), bf)
+                                DOPL.SetEnabled(CType(ht_ctrl, MenuItem), bf)
                             ElseIf propertyCode = &H20 Then
-                                DOPL.諄(CType(ht_ctrl, MenuItem), bf)
+                                DOPL.SetVisible(CType(ht_ctrl, MenuItem), bf)
                             End If
                         ElseIf TypeOf ht_ctrl Is ToolStripItem Then
                             If propertyCode = &H10 Then

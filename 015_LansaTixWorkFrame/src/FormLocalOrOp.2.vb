@@ -841,7 +841,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 If Mode <> 3 Then
                     CursorDirection = 1
                     癶 = False
-                    WorkBool = 癨(Tx)
+                    WorkBool = CursorNext(Tx)
                 End If
                 mv = 0
 
@@ -1025,7 +1025,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 ctl = DOPL.龝(myForm)
                 If TypeOf ctl Is TextBoxBase Then
                     Dim keyTarget As TextBoxBase = CType(ctl, TextBoxBase)
-                    If DOPL.瞽() Then
+                    If DOPL.canPaste() Then
                         With nb(Px)
                             If .啖() AndAlso .啜() Then
                                 Dim keyCtlIndex As Integer
@@ -1099,7 +1099,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                     癶 = False
 
-                    WorkBool = 癨(Tx)
+                    WorkBool = CursorNext(Tx)
                 End If
                 mv = 0
             Case 31 'next focus
@@ -1108,7 +1108,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 閼 = 県(Tx)
                 ' A negative result from 県 skips the cursor move.
                 If 閼 >= 0 Then
-                    WorkBool = 癨(閼)
+                    WorkBool = CursorNext(閼)
                 End If
                 mv = 0
             Case 32 'print
@@ -1121,7 +1121,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     Dim codeTarget As TextBox = CType(ctl, TextBox)
                     '* 該当項目の状態チェック
                     Dim curItem As ItemBase = nb(Px)
-                    If curItem.啖() AndAlso curItem.啜() AndAlso DOPL.瞽() Then
+                    If curItem.啖() AndAlso curItem.啜() AndAlso DOPL.canPaste() Then
                         Dim ctlIndex As Integer
                         Dim itemIndex As Integer
                         ctlIndex = DOPL.稾(codeTarget)
@@ -1215,7 +1215,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 If Mode <> 3 Then
                     CursorDirection = 2
 
-                    WorkBool = 癢(Tx)
+                    WorkBool = CursorPrev(Tx)
                 End If
                 mv = 0
             Case 36 'cursormove
@@ -1223,7 +1223,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                 閼 = 肩(Tx)
                 ' 閼 - 1 is passed to 癨. A negative 閼 skips the move.
-                If 閼 >= 0 Then WorkBool = 癨(閼 - 1)
+                If 閼 >= 0 Then WorkBool = CursorNext(閼 - 1)
                 mv = 0
             Case 37 '* SelectionView
                 Qx = 鑽(Tx)

@@ -782,7 +782,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
 	''' <summary>SListManagerCom</summary>
 	Private Sub 謙()
-		If DOPL.GetEntryType(z4, GetQxFromPx(Px)) = "S"c Then
+		If DOPL.祕(z4, GetQxFromPx(Px)) = "S"c Then
 			SListCanceled = False
 			sListCom = Nothing
 			SListPx = Me.Px
@@ -810,9 +810,9 @@ Partial Public MustInherit Class FormLocalOrOp
 					ElseIf TypeOf WorkObject Is WrpDecimal Then '3.0G
 						aTempItem.TpStr = CType(WorkObject, WrpDecimal).toString() '3.0
 					ElseIf TypeOf WorkObject Is WrpInteger Then '3.0G
-						aTempItem.TpStr = DOPL.NumToString(CType(WorkObject, WrpInteger).intValue()) '3.0
+						aTempItem.TpStr = DOPL.誥(CType(WorkObject, WrpInteger).intValue()) '3.0
 					ElseIf TypeOf WorkObject Is WrpBoolean Then '3.0G
-						aTempItem.TpStr = DOPL.NumToString(CType(WorkObject, WrpBoolean).booleanValue()) '3.0
+						aTempItem.TpStr = DOPL.誥(CType(WorkObject, WrpBoolean).booleanValue()) '3.0
 					Else
 						' Unwrapped Decimal, Integer and Boolean are matched by type name. Any
 						' other type throws.
@@ -821,9 +821,9 @@ Partial Public MustInherit Class FormLocalOrOp
 							Case "System.Decimal"
 								aTempItem.TpStr = DirectCast(WorkObject, Decimal).ToString() '3.0
 							Case "System.Int32"
-								aTempItem.TpStr = DOPL.NumToString(DirectCast(WorkObject, Integer)) '3.0
+								aTempItem.TpStr = DOPL.誥(DirectCast(WorkObject, Integer)) '3.0
 							Case "System.Boolean"
-								aTempItem.TpStr = DOPL.NumToString(DirectCast(WorkObject, Boolean)) '3.0
+								aTempItem.TpStr = DOPL.誥(DirectCast(WorkObject, Boolean)) '3.0
 							Case Else
 								Throw New WorkFrameException("31790,SListManager") '3.0A 3.1 Code
 						End Select
@@ -875,7 +875,7 @@ Partial Public MustInherit Class FormLocalOrOp
 		If Mode >= 3 Then
 			If 譽("DeleteCm") Then Return 0
 			Dim WkInt As Integer
-			Dim EntryType As Char = DOPL.GetEntryType(za, 11) '3.1
+			Dim EntryType As Char = DOPL.祕(za, 11) '3.1
 			''start 1.1.6A
 			If RunOptionLocalPiece AndAlso EntryType = "C"c Then
 				謖(600) '3.1
@@ -929,7 +929,7 @@ Partial Public MustInherit Class FormLocalOrOp
 		' Confirmation is asked only when values changed since the mode began and no advance is in
 		' progress.
 		If Confirm AndAlso InitValStatus <> Mode AndAlso 寶 = 0 AndAlso 譽("SelectCm") Then Return 0
-		EntryType = DOPL.GetEntryType(za, 2)
+		EntryType = DOPL.祕(za, 2)
 		If RunOptionLocalPiece AndAlso EntryType = "C"c Then
 			謖(1700)
 			WkInt = 峅
@@ -950,9 +950,9 @@ Partial Public MustInherit Class FormLocalOrOp
 		If Not SilentBatch Then
 			' Logging failures are printed and do not stop the selection.
 			Try
-				DOPL.AddRecord(DOPL.CreateRecordSet(myForm))
+				DOPL.誄(DOPL.繚(myForm))
 			Catch Exp As System.Exception
-				DOPL.PrintException(Exp.ToString)
+				DOPL.碪(Exp.ToString)
 			End Try
 		End If
 		If WkInt = 0 Then
@@ -995,8 +995,8 @@ Partial Public MustInherit Class FormLocalOrOp
 
 
 	Private Sub 遣()
-		Dim LocCursor As Char = DOPL.GetEntryType(zb, 10) '3.0D
-		Dim ReturnCodes As Char = DOPL.GetEntryType(za, 14) '3.0D
+		Dim LocCursor As Char = DOPL.祕(zb, 10) '3.0D
+		Dim ReturnCodes As Char = DOPL.祕(za, 14) '3.0D
 		If LocCursor = "L"c OrElse LocCursor = "M"c Then
 			疂 = 疔
 			Try
@@ -1054,13 +1054,13 @@ NoSendEventForC:
 		寶 = 1
 		If Not SilentBatch Then '3.0H 3.0J
 			Try
-				DOPL.AddRecord(DOPL.CreateRecordSet(myForm)) '3.0J
+				DOPL.誄(DOPL.繚(myForm)) '3.0J
 			Catch Exp As System.Exception
-				DOPL.PrintException(Exp.ToString) '3.0J
+				DOPL.碪(Exp.ToString) '3.0J
 			End Try
 		End If
 		If Mode <> 1 OrElse 孀 OrElse AppendC Then
-			Dim EntryType As Char = DOPL.GetEntryType(za, 5) '3.1
+			Dim EntryType As Char = DOPL.祕(za, 5) '3.1
 			If RunOptionLocalPiece AndAlso EntryType = "C"c Then
 				謚(200, AppendC) '3.1
 				AppendMode = 岼
@@ -1072,8 +1072,8 @@ NoSendEventForC:
 				Else
 					GoTo NoCheckReturnCodesOrTypeX
 				End If
-				If DOPL.GetEntryType(za, 13) <> "L"c _
-							 AndAlso DOPL.GetEntryType(zb, 13) <> "L"c Then
+				If DOPL.祕(za, 13) <> "L"c _
+							 AndAlso DOPL.祕(zb, 13) <> "L"c Then
 					GoTo CheckIntBR
 				End If
 NoCheckReturnCodesOrTypeX:

@@ -34,7 +34,7 @@ Partial Public MustInherit Class FormLocalOrOp
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcAll が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -62,7 +62,7 @@ Partial Public MustInherit Class FormLocalOrOp
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcHd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -74,11 +74,11 @@ Partial Public MustInherit Class FormLocalOrOp
         ' The guard is set even when neither branch below draws anything.
         now_recalc_AllHdBdEd = True
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 1) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 1) = "R"c Then   'ローカルオペ連係ならば
             Call DspLocal(1, -1, False)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 1) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 1) = "R"c Then  'オペプロならば
                 Call DspHdOp()
 
             End If
@@ -99,7 +99,7 @@ Partial Public MustInherit Class FormLocalOrOp
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcBd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -127,7 +127,7 @@ Partial Public MustInherit Class FormLocalOrOp
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcBdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -165,7 +165,7 @@ Point1:
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcEd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -191,7 +191,7 @@ Point1:
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcEdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -226,7 +226,7 @@ Point1:
             Else
                 If Me.DebugConfig = True Then
                     Call ShowMsgBox(myForm, _
-                        DOPL.NGCr() _
+                        DOPL.舂() _
                         & "ローカル側でメソッド RecalcTl が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
@@ -239,11 +239,11 @@ Point1:
         ' Index 2 of m_RunModeChars selects the tail route; the case rule is the same as for
         ' the header.
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 2) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 2) = "R"c Then   'ローカルオペ連係ならば
             Call DspLocal(4, -1, False)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 2) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 2) = "R"c Then  'オペプロならば
                 Call DspTlOp()
 
             End If
@@ -262,11 +262,11 @@ Point1:
     Private Function DspHdTl(ByVal pm_GetProp As Boolean, ByVal pm_HdTl As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 0) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 0) = "R"c Then   'ローカルオペ連係ならば
             Return DspAllLocal(pm_GetProp, pm_HdTl)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 0) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 0) = "R"c Then  'オペプロならば
                 Return DspAllOp(pm_GetProp)
 
             End If
@@ -278,11 +278,11 @@ Point1:
     Private Function DspBody(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 3) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 3) = "R"c Then   'ローカルオペ連係ならば
             Return DspLocal(12, -1, pm_FromTo)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 3) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 3) = "R"c Then  'オペプロならば
                 ' m_dy_FromTo carries pm_FromTo to the op routine only for this call. It is
                 ' cleared afterwards, so later op redraws see False.
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
@@ -299,13 +299,13 @@ Point1:
     Private Function DspBodyDe(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 3) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 3) = "R"c Then   'ローカルオペ連係ならば
             ' CShort throws OverflowException when De lies outside -32768 to 32767, so De must
             ' fit in a Short here.
             Return DspLocal(2, CShort(De), pm_FromTo)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 3) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 3) = "R"c Then  'オペプロならば
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = DspBdDeOp()   'ボディ部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
@@ -320,11 +320,11 @@ Point1:
     Private Function DspEBody(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 4) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 4) = "R"c Then   'ローカルオペ連係ならば
             Return DspLocal(13, -1, pm_FromTo)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 4) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 4) = "R"c Then  'オペプロならば
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = DspEBdOp()   'EBody部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
@@ -339,11 +339,11 @@ Point1:
     Private Function DspEBodyDe(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.GetChar(m_RunModeChars, 4) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(m_RunModeChars, 4) = "R"c Then   'ローカルオペ連係ならば
             Return DspLocal(3, CShort(De), pm_FromTo)
 
         Else
-            If DOPL.GetChar(m_RunModeChars.ToUpper(), 4) = "R"c Then  'オペプロならば
+            If DOPL.祕(m_RunModeChars.ToUpper(), 4) = "R"c Then  'オペプロならば
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = DspEBdDeOp()   'EBody部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
@@ -402,7 +402,7 @@ Point1:
         ' Index 15 of m_HdChars chooses how FirstC runs: "C" takes the linked path, "L" calls
         ' the local hook, and anything else clears LastDe and LastEDe. Last, Next, Prev and
         ' Current read indices 16, 17, 18 and 19.
-        ch = DOPL.GetChar(m_HdChars, 15)                             'FirstC が有効か?
+        ch = DOPL.祕(m_HdChars, 15)                             'FirstC が有効か?
 
         ' When RunOptionLocalPiece is False, this whole block is skipped, and a "C" then keeps
         ' LastDe and LastEDe as they are.
@@ -516,7 +516,7 @@ Point1:
         Call ItemChainByMode(Me.Mode)
         Call GetHd(m_dy_GetProp, False, True, False)
 
-        ch = DOPL.GetChar(m_HdChars, 17)                             'NextC が有効か?
+        ch = DOPL.祕(m_HdChars, 17)                             'NextC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
             If ch = "C"c Then                     'NextC
@@ -614,7 +614,7 @@ Point1:
 
         Call GetHd(m_dy_GetProp, False, True, False)                'ヘッダの文字列を取得
 
-        ch = DOPL.GetChar(m_HdChars, 19)                             'CurrentC が有効か?
+        ch = DOPL.祕(m_HdChars, 19)                             'CurrentC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
 
@@ -760,7 +760,7 @@ Point1:
         Call ItemChainByMode(Me.Mode)
         Call GetHd(m_dy_GetProp, False, True, False)
 
-        ch = DOPL.GetChar(m_HdChars, 18)                             'PrevC が有効か?
+        ch = DOPL.祕(m_HdChars, 18)                             'PrevC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
 
@@ -862,7 +862,7 @@ Point1:
         Call ItemChainByMode(Me.Mode)
         Call GetHd(m_dy_GetProp, False, True, False)
 
-        ch = DOPL.GetChar(m_HdChars, 16)                             'LastC が有効か?
+        ch = DOPL.祕(m_HdChars, 16)                             'LastC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
             If ch = "C"c Then                     'LastC
@@ -1204,22 +1204,22 @@ Point1:
         If CProcessPool Is Nothing Then
 
             Dim lp_msg As String = "Process クラスに関する例外が発生しました"
-            lp_msg &= DOPL.NEW2Lext
-            lp_msg &= DOPL.NEW2Lext
+            lp_msg &= DOPL.脣
+            lp_msg &= DOPL.脣
             lp_msg &= "もしも､ 動作環境が Windows 2000 にサービスパック (SP3 またはこれ以降) を適用したものならば､ "
-            lp_msg &= DOPL.NEW2Lext
+            lp_msg &= DOPL.脣
             lp_msg &= "Windows 2000 の ｢パフォーマンスデータの収集｣ に関する障害が原因していると思われます。"
 
-            lp_msg &= DOPL.NEW2Lext
-            lp_msg &= DOPL.NEW2Lext
+            lp_msg &= DOPL.脣
+            lp_msg &= DOPL.脣
             lp_msg &= "なお､ マイクロソフト社は ｢パフォーマンスデータの収集｣ に関する障害だと説明していますが､ "
-            lp_msg &= DOPL.NEW2Lext
+            lp_msg &= DOPL.脣
             lp_msg &= "これは .NET の Process クラスの利用が阻害される影響の大きな障害です。"
-            lp_msg &= DOPL.NEW2Lext
-            lp_msg &= DOPL.NEW2Lext
+            lp_msg &= DOPL.脣
+            lp_msg &= DOPL.脣
             lp_msg &= "下記を参照の上､ この障害に対する ●パッチを適用し､ かつ ●レジストリの修正をしてください。"
-            lp_msg &= DOPL.NEW2Lext
-            lp_msg &= DOPL.NEW2Lext
+            lp_msg &= DOPL.脣
+            lp_msg &= DOPL.脣
             lp_msg &= "http://support.microsoft.com/default.aspx?scid=kb;ja;JP436445"
 
             Call ShowException("動作環境の不具合", lp_msg)
@@ -1254,7 +1254,7 @@ Point1:
 
             Call PropBlockQueEnqueue(lp_PropBlock)
         Else
-            Call DOPL.ControlEnabled(pm_control, pm_Enabled)
+            Call DOPL.SetEnabled(pm_control, pm_Enabled)
 
         End If
     End Sub
@@ -1276,7 +1276,7 @@ Point1:
 
             Call PropBlockQueEnqueue(lp_PropBlock)
         Else
-            Call DOPL.ControlEnabled(pm_control, pm_Enabled)
+            Call DOPL.SetEnabled(pm_control, pm_Enabled)
 
         End If
     End Sub
@@ -1320,7 +1320,7 @@ Point1:
         Dim lo_Ctrls As Object = TheBasicFields(ps_ControlName)
 
         Dim lo_Ctrl As Object, i As Integer = 0
-        Dim ls_Control As String = ps_ControlName & "_" & DOPL.IntToString(i)
+        Dim ls_Control As String = ps_ControlName & "_" & DOPL.誥(i)
 
         If lo_Ctrls Is Nothing Then
             lo_Ctrl = TheBasicFields(ls_Control)
@@ -1348,10 +1348,10 @@ Point1:
                 ' An object of none of these three types is passed over without error here,
                 ' yet the queued branch above accepts any object.
                 If TypeOf lo_Ctrl Is Control Then
-                    Call DOPL.ControlEnabled(DirectCast(lo_Ctrl, Control), pm_Enabled)
+                    Call DOPL.SetEnabled(DirectCast(lo_Ctrl, Control), pm_Enabled)
 
                 ElseIf TypeOf lo_Ctrl Is System.Windows.Forms.MenuItem Then
-                    Call DOPL.ControlEnabled(DirectCast(lo_Ctrl, System.Windows.Forms.MenuItem), pm_Enabled)
+                    Call DOPL.SetEnabled(DirectCast(lo_Ctrl, System.Windows.Forms.MenuItem), pm_Enabled)
 
                 ElseIf TypeOf lo_Ctrl Is ToolStripItem Then
                     DirectCast(lo_Ctrl, ToolStripItem).Enabled = pm_Enabled
@@ -1363,7 +1363,7 @@ Point1:
             ' loop after the single exact-match control.
             If lo_Ctrls Is Nothing Then
                 i += 1
-                ls_Control = ps_ControlName & "_" & DOPL.IntToString(i)
+                ls_Control = ps_ControlName & "_" & DOPL.誥(i)
 
                 lo_Ctrl = TheBasicFields(ls_Control)
             Else
@@ -1390,7 +1390,7 @@ Point1:
 
             Call PropBlockQueEnqueue(lp_PropBlock)
         Else
-            Call DOPL.ControlVisible(pm_control, pm_Visible)
+            Call DOPL.SetVisible(pm_control, pm_Visible)
 
         End If
     End Sub
@@ -1411,7 +1411,7 @@ Point1:
 
             Call PropBlockQueEnqueue(lp_PropBlock)
         Else
-            Call DOPL.ControlVisible(pm_control, pm_Visible)
+            Call DOPL.SetVisible(pm_control, pm_Visible)
 
         End If
     End Sub

@@ -39,9 +39,9 @@ Partial Public MustInherit Class FormLocalOrOp
         埖(lpb_Temp)
       Else
         If TypeOf loo_Temp Is Control Then
-          DOPL.諄(CType(loo_Temp, Control), pm_Visible)
+          DOPL.SetVisible(CType(loo_Temp, Control), pm_Visible)
         ElseIf TypeOf loo_Temp Is MenuItem Then
-          DOPL.諄(CType(loo_Temp, MenuItem), pm_Visible)
+          DOPL.SetVisible(CType(loo_Temp, MenuItem), pm_Visible)
         ElseIf TypeOf loo_Temp Is ToolStripItem Then
           CType(loo_Temp, ToolStripItem).Visible = pm_Visible
         End If
@@ -77,15 +77,15 @@ Partial Public MustInherit Class FormLocalOrOp
       End If
       If TypeOf lo_Ctl Is Control Then
         If lb_Value = 16 Then
-          DOPL.誣(CType(lo_Ctl, Control), bo_Temp)
+          DOPL.SetEnabled(CType(lo_Ctl, Control), bo_Temp)
         ElseIf lb_Value = 32 Then
-          DOPL.諄(CType(lo_Ctl, Control), bo_Temp)
+          DOPL.SetVisible(CType(lo_Ctl, Control), bo_Temp)
         End If
       ElseIf TypeOf lo_Ctl Is MenuItem Then
         If lb_Value = 16 Then
-          DOPL.誣(CType(lo_Ctl, MenuItem), bo_Temp)
+          DOPL.SetEnabled(CType(lo_Ctl, MenuItem), bo_Temp)
         ElseIf lb_Value = 32 Then
-          DOPL.諄(CType(lo_Ctl, MenuItem), bo_Temp)
+          DOPL.SetVisible(CType(lo_Ctl, MenuItem), bo_Temp)
         End If
       ElseIf TypeOf lo_Ctl Is ToolStripItem Then
         If lb_Value = 16 Then
@@ -162,7 +162,7 @@ Partial Public MustInherit Class FormLocalOrOp
     End If
 
     If pb_SetCursor Then ' Set CursorPosIndep (for Progress-debug )
-      癧(-1)
+      FocusTx(-1)
     End If
 
     TopEDe += li_Delta
@@ -256,7 +256,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
     If (li_OldEx >= 0 AndAlso li_OldEx < EBodyTx) OrElse li_OldEx >= 閹 Then
       If pb_SetCursor Then
-        癩(li_OldEx)
+        SetCursor(li_OldEx)
       End If
       GoTo PerformEScrl_Exit
     End If
@@ -287,7 +287,7 @@ Partial Public MustInherit Class FormLocalOrOp
         For i = li_Sign To 閹 - 1 Step EBodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            癩(j)
+            SetCursor(j)
             GoTo PerformEScrl_Exit
           End If
         Next
@@ -296,7 +296,7 @@ Partial Public MustInherit Class FormLocalOrOp
         For i = li_Sign To ControlsC - 1
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            癩(j)
+            SetCursor(j)
             GoTo PerformEScrl_Exit
           End If
         Next
@@ -308,7 +308,7 @@ Partial Public MustInherit Class FormLocalOrOp
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          癩(i)
+          SetCursor(i)
           Exit For
         End If
       Next
@@ -318,14 +318,14 @@ Partial Public MustInherit Class FormLocalOrOp
         For i = li_Sign To EBodyN Step -EBodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            癩(j)
+            SetCursor(j)
             GoTo PerformEScrl_Exit
           End If
         Next
         CursorDirection = 2
         For i = li_Sign To 0 Step -1
           If 癪(nb(鑷(i)).TypeA, i) Then
-            癩(i)
+            SetCursor(i)
             GoTo PerformEScrl_Exit
           End If
         Next
@@ -336,7 +336,7 @@ Partial Public MustInherit Class FormLocalOrOp
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          癩(i)
+          SetCursor(i)
           Exit For
         End If
       Next
@@ -465,7 +465,7 @@ PerformEScrl_Exit:
     End If
 
     If pb_SetCursor Then ' Set CursorPosIndep (for Progress-debug )
-      癧(-1)
+      FocusTx(-1)
     End If
 
     TopDe += li_Delta
@@ -559,7 +559,7 @@ PerformEScrl_Exit:
 
     If (li_OldEx >= 0 AndAlso li_OldEx < BodyTx) OrElse li_OldEx >= 閾 Then
       If pb_SetCursor Then
-        癩(li_OldEx)
+        SetCursor(li_OldEx)
       End If
       GoTo PerformScrl_Exit
     End If
@@ -590,7 +590,7 @@ PerformEScrl_Exit:
         For i = li_Sign To 閾 - 1 Step BodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            癩(j)
+            SetCursor(j)
             GoTo PerformScrl_Exit
           End If
         Next
@@ -599,7 +599,7 @@ PerformEScrl_Exit:
         For i = li_Sign To ControlsC - 1
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            癩(j)
+            SetCursor(j)
             GoTo PerformScrl_Exit
           End If
         Next
@@ -611,7 +611,7 @@ PerformEScrl_Exit:
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          癩(i)
+          SetCursor(i)
           Exit For
         End If
       Next
@@ -621,14 +621,14 @@ PerformEScrl_Exit:
         For i = li_Sign To BodyN Step -BodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            癩(j)
+            SetCursor(j)
             GoTo PerformScrl_Exit
           End If
         Next
         CursorDirection = 2
         For i = li_Sign To 0 Step -1
           If 癪(nb(鑷(i)).TypeA, i) Then
-            癩(i)
+            SetCursor(i)
             GoTo PerformScrl_Exit
           End If
         Next
@@ -639,7 +639,7 @@ PerformEScrl_Exit:
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          癩(i)
+          SetCursor(i)
           Exit For
         End If
       Next
@@ -785,7 +785,7 @@ PerformScrl_Exit:
 
       Dim li_De As Integer
       Dim li_EDe As Integer
-      li_De = 錚()
+      li_De = GetDeCompensation()
       li_EDe = GetEDeCompensation()
       If pio_Item.TypeA <> 82 AndAlso _
        pio_Item.TypeA <> 114 AndAlso _

@@ -522,7 +522,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 End If
                 If BodyN > 0 Then
                     If 跫() Then
-                        Dim wCompsp As Integer = 錚()
+                        Dim wCompsp As Integer = GetDeCompensation()
                         ' A row beyond LastDe less the compensation moves down (direction 4)
                         ' through 癆 instead of leaving the field.
                         If De > LastDe - wCompsp Then ' 透け上下反応修正1/6

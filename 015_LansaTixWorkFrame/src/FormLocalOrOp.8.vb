@@ -36,7 +36,7 @@ displayRecord1:
         If Mode = 3 Then
             '入力モードで前レコード表示の場合
 
-            If 癨(Tx) = False AndAlso 鑢 Then
+            If CursorNext(Tx) = False AndAlso 鑢 Then
                 If 譽("IndicateE") Then
                 Else
                     巓 = 9
@@ -231,7 +231,7 @@ displayRecord1:
             ' A row De is closed to typing once De > LastDe - tx_max. Example: LastDe 10 and
             ' tx_max 2 close rows 9 and up. The extra-body rows use LastEDe and tx_maxE in the
             ' same way.
-            Dim tx_max As Integer = 錚()
+            Dim tx_max As Integer = GetDeCompensation()
 
             Dim tx_maxE As Integer = GetEDeCompensation()
 
@@ -942,7 +942,7 @@ L1:
                 End If
             Else
                 CursorDirection = 3
-                WorkBool = 癜(-1)
+                WorkBool = CursorDown(-1)
             End If
 
         ElseIf keyCode = Keys.Right AndAlso shiftState = 0 Then
@@ -958,7 +958,7 @@ L1:
             Else
                 CursorDirection = 1
                 癶 = False
-                WorkBool = 癨(-1)
+                WorkBool = CursorNext(-1)
             End If
 
         ElseIf keyCode = Keys.Left AndAlso shiftState = 0 Then
@@ -973,7 +973,7 @@ L1:
                 End If
             Else
                 CursorDirection = 2
-                WorkBool = 癢(ControlsC)
+                WorkBool = CursorPrev(ControlsC)
             End If
 
         Else
@@ -1116,7 +1116,7 @@ L1:
         ' Outside mode 3, or with 鑠 set, fields are scanned backwards from ControlsC. Reaching
         ' EBodyTx or TailTx jumps to 閾 or 閹 when that band has rows.
         If Mode = 3 AndAlso 鑠 = False Then
-            癧(10000)
+            FocusTx(10000)
         Else
 
             tx1 = ControlsC
@@ -1135,14 +1135,14 @@ L1:
 
                 ' The first index that 癪 accepts goes to 癩; if none is found, 癧(-1) runs.
                 If tx1 >= 0 AndAlso 癪(nb(鑷(tx1)).TypeA, tx1) Then
-                    癩(tx1)
+                    SetCursor(tx1)
                     Exit Sub
                 End If
 
             End While
 
             '移動できる項目がないとき
-            癧(-1)
+            FocusTx(-1)
         End If
 
     End Sub
@@ -1301,7 +1301,7 @@ L1:
             tMaxDe = LastDe - 1
         End If
 
-        Dim itms As Integer = 錚()
+        Dim itms As Integer = GetDeCompensation()
 
 
         Dim moveRow As Integer
@@ -1395,7 +1395,7 @@ L1:
             tMaxDe = LastDe - 1
         End If
 
-        Dim itms As Integer = 錚()
+        Dim itms As Integer = GetDeCompensation()
 
         Dim newScrlCount As Integer
 

@@ -153,7 +153,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     End If
                 End If
 
-                If DOPL.瞽() Then
+                If DOPL.canPaste() Then
                     If 孀 Then
                         pm_SelectAbility = True
                         pm_CancelAbility = True
@@ -967,7 +967,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 Select Case 發
                     Case 4, 7
                     Case Else
-                        If (Not 癜(Ct)) Then
+                        If (Not CursorDown(Ct)) Then
                             If (Not 鑪) OrElse Tx < BodyTx Then
                                 pm_ContinueAction = 1
                                 pm_ContinueBe = ki()
