@@ -50,7 +50,7 @@ Partial Friend Class ExceptionForm
 		' their not-written branches.
 		Dim doplOutputFile As DOPL.OpenedOutputFile = DOPL.誡(exceptionFilePath)
 		If doplOutputFile Is Nothing Then
-			Call DOPL.諄(btnCopy, True)
+			Call DOPL.SetVisible(btnCopy, True)
 			Exit Sub
 		End If
 		Try
@@ -60,7 +60,7 @@ Partial Friend Class ExceptionForm
 
 		Catch ex As Exception
 			Call DOPL.碪(ex.ToString())
-			Call DOPL.諄(btnCopy, True)
+			Call DOPL.SetVisible(btnCopy, True)
 			Exit Sub
 		End Try
 
@@ -71,7 +71,7 @@ Partial Friend Class ExceptionForm
 
 		Catch ex As Exception
 			Call DOPL.碪(ex.ToString())
-			Call DOPL.諄(btnCopy, True)
+			Call DOPL.SetVisible(btnCopy, True)
 			Exit Sub
 		End Try
 
@@ -120,7 +120,7 @@ Partial Friend Class ExceptionForm
 	Handles btnSkip.Click
 		If isWritten Then
 
-			If Not isNotepadOpened AndAlso DOPL.繩(btnNotepad) Then
+			If Not isNotepadOpened AndAlso DOPL.getVI(btnNotepad) Then
 				Call DOPL.罘("NotePad.exe", exceptionFilePath, DOPL.DoplWindowStyle.DoplWinStyleNormalFocus)
 			End If
 		Else
@@ -145,7 +145,7 @@ Partial Friend Class ExceptionForm
 		' btnStop's DialogResult is Abort, so when the file was written the form's result
 		' stays Abort.
 		If isWritten Then
-			If Not isNotepadOpened AndAlso DOPL.繩(btnNotepad) Then
+			If Not isNotepadOpened AndAlso DOPL.getVI(btnNotepad) Then
 				Call DOPL.罘("NotePad.exe", exceptionFilePath, DOPL.DoplWindowStyle.DoplWinStyleNormalFocus)
 			End If
 		Else

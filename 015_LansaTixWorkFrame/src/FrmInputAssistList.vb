@@ -151,16 +151,16 @@ Friend Class FrmInputAssistList
         ' Height is 13 per row plus 2, so 4 matches give 54. A full list uses the designer
         ' height 132 and shows lblMore, even when exactly ten matched.
         If WorkCount = 0 Then
-            DOPL.諄(Me.lstCandidate, False)
-            DOPL.諄(Me.lblMore, False)
+            DOPL.SetVisible(Me.lstCandidate, False)
+            DOPL.SetVisible(Me.lblMore, False)
         ElseIf WorkCount < 10 Then
-            DOPL.諄(Me.lstCandidate, True)
+            DOPL.SetVisible(Me.lstCandidate, True)
             DOPL.繹(Me.lstCandidate, 13 * WorkCount + 2)
-            DOPL.諄(Me.lblMore, False)
+            DOPL.SetVisible(Me.lblMore, False)
         Else
-            DOPL.諄(Me.lstCandidate, True)
+            DOPL.SetVisible(Me.lstCandidate, True)
             DOPL.繹(Me.lstCandidate, 132)
-            DOPL.諄(Me.lblMore, True)
+            DOPL.SetVisible(Me.lblMore, True)
         End If
     End Sub
 
