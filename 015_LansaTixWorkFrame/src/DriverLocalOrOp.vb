@@ -40,11 +40,11 @@ Public MustInherit Class DriverLocalOrOp
 
   Public ModalFlag As Boolean 'MENUでない Modal Form がある間､ Pane 終了処理の Form.Close() を呼び出さないために使う
   Friend GenID As Integer = -1
-  Friend ExecuteResult As Integer
-  Friend CompatibilityExMode As Boolean = False
-  Friend SuppExMsg As Boolean = False
-  Friend SuppExMsgOnce As Boolean = False
-  Friend SpareInt As Integer
+  Friend 閼 As Integer
+  Friend 閭 As Boolean = False
+  Friend 閧 As Boolean = False
+  Friend 閨 As Boolean = False
+  Friend 閠 As Integer
 
   Public Const CURSOR_IncompletePx As Integer = -2
   Friend Const CURSOR_Nothing As Integer = -1
@@ -71,22 +71,22 @@ Public MustInherit Class DriverLocalOrOp
   Friend OptBit02 As Boolean
   Friend OptUseExTx As Boolean
   Friend OptBit03 As Boolean
-  Friend OptBit04 As Boolean
+  Friend 鑢 As Boolean
   Friend OptCursorInBatch As Boolean
-  Friend OptBit07 As Boolean
+  Friend 鑛 As Boolean
   Friend OptBit09 As Boolean
-  Friend OptBit13 As Boolean
-  Friend OptBit14 As Boolean
-  Friend OptLinkedBodies As Boolean
+  Friend 鑒 As Boolean
+  Friend 鑁 As Boolean
+  Friend 鐺 As Boolean
   Friend OptBit16 As Boolean
-  Friend OptBit17 As Boolean
+  Friend 鐵 As Boolean
   Friend OptBit18 As Boolean
   Friend OptBit19 As Boolean
-  Friend OptBit20 As Boolean
+  Friend 鐐 As Boolean
   Friend OptBit06 As Boolean
   Friend OptBit21 As Boolean
   Friend OptBit22 As Boolean
-  Friend OptBit23 As Boolean
+  Friend 鐔 As Boolean
   Friend OptBit27 As Boolean
   Friend OptBit26 As Boolean
   Friend OptBit24 As Boolean
@@ -129,9 +129,9 @@ Public MustInherit Class DriverLocalOrOp
 
   Public ActivatedCursorPosition As Integer = -1
   Friend CursorWork As Integer
-  Friend CursorDelayedMode As Integer = 0
+  Friend 發 As Integer = 0
   Friend VerticalMoving As Boolean
-  Friend CursorReversed As Boolean = False
+  Friend 癶 As Boolean = False
   Public CursorSet As Boolean = False
   Friend LastCursorTarget As Integer = 10000
   Friend PendingCursorTx As Integer = -1
@@ -402,7 +402,7 @@ Public MustInherit Class DriverLocalOrOp
 
 #Region "Tx と Px"
 
-  Friend Sub SetControlText(ByVal pm_Control As System.Windows.Forms.Control, ByVal pm_Text As String)
+  Friend Sub 鑼(ByVal pm_Control As System.Windows.Forms.Control, ByVal pm_Text As String)
     Dim suppressed As Boolean = False
     If TypeOf pm_Control Is System.Windows.Forms.TextBoxBase AndAlso FormPlatform.澆(pm_Control) Then
       suppressed = True
@@ -416,10 +416,10 @@ Public MustInherit Class DriverLocalOrOp
   End Sub
 
   Friend Sub SetControlTextByTx(ByVal pm_Tx As Integer, ByVal pm_Text As String)
-    SetControlText(control(pm_Tx), pm_Text)
+    鑼(control(pm_Tx), pm_Text)
   End Sub
 
-  Friend Function GetBasePxFromTx(ByVal pm_Tx As Integer) As Integer
+  Friend Function 鑽(ByVal pm_Tx As Integer) As Integer
     If pm_Tx < BodyTx Then
       Return pm_Tx
     ElseIf pm_Tx < EBodyTx Then
@@ -435,7 +435,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Function
 
-  Friend Function GetPxFromTx(ByVal pm_Tx As Integer) As Integer
+  Friend Function 鑷(ByVal pm_Tx As Integer) As Integer
     If pm_Tx < 0 OrElse pm_Tx >= ControlsC Then
       Throw New WorkFrameException("81210,GetPxFromTx")
     End If
@@ -494,7 +494,7 @@ Public MustInherit Class DriverLocalOrOp
 #Region "Error Management"
 
   Protected Overrides Sub k1(ByVal ae_code As Integer, ByVal e As System.Exception)
-    If Not CompatibilityExMode AndAlso Not SuppExMsgOnce Then
+    If Not 閭 AndAlso Not 閨 Then
 
       Dim m As String = String.Empty
 
@@ -526,14 +526,14 @@ Public MustInherit Class DriverLocalOrOp
          MyTitle.StartsWith("各画面のファンクションキー") Then
 
         DOPL.SetVisible(dlgBox.btnSkip, False)
-        SetControlText(dlgBox.btnStop, "停止(&Q)")
-        FormPlatform.帑(dlgBox, "")
+        鑼(dlgBox.btnStop, "停止(&Q)")
+        FormPlatform.SetFmText(dlgBox, "")
         If RunOptionLocalPiece Then
-          SetControlText(dlgBox.璞, "ローカル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。")
+          鑼(dlgBox.璞, "ローカル側で異常状態が発生しました。調査のためにご連絡をお願いいたします。")
         Else
-          SetControlText(dlgBox.璞, "異常状態が発生しました。調査のためにご連絡をお願いいたします。")
+          鑼(dlgBox.璞, "異常状態が発生しました。調査のためにご連絡をお願いいたします。")
         End If
-        SetControlText(dlgBox.txtDetail, pm_Message)
+        鑼(dlgBox.txtDetail, pm_Message)
         If 瓊(2, pm_Ex, pm_Message) = 0 Then
           ModalFlag = True
           dlgBox.ShowDialog(myForm)
@@ -547,14 +547,14 @@ Public MustInherit Class DriverLocalOrOp
       End If
     End If
 
-    FormPlatform.帑(dlgBox, "例外発生 - " + MyTitle)
+    FormPlatform.SetFmText(dlgBox, "例外発生 - " + MyTitle)
 
     If RunOptionLocalPiece Then
-      SetControlText(dlgBox.璞, "処置のされていない例外がローカル側で発生しました。")
+      鑼(dlgBox.璞, "処置のされていない例外がローカル側で発生しました。")
     Else
-      SetControlText(dlgBox.璞, "処置のされていない例外が発生しました。")
+      鑼(dlgBox.璞, "処置のされていない例外が発生しました。")
     End If
-    SetControlText(dlgBox.txtDetail, pm_Message)
+    鑼(dlgBox.txtDetail, pm_Message)
 
     Dim retVal1 As System.Windows.Forms.DialogResult
     Select Case 瓊(4, pm_Ex, pm_Message)
@@ -575,7 +575,7 @@ Public MustInherit Class DriverLocalOrOp
     dlgBox = Nothing
 
     If retVal1 = System.Windows.Forms.DialogResult.Abort Then
-      Call SafeCloseForm()
+      Call 鑵()
       If RunOptionLocalPiece Then baseFB.謐(4500)
       SafeAbortProcess()
     End If
@@ -636,8 +636,8 @@ Public MustInherit Class DriverLocalOrOp
 
 #Region "ChangeForm から設定された処理を実行する"
 
-  Friend Sub SafeCloseForm() 'DR側での登録を完了してforms.Closeを呼ぶ
-    If Not CompatibilityExMode AndAlso Not SuppExMsgOnce Then
+  Friend Sub 鑵() 'DR側での登録を完了してforms.Closeを呼ぶ
+    If Not 閭 AndAlso Not 閨 Then
       CloseCode = 12
       謇(Nothing, True)
     End If
@@ -669,13 +669,13 @@ Public MustInherit Class DriverLocalOrOp
     itemStatusF \= 2
     OptBit03 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit04 = itemStatusF Mod 2 = 1
+    鑢 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptCursorInBatch = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit06 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit07 = itemStatusF Mod 2 = 1
+    鑛 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit08 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
@@ -687,27 +687,27 @@ Public MustInherit Class DriverLocalOrOp
     itemStatusF \= 2
     OptUseExTx = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit13 = itemStatusF Mod 2 = 1
+    鑒 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit14 = itemStatusF Mod 2 = 1
+    鑁 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptLinkedBodies = itemStatusF Mod 2 = 1
+    鐺 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit16 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit17 = itemStatusF Mod 2 = 1
+    鐵 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit18 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit19 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit20 = itemStatusF Mod 2 = 1
+    鐐 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit21 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit22 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit23 = itemStatusF Mod 2 = 1
+    鐔 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit24 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
@@ -730,7 +730,7 @@ Public MustInherit Class DriverLocalOrOp
     Else
       BlockLayoutMode = False
     End If
-    If OptLinkedBodies Then
+    If 鐺 Then
       BodyLinkMode = 1
     Else
       BodyLinkMode = 0
@@ -738,7 +738,7 @@ Public MustInherit Class DriverLocalOrOp
 
   End Sub
 
-  Friend Function IsDeAppendable() As Boolean
+  Friend Function 錺() As Boolean
     If Mode = 3 Then
       Return False
     Else
@@ -746,7 +746,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Function
 
-  Friend Function IsEDeAppendable() As Boolean
+  Friend Function 錣() As Boolean
     If Mode = 3 Then
       Return False
     Else
@@ -756,7 +756,7 @@ Public MustInherit Class DriverLocalOrOp
 
   Friend Function GetDeCompensation() As Integer
     If BodyN > 0 Then
-      If 崗 >= 0 OrElse Not IsDeAppendable() Then
+      If 崗 >= 0 OrElse Not 錺() Then
         Return 1
       End If
     End If
@@ -765,7 +765,7 @@ Public MustInherit Class DriverLocalOrOp
 
   <EditorBrowsable(EditorBrowsableState.Never)> Public Function GetEDeCompensation() As Integer
     If EBodyN > 0 Then
-      If 崕 >= 0 OrElse Not IsEDeAppendable() Then
+      If 崕 >= 0 OrElse Not 錣() Then
         Return 1
       End If
     End If
@@ -832,7 +832,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Function CallKeyPressLocal(ByVal pm_Char As Char, ByVal pm_Code As Short) As Boolean
+  Friend Function 錮(ByVal pm_Char As Char, ByVal pm_Code As Short) As Boolean
     Dim result As Boolean
     Try
       疥(210)
@@ -873,7 +873,7 @@ Public MustInherit Class DriverLocalOrOp
     Return result
   End Function
 
-  Friend Sub CallAE_Field()
+  Friend Sub 鍄()
     If DOPL.祕(za, 34) = "L"c Then
       疂 = 疔
       Try
@@ -889,7 +889,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub CallAE_Record()
+  Friend Sub 鋺()
     If DOPL.祕(za, 33) = "L"c Then
       疂 = 疔
       Try
@@ -981,7 +981,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Function CallSelectDetailOnSTRFuncKey(ByVal pm_W As Integer, ByVal pm_L As Integer) As Boolean
+  Friend Function 鉚(ByVal pm_W As Integer, ByVal pm_L As Integer) As Boolean
     Dim result As Boolean = False
     If SelectDetailEnabled Then
       Try
@@ -1262,12 +1262,12 @@ Public MustInherit Class DriverLocalOrOp
     Return result
   End Function
 
-  Friend Sub ExecuteRepeatedly()
+  Friend Sub 皖()
     疂 = 疔
     Try
       nz(122)
       Do While gd()
-        ExecuteResult = ki()
+        閼 = ki()
       Loop
     Catch ex As System.Exception
       k1(122, ex)
@@ -1377,7 +1377,7 @@ Public MustInherit Class DriverLocalOrOp
     If 嫐 AndAlso Not DOPL.繿(myForm) Then
     Else
       CursorDirection = 1
-      CursorReversed = False
+      癶 = False
       If Not OptCursorInBatch AndAlso Mode = 3 Then
         FocusTx(-1)
       ElseIf Tx < 0 Then
@@ -1388,13 +1388,13 @@ Public MustInherit Class DriverLocalOrOp
         Else
           WorkBool = CursorNext(-1)
         End If
-      ElseIf Not SetCursorToFirstIncomplete() Then
+      ElseIf Not 癬() Then
         FocusTx(10000)
       End If
     End If
   End Sub
 
-  Friend Function SetCursorToFirstIncomplete() As Boolean
+  Friend Function 癬() As Boolean
     Dim px1 As Integer
     Dim found As Boolean
     Dim candidate As Integer
@@ -1417,7 +1417,7 @@ Public MustInherit Class DriverLocalOrOp
       For px1 = EBodyPx To EBodyPx + EBodyV * LastEDe - 1
         If nb(px1).StatusC = 2 Then
           Dim ede As Integer = (px1 - EBodyPx) \ EBodyV
-          If OptLinkedBodies Then
+          If 鐺 Then
             If ede >= de Then
               Exit For
             End If
@@ -1438,7 +1438,7 @@ Public MustInherit Class DriverLocalOrOp
     found = False
     candidate = -1
     For t = 0 To ControlsC - 1
-      px1 = GetPxFromTx(t)
+      px1 = 鑷(t)
       Dim item As ItemBase = nb(px1)
       If 嫐 AndAlso DOPL.祟(婬) = "1"c AndAlso item.噫 <> ActiveBlockNo Then
         Continue For
@@ -1548,7 +1548,7 @@ Public MustInherit Class DriverLocalOrOp
       pm_Tx = 0
       px1 = 0
     Else
-      px1 = GetPxFromTx(pm_Tx) + pm_Step
+      px1 = 鑷(pm_Tx) + pm_Step
     End If
     Do While px1 < TailPx
       Dim item As ItemBase = nb(px1)
@@ -1567,7 +1567,7 @@ Public MustInherit Class DriverLocalOrOp
     If pm_Tx < TailTx Then
       px1 = TailPx
     Else
-      px1 = GetPxFromTx(pm_Tx) + 1
+      px1 = 鑷(pm_Tx) + 1
     End If
     Do While px1 < PrpC
       Dim tailItem As ItemBase = nb(px1)
@@ -1594,7 +1594,7 @@ Public MustInherit Class DriverLocalOrOp
         If pm_Tx < 0 Then
           px1 = 0
         Else
-          px1 = GetPxFromTx(pm_Tx) + pm_Step
+          px1 = 鑷(pm_Tx) + pm_Step
         End If
         Do While px1 < PrpC
           Dim item As ItemBase = nb(px1)
@@ -1622,7 +1622,7 @@ Public MustInherit Class DriverLocalOrOp
     Else
       If pm_Tx >= 0 Then
         If pm_Tx < ControlsC Then
-          px1 = GetPxFromTx(pm_Tx) + pm_Step
+          px1 = 鑷(pm_Tx) + pm_Step
         Else
           px1 = PrpC - 1
         End If
@@ -1654,7 +1654,7 @@ Public MustInherit Class DriverLocalOrOp
     If SkipNextCursorHook Then
       newTx = pm_Tx
     ElseIf Tx >= 0 AndAlso Tx < ControlsC Then
-      Dim hook As Char = DOPL.祕(z6, GetQxFromPx(GetPxFromTx(Tx)))
+      Dim hook As Char = DOPL.祕(z6, GetQxFromPx(鑷(Tx)))
       If hook = "n"c Then
         newTx = CallNextCursorPosOnSYMD(Tx)
       Else
@@ -1678,7 +1678,7 @@ Public MustInherit Class DriverLocalOrOp
           result = Tx
         End If
       Else
-        px1 = GetPxFromTx(newTx)
+        px1 = 鑷(newTx)
         If px1 < BodyPx Then
         ElseIf px1 < EBodyPx Then
           de = (px1 - BodyPx) \ BodyV
@@ -1741,7 +1741,7 @@ Public MustInherit Class DriverLocalOrOp
         End If
         If BodyN > 0 Then
           t += 1
-          If BodyBlockCount > 0 AndAlso (t - BodyTx) Mod BodyN = 0 AndAlso t > BodyTx AndAlso CursorDelayedMode = 6 Then
+          If BodyBlockCount > 0 AndAlso (t - BodyTx) Mod BodyN = 0 AndAlso t > BodyTx AndAlso 發 = 6 Then
             If t + BodyN * (MaxDspC + 1) \ (BodyBlockCount + 1) > EBodyTx Then
               Return True
             End If
@@ -1775,7 +1775,7 @@ Public MustInherit Class DriverLocalOrOp
           If BodyN = 0 Then
             t += 1
           End If
-          If EBodyBlockCount > 0 AndAlso (t - EBodyTx) Mod EBodyN = 0 AndAlso t > EBodyTx AndAlso CursorDelayedMode = 6 Then
+          If EBodyBlockCount > 0 AndAlso (t - EBodyTx) Mod EBodyN = 0 AndAlso t > EBodyTx AndAlso 發 = 6 Then
             If t + EBodyN * (MaxEDspC + 1) \ (EBodyBlockCount + 1) > TailTx Then
               Return True
             End If
@@ -1805,7 +1805,7 @@ Public MustInherit Class DriverLocalOrOp
             t = TailTx
           End If
         End If
-        If t < ControlsC AndAlso CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+        If t < ControlsC AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
           Dim oldTx As Integer = Tx
           Dim movedTx As Integer = MoveCursorTo(t)
           If movedTx <> oldTx Then
@@ -1850,7 +1850,7 @@ Public MustInherit Class DriverLocalOrOp
             End If
             If t >= EBodyTx Then
               Do
-                If CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -1893,7 +1893,7 @@ Public MustInherit Class DriverLocalOrOp
             End If
             If t >= BodyTx Then
               Do
-                If CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -1924,7 +1924,7 @@ Public MustInherit Class DriverLocalOrOp
             End If
           End If
         End If
-        If t >= 0 AndAlso CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+        If t >= 0 AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Return True
         End If
@@ -1933,9 +1933,9 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Function
 
-  Friend Function CursorSetDelayed(ByVal pm_Flag As Boolean) As Boolean
+  Friend Function 癡(ByVal pm_Flag As Boolean) As Boolean
     Dim moved As Boolean = True
-    Select Case CursorDelayedMode
+    Select Case 發
       Case 2
         If Not CursorNext(-1) Then
           FocusTx(-1)
@@ -1948,7 +1948,7 @@ Public MustInherit Class DriverLocalOrOp
         Return True
       Case 4
         VerticalMoving = True
-        If Not CursorUp(Tx) AndAlso Not CursorNext(-1) Then
+        If Not 癆(Tx) AndAlso Not CursorNext(-1) Then
           FocusTx(-1)
         End If
         VerticalMoving = False
@@ -1971,7 +1971,7 @@ Public MustInherit Class DriverLocalOrOp
         End If
         Return True
       Case Else
-        If OptRetryOppositeDirection AndAlso CursorDelayedMode = 10 Then
+        If OptRetryOppositeDirection AndAlso 發 = 10 Then
           Select Case CursorDirection
             Case 0, 1
               If CursorNext(Tx) Then
@@ -1984,7 +1984,7 @@ Public MustInherit Class DriverLocalOrOp
                 Return True
               End If
               CursorDirection = 1
-              CursorReversed = False
+              癶 = False
               Return False
             Case 2
               If CursorPrev(Tx) Then
@@ -1992,10 +1992,10 @@ Public MustInherit Class DriverLocalOrOp
                 Return True
               End If
               CursorDirection = 1
-              CursorReversed = False
+              癶 = False
               If CursorNext(Tx) Then
                 CursorDirection = 1
-                CursorReversed = False
+                癶 = False
                 Return True
               End If
               CursorDirection = 2
@@ -2006,14 +2006,14 @@ Public MustInherit Class DriverLocalOrOp
                 Return True
               End If
               CursorDirection = 4
-              If CursorUp(Tx) Then
+              If 癆(Tx) Then
                 CursorDirection = 4
                 Return True
               End If
               CursorDirection = 3
               Return False
             Case 4
-              If CursorUp(Tx) Then
+              If 癆(Tx) Then
                 CursorDirection = 4
                 Return True
               End If
@@ -2034,30 +2034,30 @@ Public MustInherit Class DriverLocalOrOp
           Case 0, 1
             savedDirection = CursorDirection
             moved = CursorNext(Tx)
-            If CursorDelayedMode = 1 AndAlso Not moved Then
+            If 發 = 1 AndAlso Not moved Then
               moved = CursorNext(-1)
             End If
             CursorDirection = savedDirection
           Case 2
             savedDirection = CursorDirection
             moved = CursorPrev(Tx)
-            If CursorDelayedMode = 0 AndAlso Not moved Then
+            If 發 = 0 AndAlso Not moved Then
               moved = CursorNext(-1)
             End If
-            If CursorDelayedMode = 1 AndAlso Not moved Then
+            If 發 = 1 AndAlso Not moved Then
               moved = CursorPrev(ControlsC)
             End If
             CursorDirection = savedDirection
           Case 3
             moved = CursorDown(Tx)
           Case 4
-            moved = CursorUp(Tx)
+            moved = 癆(Tx)
           Case Else
             moved = False
         End Select
         If moved Then
           Return True
-        ElseIf Tx < 0 OrElse 嫐 AndAlso CursorDelayedMode = 0 Then
+        ElseIf Tx < 0 OrElse 嫐 AndAlso 發 = 0 Then
           Return moved
         ElseIf Not IsFocusable(Tx) Then
           FocusTx(-1)
@@ -2068,7 +2068,7 @@ Public MustInherit Class DriverLocalOrOp
     End Select
   End Function
 
-  Friend Function IsExTxUsable() As Boolean
+  Friend Function 癘() As Boolean
     If Not OptUseExTx Then
       Return False
     Else
@@ -2112,7 +2112,7 @@ Public MustInherit Class DriverLocalOrOp
                   If (t - BodyTx) \ BodyN + TopDe > LastDe - comp Then
                     Exit Do
                   End If
-                  Dim item As ItemBase = nb(GetPxFromTx(t))
+                  Dim item As ItemBase = nb(鑷(t))
                   If CanMoveTo(item.TypeA, t) Then
                     MoveCursorTo(t)
                     Return True
@@ -2182,7 +2182,7 @@ Public MustInherit Class DriverLocalOrOp
                   If (t - EBodyTx) \ EBodyN + TopEDe > LastEDe - eComp Then
                     Exit Do
                   End If
-                  Dim eItem As ItemBase = nb(GetPxFromTx(t))
+                  Dim eItem As ItemBase = nb(鑷(t))
                   If CanMoveTo(eItem.TypeA, t) Then
                     MoveCursorTo(t)
                     Return True
@@ -2233,7 +2233,7 @@ Public MustInherit Class DriverLocalOrOp
             t = TailTx
           End If
         End If
-        If t < ControlsC AndAlso CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+        If t < ControlsC AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Return True
         End If
@@ -2242,7 +2242,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Function
 
-  Friend Function CursorUp(ByVal pm_Tx As Integer) As Boolean
+  Friend Function 癆(ByVal pm_Tx As Integer) As Boolean
     If Not OptCursorInBatch AndAlso Mode = 3 Then
       FocusTx(10000)
       Return True
@@ -2273,7 +2273,7 @@ Public MustInherit Class DriverLocalOrOp
                 t = lastTx
               End If
               Do While t >= EBodyTx
-                If CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -2317,7 +2317,7 @@ Public MustInherit Class DriverLocalOrOp
                 t = lastTx
               End If
               Do While t >= BodyTx
-                If CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -2342,7 +2342,7 @@ Public MustInherit Class DriverLocalOrOp
             t = BodyTx - 1
           End If
         End If
-        If t >= 0 AndAlso CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+        If t >= 0 AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Return True
         End If
@@ -2364,7 +2364,7 @@ Public MustInherit Class DriverLocalOrOp
         If EBodyN > 0 AndAlso t = EBodyEndTx Then
           t = TailTx
         End If
-        If t < ControlsC AndAlso CanMoveTo(nb(GetPxFromTx(t)).TypeA, t) Then
+        If t < ControlsC AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Exit Sub
         End If

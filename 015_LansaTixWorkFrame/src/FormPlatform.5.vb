@@ -414,13 +414,13 @@ EH_Return:
                     If typeA = 82 OrElse typeA = 114 Then
                     ElseIf typeA = 75 Then
                     Else
-                        癩(對)
+                        MoveCursorTo(對)
                         嶬 = False
                         GoTo EH_Return
                     End If
                 End If
                 CursorDirection = 2
-                WorkBool = 癢(Tx)
+                WorkBool = CursorPrev(Tx)
                 嶬 = False
                 GoTo EH_Return
             End If
@@ -449,7 +449,7 @@ EH_Return:
                     SetCursor(閼)
                 Else
                     CursorDirection = 2
-                    WorkBool = 癢(Tx)
+                    WorkBool = CursorPrev(Tx)
                 End If
             End If
 

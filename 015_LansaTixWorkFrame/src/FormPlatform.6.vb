@@ -648,7 +648,7 @@ Partial Public MustInherit Class FormPlatform
 
             If 校 = True Then
                 If ModalFlag Then
-                    癧(myTx)
+                    FocusTx(myTx)
                 End If
             End If
             校 = False                                   ' 項目チェックリセット
@@ -867,8 +867,8 @@ LT_End:
                 ' pending ButtonClick the cursor is set instead.
                 If ButtonClick Then
                     ButtonClick = False
-                    If 癨(myTx) = False AndAlso 癢(ControlsC) = False Then
-                        癧(-1)
+                    If CursorNext(myTx) = False AndAlso CursorPrev(ControlsC) = False Then
+                        FocusTx(-1)
                     End If
                 Else
                     SetCursor(12)

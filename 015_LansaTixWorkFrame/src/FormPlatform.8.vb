@@ -95,7 +95,7 @@ Partial Public MustInherit Class FormPlatform
 		End If
 	End Sub
 
-	Friend Sub SetCtStrLenFocusTx(ByVal ct As Control, ByVal number As Integer, ByVal length As Integer)
+	Friend Sub 幃(ByVal ct As Control, ByVal number As Integer, ByVal length As Integer)
 		SetCtSelectionStart(ct, number)
 		SetCtSelectionLenist(ct, length)
 		ScrollCondition(ct)
@@ -463,10 +463,10 @@ Partial Public MustInherit Class FormPlatform
 
 	Private Sub 全項目再設定()
 		For I As Integer = 0 To ControlsC - 1
-			If I >= 閾 AndAlso I < EBodyTx Then
+			If I >= BodyEndTx AndAlso I < EBodyTx Then
 				Continue For
 			End If
-			If I >= 閹 AndAlso I < TailTx Then
+			If I >= EBodyEndTx AndAlso I < TailTx Then
 				Continue For
 			End If
 			Dim px As Integer = 鑷(I)
@@ -737,7 +737,7 @@ Partial Public MustInherit Class FormPlatform
 			End If
 
 			If ImpEx Then
-				If Not Me.鍠 AndAlso sc = ","c Then
+				If Not Me.OptNoCursorLookahead AndAlso sc = ","c Then
 					Result = False
 					Beep()
 				ElseIf NextTrueee Then
@@ -748,7 +748,7 @@ Partial Public MustInherit Class FormPlatform
 					Result = sc = " "c OrElse sc = "\"c OrElse DOPL.IsDigitChar(sc) OrElse sc = "-"c
 				ElseIf DOPL.IsDigitChar(NOP) Then
 					Result = DOPL.IsDigitChar(sc) OrElse PrevTrue OrElse sc = "\"c OrElse sc = " "c OrElse sc = "."c OrElse sc = "-"c
-					If Me.鍠 Then
+					If Me.OptNoCursorLookahead Then
 						Result = Result OrElse (sc = ","c)
 					End If
 				ElseIf NOP = "\"c Then
@@ -784,9 +784,9 @@ Partial Public MustInherit Class FormPlatform
 		End If
 		If Not Result Then
 			If Item.嚀 = 1 Then
-				SetCtStrLenFocusTx(ct, FormSuper.LeftWid(DOPL.諍(ct), Item.MaxLength).Length - Me.濮, Me.濮)
+				幃(ct, FormSuper.LeftWid(DOPL.諍(ct), Item.MaxLength).Length - Me.濮, Me.濮)
 			Else
-				SetCtStrLenFocusTx(ct, 0, Me.濮)
+				幃(ct, 0, Me.濮)
 			End If
 		End If
 	End Sub

@@ -502,7 +502,7 @@ Partial Public MustInherit Class FormPlatform
                 Continue For
             End If
 
-            px = GetPxFromTx(C)
+            px = 鑷(C)
             t = GetItemBase(px)
 
             ' Mode 1 resets and mode 2 restores the item state. Mode 3 or any other value only
@@ -679,7 +679,7 @@ Partial Public MustInherit Class FormPlatform
         Dim px As Integer
         Dim t As ItemBase
 
-        px = GetPxFromTx(pm_Tx)
+        px = 鑷(pm_Tx)
         t = GetItemBase(px)
 
         If TypeOf pm_control Is TextBoxBase Then

@@ -404,7 +404,7 @@ Partial Public MustInherit Class FormPlatform
     ''' </summary>
     Private Sub SetLbButtonText(ByVal text As String)
         If LbButton22 IsNot Nothing Then
-            SetControlText(LbButton22, text)
+            鑼(LbButton22, text)
         End If
     End Sub
 
