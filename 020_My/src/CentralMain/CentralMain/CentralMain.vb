@@ -120,7 +120,7 @@ Public Class CentralMain
                                 If sessionNo <= ActiveMax Then
                                     If comm.IsActive(sessionNo) Then
                                         AcceptCommand(cmd)
-                                        comm.DisposeInstance(0)
+                                        comm.DisposeInstance(sessionNo)
                                         Continue Do
                                     Else
                                         ShowInputError("指定の識別番号はアクティブでないので KILL できません。")

@@ -1,0 +1,76 @@
+Imports System.IO
+Imports System.Runtime.Remoting.Channels
+Imports System.Runtime.Remoting.Channels.Http
+Imports LansaTix.Remoting
+Imports Xunit
+
+''' <summary>
+''' CentralMain, the remoting server, run as its operator runs it: commands typed on standard input.
+''' Each run ends with exit, which the server takes when no session is active.
+''' </summary>
+Public Class CentralMainTests
+    Private ReadOnly Exe As String = ExePath("020_My", "src", "bin", "Debug", "CentralMain.exe")
+
+    <Fact>
+    Public Sub HelpListsTheCommands()
+        Dim out = Run(Exe, "", "help" & vbLf & "exit" & vbLf)
+        Assert.Contains(" KILL 数字    :数字で指定したセッションを強制終了させます。", out)
+        Assert.Contains(" AUTOKILL OFF :自動強制終了モードを解除します。", out)
+    End Sub
+
+    <Fact>
+    Public Sub MaxIsRaisedButNeverLowered()
+        Dim out = Run(Exe, "", "max 5" & vbLf & "max 3" & vbLf & "max" & vbLf & "exit" & vbLf)
+        Assert.Contains("識別番号の最大値を 5 にしました。", out)
+        Assert.Contains("識別番号の最大値 5 を下げることはできません。", out)
+        Assert.Contains("識別番号の最大値は 5 です。", out)
+    End Sub
+
+    <Fact>
+    Public Sub ListShowsNoSession()
+        Dim out = Run(Exe, "", "list" & vbLf & "exit" & vbLf)
+        Assert.Contains("アクティブなセッションの数は 0 です。", out)
+    End Sub
+
+    <Fact>
+    Public Sub ExitIsAcceptedWithNoSession()
+        Dim out = Run(Exe, "", "exit" & vbLf)
+        Assert.Contains("exit コマンドを受け取りました。", out)
+        Assert.DoesNotContain("Exception", out)
+    End Sub
+
+    <Fact>
+    Public Sub RemotingClientReachesTheCommunicatorTheConsoleDrives()
+        ' The URL the server's own config names (setting CentralServerURL).
+        Dim url = XDocument.Load(Exe & ".config").Descendants("add").
+            First(Function(e) e.Attribute("key").Value = "CentralServerURL").Attribute("value").Value
+        Dim psi As New ProcessStartInfo("mono", """" & Exe & """") With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
+            .WorkingDirectory = Path.GetDirectoryName(Exe), .StandardOutputEncoding = Text.Encoding.UTF8}
+        Using p = Process.Start(psi)
+            Try
+                WaitFor(p, "で待ち受けます。")
+                p.StandardInput.WriteLine("max 6")
+                WaitFor(p, "識別番号の最大値を 6 にしました。")
+                If ChannelServices.GetChannel("http client") Is Nothing Then
+                    ChannelServices.RegisterChannel(New HttpClientChannel(), False)
+                End If
+                Dim comm = CType(Activator.GetObject(GetType(Communicator), url), Communicator)
+                Assert.Equal(6, comm.GetActiveMax())
+                Assert.Empty(comm.GetAllSessionId())
+                p.StandardInput.WriteLine("exit")
+                Assert.True(p.WaitForExit(30000))
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+    End Sub
+
+    Private Shared Sub WaitFor(p As Process, text As String)
+        Do
+            Dim line = p.StandardOutput.ReadLine()
+            Assert.NotNull(line)
+            If line.Contains(text) Then Return
+        Loop
+    End Sub
+End Class
