@@ -104,7 +104,7 @@ Public MustInherit Class FormBase
 
         Dim result As ItemBase
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset)
+        result = nb(pm_ItemIdentifier.Offset)
 
         Return result
 
@@ -117,7 +117,7 @@ Public MustInherit Class FormBase
         ' Body and EBody items are laid out row by row at Offset + Coefficient * pm_De.
         ' Example: Offset 40, Coefficient 5 and row 2 give 50. No area check is made here,
         ' unlike setValue and RD.
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De)
+        result = nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De)
 
         Return result
 
@@ -137,10 +137,10 @@ Public MustInherit Class FormBase
 
         Dim lp_ItemBase As ItemBase
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         '' 設定
-        GetItemBase_protected(p_PxFrom).SetStaticAttributesHt(lp_ItemBase, p_Px)
+        nb(p_PxFrom).SetStaticAttributesHt(lp_ItemBase, p_Px)
         lp_ItemBase.Incoherent = False
 
     End Sub
@@ -156,13 +156,13 @@ Public MustInherit Class FormBase
 
         Dim lp_ItemBase As ItemBase
 
-        lp_ItemBase = GetItemBase_protected(p_PxFrom)
+        lp_ItemBase = nb(p_PxFrom)
 
         initSub()
 
         '' 設定
         Px = p_PxFrom
-        lp_ItemBase.setValue(3, pm_value)
+        lp_ItemBase.Derivative(3, pm_value)
 
         ExitInitSub()
 
@@ -178,7 +178,7 @@ Public MustInherit Class FormBase
         ''**
 
         '' 設定
-        GetItemBase_protected(Px).setValue(pm_Status, pm_value)
+        nb(Px).Derivative(pm_Status, pm_value)
 
         ExitInitSub()
 
@@ -190,7 +190,7 @@ Public MustInherit Class FormBase
         ''**
 
         Dim lp_Return As Integer
-        lp_Return = GetItemBase_protected(p_Px).getItemName(p_ItemNo, p_Flg)
+        lp_Return = nb(p_Px).getItemName(p_ItemNo, p_Flg)
 
         Return lp_Return
 
@@ -207,12 +207,12 @@ Public MustInherit Class FormBase
         ''**
 
         Dim lp_ItemBase As ItemBase
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         '' Undo,Redo Save処理
         lp_ItemBase.exVal = lp_ItemBase.cuVal
         Dim tmpval As Object = pm_value
-        tmpval = UndoRedoSave(pm_value)
+        tmpval = 娉(pm_value)
         lp_ItemBase.cuVal = tmpval
 
         ' TpStr is rebuilt from the new cuVal, so it must come after the assignment above.
@@ -220,7 +220,7 @@ Public MustInherit Class FormBase
         lp_ItemBase.喙 = lp_ItemBase.ExStatus
         lp_ItemBase.ExStatus = lp_ItemBase.StatusC
         lp_ItemBase.RefreshEditor()
-        AddIQ(lp_ItemBase)
+        貮(lp_ItemBase)
 
     End Sub
 
@@ -234,7 +234,7 @@ Public MustInherit Class FormBase
         '' システム内部処理用
         ''**
 
-        initSub("RoundValueByFormat")
+        疚("RoundValueByFormat")
 
         Dim result As Object
 
@@ -258,10 +258,10 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        If RoundByFormatFlg Then
-            result = RoundValueByFormat(pm_ItemBase, pm_ItemBase.踵(ConvInputString(ps_Value)))
+        If 嬲 Then
+            result = RoundValueByFormat(pm_ItemBase, pm_ItemBase.踵(na(ps_Value)))
         Else
-            result = pm_ItemBase.踵(ConvInputString(ps_Value))
+            result = pm_ItemBase.踵(na(ps_Value))
         End If
 
         Return result
@@ -272,7 +272,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        If RoundByFormatFlg Then
+        If 嬲 Then
             result = RoundValueByFormat(pm_ItemBase, WrpInteger.valueOf(pm_Value))
         Else
             result = WrpInteger.valueOf(pm_Value)
@@ -286,7 +286,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        If RoundByFormatFlg Then
+        If 嬲 Then
             result = RoundValueByFormat(pm_ItemBase, New WrpBoolean(pm_Value))
         Else
             result = New WrpBoolean(pm_Value)
@@ -300,7 +300,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        If RoundByFormatFlg Then
+        If 嬲 Then
             result = RoundValueByFormat(pm_ItemBase, WrpDecimal.valueOf(pm_Value))
         Else
             result = WrpDecimal.valueOf(pm_Value)
@@ -323,7 +323,7 @@ Public MustInherit Class FormBase
     Public Function getValue(ByVal pm_ItemIdentifier As DecimalHdTl) As WrpDecimal
         Dim result As WrpDecimal
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpDecimal)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpDecimal)
 
         Return result
     End Function
@@ -345,7 +345,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpDecimal
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpDecimal)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpDecimal)
 
         Return result
 
@@ -355,7 +355,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpInteger
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpInteger)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpInteger)
 
         Return result
 
@@ -375,7 +375,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpInteger
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpInteger)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpInteger)
 
         Return result
 
@@ -392,7 +392,7 @@ Public MustInherit Class FormBase
 
         Dim WorkItemBase As ItemBase
         Dim WorkWrpString As String
-        WorkItemBase = GetItemBase_protected(pm_ItemIdentifier.Offset)
+        WorkItemBase = nb(pm_ItemIdentifier.Offset)
 
         WorkWrpString = CStr(WorkItemBase.cuVal)
 
@@ -432,7 +432,7 @@ Public MustInherit Class FormBase
 
         Dim WorkItemBase As ItemBase
         Dim WorkWrpString As String
-        WorkItemBase = GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De)
+        WorkItemBase = nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De)
         WorkWrpString = CStr(WorkItemBase.cuVal)
 
         If WorkWrpString Is Nothing Then
@@ -455,7 +455,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpBoolean
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpBoolean)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpBoolean)
 
         Return result
 
@@ -475,7 +475,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpBoolean
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpBoolean)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpBoolean)
 
         Return result
 
@@ -485,7 +485,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal
+        result = nb(pm_ItemIdentifier.Offset).cuVal
 
         Return result
 
@@ -505,7 +505,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal
+        result = nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal
 
         Return result
 
@@ -520,7 +520,7 @@ Public MustInherit Class FormBase
     Public Function getValueNullable(ByVal pm_ItemIdentifier As DecimalHdTl) As Nullable(Of Decimal)
         Dim result As Nullable(Of Decimal)
 
-        Dim wValue As WrpDecimal = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpDecimal)
+        Dim wValue As WrpDecimal = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpDecimal)
 
         If wValue Is Nothing Then
             result = Nothing
@@ -545,7 +545,7 @@ Public MustInherit Class FormBase
 
         Dim result As Nullable(Of Decimal)
 
-        Dim wValue As WrpDecimal = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpDecimal)
+        Dim wValue As WrpDecimal = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpDecimal)
 
         If wValue Is Nothing Then
             result = Nothing
@@ -561,7 +561,7 @@ Public MustInherit Class FormBase
 
         Dim result As Nullable(Of Integer)
 
-        Dim wValue As WrpInteger = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpInteger)
+        Dim wValue As WrpInteger = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpInteger)
 
         If wValue Is Nothing Then
             result = Nothing
@@ -587,7 +587,7 @@ Public MustInherit Class FormBase
 
         Dim result As Nullable(Of Integer)
 
-        Dim wValue As WrpInteger = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpInteger)
+        Dim wValue As WrpInteger = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpInteger)
 
         If wValue Is Nothing Then
             result = Nothing
@@ -637,7 +637,7 @@ Public MustInherit Class FormBase
 
         Dim result As Nullable(Of Boolean)
 
-        Dim wValue As WrpBoolean = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpBoolean)
+        Dim wValue As WrpBoolean = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpBoolean)
 
         If wValue Is Nothing Then
             result = Nothing
@@ -663,7 +663,7 @@ Public MustInherit Class FormBase
 
         Dim result As Nullable(Of Boolean)
 
-        Dim wValue As WrpBoolean = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpBoolean)
+        Dim wValue As WrpBoolean = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpBoolean)
 
         If wValue Is Nothing Then
             result = Nothing
@@ -679,7 +679,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal
+        result = nb(pm_ItemIdentifier.Offset).cuVal
 
         Return result
 
@@ -700,7 +700,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal
+        result = nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal
 
         Return result
 
@@ -715,7 +715,7 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Sub setValue(ByVal pm_ItemIdentifier As DecimalHdTl, ByVal pm_value As WrpDecimal)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -725,7 +725,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_value As WrpDecimal)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         setValue(pm_ItemIdentifier, De, pm_value)
@@ -734,7 +734,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_De As Integer, ByVal pm_value As WrpDecimal)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -744,7 +744,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As IntegerHdTl, ByVal pm_value As WrpInteger)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -754,7 +754,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_value As WrpInteger)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         setValue(pm_ItemIdentifier, De, pm_value)
@@ -763,7 +763,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_De As Integer, ByVal pm_value As WrpInteger)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -777,17 +777,17 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Sub setValue(ByVal pm_ItemIdentifier As StringHdTl, ByVal ps_Value As String)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(na(ps_Value)))
 
     End Sub
 
     Public Sub setValue(ByVal pm_ItemIdentifier As StringBdEd, ByVal ps_Value As String)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -797,17 +797,17 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As StringBdEd, ByVal pm_De As Integer, ByVal ps_Value As String)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(na(ps_Value)))
 
     End Sub
 
     Public Sub setValue(ByVal pm_ItemIdentifier As BooleanHdTl, ByVal pm_value As WrpBoolean)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -817,7 +817,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As BooleanBdEd, ByVal pm_value As WrpBoolean)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         setValue(pm_ItemIdentifier, De, pm_value)
@@ -826,7 +826,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As BooleanBdEd, ByVal pm_De As Integer, ByVal pm_value As WrpBoolean)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -836,7 +836,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As ObjectHdTl, ByVal pm_value As Object)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -846,7 +846,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As ObjectBdEd, ByVal pm_value As Object)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         setValue(pm_ItemIdentifier, De, pm_value)
@@ -855,7 +855,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValue(ByVal pm_ItemIdentifier As ObjectBdEd, ByVal pm_De As Integer, ByVal pm_value As Object)
 
-        initSub("setValue")
+        疚("setValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -872,7 +872,7 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As DecimalHdTl, ByVal pm_value As Nullable(Of Decimal))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -882,7 +882,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_value As Nullable(Of Decimal))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         setValueNullable(pm_ItemIdentifier, De, pm_value)
@@ -891,7 +891,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_De As Integer, ByVal pm_value As Nullable(Of Decimal))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -901,7 +901,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As IntegerHdTl, ByVal pm_value As Nullable(Of Integer))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -911,7 +911,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_value As Nullable(Of Integer))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         setValueNullable(pm_ItemIdentifier, De, pm_value)
@@ -920,7 +920,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_De As Integer, ByVal pm_value As Nullable(Of Integer))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -930,17 +930,17 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As StringHdTl, ByVal ps_Value As String)
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(na(ps_Value)))
 
     End Sub
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As StringBdEd, ByVal ps_Value As String)
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         setValueNullable(pm_ItemIdentifier, De, ps_Value)
@@ -949,17 +949,17 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As StringBdEd, ByVal pm_De As Integer, ByVal ps_Value As String)
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(ConvInputString(ps_Value)))
+        setValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(na(ps_Value)))
 
     End Sub
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As BooleanHdTl, ByVal pm_value As Nullable(Of Boolean))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -969,7 +969,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As BooleanBdEd, ByVal pm_value As Nullable(Of Boolean))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         setValueNullable(pm_ItemIdentifier, De, pm_value)
@@ -978,7 +978,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As BooleanBdEd, ByVal pm_De As Integer, ByVal pm_value As Nullable(Of Boolean))
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -988,7 +988,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As ObjectHdTl, ByVal pm_value As Object)
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -998,7 +998,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As ObjectBdEd, ByVal pm_value As Object)
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         setValueNullable(pm_ItemIdentifier, De, pm_value)
@@ -1007,7 +1007,7 @@ Public MustInherit Class FormBase
 
     Public Sub setValueNullable(ByVal pm_ItemIdentifier As ObjectBdEd, ByVal pm_De As Integer, ByVal pm_value As Object)
 
-        initSub("setValueNullable")
+        疚("setValueNullable")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1023,7 +1023,7 @@ Public MustInherit Class FormBase
     ''' setItemValue.
     ''' </summary>
     Public Sub setItemValue(ByVal pm_ItemIdentifier As DecimalHdTl, ByVal pm_value As WrpDecimal)
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1033,7 +1033,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_value As WrpDecimal)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         setItemValue(pm_ItemIdentifier, De, pm_value)
@@ -1042,7 +1042,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_De As Integer, _
                         ByVal pm_value As WrpDecimal)
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1052,7 +1052,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As IntegerHdTl, ByVal pm_value As WrpInteger)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1062,7 +1062,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_value As WrpInteger)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         setItemValue(pm_ItemIdentifier, De, pm_value)
@@ -1072,7 +1072,7 @@ Public MustInherit Class FormBase
     Public Sub setItemValue(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_De As Integer, _
                         ByVal pm_value As WrpInteger)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1082,17 +1082,17 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As StringHdTl, ByVal ps_Value As String)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setItemValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(ConvInputString(ps_Value)))
+        setItemValue(pm_ItemIdentifier.Offset, -1, getItemBase(pm_ItemIdentifier).踵(na(ps_Value)))
 
     End Sub
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As StringBdEd, ByVal ps_Value As String)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         setItemValue(pm_ItemIdentifier, De, ps_Value)
@@ -1102,17 +1102,17 @@ Public MustInherit Class FormBase
     Public Sub setItemValue(ByVal pm_ItemIdentifier As StringBdEd, ByVal pm_De As Integer, _
                         ByVal ps_Value As String)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
-        setItemValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(ConvInputString(ps_Value)))
+        setItemValue(pm_ItemIdentifier.Offset, pm_De, getItemBase(pm_ItemIdentifier, pm_De).踵(na(ps_Value)))
 
     End Sub
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As BooleanHdTl, ByVal pm_value As WrpBoolean)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1122,7 +1122,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As BooleanBdEd, ByVal pm_value As WrpBoolean)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         setItemValue(pm_ItemIdentifier, De, pm_value)
@@ -1132,7 +1132,7 @@ Public MustInherit Class FormBase
     Public Sub setItemValue(ByVal pm_ItemIdentifier As BooleanBdEd, ByVal pm_De As Integer, _
                         ByVal pm_value As WrpBoolean)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1142,7 +1142,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As ObjectHdTl, ByVal pm_value As Object)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1152,7 +1152,7 @@ Public MustInherit Class FormBase
 
     Public Sub setItemValue(ByVal pm_ItemIdentifier As ObjectBdEd, ByVal pm_value As Object)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         setItemValue(pm_ItemIdentifier, De, pm_value)
@@ -1162,7 +1162,7 @@ Public MustInherit Class FormBase
     Public Sub setItemValue(ByVal pm_ItemIdentifier As ObjectBdEd, ByVal pm_De As Integer, _
                         ByVal pm_value As Object)
 
-        initSub("setItemValue")
+        疚("setItemValue")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1206,7 +1206,7 @@ Public MustInherit Class FormBase
 
         '' 次に該当処理を実行
         '' 設定
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         lp_ItemBase.setValue(pm_value)
         ' Setting Modified to 0 is the only thing that sets setItemValue apart from the
@@ -1247,7 +1247,7 @@ Public MustInherit Class FormBase
 
         '' 次に該当処理を実行
         '' 設定
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         lp_ItemBase.setValue(pm_value)
 
@@ -1261,7 +1261,7 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Sub DD(ByVal pm_ItemIdentifier As DecimalHdTl, ByVal ps_DBItem As String)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1271,7 +1271,7 @@ Public MustInherit Class FormBase
 
     Public Sub DD(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1281,7 +1281,7 @@ Public MustInherit Class FormBase
 
     Public Sub DD(ByVal pm_ItemIdentifier As IntegerHdTl, ByVal ps_DBItem As String)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1292,7 +1292,7 @@ Public MustInherit Class FormBase
     Public Sub DD(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_De As Integer, _
                     ByVal ps_DBItem As String)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1302,7 +1302,7 @@ Public MustInherit Class FormBase
 
     Public Sub DD(ByVal pm_ItemIdentifier As StringHdTl, ByVal ps_DBItem As String)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1313,7 +1313,7 @@ Public MustInherit Class FormBase
     Public Sub DD(ByVal pm_ItemIdentifier As StringBdEd, ByVal pm_De As Integer, _
                     ByVal ps_DBItem As String)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1326,7 +1326,7 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Sub DD(ByVal pm_ItemIdentifier As DecimalHdTl, ByVal ps_DBItem As String, ByVal pm_ErrID As Short)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1337,7 +1337,7 @@ Public MustInherit Class FormBase
     Public Sub DD(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String _
         , ByVal pm_ErrID As Short)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1347,7 +1347,7 @@ Public MustInherit Class FormBase
 
     Public Sub DD(ByVal pm_ItemIdentifier As IntegerHdTl, ByVal ps_DBItem As String, ByVal pm_ErrID As Short)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1358,7 +1358,7 @@ Public MustInherit Class FormBase
     Public Sub DD(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String _
         , ByVal pm_ErrID As Short)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1368,7 +1368,7 @@ Public MustInherit Class FormBase
 
     Public Sub DD(ByVal pm_ItemIdentifier As StringHdTl, ByVal ps_DBItem As String, ByVal pm_ErrID As Short)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1379,7 +1379,7 @@ Public MustInherit Class FormBase
     Public Sub DD(ByVal pm_ItemIdentifier As StringBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String _
         , ByVal pm_ErrID As Short)
 
-        initSub("DD")
+        疚("DD")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1392,7 +1392,7 @@ Public MustInherit Class FormBase
         ByVal ps_DBItem As String, ByVal p_ErrID As Short, ByVal ps_FormatChr As String)
 
         '' Init フックメソッドの中の場合は、処理中止
-        If Me.InitHookFlg Then
+        If Me.ZeroFlag Then
             ' This check comes first, so when it throws no item and no flag has been touched
             ' yet.
             Throw New WorkFrameException("｢Init フックメソッドの中なので使用できません (DD)｣")
@@ -1445,19 +1445,19 @@ Public MustInherit Class FormBase
         End If
 
         '' 宣言メソッドの中に入ったことを宣言する
-        Me.DeclareSubFlg = True
+        Me.疇 = True
 
         '' 次に該当処理を実行
         '' 設定（各々）
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         '' データクラスからデータへ
         lp_DBStr = lp_ItemBase.CalculateCharacterCasing(ps_DBItem)
         '
         If lp_ItemBase.咬() AndAlso _
-            MyHinkan AndAlso _
-            DOPL.祟(conf_ItCtrl) = "1"c Then
+            嫐 AndAlso _
+            DOPL.祟(婬) = "1"c Then
             ' For a numeric item in MyHinkan mode, where the first character of conf_ItCtrl is
             ' "1", the stored string carries no decimal point, so one is inserted here.
             ' tempint starts as the position of the point in FormatChr.
@@ -1481,17 +1481,17 @@ Public MustInherit Class FormBase
         ' FormatAndRound is used only when the item has a non-empty FormatChr and TagA is set.
         ' Otherwise StrType converts the string, the rounding mode goes back to
         ' DefPointRounding, and RoundByFormatFlg may round the value to the format.
-        If MyHinkan AndAlso _
-            DOPL.祟(conf_ItCtrl) = "1"c AndAlso lp_ItemBase.FormatChr IsNot Nothing AndAlso lp_ItemBase.FormatChr.Length <> 0 AndAlso lp_ItemBase.嚊 Then
+        If 嫐 AndAlso _
+            DOPL.祟(婬) = "1"c AndAlso lp_ItemBase.FormatChr IsNot Nothing AndAlso lp_ItemBase.FormatChr.Length <> 0 AndAlso lp_ItemBase.嚊 Then
             lp_vDate = lp_ItemBase.咄(lp_DBStr)
         Else
             lp_vDate = lp_ItemBase.踵(lp_DBStr)
             lp_ItemBase.咆 = lp_ItemBase.咐
-            If RoundByFormatFlg Then
+            If 嬲 Then
                 lp_vDate = RoundValueByFormat(lp_ItemBase, lp_vDate)
             End If
         End If
-        If MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
+        If 嫐 AndAlso DOPL.祟(婬) = "1"c Then
             If ps_FormatChr.Equals("1") Then
                 ' Flag "1" always forces IntrByte(2). Other calls use 6, and only when the
                 ' value or the status has changed, so declaring the same value twice leaves
@@ -1525,7 +1525,7 @@ Public MustInherit Class FormBase
             ' Flag "4" records this position in fFocusItemQx. Later calls without "4" do not
             ' clear it.
             If ps_FormatChr.Equals("4") Then
-                fFocusItemQx = p_Px
+                對 = p_Px
             End If
 
             ' Items with TypeA 86 are never marked and, further down, never queued with AddIQ.
@@ -1541,8 +1541,8 @@ Public MustInherit Class FormBase
                         lp_ItemBase.AndIFc(65023)         ''パターンを設定しない場合
                     End If
                     SetCsQxAry(p_Px, Not ps_FormatChr.Equals("5"))
-                    Call IoRvP(4)
-                ElseIf DOPL.祓(conf_ItCtrl, 8) = "1"c Then
+                    Call kl(4)
+                ElseIf DOPL.祓(婬, 8) = "1"c Then
                     ' When the eighth character of conf_ItCtrl is "1", body items are marked
                     ' one row at a time and IoRvP(4) is not called here.
                     If Not ps_FormatChr.Equals("5") Then
@@ -1564,7 +1564,7 @@ Public MustInherit Class FormBase
                         ' position, because BodyV * 0 added nothing to it.
                         While tmp_i <= MaxDe
 
-                            Dim lp_ItemBaseX As ItemBase = GetItemBase_protected(w_Qx + tmp_i * BodyV)
+                            Dim lp_ItemBaseX As ItemBase = nb(w_Qx + tmp_i * BodyV)
 
                             If Not ps_FormatChr.Equals("5") Then
                                 lp_ItemBaseX.SetIFc(512)           ''反転
@@ -1580,7 +1580,7 @@ Public MustInherit Class FormBase
                         ' Same as the body loop, using MaxEDe and EBodyV for the EBody area.
                         While tmp_i <= MaxEDe
 
-                            Dim lp_ItemBaseX As ItemBase = GetItemBase_protected(w_Qx + tmp_i * EBodyV)
+                            Dim lp_ItemBaseX As ItemBase = nb(w_Qx + tmp_i * EBodyV)
 
                             If Not ps_FormatChr.Equals("5") Then
                                 lp_ItemBaseX.SetIFc(512)           ''反転
@@ -1593,7 +1593,7 @@ Public MustInherit Class FormBase
                         End While
                         '
                     End If
-                    Call IoRvP(4)
+                    Call kl(4)
                 End If
 
             End If
@@ -1614,11 +1614,11 @@ Public MustInherit Class FormBase
         lp_ItemBase.Incoherent = True
         lp_ItemBase.TpStr = lp_ItemBase.蹂(lp_ItemBase.cuVal)
         If lp_ItemBase.TypeA <> 86 Then
-            AddIQ(lp_ItemBase)
+            貮(lp_ItemBase)
         End If
 
         '' 宣言メソッドの中を抜けることを宣言する
-        Me.DeclareSubFlg = False
+        Me.疇 = False
 
         '' initSub内で上書きした初期値ステータスをクリアする
         InitValStatus = 0
@@ -1630,7 +1630,7 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Sub DP(ByVal pm_ItemIdentifier As DecimalHdTl, ByVal pm_De As Integer, ByVal ps_DBItem As String)
 
-        initSub("DP")
+        疚("DP")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1640,7 +1640,7 @@ Public MustInherit Class FormBase
 
     Public Sub DP(ByVal pm_ItemIdentifier As DecimalBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String)
 
-        initSub("DP")
+        疚("DP")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1650,7 +1650,7 @@ Public MustInherit Class FormBase
 
     Public Sub DP(ByVal pm_ItemIdentifier As IntegerHdTl, ByVal pm_De As Integer, ByVal ps_DBItem As String)
 
-        initSub("DP")
+        疚("DP")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1660,7 +1660,7 @@ Public MustInherit Class FormBase
 
     Public Sub DP(ByVal pm_ItemIdentifier As IntegerBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String)
 
-        initSub("DP")
+        疚("DP")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1669,7 +1669,7 @@ Public MustInherit Class FormBase
     End Sub
 
     Public Sub DP(ByVal pm_ItemIdentifier As StringHdTl, ByVal pm_De As Integer, ByVal ps_DBItem As String)
-        initSub("DP")
+        疚("DP")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1679,7 +1679,7 @@ Public MustInherit Class FormBase
 
     Public Sub DP(ByVal pm_ItemIdentifier As StringBdEd, ByVal pm_De As Integer, ByVal ps_DBItem As String)
 
-        initSub("DP")
+        疚("DP")
 
         ''<----暫定対応
         ''↓↓修正要 (wrapper経由で行うべきでない)
@@ -1698,7 +1698,7 @@ Public MustInherit Class FormBase
         '' プロテクト処理に入ります
 
         '' Init フックメソッドの中の場合は、処理中止
-        If Me.InitHookFlg Then
+        If Me.ZeroFlag Then
             Throw New WorkFrameException("｢Init フックメソッドの中なので使用できません (DP)｣")
         End If
 
@@ -1706,10 +1706,10 @@ Public MustInherit Class FormBase
         If ps_DBItem Is Nothing Then ps_DBItem = String.Empty
 
         Dim lp_DeclareSubFlg As Boolean
-        lp_DeclareSubFlg = Me.DeclareSubFlg
+        lp_DeclareSubFlg = Me.疇
 
         '' 宣言メソッドの中に入ったことを宣言する
-        Me.DeclareSubFlg = True
+        Me.疇 = True
 
         '' 初期化
         Dim lp_ItemBase As ItemBase
@@ -1742,11 +1742,11 @@ Public MustInherit Class FormBase
         ''次に該当処理を実行
         ''設定（各々）
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         lp_vDate = lp_ItemBase.踵(ps_DBItem)
         lp_ItemBase.咆 = lp_ItemBase.咐
-        If RoundByFormatFlg Then
+        If 嬲 Then
             lp_vDate = RoundValueByFormat(lp_ItemBase, lp_vDate)
         End If
         If Not lp_ItemBase.唹(lp_ItemBase.cuVal, lp_vDate) OrElse lp_ItemBase.StatusC <> 8 Then
@@ -1758,10 +1758,10 @@ Public MustInherit Class FormBase
         lp_ItemBase.cuVal = lp_vDate
         lp_ItemBase.Incoherent = True
         lp_ItemBase.TpStr = lp_ItemBase.蹂(lp_ItemBase.cuVal)
-        If lp_ItemBase.TypeA <> 86 Then AddIQ(lp_ItemBase)
+        If lp_ItemBase.TypeA <> 86 Then 貮(lp_ItemBase)
 
         ''宣言メソッドの中を抜けることを宣言する (呼出し前の DeclareSubFlg に戻す)
-        Me.DeclareSubFlg = lp_DeclareSubFlg
+        Me.疇 = lp_DeclareSubFlg
 
     End Sub
 
@@ -1929,7 +1929,7 @@ Public MustInherit Class FormBase
         ''次に該当処理を実行
         ''設定（各々）
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         ' An empty item reads as 0, so RD cannot tell an empty item from zero;
         ' getValueNullable can.
@@ -1981,7 +1981,7 @@ Public MustInherit Class FormBase
         ''次に該当処理を実行
         ''設定（各々）
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         ' An empty item reads as 0 here as well.
         If lp_ItemBase.哢(lp_ItemBase.cuVal) Then
@@ -2036,7 +2036,7 @@ Public MustInherit Class FormBase
         ''次に該当処理を実行
         ''設定（各々）
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
         ''
         '' データクラスからデータへ
         Dim Max As Integer
@@ -2057,7 +2057,7 @@ Public MustInherit Class FormBase
                 result = DOPL.FormatDate(FormSuper.CVDate(CStr(lp_ItemBase.cuVal)), "yyyyMMdd")
             End If
         ElseIf lp_ItemBase.哢(lp_ItemBase.cuVal) Then
-            result = SP(Max)
+            result = 堡(Max)
         Else
             Dim strval As String
             strval = CStr(lp_ItemBase.cuVal)
@@ -2065,12 +2065,12 @@ Public MustInherit Class FormBase
                 ' Width is measured with LenWid, not Length. Example: Max 6, right-aligned,
                 ' and a value whose LenWid is 2 give four leading spaces.
                 If FormSuper.LenWid(strval) < Max Then
-                    result = SP(Max - FormSuper.LenWid(strval)) & CStr(lp_ItemBase.cuVal)
+                    result = 堡(Max - FormSuper.LenWid(strval)) & CStr(lp_ItemBase.cuVal)
                 Else
                     result = CStr(lp_ItemBase.cuVal)
                 End If
             ElseIf FormSuper.LenWid(strval) < Max Then
-                result = CStr(lp_ItemBase.cuVal) & SP(Max - FormSuper.LenWid(strval))
+                result = CStr(lp_ItemBase.cuVal) & 堡(Max - FormSuper.LenWid(strval))
             Else
                 result = CStr(lp_ItemBase.cuVal)
             End If
@@ -2118,7 +2118,7 @@ Public MustInherit Class FormBase
         ''次に該当処理を実行
         ''設定（各々）
 
-        lp_ItemBase = GetItemBase_protected(p_Px)
+        lp_ItemBase = nb(p_Px)
 
         ' An empty item reads as False.
         If lp_ItemBase.哢(lp_ItemBase.cuVal) Then
@@ -2221,7 +2221,7 @@ Public MustInherit Class FormBase
         ''次に該当処理を実行
         ''設定（各々）
 
-        p_ItemBase = GetItemBase_protected(p_Px)
+        p_ItemBase = nb(p_Px)
 
         ''データクラスからデータへ
         p_WorkLen = getRI(GetQxFromPx(p_Px)).呱
@@ -2231,7 +2231,7 @@ Public MustInherit Class FormBase
         If p_ItemBase.嚆 = 3 Then
             ' In MyHinkan mode, separators are removed and the value is padded on the right to
             ' p_WorkLen, e.g. "12:34:56" becomes "123456".
-            If MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
+            If 嫐 AndAlso DOPL.祟(婬) = "1"c Then
 
                 If p_ItemBase.哢(p_ItemBase.cuVal) Then
                     If p_ItemBase.KeyInOkClass = 77 Then
@@ -2241,13 +2241,13 @@ Public MustInherit Class FormBase
                         ' SD.
                         result = Ra_Do(p_WorkLen \ 2)
                     Else
-                        result = SP(p_WorkLen)
+                        result = 堡(p_WorkLen)
                     End If
                 Else
                     Dim tmp As String
                     tmp = RemoveDateSeparators(CStr(p_ItemBase.cuVal))
                     If tmp.Length < p_WorkLen Then
-                        result = tmp & SP(p_WorkLen - tmp.Length)
+                        result = tmp & 堡(p_WorkLen - tmp.Length)
                     Else
                         result = tmp
                     End If
@@ -2257,7 +2257,7 @@ Public MustInherit Class FormBase
                 If p_ItemBase.KeyInOkClass = 77 Then
                     result = Ra_Do(p_WorkLen \ 2)
                 Else
-                    result = SP(p_WorkLen)
+                    result = 堡(p_WorkLen)
                 End If
             ElseIf DOPL.祟(CStr(p_ItemBase.cuVal)) = " "c OrElse Not IsDateString(CStr(p_ItemBase.cuVal)) Then
                 ' A value that starts with a space, or that IsDateString rejects, is written
@@ -2267,25 +2267,25 @@ Public MustInherit Class FormBase
                 ' DateFormat "yyyy/MM/dd" is 10 characters long, so a right-aligned field
                 ' wider than 10 gets the difference as leading spaces; p_WorkLen 12 gives two.
                 ' Narrower fields and left-aligned ones get the bare date.
-                result = SP(p_WorkLen - 10) & DOPL.FormatDate(FormSuper.CVDate(CStr(p_ItemBase.cuVal)), DateFormat)
+                result = 堡(p_WorkLen - 10) & DOPL.FormatDate(FormSuper.CVDate(CStr(p_ItemBase.cuVal)), DateFormat)
             Else
                 result = DOPL.FormatDate(FormSuper.CVDate(CStr(p_ItemBase.cuVal)), DateFormat)
             End If
 
         ElseIf p_ItemBase.嚆 = 7 Then
-            If MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
+            If 嫐 AndAlso DOPL.祟(婬) = "1"c Then
 
                 If p_ItemBase.哢(p_ItemBase.cuVal) Then
                     If p_ItemBase.KeyInOkClass = 77 Then
                         result = Ra_Do(p_WorkLen \ 2)
                     Else
-                        result = SP(p_WorkLen)
+                        result = 堡(p_WorkLen)
                     End If
                 Else
                     Dim tmp As String
                     tmp = RemoveDateSeparators(CStr(p_ItemBase.cuVal))
                     If tmp.Length < p_WorkLen Then
-                        result = tmp & SP(p_WorkLen - tmp.Length)
+                        result = tmp & 堡(p_WorkLen - tmp.Length)
                     Else
                         result = tmp
                     End If
@@ -2308,7 +2308,7 @@ Public MustInherit Class FormBase
 
             ' EdShiftCLs items cannot be written in MyHinkan mode. This case throws 82950
             ' before any formatting is attempted.
-            If p_ItemBase.啀() AndAlso MyHinkan Then
+            If p_ItemBase.啀() AndAlso 嫐 Then
                 Throw New WorkFrameException("82950,SdString")
             End If
 
@@ -2320,7 +2320,7 @@ Public MustInherit Class FormBase
                     ' 82960.
                     If p_ItemBase.嚀 = 1 AndAlso p_ItemBase.MaxLength > 1 Then
                         ' Example: p_WorkLen 6 gives five spaces followed by "0".
-                        result = SP(p_WorkLen - 1) & "0"
+                        result = 堡(p_WorkLen - 1) & "0"
                     Else
                         Throw New WorkFrameException("82960,SdString")
                     End If
@@ -2341,12 +2341,12 @@ Public MustInherit Class FormBase
                             End If
                         ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
                             If FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())) < p_WorkLen Then
-                                result = SP(p_WorkLen - FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()))) & tmp
+                                result = 堡(p_WorkLen - FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()))) & tmp
                             Else
                                 result = tmp
                             End If
                         ElseIf DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen Then
-                            result = SP(p_WorkLen - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length) & tmp
+                            result = 堡(p_WorkLen - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length) & tmp
                         Else
                             result = tmp
                         End If
@@ -2361,12 +2361,12 @@ Public MustInherit Class FormBase
                             End If
                         ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
                             If FormSuper.LenWid(DirectCast(p_ItemBase.cuVal, WrpDecimal).toString()) < p_WorkLen Then
-                                result = SP(p_WorkLen - FormSuper.LenWid(DirectCast(p_ItemBase.cuVal, WrpDecimal).toString())) & tmp
+                                result = 堡(p_WorkLen - FormSuper.LenWid(DirectCast(p_ItemBase.cuVal, WrpDecimal).toString())) & tmp
                             Else
                                 result = tmp
                             End If
                         ElseIf DirectCast(p_ItemBase.cuVal, WrpDecimal).toString().Length < p_WorkLen Then
-                            result = SP(p_WorkLen - DirectCast(p_ItemBase.cuVal, WrpDecimal).toString().Length) & tmp
+                            result = 堡(p_WorkLen - DirectCast(p_ItemBase.cuVal, WrpDecimal).toString().Length) & tmp
                         Else
                             result = tmp
                         End If
@@ -2387,12 +2387,12 @@ Public MustInherit Class FormBase
                         End If
                     ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
                         If FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())) < p_WorkLen Then
-                            result = tmp & SP(p_WorkLen - FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())))
+                            result = tmp & 堡(p_WorkLen - FormSuper.LenWid(DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue())))
                         Else
                             result = tmp
                         End If
                     ElseIf DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length < p_WorkLen Then
-                        result = tmp & SP(p_WorkLen - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length)
+                        result = tmp & 堡(p_WorkLen - DOPL.誥(DirectCast(p_ItemBase.cuVal, WrpInteger).intValue()).Length)
                     Else
                         result = tmp
                     End If
@@ -2407,12 +2407,12 @@ Public MustInherit Class FormBase
                         End If
                     ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
                         If FormSuper.LenWid(DirectCast(p_ItemBase.cuVal, WrpDecimal).toString()) < p_WorkLen Then
-                            result = tmp & SP(p_WorkLen - FormSuper.LenWid(DirectCast(p_ItemBase.cuVal, WrpDecimal).toString()))
+                            result = tmp & 堡(p_WorkLen - FormSuper.LenWid(DirectCast(p_ItemBase.cuVal, WrpDecimal).toString()))
                         Else
                             result = tmp
                         End If
                     ElseIf DirectCast(p_ItemBase.cuVal, WrpDecimal).toString().Length < p_WorkLen Then
-                        result = tmp & SP(p_WorkLen - DirectCast(p_ItemBase.cuVal, WrpDecimal).toString().Length)
+                        result = tmp & 堡(p_WorkLen - DirectCast(p_ItemBase.cuVal, WrpDecimal).toString().Length)
                     Else
                         result = tmp
                     End If
@@ -2429,7 +2429,7 @@ Public MustInherit Class FormBase
                 If p_ItemBase.KeyInOkClass = 77 Then
                     result = Ra_Do(p_WorkLen \ 2)
                 Else
-                    result = SP(p_WorkLen)
+                    result = 堡(p_WorkLen)
                 End If
             Else
                 ''フォーマット中の小数点位置を求める
@@ -2472,7 +2472,7 @@ Public MustInherit Class FormBase
                 End If
             End If
 
-        ElseIf MyHinkan AndAlso DOPL.祟(conf_ItCtrl) = "1"c Then
+        ElseIf 嫐 AndAlso DOPL.祟(婬) = "1"c Then
 
             ' For other types in MyHinkan mode, the padding rules match the numeric branch:
             ' right-aligned for AlignClass 1, left-aligned otherwise.
@@ -2480,7 +2480,7 @@ Public MustInherit Class FormBase
                 If p_ItemBase.KeyInOkClass = 77 Then
                     result = Ra_Do(p_WorkLen \ 2)
                 Else
-                    result = SP(p_WorkLen)
+                    result = 堡(p_WorkLen)
                 End If
             ElseIf p_ItemBase.嚀 = 1 Then
                 Dim tmp As String
@@ -2493,12 +2493,12 @@ Public MustInherit Class FormBase
                     End If
                 ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
                     If FormSuper.LenWid(CStr(p_ItemBase.cuVal)) < p_WorkLen Then
-                        result = SP(p_WorkLen - FormSuper.LenWid(CStr(p_ItemBase.cuVal))) & tmp
+                        result = 堡(p_WorkLen - FormSuper.LenWid(CStr(p_ItemBase.cuVal))) & tmp
                     Else
                         result = tmp
                     End If
                 ElseIf CStr(p_ItemBase.cuVal).Length < p_WorkLen Then
-                    result = SP(p_WorkLen - CStr(p_ItemBase.cuVal).Length) & tmp
+                    result = 堡(p_WorkLen - CStr(p_ItemBase.cuVal).Length) & tmp
                 Else
                     result = tmp
                 End If
@@ -2513,12 +2513,12 @@ Public MustInherit Class FormBase
                     End If
                 ElseIf p_ItemBase.KeyInOkClass = 78 OrElse p_ItemBase.KeyInOkClass = 86 Then
                     If FormSuper.LenWid(CStr(p_ItemBase.cuVal)) < p_WorkLen Then
-                        result = tmp & SP(p_WorkLen - FormSuper.LenWid(CStr(p_ItemBase.cuVal)))
+                        result = tmp & 堡(p_WorkLen - FormSuper.LenWid(CStr(p_ItemBase.cuVal)))
                     Else
                         result = tmp
                     End If
                 ElseIf CStr(p_ItemBase.cuVal).Length < p_WorkLen Then
-                    result = tmp & SP(p_WorkLen - CStr(p_ItemBase.cuVal).Length)
+                    result = tmp & 堡(p_WorkLen - CStr(p_ItemBase.cuVal).Length)
                 Else
                     result = tmp
                 End If
@@ -2530,7 +2530,7 @@ Public MustInherit Class FormBase
             If p_ItemBase.KeyInOkClass = 77 Then
                 result = Ra_Do(p_WorkLen \ 2)
             Else
-                result = SP(p_WorkLen)
+                result = 堡(p_WorkLen)
             End If
         ElseIf p_ItemBase.嚀 = 1 Then
             ' Outside MyHinkan mode there is no LenWid case, so KeyInOkClass 78 and 86 are
@@ -2544,7 +2544,7 @@ Public MustInherit Class FormBase
                     result = tmp
                 End If
             ElseIf tmp.Length < p_WorkLen Then
-                result = SP(p_WorkLen - CStr(p_ItemBase.cuVal).Length) & tmp
+                result = 堡(p_WorkLen - CStr(p_ItemBase.cuVal).Length) & tmp
             Else
                 result = tmp
             End If
@@ -2558,7 +2558,7 @@ Public MustInherit Class FormBase
                     result = tmp
                 End If
             ElseIf tmp.Length < p_WorkLen Then
-                result = tmp & SP(p_WorkLen - tmp.Length)
+                result = tmp & 堡(p_WorkLen - tmp.Length)
             Else
                 result = tmp
             End If
@@ -2602,7 +2602,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpDecimal
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpDecimal)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpDecimal)
 
         Return result
 
@@ -2612,7 +2612,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpDecimal
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpDecimal)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpDecimal)
 
         Return result
 
@@ -2622,7 +2622,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpInteger
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpInteger)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpInteger)
 
         Return result
 
@@ -2632,7 +2632,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpInteger
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpInteger)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpInteger)
 
         Return result
 
@@ -2647,7 +2647,7 @@ Public MustInherit Class FormBase
         Dim result As String
 
         Dim WorkWrpString As String
-        WorkWrpString = CType(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, String)
+        WorkWrpString = CType(nb(pm_ItemIdentifier.Offset).cuVal, String)
 
         result = WorkWrpString
 
@@ -2659,7 +2659,7 @@ Public MustInherit Class FormBase
         Dim result As String
 
         Dim WorkWrpString As String
-        WorkWrpString = CType(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, String)
+        WorkWrpString = CType(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, String)
 
         result = WorkWrpString
 
@@ -2670,7 +2670,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpBoolean
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal, WrpBoolean)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset).cuVal, WrpBoolean)
 
         Return result
 
@@ -2680,7 +2680,7 @@ Public MustInherit Class FormBase
 
         Dim result As WrpBoolean
 
-        result = DirectCast(GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpBoolean)
+        result = DirectCast(nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal, WrpBoolean)
 
         Return result
 
@@ -2690,7 +2690,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset).cuVal
+        result = nb(pm_ItemIdentifier.Offset).cuVal
 
         Return result
 
@@ -2700,7 +2700,7 @@ Public MustInherit Class FormBase
 
         Dim result As Object
 
-        result = GetItemBase_protected(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal
+        result = nb(pm_ItemIdentifier.Offset + pm_ItemIdentifier.Coefficient * pm_De).cuVal
 
         Return result
 
@@ -2742,7 +2742,7 @@ Public MustInherit Class FormBase
     ''' </summary>
     Public Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle, ByVal ps_MsgTitle As String) As MsgBoxResult
 
-        initSub("MsgBox")
+        疚("MsgBox")
 
         ''
         '' Formのメソッドとして呼ばれた場合
@@ -2758,12 +2758,12 @@ Public MustInherit Class FormBase
         If IsCentralFormBase() Then
 
             '' このインスタンスがCentralならば
-            Return CType(ShowCentralMsgBox(ps_Message, CInt(pm_MsgStyle), ps_MsgTitle, Nothing), MsgBoxResult)
+            Return CType(贇(ps_Message, CInt(pm_MsgStyle), ps_MsgTitle, Nothing), MsgBoxResult)
 
         Else
 
             '' このインスタンスがCentral以外ならば
-            Return ShowMsgBox(CType(myForm, IWin32Window), ps_Message, pm_MsgStyle, ps_MsgTitle, Nothing)
+            Return 豁(CType(myForm, IWin32Window), ps_Message, pm_MsgStyle, ps_MsgTitle, Nothing)
 
         End If
 
@@ -2772,7 +2772,7 @@ Public MustInherit Class FormBase
     Public Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle, ByVal ps_MsgTitle As String _
     , ByVal pm_auxiliary As Object) As MsgBoxResult
 
-        initSub("MsgBox")
+        疚("MsgBox")
 
         ''
         '' Formのメソッドとして呼ばれた場合
@@ -2787,12 +2787,12 @@ Public MustInherit Class FormBase
         If IsCentralFormBase() Then
 
             '' このインスタンスがCentralならば
-            Return CType(ShowCentralMsgBox(ps_Message, CInt(pm_MsgStyle), ps_MsgTitle, pm_auxiliary), MsgBoxResult)
+            Return CType(贇(ps_Message, CInt(pm_MsgStyle), ps_MsgTitle, pm_auxiliary), MsgBoxResult)
 
         Else
 
             '' このインスタンスがCentral以外ならば
-            Return ShowMsgBox(CType(myForm, IWin32Window), ps_Message, pm_MsgStyle, ps_MsgTitle, pm_auxiliary)
+            Return 豁(CType(myForm, IWin32Window), ps_Message, pm_MsgStyle, ps_MsgTitle, pm_auxiliary)
 
         End If
 
@@ -2806,7 +2806,7 @@ Public MustInherit Class FormBase
     ''' Shows an OK box titled with MyTitle and returns the result as a DialogResult.
     ''' </summary>
     Public Function MessageBoxShow(ByVal ps_Message As String) As DialogResult
-        initSub("MsgBox")
+        疚("MsgBox")
 
         Dim ls_MsgTitle As String
         Dim pm_MsgStyle As MsgBoxStyle = MsgBoxStyle.OkOnly
@@ -2820,7 +2820,7 @@ Public MustInherit Class FormBase
 
     Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String) As DialogResult
 
-        initSub("MessageBoxShow")
+        疚("MessageBoxShow")
 
         Return CType(MsgBox(ps_Message, MsgBoxStyle.OkOnly, ps_MsgTitle, Nothing), System.Windows.Forms.DialogResult)
 
@@ -2828,7 +2828,7 @@ Public MustInherit Class FormBase
 
     Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons) As DialogResult
 
-        initSub("MessageBoxShow")
+        疚("MessageBoxShow")
 
         ' The result can be cast back because MsgBoxResult and DialogResult use the same
         ' numbers, e.g. Yes is 6 in both.
@@ -2839,7 +2839,7 @@ Public MustInherit Class FormBase
     Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon) As DialogResult
 
-        initSub("MessageBoxShow")
+        疚("MessageBoxShow")
 
         ' The MessageBoxButtons, MessageBoxIcon, MessageBoxDefaultButton and MessageBoxOptions
         ' values equal the Win32 flag values that MsgBoxStyle uses, so adding them builds the
@@ -2852,7 +2852,7 @@ Public MustInherit Class FormBase
     Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon, ByVal pm_DefaultButton As MessageBoxDefaultButton) As DialogResult
 
-        initSub("MessageBoxShow")
+        疚("MessageBoxShow")
 
         Return CType(MsgBox(ps_Message, CType(CInt(pm_Buttons) + CInt(pm_Icon) + CInt(pm_DefaultButton), MsgBoxStyle), ps_MsgTitle, Nothing), DialogResult)
 
@@ -2861,7 +2861,7 @@ Public MustInherit Class FormBase
     Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon, ByVal pm_DefaultButton As MessageBoxDefaultButton, ByVal pm_Option As MessageBoxOptions) As DialogResult
 
-        initSub("MessageBoxShow")
+        疚("MessageBoxShow")
 
         Return CType(MsgBox(ps_Message, CType(CInt(pm_Buttons) + CInt(pm_Icon) + CInt(pm_DefaultButton) + CInt(pm_Option), MsgBoxStyle), ps_MsgTitle, Nothing), DialogResult)
 
@@ -2870,7 +2870,7 @@ Public MustInherit Class FormBase
     Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon, ByVal pm_DefaultButton As MessageBoxDefaultButton, ByVal pm_Option As MessageBoxOptions, ByVal pm_auxiliary As Object) As DialogResult
 
-        initSub("MessageBoxShow")
+        疚("MessageBoxShow")
 
         Return CType(MsgBox(ps_Message, CType(CInt(pm_Buttons) + CInt(pm_Icon) + CInt(pm_DefaultButton) + CInt(pm_Option), MsgBoxStyle), ps_MsgTitle, pm_auxiliary), DialogResult)
 
