@@ -415,7 +415,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub SetControlTextByTx(ByVal pm_Tx As Integer, ByVal pm_Text As String)
+  Friend Sub 鑚(ByVal pm_Tx As Integer, ByVal pm_Text As String)
     鑼(control(pm_Tx), pm_Text)
   End Sub
 
@@ -542,7 +542,7 @@ Public MustInherit Class DriverLocalOrOp
         dlgBox.Dispose()
         dlgBox = Nothing
         If RunOptionLocalPiece Then baseFB.謐(4500)
-        SafeAbortProcess()
+        nn()
         Throw New WorkFrameException("AvoidJavaWarning")
       End If
     End If
@@ -577,11 +577,11 @@ Public MustInherit Class DriverLocalOrOp
     If retVal1 = System.Windows.Forms.DialogResult.Abort Then
       Call 鑵()
       If RunOptionLocalPiece Then baseFB.謐(4500)
-      SafeAbortProcess()
+      nn()
     End If
   End Sub
 
-  Protected Friend Sub SafeAbortProcess() '緊急停止
+  Protected Friend Sub nn() '緊急停止
 
     Try
       疥(209)
@@ -1704,7 +1704,7 @@ Public MustInherit Class DriverLocalOrOp
             result = Tx
           End If
         Else
-          FormPlatform.帶(FocusSinkTextBox(), False)
+          FormPlatform.SetCtTabStop(FocusSinkTextBox(), False)
           If Not CursorSet Then
             LastCursorTarget = newTx
             證(newTx)
@@ -2469,7 +2469,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Function ShowInputAssist(ByVal pm_TextBox As System.Windows.Forms.TextBox) As System.Windows.Forms.DialogResult
+  Friend Function 瘰(ByVal pm_TextBox As System.Windows.Forms.TextBox) As System.Windows.Forms.DialogResult
     If InputAssistEnabled Then
       Dim ri As RepItem
       Dim item As ItemBase = nb(Px)

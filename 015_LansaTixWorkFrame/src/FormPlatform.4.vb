@@ -781,7 +781,7 @@ Partial Public MustInherit Class FormPlatform
 
     'チェックボックス ここから
 
-    Private Sub PW_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub 胡(ByVal sender As Object, ByVal e As System.EventArgs)
         If ModActive Then Exit Sub
 
         Dim SavedHandling As Integer = kHandling
@@ -894,7 +894,7 @@ Partial Public MustInherit Class FormPlatform
 
     'OCX対応はされていない
 
-    Private Sub EH_Click_Item(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub 菰(ByVal sender As Object, ByVal e As System.EventArgs)
 
         If ModActive Then Exit Sub
 

@@ -48,7 +48,7 @@ Partial Public MustInherit Class FormPlatform
     ''' The text is read before Items.Clear, which resets the selection, and is written back through
     ''' 鑼 while 疇 is True.
     ''' </summary>
-    Private Sub RestoreComboBoxItems(ByVal cmb As ComboBox)
+    Private Sub 虎(ByVal cmb As ComboBox)
         If Not 鐔 Then Exit Sub
 
         Dim backColor As Color = 濟(cmb)
@@ -72,7 +72,7 @@ Partial Public MustInherit Class FormPlatform
         疇 = False
     End Sub
 
-    Private Sub ControlDoubleClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub 誇(ByVal sender As Object, ByVal e As EventArgs)
         ' 絃 is Shared, so while it is set these handlers return at once on every form of this
         ' class.
         If 絃 Then Exit Sub
@@ -281,7 +281,7 @@ EH_Return:
         End If
     End Function
 
-    Private Sub ControlEnter(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub 鼓(ByVal sender As Object, ByVal e As EventArgs)
         If 絃 Then Exit Sub
 
         Dim piv As Integer = 現
@@ -303,7 +303,7 @@ EH_Return:
             ExTx = Tx
 
             If ExTx = -1 Then
-                帶(炬, False)
+                SetCtTabStop(炬, False)
             End If
             Dim cnt As Control
             If TypeOf sender Is Control Then
@@ -762,7 +762,7 @@ EH_Return:
         End If
     End Sub
 
-    Private Sub ControlPreviewKeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
+    Private Sub 互(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
         If 絃 Then Exit Sub
 
         Dim piv As Integer = 現

@@ -34,7 +34,7 @@ Partial Public MustInherit Class FormPlatform
     '================================================================================
     '  DOKeyDown() KeyDown ｲﾍﾞﾝﾄ処理 EhKeyDown()
     '================================================================================
-    Private Sub EhKeyDown(ByVal QSoc As Object, ByVal QKey As KeyEventArgs)
+    Private Sub 伍(ByVal QSoc As Object, ByVal QKey As KeyEventArgs)
 
 
         ' 絃 is Shared, so setting it stops these handlers on every form. KeyDown and KeyUp still
@@ -262,7 +262,7 @@ Partial Public MustInherit Class FormPlatform
             ElseIf TypeOf CTL Is TextBox AndAlso QKey.Alt AndAlso QKey.Control Then
                 Dim myTxb As TextBox = CType(CTL, TextBox)
                 Dim myPItm As ItemBase = nb(Px)
-                If 皚(myTxb, myPItm) AndAlso myPItm.啖() Then
+                If IsInputAssistTarget(myTxb, myPItm) AndAlso myPItm.啖() Then
                     '-----------------------------------------
                     '   ポストマスターの実行
                     Dim pm As DialogResult = 瘰(myTxb)
@@ -325,7 +325,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' 文字キーが押されたときに発生するイベント
     ''' </summary>
-    Private Sub EhKeyPress(ByVal QSoc As Object, ByVal QKey As KeyPressEventArgs)
+    Private Sub 午(ByVal QSoc As Object, ByVal QKey As KeyPressEventArgs)
         If 絃 Then
             Exit Sub
         End If
@@ -454,7 +454,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' キーが離されたときに発生するイベント
     ''' </summary>
-    Private Sub EhKeyUp(ByVal QSoc As Object, ByVal QKey As KeyEventArgs)
+    Private Sub 呉(ByVal QSoc As Object, ByVal QKey As KeyEventArgs)
         If 絃 Then
             DOPL.窿(QKey, True)
             Exit Sub
@@ -494,7 +494,7 @@ Partial Public MustInherit Class FormPlatform
     ''' フォーカスが失われる時に発生するイベント
     ''' </summary>
     ''' 
-    Private Sub EhLeave(ByVal QSoc As Object, ByVal e As EventArgs)
+    Private Sub 吾(ByVal QSoc As Object, ByVal e As EventArgs)
         If 絃 Then
             Exit Sub
         End If
@@ -678,7 +678,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' コントロール上でマウスのボタンが押されたときに発生するイベント
     ''' </summary>
-    Private Sub EhMouseDown(ByVal QSoc As Object, ByVal QEvent As MouseEventArgs)
+    Private Sub 後(ByVal QSoc As Object, ByVal QEvent As MouseEventArgs)
 
         If 絃 Then
             Exit Sub
@@ -775,7 +775,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' コントロール上でマウスのボタンが解放されたときに発生するイベント
     ''' </summary>
-    Private Sub EhMouseUp(ByVal QSoc As Object, ByVal QEvent As MouseEventArgs)
+    Private Sub 悟(ByVal QSoc As Object, ByVal QEvent As MouseEventArgs)
 
         If 絃 Then
             Exit Sub
@@ -891,7 +891,7 @@ LT_End:
     ''' <summary>
     ''' コントロール上でマウスのポインタが動かされたときに発生するイベント
     ''' </summary>
-    Private Sub EhMouseMove(ByVal QSoc As Object, ByVal QEvent As MouseEventArgs)
+    Private Sub 梧(ByVal QSoc As Object, ByVal QEvent As MouseEventArgs)
 
         If 絃 Then
             Exit Sub
@@ -950,7 +950,7 @@ LT_End:
 
 #Region "MouseWheel"
 
-    Private Sub EhMouseWheel(ByVal QSoc As Object, ByVal e As MouseEventArgs)
+    Private Sub 檎(ByVal QSoc As Object, ByVal e As MouseEventArgs)
 
         If 絃 Then
             Exit Sub

@@ -50,7 +50,7 @@ Partial Public MustInherit Class FormPlatform
 		End If
 	End Sub
 
-	Friend Sub SetCtLenFcsTx(ByVal ct As Control, ByVal number As Integer)
+	Friend Sub 幟(ByVal ct As Control, ByVal number As Integer)
 		SetCtSelectionLenist(ct, number)
 		ScrollCondition(ct)
 	End Sub
@@ -63,7 +63,7 @@ Partial Public MustInherit Class FormPlatform
 		ct.Size = New Size(width, height)
 	End Sub
 
-	Friend Sub SetCtSelectionStart(ByVal ct As Control, ByVal number As Integer)
+	Friend Sub 幎(ByVal ct As Control, ByVal number As Integer)
 		If (number < 0) Then
 			Throw New WorkFrameException("90010,SetCtSelectionStart")
 		End If
@@ -79,31 +79,31 @@ Partial Public MustInherit Class FormPlatform
 		End If
 	End Sub
 
-	Friend Sub SetCtSelectionStartTx(ByVal ItmN As Integer, ByVal number As Integer)
+	Friend Sub 幀(ByVal ItmN As Integer, ByVal number As Integer)
 		If (number < 0) Then
 			Throw New WorkFrameException("90010,SetCtSelectionStartTx")
 		End If
 
 		If TypeOf (闌(ItmN)) Is TextBoxBase Then
-			SetCtSelectionStart(DirectCast(闌(ItmN), TextBoxBase), number)
+			幎(DirectCast(闌(ItmN), TextBoxBase), number)
 		ElseIf TypeOf (闌(ItmN)) Is ComboBox Then
 			Dim Cb As ComboBox = DirectCast(闌(ItmN), ComboBox)
 			If 澁(Cb) Then
 				弘 = number
-				SetCtSelectionStart(Cb, number)
+				幎(Cb, number)
 			End If
 		End If
 	End Sub
 
 	Friend Sub 幃(ByVal ct As Control, ByVal number As Integer, ByVal length As Integer)
-		SetCtSelectionStart(ct, number)
+		幎(ct, number)
 		SetCtSelectionLenist(ct, length)
 		ScrollCondition(ct)
 	End Sub
 	Friend Sub SetCtStLnOnFcsTx(ByVal ItmN As Integer, ByVal number As Integer, ByVal length As Integer)
-		SetCtSelectionStartTx(ItmN, number)
+		幀(ItmN, number)
 		SetCtSelectionLenisTx(ItmN, length)
-		ScrollConditionOnTx(ItmN)
+		帷(ItmN)
 	End Sub
 
 	Private Sub ScrollCondition(ByVal ct As Control)
@@ -116,7 +116,7 @@ Partial Public MustInherit Class FormPlatform
 			End If
 		End If
 	End Sub
-	Friend Sub ScrollConditionOnTx(ByVal ItmN As Integer)
+	Friend Sub 帷(ByVal ItmN As Integer)
 		If 孀 AndAlso TypeOf (闌(ItmN)) Is TextBoxBase Then
 			Dim ctkTx As TextBoxBase = DirectCast(闌(ItmN), TextBoxBase)
 			If 向(ctkTx) Then
@@ -142,10 +142,10 @@ Partial Public MustInherit Class FormPlatform
 		fm.WindowState = value
 	End Sub
 
-	Friend Shared Sub SetTmInterval(ByVal tm As Timer, ByVal Interval As Integer)
+	Friend Shared Sub 帚(ByVal tm As Timer, ByVal Interval As Integer)
 		tm.Interval = Interval
 	End Sub
-	Friend Shared Sub StartTm(ByVal tm As Timer)
+	Friend Shared Sub 帋(ByVal tm As Timer)
 		tm.Enabled = True
 	End Sub
 
@@ -168,18 +168,18 @@ Partial Public MustInherit Class FormPlatform
 	'==============================================================================
 	'               補助関数
 	'==============================================================================
-	Friend Sub SetCtString _
+	Friend Sub 貪 _
 				(ByVal ct As Control, ByVal str As String, ByVal direction As Integer)
-		SetCtString(ct, str, direction, 濮)
+		貪(ct, str, direction, 濮)
 	End Sub
 
-	Friend Sub SetCtString _
+	Friend Sub 貪 _
 				(ByVal fcs As Control, ByVal str As String _
 				, ByVal direction As Integer, ByVal dmod As Integer)
 		Dim kani As Boolean = 疇
 		疇 = True
 		鑼(fcs, str)
-		SetCtSelectionStart(fcs, direction)
+		幎(fcs, direction)
 		SetCtSelectionLenist(fcs, dmod)
 		ScrollCondition(fcs)
 		疇 = kani
@@ -595,11 +595,11 @@ Partial Public MustInherit Class FormPlatform
 				Throw New WorkFrameException("｢SetFocusLogically によるカーソル移動ができません｣")
 			End If
 
-			If TypeOf Me.嵬(cx) Is Label Then
+			If TypeOf Me.闌(cx) Is Label Then
 				If ExceptionOfSetFocusLogically Then
 					Throw New WorkFrameException("｢SetFocusLogically によるカーソル移動不可状態の項目です｣")
 				End If
-			ElseIf TypeOf Me.嵬(cx) Is RadioButton Then
+			ElseIf TypeOf Me.闌(cx) Is RadioButton Then
 				If ExceptionOfSetFocusLogically Then
 					Throw New WorkFrameException("｢SetFocusLogically によるカーソル移動不可状態の項目です｣")
 				End If
@@ -618,11 +618,11 @@ Partial Public MustInherit Class FormPlatform
 		End If
 	End Sub
 
-	Friend Sub 制御値算出XXX(ByVal itmStr As ItemBase, ByVal ct As Control)
+	Friend Sub 嵳(ByVal itmStr As ItemBase, ByVal ct As Control)
 		Dim Length As Integer = FormSuper.LenWid(DOPL.諍(ct))
 		If itmStr.囹() Then
 			If Me.SelValid AndAlso Me.濮 = 1 Then
-				SetCtSelectionStart(ct, 0)
+				幎(ct, 0)
 			ElseIf itmStr.嚀 = 0 Then
 				If Me.嫐 Then
 					Dim tmep As Integer
@@ -639,17 +639,17 @@ Partial Public MustInherit Class FormPlatform
 						End If
 						Me.嶐 = Me.嶐 - 1
 					End While
-					SetCtSelectionStart(ct, Me.嶐)
+					幎(ct, Me.嶐)
 					Me.嶐 = -1
 				ElseIf Me.鍮 Then
 					溝(ct, itmStr)
 				Else
-					SetCtSelectionStart(ct, 0)
+					幎(ct, 0)
 				End If
 			ElseIf Length > 0 Then
 				If Me.嫐 Then
 					If Me.嶐 = -1 Then
-						SetCtSelectionStart(ct, FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length - Me.濮)
+						幎(ct, FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length - Me.濮)
 					Else
 						While Me.嶐 < FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length
 							If 錮(DOPL.祓(DOPL.諍(ct), Me.嶐 + 1), itmStr.KeyInOkClass) AndAlso (Not itmStr.咬() OrElse (DOPL.祓(DOPL.諍(ct), Me.嶐 + 1) <> " "c)) Then
@@ -664,7 +664,7 @@ Partial Public MustInherit Class FormPlatform
 								Me.嶐 = FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length - 1
 							End If
 						End If
-						SetCtSelectionStart(ct, Me.嶐)
+						幎(ct, Me.嶐)
 					End If
 				ElseIf (Not Me.鐃) OrElse itmStr.嚀 <> 1 Then
 					Dim i As Integer = 0
@@ -682,11 +682,11 @@ Partial Public MustInherit Class FormPlatform
 					If i >= FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length Then
 						i = FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length - 1
 					End If
-					SetCtSelectionStart(ct, i)
+					幎(ct, i)
 				ElseIf Me.鍮 Then
 					溝(ct, itmStr)
 				Else
-					SetCtSelectionStart(ct, FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length - Me.濮)
+					幎(ct, FormSuper.LeftWid(DOPL.諍(ct), itmStr.MaxLength).Length - Me.濮)
 				End If
 			End If
 
@@ -694,16 +694,16 @@ Partial Public MustInherit Class FormPlatform
 			If Me.鍼 AndAlso Not itmStr.嚊 Then
 				ScrollCondition(ct)
 			ElseIf Not (Me.SelValid OrElse (Not Flg AndAlso Me.鐓 AndAlso itmStr.嚀 = 0)) OrElse itmStr.嚊 Then
-				SetCtLenFcsTx(ct, Me.濮)
+				幟(ct, Me.濮)
 			Else
-				SetCtLenFcsTx(ct, DOPL.諍(ct).Length)
+				幟(ct, DOPL.諍(ct).Length)
 			End If
 		End If
 	End Sub
 
 	Private Sub 溝(ByVal ct As Control, ByVal Item As ItemBase)
 		If Item.嚊 Then
-			SetCtLenFcsTx(ct, 1)
+			幟(ct, 1)
 		End If
 		Dim cInS As String = DOPL.諍(ct)
 		Dim scc As Integer = DOPL.繖(ct)

@@ -288,7 +288,7 @@ Partial Public MustInherit Class FormPlatform
 
     Friend Overrides Sub SetFocusTo(ByVal index As Integer)
 
-        FirstEnterSwitch(FocusSinkTextBox(), True)
+        SetCtTabStop(FocusSinkTextBox(), True)
 
         ' The request index and state code 10000 are set before Focus(), so they are already
         ' in place if focus events run during that call.
@@ -324,13 +324,13 @@ Partial Public MustInherit Class FormPlatform
 
     End Sub
 
-    Friend Function GetControlAt(ByVal index As Integer) As Control
+    Friend Function 闌(ByVal index As Integer) As Control
 
         ' Valid indexes are 0 to ControlsC - 1. The slot can still be Nothing if ControlSetup
         ' has not run for it.
         If index >= 0 AndAlso index < ControlsC Then
 
-            GetControlAt = ControlsA(index)
+            闌 = ControlsA(index)
 
         Else
 
@@ -340,10 +340,10 @@ Partial Public MustInherit Class FormPlatform
 
     End Function
 
-    Protected Friend Function GetControl2(ByVal index As Integer) As Control
+    Protected Friend Function nm(ByVal index As Integer) As Control
         If index >= 0 AndAlso index < ControlsC Then
 
-            GetControl2 = ControlsA(index)
+            nm = ControlsA(index)
 
         Else
 
@@ -673,8 +673,8 @@ Partial Public MustInherit Class FormPlatform
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Sub ControlSetup(ByVal pm_control As Control, ByVal pm_Tx As Integer, ByVal pm_De As Integer)
 
-        CheckInitCall("ControlSetup")
-        ChkUndoUse("ControlSetup")
+        尹("ControlSetup")
+        疚("ControlSetup")
 
         Dim px As Integer
         Dim t As ItemBase

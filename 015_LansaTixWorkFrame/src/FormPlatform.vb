@@ -20,8 +20,8 @@ Partial Public MustInherit Class FormPlatform
     Friend dummyInv As System.Windows.Forms.TextBox
     Friend ReadOnly LbButtons22 As System.Windows.Forms.Control
     Private ReadOnly components As System.ComponentModel.IContainer
-    Friend ReadOnly VScrl22 As System.Windows.Forms.VScrollBar
-    Friend ReadOnly VEScrl22 As System.Windows.Forms.VScrollBar
+    Friend ReadOnly 炯 As System.Windows.Forms.VScrollBar
+    Friend ReadOnly 炒 As System.Windows.Forms.VScrollBar
 
     '*** 追加メニュー ***
     Private ColumnExtSub As ContextMenu
@@ -249,8 +249,8 @@ Partial Public MustInherit Class FormPlatform
     ''//フォーカスセット時の変換モード復帰有無//----------------20090512
     Private dontResetFMCa As Boolean = False
 
-    Friend reserveFactory As Short
-    Friend fncClickSend As Short
+    Friend 巉 As Short
+    Friend 嶼 As Short
     Friend fncClickFrom As Boolean
 
     Protected Friend NeglectLostFocusCheck22 As Boolean = False
@@ -268,7 +268,7 @@ Partial Public MustInherit Class FormPlatform
     '行無し表示、詳細にて表を番号または日付の降順に表示
     '20101130(S)//----------。
     '符号付き可か
-    Friend signable As Boolean = False
+    Friend 嶽 As Boolean = False
     Friend posNegative As Boolean = False
     Friend DecimalOnCtlFrame As Boolean = False
     '20101130(E)//----------。
@@ -384,14 +384,14 @@ Partial Public MustInherit Class FormPlatform
         components = container
         LbButton22 = buttonControl
         LbButtons22 = buttonsControl
-        VScrl22 = scroll
-        VEScrl22 = eScroll
+        炯 = scroll
+        炒 = eScroll
     End Sub
 
     ''' <summary>
     ''' Returns Nothing when no label button was supplied to the constructor.
     ''' </summary>
-    Private Function GetLbButtonText() As String
+    Private Function 軒() As String
         If LbButton22 Is Nothing Then
             Return Nothing
         Else
@@ -402,7 +402,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' Does nothing when no label button exists, so callers need not check first.
     ''' </summary>
-    Private Sub SetLbButtonText(ByVal text As String)
+    Private Sub 遣(ByVal text As String)
         If LbButton22 IsNot Nothing Then
             鑼(LbButton22, text)
         End If
@@ -411,7 +411,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' Color.Empty stands for no label button, so callers can tell it apart from a real color.
     ''' </summary>
-    Private Function GetLbButtonColor() As System.Drawing.Color
+    Private Function 鍵() As System.Drawing.Color
         If LbButton22 Is Nothing Then
             Return System.Drawing.Color.Empty
         Else
@@ -419,7 +419,7 @@ Partial Public MustInherit Class FormPlatform
         End If
     End Function
 
-    Private Sub SetLbButtonColor(ByVal value As System.Drawing.Color)
+    Private Sub 険(ByVal value As System.Drawing.Color)
         If LbButton22 IsNot Nothing Then
             DOPL.纈(LbButton22, value)
         End If
@@ -482,8 +482,8 @@ Partial Public MustInherit Class FormPlatform
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Sub ConnectToButtonEH(ByVal pm_control As System.Windows.Forms.Control)
-        ValidateCaller("ConnectToButtonEH")
-        WriteTrace("ConnectToButtonEH")
+        尹("ConnectToButtonEH")
+        疚("ConnectToButtonEH")
         If TypeOf pm_control Is Button Then
             Dim btn As Button = CType(pm_control, Button)
             AddHandler btn.Click, AddressOf CmButton_Click
@@ -586,8 +586,8 @@ Partial Public MustInherit Class FormPlatform
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Sub ConnectToTsButtonEH(ByVal pm_control As ToolStripButton)
-        ValidateCaller("ConnectToTsButtonEH")
-        WriteTrace("ConnectToTsButtonEH")
+        尹("ConnectToTsButtonEH")
+        疚("ConnectToTsButtonEH")
         ' The parameter is already typed ToolStripButton, so this test is False only for
         ' Nothing, which is then ignored.
         If TypeOf pm_control Is ToolStripButton Then
@@ -636,15 +636,15 @@ Partial Public MustInherit Class FormPlatform
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Sub ConnectToTsMenuEH(ByVal pm_Menu As ToolStripMenuItem, ByVal ps_MenuAbbr As String)
-        ValidateCaller("ConnectToTsMenuEH")
-        WriteTrace("ConnectToTsMenuEH")
+        尹("ConnectToTsMenuEH")
+        疚("ConnectToTsMenuEH")
         AddHandler pm_Menu.Click, AddressOf MenuItem_Click
     End Sub
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
     Public Sub ConnectToMenuEH(ByVal pm_Menu As MenuItem, ByVal ps_MenuAbbr As String)
-        ValidateCaller("ConnectToMenuEH")
-        WriteTrace("ConnectToMenuEH")
+        尹("ConnectToMenuEH")
+        疚("ConnectToMenuEH")
         ' The same handler runs both when the menu opens and when it is clicked, so
         ' MenuItem_Click sees both events.
         AddHandler pm_Menu.Popup, AddressOf MenuItem_Click
