@@ -26,7 +26,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
         '初期値Tag転記の場合､ 初期値Tagをコントロールに転記
 
-        If 鏘 Then
+        If OptBit08 Then
             ' The tag copy runs only for logical rows past the end of zp or marked "-" in zp.
             ' All other rows take the 哘 path below.
             If qx >= zp.Length OrElse DOPL.祕(zp, qx) = "-"c Then
@@ -431,9 +431,9 @@ Partial Public MustInherit Class FormLocalOrOp
 
         ' Items whose control index falls in [閾, EBodyTx) or [閹, TailTx) are skipped whatever
         ' their type.
-        If tx >= 閾 AndAlso tx < EBodyTx Then
+        If tx >= BodyEndTx AndAlso tx < EBodyTx Then
             Return
-        ElseIf tx >= 閹 AndAlso tx < TailTx Then
+        ElseIf tx >= EBodyEndTx AndAlso tx < TailTx Then
             Return
         Else
             kind = item.TypeA

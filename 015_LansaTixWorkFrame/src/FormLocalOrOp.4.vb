@@ -701,10 +701,10 @@ Partial Public MustInherit Class FormLocalOrOp
 			EndTx = ControlsC
 			ResultTx = StartTx
 		End If
-		Dim WkPx As Integer = GetPxFromTx(WkTx)
+		Dim WkPx As Integer = 鑷(WkTx)
 		Dim BaseLevel As Integer = nb(WkPx).噫
 		For WkTx = WkTx + 1 To EndTx - 1
-			WkPx = GetPxFromTx(WkTx)
+			WkPx = 鑷(WkTx)
 			Dim WkItem As ItemBase = nb(WkPx)
 			Select Case WkItem.TypeA
 				Case 67, 73, 75, 86
@@ -748,7 +748,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
 	Private Function FocusUpperGroup(ByVal StartTx As Integer, ByVal TopTx As Integer) As Boolean
 		Dim WkTx As Integer = StartTx
-		Dim WkPx As Integer = GetPxFromTx(WkTx)
+		Dim WkPx As Integer = 鑷(WkTx)
 		Dim BaseLevel As Integer = nb(WkPx).噫
 		' If the control just before is at a lower level, the search starts there and uses that
 		' level as the base.
@@ -758,7 +758,7 @@ Partial Public MustInherit Class FormLocalOrOp
 		End If
 		For WkTx = WkTx To TopTx Step -1
 			Dim IsTop As Boolean = False
-			WkPx = GetPxFromTx(WkTx)
+			WkPx = 鑷(WkTx)
 			Dim WkItem As ItemBase = nb(WkPx)
 			Select Case WkItem.TypeA
 				Case 67, 73, 75, 86

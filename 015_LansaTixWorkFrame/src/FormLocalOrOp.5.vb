@@ -23,17 +23,17 @@ Partial Public MustInherit Class FormLocalOrOp
 
     Public Overrides Sub RecalcAll()
 
-        Call myLogic("RecalcAll")
+        Call 疚("RecalcAll")
 
         ' Recalc mode is tolerated only when m_tx_RecalcMode is set; the call then goes ahead
         ' and DebugConfig only adds a warning box. Without m_tx_RecalcMode it throws before
         ' anything is redrawn.
         If Me.RecalcMode = True Then                                                '再計算モードならば
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcAll)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcAll が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -54,14 +54,14 @@ Partial Public MustInherit Class FormLocalOrOp
 
     Public Overrides Sub RecalcHd()
 
-        Call myLogic("RecalcHd")
+        Call 疚("RecalcHd")
 
         If Me.RecalcMode = True Then                                                '再計算モードならば
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcHd)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcHd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -74,12 +74,12 @@ Partial Public MustInherit Class FormLocalOrOp
         ' The guard is set even when neither branch below draws anything.
         now_recalc_AllHdBdEd = True
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 1) = "R"c Then   'ローカルオペ連係ならば
-            Call DspLocal(1, -1, False)
+        AndAlso DOPL.祕(zc, 1) = "R"c Then   'ローカルオペ連係ならば
+            Call 謦(1, -1, False)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 1) = "R"c Then  'オペプロならば
-                Call DspHdOp()
+            If DOPL.祕(zc.ToUpper(), 1) = "R"c Then  'オペプロならば
+                Call RecalcBaseInitCall()
 
             End If
         End If
@@ -91,14 +91,14 @@ Partial Public MustInherit Class FormLocalOrOp
 
     Public Overrides Sub RecalcBd()
 
-        Call myLogic("RecalcBd")
+        Call 疚("RecalcBd")
 
         If Me.RecalcMode = True Then                                                '再計算モードならば
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcBd)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcBd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -118,15 +118,15 @@ Partial Public MustInherit Class FormLocalOrOp
 
     Public Overrides Sub RecalcBdDe()
 
-        Call myLogic("RecalcBdDe")
+        Call 疚("RecalcBdDe")
 
         If Me.RecalcMode = True Then                                                'すでに再計算モードならば
 
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcBdDe)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcBdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -157,14 +157,14 @@ Point1:
 
     Public Overrides Sub RecalcEd()
 
-        Call myLogic("RecalcEd")
+        Call 疚("RecalcEd")
 
         If Me.RecalcMode = True Then                                                '再計算モードならば
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcEd)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcEd が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -183,14 +183,14 @@ Point1:
 
     Public Overrides Sub RecalcEdDe()
 
-        Call myLogic("RecalcEdDe")
+        Call 疚("RecalcEdDe")
 
         If Me.RecalcMode = True Then                                                '再計算モードならば
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcEdDe)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcEdDe が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -218,14 +218,14 @@ Point1:
 
     Public Overrides Sub RecalcTl()
 
-        Call myLogic("RecalcTl")
+        Call 疚("RecalcTl")
 
         If Me.RecalcMode = True Then                                                '再計算モードならば
-            If m_tx_RecalcMode = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
+            If 孀 = False Then                                         'RecalcMode をこの場で初めて呼んだのなら
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcTl)｣")
             Else
                 If Me.DebugConfig = True Then
-                    Call ShowMsgBox(myForm, _
+                    Call 豁(myForm, _
                         DOPL.舂() _
                         & "ローカル側でメソッド RecalcTl が Recalc (再計算) モードで呼び出されました。これは違反なので修正が必要です。", _
                         MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
@@ -239,12 +239,12 @@ Point1:
         ' Index 2 of m_RunModeChars selects the tail route; the case rule is the same as for
         ' the header.
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 2) = "R"c Then   'ローカルオペ連係ならば
-            Call DspLocal(4, -1, False)
+        AndAlso DOPL.祕(zc, 2) = "R"c Then   'ローカルオペ連係ならば
+            Call 謦(4, -1, False)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 2) = "R"c Then  'オペプロならば
-                Call DspTlOp()
+            If DOPL.祕(zc.ToUpper(), 2) = "R"c Then  'オペプロならば
+                Call RecalcEndCall()
 
             End If
         End If
@@ -262,12 +262,12 @@ Point1:
     Private Function DspHdTl(ByVal pm_GetProp As Boolean, ByVal pm_HdTl As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 0) = "R"c Then   'ローカルオペ連係ならば
-            Return DspAllLocal(pm_GetProp, pm_HdTl)
+        AndAlso DOPL.祕(zc, 0) = "R"c Then   'ローカルオペ連係ならば
+            Return 謾(pm_GetProp, pm_HdTl)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 0) = "R"c Then  'オペプロならば
-                Return DspAllOp(pm_GetProp)
+            If DOPL.祕(zc.ToUpper(), 0) = "R"c Then  'オペプロならば
+                Return 甍(pm_GetProp)
 
             End If
         End If
@@ -278,15 +278,15 @@ Point1:
     Private Function DspBody(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 3) = "R"c Then   'ローカルオペ連係ならば
-            Return DspLocal(12, -1, pm_FromTo)
+        AndAlso DOPL.祕(zc, 3) = "R"c Then   'ローカルオペ連係ならば
+            Return 謦(12, -1, pm_FromTo)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 3) = "R"c Then  'オペプロならば
+            If DOPL.祕(zc.ToUpper(), 3) = "R"c Then  'オペプロならば
                 ' m_dy_FromTo carries pm_FromTo to the op routine only for this call. It is
                 ' cleared afterwards, so later op redraws see False.
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
-                Dim ir_Fl As Integer = DspBdOp()   'ボディ部の表示ルーチン
+                Dim ir_Fl As Integer = RecalcBaseCall()   'ボディ部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
 
                 Return ir_Fl
@@ -299,15 +299,15 @@ Point1:
     Private Function DspBodyDe(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 3) = "R"c Then   'ローカルオペ連係ならば
+        AndAlso DOPL.祕(zc, 3) = "R"c Then   'ローカルオペ連係ならば
             ' CShort throws OverflowException when De lies outside -32768 to 32767, so De must
             ' fit in a Short here.
-            Return DspLocal(2, CShort(De), pm_FromTo)
+            Return 謦(2, CShort(De), pm_FromTo)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 3) = "R"c Then  'オペプロならば
+            If DOPL.祕(zc.ToUpper(), 3) = "R"c Then  'オペプロならば
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
-                Dim ir_Fl As Integer = DspBdDeOp()   'ボディ部の表示ルーチン
+                Dim ir_Fl As Integer = RecalcBdDeCall()   'ボディ部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
 
                 Return ir_Fl
@@ -320,13 +320,13 @@ Point1:
     Private Function DspEBody(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 4) = "R"c Then   'ローカルオペ連係ならば
-            Return DspLocal(13, -1, pm_FromTo)
+        AndAlso DOPL.祕(zc, 4) = "R"c Then   'ローカルオペ連係ならば
+            Return 謦(13, -1, pm_FromTo)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 4) = "R"c Then  'オペプロならば
+            If DOPL.祕(zc.ToUpper(), 4) = "R"c Then  'オペプロならば
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
-                Dim ir_Fl As Integer = DspEBdOp()   'EBody部の表示ルーチン
+                Dim ir_Fl As Integer = RecalcEBaseCall()   'EBody部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
 
                 Return ir_Fl
@@ -339,13 +339,13 @@ Point1:
     Private Function DspEBodyDe(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
-        AndAlso DOPL.祕(m_RunModeChars, 4) = "R"c Then   'ローカルオペ連係ならば
-            Return DspLocal(3, CShort(De), pm_FromTo)
+        AndAlso DOPL.祕(zc, 4) = "R"c Then   'ローカルオペ連係ならば
+            Return 謦(3, CShort(De), pm_FromTo)
 
         Else
-            If DOPL.祕(m_RunModeChars.ToUpper(), 4) = "R"c Then  'オペプロならば
+            If DOPL.祕(zc.ToUpper(), 4) = "R"c Then  'オペプロならば
                 m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
-                Dim ir_Fl As Integer = DspEBdDeOp()   'EBody部の表示ルーチン
+                Dim ir_Fl As Integer = RecalcEdDeCall()   'EBody部の表示ルーチン
                 m_dy_FromTo = False             'FromTo フラグのクリア
 
                 Return ir_Fl
@@ -373,14 +373,14 @@ Point1:
 
         ' pm_GetProp only decides whether header and tail are redrawn; the value passed on is
         ' m_dy_GetProp.
-        If pm_GetProp = True Then Call DspHdTl(m_dy_GetProp, True)   'ヘッダとテールを表示
+        If pm_GetProp = True Then Call DspHdTl(痞, True)   'ヘッダとテールを表示
 
         ' A DspTopDe below 0 means there is no top row, so the body is not redrawn.
         If Me.BodyN > 0 _
-        AndAlso Me.DspTopDe >= 0 Then Call DspBodyTop(DspTopDe, True) 'DspBodyDe に相当する処理
+        AndAlso Me.DspTopDe >= 0 Then Call 貶(DspTopDe, True) 'DspBodyDe に相当する処理
 
         If Me.EBodyN > 0 _
-        AndAlso Me.DspTopEDe >= 0 Then Call DspEBodyTop(DspTopEDe, True)  'DspEBodyDe に相当する処理
+        AndAlso Me.DspTopEDe >= 0 Then Call 賈(DspTopEDe, True)  'DspEBodyDe に相当する処理
 
     End Sub
 
@@ -397,21 +397,21 @@ Point1:
         End If
 
         Call ItemChainByMode(Me.Mode)
-        Call GetHd(m_dy_GetProp, False, True, False)
+        Call 屮(痞, False, True, False)
 
         ' Index 15 of m_HdChars chooses how FirstC runs: "C" takes the linked path, "L" calls
         ' the local hook, and anything else clears LastDe and LastEDe. Last, Next, Prev and
         ' Current read indices 16, 17, 18 and 19.
-        ch = DOPL.祕(m_HdChars, 15)                             'FirstC が有効か?
+        ch = DOPL.祕(za, 15)                             'FirstC が有効か?
 
         ' When RunOptionLocalPiece is False, this whole block is skipped, and a "C" then keeps
         ' LastDe and LastEDe as they are.
         If RunOptionLocalPiece = True Then                 'ローカルかつ
             If ch = "C"c Then                     'FirstC
 
-                Call EventLock(900, m_dy_GetProp)                      '順送りロック制御
-                Call GLBsetFromDe(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
-                Call GLBsetFromEDe(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 謠(900, 痞)                      '順送りロック制御
+                Call 將(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 ' A zero LastDe or non-sequential control is accepted only with m_dy_PgmCode
                 ' 116 and then falls through with LastDe and LastEDe as they stand. Otherwise
@@ -419,14 +419,14 @@ Point1:
                 ' once.
                 If Me.LastDe = 0 _
                 OrElse m_tx_Sequential = False Then
-                    If m_dy_PgmCode <> 116 Then Throw New WorkFrameException("18720,FirstManager")
+                    If 崋 <> 116 Then Throw New WorkFrameException("18720,FirstManager")
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
-                    If m_dy_PgmCode = 213 Then
+                    If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
                         Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
-                        If DspCrt <> -1 Then Return 3   '再表示を完遂してのリターン
+                        If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
                     Else
@@ -435,7 +435,7 @@ Point1:
                 End If
 
             Else                                '違うならば、
-                Call Sequence_Strcut(m_dy_GetProp, False) 'push操作しない順送りの構造チェック
+                Call 謳(痞, False) 'push操作しない順送りの構造チェック
             End If
         End If
 
@@ -444,14 +444,14 @@ Point1:
             Try
                 ' Push code 116 must match the StackPop below and the code given to k1. Each
                 ' hook has its own code: 117 Last, 118 Next, 119 Prev, 120 Current.
-                Call StackPush(116)
+                Call nz(116)
 
                 ' now_FC is True only while gl() and GLBsetFromDe run.
                 now_FC = True                                           'FirstC でコール中フラグの設定
-                Call GLBsetFromDe(gl())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 將(gl())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
                 now_FC = False                                          'FirstC でコール中フラグのクリア
 
-                Call GLBsetFromEDe(Me.LastEDe)
+                Call 尅(Me.LastEDe)
 
             Catch e As Exception
 
@@ -462,7 +462,7 @@ Point1:
                 Me.LastEDe = 0                                          'フロント戻り値を 0 にする
 
             End Try
-            Call StackPop(116)
+            Call 畴(116)
 
         ElseIf ch = "C"c Then 'ローカルではないならば
 
@@ -474,7 +474,7 @@ Point1:
         ' DspCrt is saved before the redraw because ScrlDsp, AdjustScrlDsp and ItemChain run
         ' in between. A saved -1 returns 1 and leaves DspCrt as the redraw left it; any other
         ' value is put back and 3 is returned.
-        Dim irSAVEDeTP As Integer = DspCrt           'ローカル FirstC の初期カーソル
+        Dim irSAVEDeTP As Integer = 疔           'ローカル FirstC の初期カーソル
 
 
         If Me.LastDe = 0 Then               'フロント戻り値が 0 ならば
@@ -482,7 +482,7 @@ Point1:
             ' With LastDe 0 the full redisplay runs, unless 譽("FirstCm") is True; then only
             ' the scroll display and the item chain are refreshed.
             If 譽("FirstCm") = False Then
-                Call ScrlDsp(m_dy_GetProp, False)              '再表示処理
+                Call 跂(痞, False)              '再表示処理
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
@@ -495,7 +495,7 @@ Point1:
 
         End If
         If irSAVEDeTP <> -1 Then                    '再表示を完遂してのリターン
-            DspCrt = irSAVEDeTP
+            疔 = irSAVEDeTP
             Return 3
 
         Else
@@ -514,27 +514,27 @@ Point1:
         End If
 
         Call ItemChainByMode(Me.Mode)
-        Call GetHd(m_dy_GetProp, False, True, False)
+        Call 屮(痞, False, True, False)
 
-        ch = DOPL.祕(m_HdChars, 17)                             'NextC が有効か?
+        ch = DOPL.祕(za, 17)                             'NextC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
             If ch = "C"c Then                     'NextC
 
-                Call EventLock(1400, m_dy_GetProp)                      '順送りロック制御
-                Call GLBsetFromDe(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
-                Call GLBsetFromEDe(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 謠(1400, 痞)                      '順送りロック制御
+                Call 將(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 If Me.LastDe = 0 _
                 OrElse m_tx_Sequential = False Then
-                    If m_dy_PgmCode <> 118 Then Throw New WorkFrameException("18730,NextCmManager")
+                    If 崋 <> 118 Then Throw New WorkFrameException("18730,NextCmManager")
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
-                    If m_dy_PgmCode = 213 Then
+                    If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
                         Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
-                        If DspCrt <> -1 Then Return 3   '再表示を完遂してのリターン
+                        If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
                     Else
@@ -543,20 +543,20 @@ Point1:
                 End If
 
             Else
-                Call Sequence_Strcut(m_dy_GetProp, False) 'push操作しない順送りの構造チェック
+                Call 謳(痞, False) 'push操作しない順送りの構造チェック
             End If
         End If
 
         If ch = "L"c Then             'NextC がローカルならば
 
             Try
-                Call StackPush(118)
+                Call nz(118)
 
                 now_FC = True                                           'NextC でコール中フラグの設定
-                Call GLBsetFromDe(gs())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 將(gs())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
                 now_FC = False                                          'NextC でコール中フラグのクリア
 
-                Call GLBsetFromEDe(Me.LastEDe)
+                Call 尅(Me.LastEDe)
 
             Catch e As Exception
 
@@ -565,7 +565,7 @@ Point1:
                 Me.LastEDe = 0                                          'フロント戻り値を 0 にする
 
             End Try
-            Call StackPop(118)
+            Call 畴(118)
 
         ElseIf ch = "C"c Then 'ローカルではないならば
 
@@ -574,7 +574,7 @@ Point1:
             Me.LastEDe = 0
         End If
 
-        Dim lb_EVersion As Integer = DspCrt
+        Dim lb_EVersion As Integer = 疔
 
         If Me.LastDe = 0 Then               'フロント戻り値が 0 ならば
 
@@ -595,7 +595,7 @@ Point1:
 
         End If
         If lb_EVersion <> -1 Then                    '再表示を完遂してのリターン
-            DspCrt = lb_EVersion
+            疔 = lb_EVersion
             Return 3
         Else
             Return 1
@@ -612,33 +612,33 @@ Point1:
 
         Dim ch As Char                              'CurrentC が有効か?
 
-        Call GetHd(m_dy_GetProp, False, True, False)                'ヘッダの文字列を取得
+        Call 屮(痞, False, True, False)                'ヘッダの文字列を取得
 
-        ch = DOPL.祕(m_HdChars, 19)                             'CurrentC が有効か?
+        ch = DOPL.祕(za, 19)                             'CurrentC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
 
             If ch = "C"c Then                     'CurrentC
 
-                Call EventLock(500, m_dy_GetProp)                      '順送りロック制御
-                Call GLBsetFromDe(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
-                Call GLBsetFromEDe(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 謠(500, 痞)                      '順送りロック制御
+                Call 將(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 If Me.LastDe = 0 _
                 OrElse m_tx_Sequential = False Then
 
                     ' Here both 120 and 213 are accepted on the zero or non-sequential path.
-                    If m_dy_PgmCode <> 120 Then
-                        If m_dy_PgmCode <> 213 Then _
+                    If 崋 <> 120 Then
+                        If 崋 <> 213 Then _
                         Throw New WorkFrameException("18740,CurrentManager")
                     End If
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
-                    If m_dy_PgmCode = 213 Then
+                    If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
                         Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
-                        If DspCrt <> -1 Then Return 3   '再表示を完遂してのリターン
+                        If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
                     Else
@@ -648,20 +648,20 @@ Point1:
                 End If
 
             Else
-                Call Sequence_Strcut(m_dy_GetProp, False) 'push操作しない順送りの構造チェック
+                Call 謳(痞, False) 'push操作しない順送りの構造チェック
             End If
         End If
 
         If ch = "L"c Then             'CurrentC がローカルならば
 
             Try
-                Call StackPush(120)
+                Call nz(120)
 
                 now_FC = True                                           'CurrentC でコール中フラグの設定
-                Call GLBsetFromDe(gh())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 將(gh())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
                 now_FC = False                                          'CurrentC でコール中フラグのクリア
 
-                Call GLBsetFromEDe(Me.LastEDe)
+                Call 尅(Me.LastEDe)
 
             Catch e As Exception
 
@@ -670,7 +670,7 @@ Point1:
                 Me.LastEDe = 0                                          'フロント戻り値を 0 にする
 
             End Try
-            Call StackPop(120)
+            Call 畴(120)
 
         ElseIf ch = "C"c Then 'ローカルではないならば
 
@@ -679,12 +679,12 @@ Point1:
             Me.LastEDe = 0
         End If
 
-        Dim irSAVEDeTP As Integer = DspCrt                      '挿し込み版 20030220
+        Dim irSAVEDeTP As Integer = 疔                      '挿し込み版 20030220
 
         If Me.LastDe = 0 Then               'フロント戻り値が 0 ならば
 
             If 譽("Current") = False Then
-                Call ScrlDsp(m_dy_GetProp, False)              '再表示処理
+                Call 跂(痞, False)              '再表示処理
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
@@ -697,7 +697,7 @@ Point1:
 
         End If
         If irSAVEDeTP <> -1 Then                    '再表示を完遂してのリターン
-            DspCrt = irSAVEDeTP
+            疔 = irSAVEDeTP
             Return 3                                '挿し込み版 20030220
         Else
             Return 1
@@ -742,8 +742,8 @@ Point1:
         End If
         ' 謇 runs only when neither closed-action flag is set, and is never reached once
         ' closing was cancelled above.
-        If m_dy_ClosedAction = False _
-        AndAlso m_dy_ClosedActionNm = False Then Call 謇(pm_e, False)
+        If 閭 = False _
+        AndAlso 閨 = False Then Call 謇(pm_e, False)
         '***************************************************************************************************************
 
     End Sub
@@ -758,29 +758,29 @@ Point1:
         End If
 
         Call ItemChainByMode(Me.Mode)
-        Call GetHd(m_dy_GetProp, False, True, False)
+        Call 屮(痞, False, True, False)
 
-        ch = DOPL.祕(m_HdChars, 18)                             'PrevC が有効か?
+        ch = DOPL.祕(za, 18)                             'PrevC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
 
             If ch = "C"c Then                     'PrevC
 
-                Call EventLock(1600, m_dy_GetProp)                      '順送りロック制御
-                Call GLBsetFromDe(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
-                Call GLBsetFromEDe(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 謠(1600, 痞)                      '順送りロック制御
+                Call 將(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 If Me.LastDe = 0 _
                 OrElse m_tx_Sequential = False Then
 
-                    If m_dy_PgmCode <> 119 Then Throw New WorkFrameException("18750,PrevManager")
+                    If 崋 <> 119 Then Throw New WorkFrameException("18750,PrevManager")
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
-                    If m_dy_PgmCode = 213 Then
+                    If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
                         Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
-                        If DspCrt <> -1 Then Return 3   '再表示を完遂してのリターン
+                        If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
                     Else
@@ -790,20 +790,20 @@ Point1:
                 End If
 
             Else
-                Call Sequence_Strcut(m_dy_GetProp, False) 'push操作しない順送りの構造チェック
+                Call 謳(痞, False) 'push操作しない順送りの構造チェック
             End If
         End If
 
         If ch = "L"c Then             'PrevC がローカルならば
 
             Try
-                Call StackPush(119)
+                Call nz(119)
 
                 now_FC = True                                           'PrevC でコール中フラグの設定
-                Call GLBsetFromDe(gt())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 將(gt())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
                 now_FC = False                                          'PrevC でコール中フラグのクリア
 
-                Call GLBsetFromEDe(Me.LastEDe)
+                Call 尅(Me.LastEDe)
 
             Catch e As Exception
 
@@ -812,7 +812,7 @@ Point1:
                 Me.LastEDe = 0                                          'フロント戻り値を 0 にする
 
             End Try
-            Call StackPop(119)
+            Call 畴(119)
 
         ElseIf ch = "C"c Then 'ローカルではないならば
 
@@ -821,7 +821,7 @@ Point1:
             Me.LastEDe = 0
         End If
 
-        Dim lb_EVersion As Integer = DspCrt
+        Dim lb_EVersion As Integer = 疔
 
         If Me.LastDe = 0 Then               'フロント戻り値が 0 ならば
 
@@ -842,7 +842,7 @@ Point1:
 
         End If
         If lb_EVersion <> -1 Then                    '再表示を完遂してのリターン
-            DspCrt = lb_EVersion
+            疔 = lb_EVersion
             Return 3
         Else
             Return 1
@@ -860,28 +860,28 @@ Point1:
         End If
 
         Call ItemChainByMode(Me.Mode)
-        Call GetHd(m_dy_GetProp, False, True, False)
+        Call 屮(痞, False, True, False)
 
-        ch = DOPL.祕(m_HdChars, 16)                             'LastC が有効か?
+        ch = DOPL.祕(za, 16)                             'LastC が有効か?
 
         If RunOptionLocalPiece = True Then                 'ローカルかつ
             If ch = "C"c Then                     'LastC
 
-                Call EventLock(1300, m_dy_GetProp)                      '順送りロック制御
-                Call GLBsetFromDe(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
-                Call GLBsetFromEDe(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 謠(1300, 痞)                      '順送りロック制御
+                Call 將(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
                 If Me.LastDe = 0 _
                 OrElse m_tx_Sequential = False Then
-                    If m_dy_PgmCode <> 117 Then
+                    If 崋 <> 117 Then
                         Throw New WorkFrameException("18760,LastManager")
                     End If
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
-                    If m_dy_PgmCode = 213 Then
+                    If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
                         Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
-                        If DspCrt <> -1 Then Return 3   '再表示を完遂してのリターン
+                        If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
                     Else
@@ -890,20 +890,20 @@ Point1:
                 End If
 
             Else                                '違うならば、
-                Call Sequence_Strcut(m_dy_GetProp, False) 'push操作しない順送りの構造チェック
+                Call 謳(痞, False) 'push操作しない順送りの構造チェック
             End If
         End If
 
         If ch = "L"c Then             'LastC がローカルならば
 
             Try
-                Call StackPush(117)
+                Call nz(117)
 
                 now_FC = True                                           'LastC でコール中フラグの設定
-                Call GLBsetFromDe(gr())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
+                Call 將(gr())                                 '連係用の ブラインド・フロント・グローバルバッファの設定
                 now_FC = False                                          'LastC でコール中フラグのクリア
 
-                Call GLBsetFromEDe(Me.LastEDe)
+                Call 尅(Me.LastEDe)
 
             Catch e As Exception
 
@@ -912,7 +912,7 @@ Point1:
                 Me.LastEDe = 0                                          'フロント戻り値を 0 にする
 
             End Try
-            Call StackPop(117)
+            Call 畴(117)
 
         ElseIf ch = "C"c Then 'ローカルではないならば
 
@@ -921,12 +921,12 @@ Point1:
             Me.LastEDe = 0
         End If
 
-        Dim irSaveEx_Y As Integer = DspCrt                      '復元用に残しておく
+        Dim irSaveEx_Y As Integer = 疔                      '復元用に残しておく
 
         If Me.LastDe = 0 Then               'フロント戻り値が 0 ならば
 
             If 譽("LastCm") = False Then
-                Call ScrlDsp(m_dy_GetProp, False)              '再表示処理
+                Call 跂(痞, False)              '再表示処理
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
@@ -940,7 +940,7 @@ Point1:
         End If
         If irSaveEx_Y <> -1 Then                    '再表示を完遂してのリターン
 
-            DspCrt = irSaveEx_Y
+            疔 = irSaveEx_Y
             Return 3
 
         Else
@@ -969,7 +969,7 @@ Point1:
                                       ByVal pm_ColorMustInput22 As Color, _
                                       ByVal pm_ColorMayInput22 As Color)
 
-        Call myLogic("StartInOutPresentation")
+        Call 疚("StartInOutPresentation")
 
         ' Allowed only while BeginPrgDone is False, that is, from inside the BeginPrg hook;
         ' any later call throws.
@@ -999,7 +999,7 @@ Point1:
                                   ByVal pm_BackColorNormalButton As Color, _
                                   ByVal pm_BackColorBrightButton As Color)
 
-        Call myLogic("StartBrightCaption")
+        Call 疚("StartBrightCaption")
 
         If Me.BeginPrgDone = True Then
             Throw New WorkFrameException("｢BeginPrg フックメソッドの中からしか呼び出せません (StartBrightCaption)｣")
@@ -1025,7 +1025,7 @@ Point1:
                                   ByVal pm_ForeColorNormalButton As Color, _
                                   ByVal pm_ForeColorBrightButton As Color)
 
-        Call myLogic("StartBrightCaption")
+        Call 疚("StartBrightCaption")
 
         If Me.BeginPrgDone = True Then
             Throw New WorkFrameException("｢BeginPrg フックメソッドの中からしか呼び出せません (StartBrightCaption)｣")
@@ -1048,7 +1048,7 @@ Point1:
 
     Public Sub StartFadeinFadeout()
 
-        Call myLogic("StartFadeinFadeout")
+        Call 疚("StartFadeinFadeout")
 
         If Me.BeginPrgDone = True Then
             Throw New WorkFrameException("｢BeginPrg フックメソッドの中からしか呼び出せません (StartFadeinFadeout)｣")
@@ -1065,7 +1065,7 @@ Point1:
 
     Public Sub StartInputAssist()
 
-        Call myLogic("StartInputAssist")
+        Call 疚("StartInputAssist")
 
         If Me.BeginPrgDone = True Then
             Throw New WorkFrameException("｢BeginPrg フックメソッドの中からしか呼び出せません (StartInputAssist)｣")
@@ -1087,9 +1087,9 @@ Point1:
                             ByVal pm_MsgStyle As MsgBoxStyle, _
                             ByVal ps_MsgTitle As String) As MsgBoxResult
 
-        Call myLogic("MsgBox")
+        Call 疚("MsgBox")
 
-        Return ShowMsgBox(pm_owner, ps_Message, pm_MsgStyle, ps_MsgTitle, Nothing)
+        Return 豁(pm_owner, ps_Message, pm_MsgStyle, ps_MsgTitle, Nothing)
     End Function
 
 
@@ -1101,7 +1101,7 @@ Point1:
                                     ByVal ps_Message As String _
                                     ) As DialogResult
 
-        Call myLogic("MessageBoxShow")
+        Call 疚("MessageBoxShow")
 
         ' Uses MyTitle as the caption with an OK button only.
         Return MsgBox(pm_owner, _
@@ -1114,7 +1114,7 @@ Point1:
                                     ByVal ps_Message As String, _
                                     ByVal ps_MsgTitle As String) As DialogResult
 
-        Call myLogic("MessageBoxShow")
+        Call 疚("MessageBoxShow")
 
         Return MsgBox(pm_owner, _
                         ps_Message, _
@@ -1129,7 +1129,7 @@ Point1:
                                     ByVal pm_Buttons As System.Windows.Forms.MessageBoxButtons _
                                    ) As DialogResult
 
-        Call myLogic("MessageBoxShow")
+        Call 疚("MessageBoxShow")
 
         Return MsgBox(pm_owner, _
                         ps_Message, _
@@ -1144,7 +1144,7 @@ Point1:
                                     ByVal pm_Buttons As System.Windows.Forms.MessageBoxButtons, _
                                     ByVal pm_Icon As System.Windows.Forms.MessageBoxIcon) As DialogResult
 
-        Call myLogic("MessageBoxShow")
+        Call 疚("MessageBoxShow")
 
         ' Buttons, icon, default button and options sit in separate bits, so adding them
         ' equals combining them, and the number matches the MsgBoxStyle values. The
@@ -1164,7 +1164,7 @@ Point1:
                                     ByVal pm_DefaultButton As System.Windows.Forms.MessageBoxDefaultButton _
                                     ) As DialogResult
 
-        Call myLogic("MessageBoxShow")
+        Call 疚("MessageBoxShow")
 
         Return MsgBox(pm_owner, _
                         ps_Message, _
@@ -1182,7 +1182,7 @@ Point1:
                                     ByVal pm_Option As System.Windows.Forms.MessageBoxOptions _
                                     ) As DialogResult
 
-        Call myLogic("MessageBoxShow")
+        Call 疚("MessageBoxShow")
 
         Return MsgBox(pm_owner, _
                         ps_Message, _
@@ -1252,7 +1252,7 @@ Point1:
                                 pm_Enabled, _
                                CByte(16))
 
-            Call PropBlockQueEnqueue(lp_PropBlock)
+            Call 埖(lp_PropBlock)
         Else
             Call DOPL.SetEnabled(pm_control, pm_Enabled)
 
@@ -1274,7 +1274,7 @@ Point1:
                                 pm_Enabled, _
                                CByte(16))
 
-            Call PropBlockQueEnqueue(lp_PropBlock)
+            Call 埖(lp_PropBlock)
         Else
             Call DOPL.SetEnabled(pm_control, pm_Enabled)
 
@@ -1296,7 +1296,7 @@ Point1:
                                 pm_Enabled, _
                                CByte(16))
 
-            Call PropBlockQueEnqueue(lp_PropBlock)
+            Call 埖(lp_PropBlock)
         Else
             ' A ToolStripItem is set directly, not through DOPL.
             pm_control.Enabled = pm_Enabled
@@ -1343,7 +1343,7 @@ Point1:
                                     pm_Enabled, _
                                     CByte(16))
 
-                Call PropBlockQueEnqueue(lp_PropBlock)
+                Call 埖(lp_PropBlock)
             Else
                 ' An object of none of these three types is passed over without error here,
                 ' yet the queued branch above accepts any object.
@@ -1388,7 +1388,7 @@ Point1:
                                 pm_Visible, _
                                CByte(32))
 
-            Call PropBlockQueEnqueue(lp_PropBlock)
+            Call 埖(lp_PropBlock)
         Else
             Call DOPL.SetVisible(pm_control, pm_Visible)
 
@@ -1409,7 +1409,7 @@ Point1:
                                 pm_Visible, _
                                CByte(32))
 
-            Call PropBlockQueEnqueue(lp_PropBlock)
+            Call 埖(lp_PropBlock)
         Else
             Call DOPL.SetVisible(pm_control, pm_Visible)
 
@@ -1430,7 +1430,7 @@ Point1:
                                 pm_Visible, _
                                CByte(32))
 
-            Call PropBlockQueEnqueue(lp_PropBlock)
+            Call 埖(lp_PropBlock)
         Else
             ' A ToolStripItem is shown or hidden directly, not through DOPL.
             pm_control.Visible = pm_Visible

@@ -254,7 +254,7 @@ Partial Public MustInherit Class FormLocalOrOp
       End If
     End If
 
-    If (li_OldEx >= 0 AndAlso li_OldEx < EBodyTx) OrElse li_OldEx >= 閹 Then
+    If (li_OldEx >= 0 AndAlso li_OldEx < EBodyTx) OrElse li_OldEx >= EBodyEndTx Then
       If pb_SetCursor Then
         SetCursor(li_OldEx)
       End If
@@ -270,7 +270,7 @@ Partial Public MustInherit Class FormLocalOrOp
     If li_OldEx < 0 Then
     ElseIf li_Sign < EBodyTx Then
       li_Sign = EBodyTx + ((li_OldEx - EBodyTx) Mod EBodyN)
-    ElseIf li_Sign >= 閹 Then
+    ElseIf li_Sign >= EBodyEndTx Then
       li_Sign = EBodyTx + EBodyN * MaxEDspC + ((li_OldEx - EBodyTx) Mod EBodyN)
     End If
 
@@ -284,7 +284,7 @@ Partial Public MustInherit Class FormLocalOrOp
       If TopEDe < 0 AndAlso TopEDe >= MaxEDe Then
       ElseIf li_OldEx >= 0 Then
         CursorDirection = 3
-        For i = li_Sign To 閹 - 1 Step EBodyN
+        For i = li_Sign To EBodyEndTx - 1 Step EBodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
             SetCursor(j)
@@ -331,7 +331,7 @@ Partial Public MustInherit Class FormLocalOrOp
         Next
       End If
       CursorDirection = 2
-      For i = 閹 - 1 To 0 Step -1
+      For i = EBodyEndTx - 1 To 0 Step -1
         If TopEDe < 0 OrElse TopEDe >= MaxEDe Then
           Exit For
         End If
@@ -557,7 +557,7 @@ PerformEScrl_Exit:
       End If
     End If
 
-    If (li_OldEx >= 0 AndAlso li_OldEx < BodyTx) OrElse li_OldEx >= 閾 Then
+    If (li_OldEx >= 0 AndAlso li_OldEx < BodyTx) OrElse li_OldEx >= BodyEndTx Then
       If pb_SetCursor Then
         SetCursor(li_OldEx)
       End If
@@ -573,7 +573,7 @@ PerformEScrl_Exit:
     If li_OldEx < 0 Then
     ElseIf li_Sign < BodyTx Then
       li_Sign = BodyTx + ((li_OldEx - BodyTx) Mod BodyN)
-    ElseIf li_Sign >= 閾 Then
+    ElseIf li_Sign >= BodyEndTx Then
       li_Sign = BodyTx + BodyN * MaxDspC + ((li_OldEx - BodyTx) Mod BodyN)
     End If
 
@@ -587,7 +587,7 @@ PerformEScrl_Exit:
       If TopDe < 0 AndAlso TopDe >= MaxDe Then
       ElseIf li_OldEx >= 0 Then
         CursorDirection = 3
-        For i = li_Sign To 閾 - 1 Step BodyN
+        For i = li_Sign To BodyEndTx - 1 Step BodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
             SetCursor(j)
@@ -634,7 +634,7 @@ PerformEScrl_Exit:
         Next
       End If
       CursorDirection = 2
-      For i = 閾 - 1 To 0 Step -1
+      For i = BodyEndTx - 1 To 0 Step -1
         If TopDe < 0 OrElse TopDe >= MaxDe Then
           Exit For
         End If

@@ -876,7 +876,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     ' With no selection, a 嚀 = 1 numeric field deletes the character before the
                     ' caret unless 鍠 is set. delFlg records this for the caret step at 830.
                     If wPos2 = 0 AndAlso wItem.嚀 = 1 AndAlso wItem.咬 AndAlso wPos > 0 Then
-                        If 鍠 Then
+                        If OptNoCursorLookahead Then
                         Else
                             wCtx2 = wPos - 1
                             delFlg = True
@@ -884,7 +884,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     End If
                     ' Under 鍠 a comma at the delete position is skipped, so the next character is
                     ' deleted instead.
-                    If 鍠 AndAlso DOPL.祓(wStr, wCtx2 + 1) = ","c AndAlso wItem.咬 Then
+                    If OptNoCursorLookahead AndAlso DOPL.祓(wStr, wCtx2 + 1) = ","c AndAlso wItem.咬 Then
                         wCtx2 = wCtx2 + 1
                         wPos = wPos + 1
                     End If
@@ -1065,7 +1065,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     End If
                 End If
                 幟(古, 濮)
-            ElseIf 嫐 AndAlso 鐶 AndAlso wKeyCode = Keys.F4 Then
+            ElseIf 嫐 AndAlso OptBit19 AndAlso wKeyCode = Keys.F4 Then
                 ' F4 beeps and stops at the first of the three lists whose check fails; lists that
                 ' are Nothing are skipped.
                 If Not ButtonSList Is Nothing Then

@@ -648,7 +648,7 @@ displayRecord1:
                             If hx > 0 Then
                                 ' With 鍠, a comma before the caret is stepped over first; if that
                                 ' brings hx to 0 or below, nothing changes.
-                                If 鍠 AndAlso DOPL.祓(tdata, hx) = ","c Then
+                                If OptNoCursorLookahead AndAlso DOPL.祓(tdata, hx) = ","c Then
                                     hx = hx - 1
                                     If hx <= 0 Then
                                         Return True
@@ -1115,7 +1115,7 @@ L1:
 
         ' Outside mode 3, or with 鑠 set, fields are scanned backwards from ControlsC. Reaching
         ' EBodyTx or TailTx jumps to 閾 or 閹 when that band has rows.
-        If Mode = 3 AndAlso 鑠 = False Then
+        If Mode = 3 AndAlso OptCursorInBatch = False Then
             FocusTx(10000)
         Else
 
@@ -1124,11 +1124,11 @@ L1:
             While tx1 >= 0
 
                 If (BodyN > 0) AndAlso (tx1 = EBodyTx) Then
-                    tx1 = 閾 '明細へ
+                    tx1 = BodyEndTx '明細へ
                 End If
 
                 If (EBodyN > 0) AndAlso (tx1 = TailTx) Then
-                    tx1 = 閹 '後部へ
+                    tx1 = EBodyEndTx '後部へ
                 End If
 
                 tx1 = tx1 - 1

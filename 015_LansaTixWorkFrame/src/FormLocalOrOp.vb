@@ -968,7 +968,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     Case 4, 7
                     Case Else
                         If (Not CursorDown(Ct)) Then
-                            If (Not 鑪) OrElse Tx < BodyTx Then
+                            If (Not OptUseExTx) OrElse Tx < BodyTx Then
                                 pm_ContinueAction = 1
                                 pm_ContinueBe = ki()
                             End If
@@ -1079,7 +1079,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
             If pm_Changed AndAlso Not pm_LinkStopped Then
                 If CursorDirection = 1 AndAlso 疔 = -1 AndAlso Not 癡(False) Then
-                    If (Not 鑪) OrElse Tx < BodyTx Then
+                    If (Not OptUseExTx) OrElse Tx < BodyTx Then
                         pm_ContinueAction = 2
                         pm_ContinueBe = ki()
                     End If
@@ -1108,7 +1108,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 End If
                 If Not 癬() Then
                     If CursorDirection = 1 AndAlso Not 癡(False) Then
-                        If (Not 鑪) OrElse Tx < BodyTx Then
+                        If (Not OptUseExTx) OrElse Tx < BodyTx Then
                             pm_ContinueAction = 3
                             pm_ContinueBe = ki()
                         End If
