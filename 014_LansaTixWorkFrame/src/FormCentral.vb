@@ -171,7 +171,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Sub 讀(ByVal p_ItemNumber As Integer, ByVal p_PointVal As Short)
-        nb(p_ItemNumber).setPointHelper(Nothing, p_PointVal)
+        nb(p_ItemNumber).哘(Nothing, p_PointVal)
     End Sub
 
     ''' <summary>
@@ -179,7 +179,7 @@ Public MustInherit Class FormCentral
     ''' received boolean answer is returned unchanged.
     ''' </summary>
     Friend Overrides Function 譽(ByVal p_onlyMsg As String) As Boolean
-        If Not I_CentralSideLead Then
+        If Not 孕 Then
             Return 猯
         End If
         If ifFinishing Then
@@ -211,7 +211,7 @@ Public MustInherit Class FormCentral
         ' In Recalc mode the call is rejected unless InitInternalRecalcMode is set. In that case
         ' it goes on, with a debug warning when DebugConfig is on.
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcAll)｣")
             Else
                 If DebugConfig Then
@@ -226,10 +226,10 @@ Public MustInherit Class FormCentral
         ' Guards against nesting: any Recalc method called while this flag is set throws.
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 0) = "R"c Then
+        If DOPL.祕(zc.ToUpper(), 0) = "R"c Then
             ' recalcFlags enables each part by position, compared upper-case: 0 all, 1 header, 2
             ' tail, 3 body, 4 extended body. Without an R in the slot the call does nothing.
-            RecalcAllHelper(False)
+            甍(False)
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -240,7 +240,7 @@ Public MustInherit Class FormCentral
     Public Overrides Sub RecalcHd()
         疚("RecalcHd")
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcHd)｣")
             Else
                 If DebugConfig Then
@@ -254,8 +254,8 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 1) = "R"c Then
-            RecalcHdHelper()
+        If DOPL.祕(zc.ToUpper(), 1) = "R"c Then
+            RecalcBaseInitCall()
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -266,7 +266,7 @@ Public MustInherit Class FormCentral
     Public Overrides Sub RecalcBd()
         疚("RecalcBd")
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcBd)｣")
             Else
                 If DebugConfig Then
@@ -280,8 +280,8 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 3) = "R"c Then
-            RecalcBdHelper()
+        If DOPL.祕(zc.ToUpper(), 3) = "R"c Then
+            RecalcBaseCall()
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -292,7 +292,7 @@ Public MustInherit Class FormCentral
     Public Overrides Sub RecalcBdDe()
         疚("RecalcBdDe")
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcBdDe)｣")
             Else
                 If DebugConfig Then
@@ -311,8 +311,8 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 3) = "R"c Then
-            RecalcBdDeHelper()
+        If DOPL.祕(zc.ToUpper(), 3) = "R"c Then
+            RecalcBdDeCall()
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -323,7 +323,7 @@ Public MustInherit Class FormCentral
     Public Overrides Sub RecalcEd()
         疚("RecalcEd")
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcEd)｣")
             Else
                 If DebugConfig Then
@@ -337,8 +337,8 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 4) = "R"c Then
-            RecalcEdHelper()
+        If DOPL.祕(zc.ToUpper(), 4) = "R"c Then
+            RecalcEBaseCall()
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -348,7 +348,7 @@ Public MustInherit Class FormCentral
     Public Overrides Sub RecalcEdDe()
         疚("RecalcEdDe")
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcEdDe)｣")
             Else
                 If DebugConfig Then
@@ -367,8 +367,8 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 4) = "R"c Then
-            RecalcEdDeHelper()
+        If DOPL.祕(zc.ToUpper(), 4) = "R"c Then
+            RecalcEdDeCall()
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -378,7 +378,7 @@ Public MustInherit Class FormCentral
     Public Overrides Sub RecalcTl()
         疚("RecalcTl")
         If RecalcMode Then
-            If Not InitInternalRecalcMode Then
+            If Not 孀 Then
                 Throw New WorkFrameException("｢Recalc (再計算) モードでの呼出し (RecalcTl)｣")
             Else
                 If DebugConfig Then
@@ -392,8 +392,8 @@ Public MustInherit Class FormCentral
         End If
         ifInConfirmationChatScheduler = True
         '
-        If DOPL.祕(recalcFlags.ToUpper(), 2) = "R"c Then
-            RecalcTlHelper()
+        If DOPL.祕(zc.ToUpper(), 2) = "R"c Then
+            RecalcEndCall()
         End If
         '
         ifInConfirmationChatScheduler = False
@@ -828,7 +828,7 @@ Public MustInherit Class FormCentral
         Dim tgtFB As FormBase
         ' Code 62 first aborts any background thread and is then served on the calling thread;
         ' from then on the synchronous path is used.
-        If I_CentralSideLead AndAlso (pm_RequestCode = 62) Then
+        If 孕 AndAlso (pm_RequestCode = 62) Then
             KillThread()
             asyn_reader = New BinaryReader(pm_upStream)
             tgtFB = getTargetFB(pm_RequestCode, asyn_reader)
@@ -840,7 +840,7 @@ Public MustInherit Class FormCentral
             '
             watchAliveFlag = True
             Return rtns
-        ElseIf I_CentralSideLead AndAlso (pm_RequestCode = 64) Then
+        ElseIf 孕 AndAlso (pm_RequestCode = 64) Then
             asyn_reader = New BinaryReader(pm_upStream)
             tgtFB = getTargetFB(pm_RequestCode, asyn_reader)
             CurrentFormBaseId = tgtFB.FormBaseId
@@ -853,7 +853,7 @@ Public MustInherit Class FormCentral
         Else
             ' Once KillThread has run, ifTerminatedCentralSideBGThread stays True. Every later
             ' request is then served synchronously on the calling thread by the Else branch below.
-            If I_CentralSideLead AndAlso Not ifTerminatedCentralSideBGThread Then
+            If 孕 AndAlso Not ifTerminatedCentralSideBGThread Then
                 ' The background thread is created on the first request that needs it.
                 ' ThreadPriority is read only here, so changing it afterwards does not affect a
                 ' running thread.
@@ -1122,7 +1122,7 @@ Public MustInherit Class FormCentral
     Private Sub invokeLocalSide(ByVal etnum As Integer)
         Dim sFocusBak As Integer = De
         Dim sFocusBak2 As Integer = De2
-        If Not I_CentralSideLead Then
+        If Not 孕 Then
             Throw New WorkFrameException("｢セントラル側主導機能が使用できません (LocalHelper)｣")
         End If
         If Not centralLeadReady Then
@@ -1312,9 +1312,9 @@ Public MustInherit Class FormCentral
                         PxDe = 0
                         PxEDe = 0
                     ElseIf Px < EBodyPx Then
-                        setFocusDe((Px - BodyPx) \ BodyV)
+                        疆((Px - BodyPx) \ BodyV)
                     ElseIf Px < TailPx Then
-                        setFocusDe((Px - EBodyPx) \ EBodyV)
+                        疆((Px - EBodyPx) \ EBodyV)
                     ElseIf Px < PrpC Then
                         De = 0
                         De2 = -1
@@ -1368,25 +1368,25 @@ Public MustInherit Class FormCentral
                             ' recalcingBunch 2 and 3 name a single row of the body or extended
                             ' body; 12 and 13 name the whole part.
                             Case 2
-                                beginLineOperation(牆)
-                                recalcBdRows(爼, 爿)
-                                endLineOperation()
+                                當(牆)
+                                屐(爼, 爿)
+                                畭()
                             Case 3
-                                beginLineOperation(牆)
-                                recalcEdRows(爼, 爿)
-                                endLineOperation()
+                                當(牆)
+                                屓(爼, 爿)
+                                畭()
                             Case 12
-                                RecalcFromBdCMB()
+                                孱()
                             Case 13
-                                RecalcFromEdCMB()
+                                屏()
                             Case Else
                                 Throw New WorkFrameException("576437,requestHelper")
                         End Select
                     Case 73
-                        If DOPL.祕(recalcFlags, 0) <> "R"c Then
+                        If DOPL.祕(zc, 0) <> "R"c Then
                             Throw New WorkFrameException("576438,requestHelper")
                         End If
-                        Dim tmp26 As Integer = RecalcAllHelper(犹)
+                        Dim tmp26 As Integer = 甍(犹)
                         If 犧 Then
                             syncDisplay()
                         End If
@@ -1395,26 +1395,26 @@ Public MustInherit Class FormCentral
                         Dim tmp27 As Integer = 0
                         Select Case 牋
                             Case 1
-                                tmp27 = RecalcHdHelper()
+                                tmp27 = RecalcBaseInitCall()
                                 setResultToShowMessage(tmp27)
                             Case 4
-                                tmp27 = RecalcTlHelper()
+                                tmp27 = RecalcEndCall()
                                 setResultToShowMessage(tmp27)
                             Case 2
-                                beginLineOperation(牆)
-                                tmp27 = RecalcBdDeHelper()
+                                當(牆)
+                                tmp27 = RecalcBdDeCall()
                                 setResultToShowMessage(tmp27)
-                                endLineOperation()
+                                畭()
                             Case 3
-                                beginLineOperation(牆)
-                                tmp27 = RecalcEdDeHelper()
+                                當(牆)
+                                tmp27 = RecalcEdDeCall()
                                 setResultToShowMessage(tmp27)
-                                endLineOperation()
+                                畭()
                             Case 12
-                                tmp27 = RecalcBdHelper()
+                                tmp27 = RecalcBaseCall()
                                 setResultToShowMessage(tmp27)
                             Case 13
-                                tmp27 = RecalcEdHelper()
+                                tmp27 = RecalcEBaseCall()
                                 setResultToShowMessage(tmp27)
                             Case Else
                                 Throw New WorkFrameException("576439,requestHelper")
@@ -1430,7 +1430,7 @@ Public MustInherit Class FormCentral
                         跋()
                         setResultToShowMessage(0)
                     Case 79
-                        CopyDeManager()
+                        跪()
                         setResultToShowMessage(0)
                     Case 66
                         Dim tmp20 As Boolean = standingUpForCentral()
@@ -1524,7 +1524,7 @@ Public MustInherit Class FormCentral
             ' The client's text is converted by item kind, and an empty text gives Nothing. Kind
             ' 21 accepts only "True" and "False". Kind 31 calls no hook but still sends
             ' hookReturnValue.
-            Select Case nb(Px).ItemKind
+            Select Case nb(Px).嚆
                 Case 1, 3, 5, 6, 7
                     value = toItemValue(犢)
                     setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
@@ -1917,7 +1917,7 @@ Public MustInherit Class FormCentral
             End If
         End If
         Dim rtn As Object
-        If I_CentralSideLead Then
+        If 孕 Then
             Qx = GetQxFromPx(p_no)
             PxDe = BodyV * De
             PxEDe = EBodyV * De
@@ -1947,15 +1947,15 @@ Public MustInherit Class FormCentral
             Throw New WorkFrameException("63110,DeleteDeManager")
         End If
         If 跫() Then
-            markFocusDe(De)
-            If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+            塒(De)
+            If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                 Throw New WorkFrameException("63120,DeleteDeManager")
             End If
-            If deActivateRowsKeepered(De) Then
-                NewFocusDe = -1
+            If 墫(De) Then
+                崗 = -1
             End If
-            Dim irf As Boolean = resetRow(De)
-            commitRows()
+            Dim irf As Boolean = 塰(De)
+            塢()
             ' When resetRow returns True, the last physical row (index MaxDe) is marked
             ' incoherent. With BodyPx 20, BodyV 5 and MaxDe 9, these are items 65 to 69.
             If irf Then
@@ -1965,7 +1965,7 @@ Public MustInherit Class FormCentral
                     nb(tgtLn + k).Incoherent = True
                 Next k
             End If
-            NewFocusDe = keepLastDe(-1)
+            崗 = 墹(-1)
             If LastDe = 0 Then      ' 0 行の場合
                 DerivedOrigin = String.Empty
                 PxDe = BodyV * De
@@ -1976,25 +1976,25 @@ Public MustInherit Class FormCentral
                 recalcBdWithTrigger(True)
                 ' If the last used row is now inactive, the used-row count shrinks by one. LastHde
                 ' follows when the deleted row lay before it.
-                If deActivateRowsKeepered(LastDe - 1) Then
+                If 墫(LastDe - 1) Then
                     LastDe = LastDe - 1
-                    If De < LastHde Then
-                        LastHde = LastHde - 1
+                    If De < 壞 Then
+                        壞 = 壞 - 1
                     End If
                 End If
             End If
-            afterDeleteDe()
+            跚()
         End If
         If 跣() Then
-            markFocusDe(De)
-            If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+            塒(De)
+            If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                 Throw New WorkFrameException("63130,DeleteDeManager")
             End If
-            If deActivateRowsKeeperE(De) Then
-                NewFocusDeE = -1
+            If 墟(De) Then
+                崕 = -1
             End If
-            Dim irf As Boolean = resetRow(De)
-            commitRows()
+            Dim irf As Boolean = 塰(De)
+            塢()
             If irf Then
                 Dim tgtLn As Integer = EBodyPx + (EBodyV * MaxEDe)
                 Dim k As Integer
@@ -2002,7 +2002,7 @@ Public MustInherit Class FormCentral
                     nb(tgtLn + k).Incoherent = True
                 Next k
             End If
-            NewFocusDeE = keepLastEDe(-1)
+            崕 = 墅(-1)
             If LastEDe = 0 Then      ' 0 行の場合
                 DerivedOrigin = String.Empty
                 PxDe = BodyV * De
@@ -2011,14 +2011,14 @@ Public MustInherit Class FormCentral
             Else
                 DerivedOrigin = String.Empty
                 recalcEdWithTrigger(True)
-                If deActivateRowsKeeperE(LastEDe - 1) Then
+                If 墟(LastEDe - 1) Then
                     LastEDe = LastEDe - 1
-                    If De < LastHdeE Then
-                        LastHdeE = LastHdeE - 1
+                    If De < 墺 Then
+                        墺 = 墺 - 1
                     End If
                 End If
             End If
-            afterDeleteDeELine()
+            跖()
         End If
         InitValStatus = 0
     End Sub
@@ -2028,77 +2028,77 @@ Public MustInherit Class FormCentral
             Throw New WorkFrameException("63210,InsertDeManager")
         End If
         If 跫() Then
-            If keepLastDe(-1) <> NewFocusDe Then
-                NewFocusDe = keepLastDe(-1)
+            If 墹(-1) <> 崗 Then
+                崗 = 墹(-1)
             End If
-            beforeInsertDe()
-            If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+            畸()
+            If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                 Throw New WorkFrameException("63220,InsertDeManager")
             End If
             ' A free row is reused. Without one, the insertion fails once LastDe exceeds MaxDe.
-            If NewFocusDe >= 0 Then
-                resetRow(NewFocusDe)
-                If NewFocusDe < De Then
-                    setFocusDe(De - 1)
+            If 崗 >= 0 Then
+                塰(崗)
+                If 崗 < De Then
+                    疆(De - 1)
                 End If
             ElseIf LastDe > MaxDe Then
-                endLineOperation()
+                畭()
                 Throw New WorkFrameException("63224,InsertDeManager")
             End If
-            settleFocusDe(De)
-            commitRows()
-            newDe = True
+            塹(De)
+            塢()
+            疇 = True
             PxDe = BodyV * De
             PxEDe = EBodyV * De
             ' Outside statuses 1 to 5, the current status must equal the last one before the new
             ' row takes it.
             If nb(Px).StatusC < 1 OrElse nb(Px).StatusC >= 6 Then
-                If nb(Px).StatusC <> nb(Px).StatusCLast Then
+                If nb(Px).StatusC <> nb(Px).嚔 Then
                     Throw New WorkFrameException("23,StatusF")
                 End If
             End If
-            setItemStatus(2, nb(Px).StatusCLast)
-            newDe = False
-            If De >= LastHde Then   ' 新しい行の挿入 (追加に等しい)
-                NewFocusDe = De
+            賚(2, nb(Px).嚔)
+            疇 = False
+            If De >= 壞 Then   ' 新しい行の挿入 (追加に等しい)
+                崗 = De
             End If
-            endLineOperation()
-            afterDeleteDe()
+            畭()
+            跚()
         End If
         If 跣() Then
-            If keepLastEDe(-1) <> NewFocusDeE Then
-                NewFocusDeE = keepLastEDe(-1)
+            If 墅(-1) <> 崕 Then
+                崕 = 墅(-1)
             End If
-            beforeInsertDe()
-            If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+            畸()
+            If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                 Throw New WorkFrameException("63230,InsertDeManager")
             End If
-            If NewFocusDeE >= 0 Then
-                resetRow(NewFocusDeE)
-                If NewFocusDeE < De Then
-                    setFocusDe(De - 1)
+            If 崕 >= 0 Then
+                塰(崕)
+                If 崕 < De Then
+                    疆(De - 1)
                 End If
             ElseIf LastEDe > MaxEDe Then
-                endLineOperation()
+                畭()
                 Throw New WorkFrameException("63234,InsertDeManager")
             End If
-            settleFocusDe(De)
-            commitRows()
-            newDe = True
+            塹(De)
+            塢()
+            疇 = True
             PxDe = BodyV * De
             PxEDe = EBodyV * De
             If nb(Px).StatusC < 1 OrElse nb(Px).StatusC >= 6 Then
-                If nb(Px).StatusC <> nb(Px).StatusCLast Then
+                If nb(Px).StatusC <> nb(Px).嚔 Then
                     Throw New WorkFrameException("33,StatusF")
                 End If
             End If
-            setItemStatusE(2, nb(Px).StatusCLast)
-            newDe = False
-            If De >= LastHdeE Then   ' 新しい行の挿入 (追加に等しい)
-                NewFocusDeE = De
+            賽(2, nb(Px).嚔)
+            疇 = False
+            If De >= 墺 Then   ' 新しい行の挿入 (追加に等しい)
+                崕 = De
             End If
-            endLineOperation()
-            afterDeleteDeELine()
+            畭()
+            跖()
         End If
         InitValStatus = 0
         Return 0
@@ -2110,163 +2110,163 @@ Public MustInherit Class FormCentral
             Throw New WorkFrameException("63310,UndoDeManager")
         End If
         If 跟() Then
-            If keepLastDe(-1) <> NewFocusDe Then
-                NewFocusDe = keepLastDe(-1)
+            If 墹(-1) <> 崗 Then
+                崗 = 墹(-1)
             End If
             ' Row and kind come from the code 78 request; only a body-kind row (PX_KIND_BODY) can
             ' be restored. JIDe_ also accepts any Px when there is no extended body.
-            beginLineOperation(oldBeforePxDe)
+            當(oldBeforePxDe)
             If oldBeforePxDeKind = PX_KIND_BODY Then   ' Body の場合
-                If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+                If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                     Throw New WorkFrameException("63320,UndoDeManager")
                 End If
-                If NewFocusDe >= 0 Then
-                    resetRow(NewFocusDe)
-                    If NewFocusDe < De Then
-                        setFocusDe(De - 1)
+                If 崗 >= 0 Then
+                    塰(崗)
+                    If 崗 < De Then
+                        疆(De - 1)
                     End If
                 End If
-                settleFocusDe(oldBeforePxDe)
-                NewFocusDe = keepLastDe(-1)
-                commitRows()
-                restoreRow(oldBeforePxDe)
+                塹(oldBeforePxDe)
+                崗 = 墹(-1)
+                塢()
+                堽(oldBeforePxDe)
                 ' A row that is inactive after restoring stays the free row; otherwise it is
                 ' recalculated.
-                If deActivateRowsKeepered(oldBeforePxDe) Then
-                    NewFocusDe = oldBeforePxDe
+                If 墫(oldBeforePxDe) Then
+                    崗 = oldBeforePxDe
                 Else
                     DerivedOrigin = String.Empty
                     recalcBdDeWithTrigger(True)
                 End If
-                NewFocusDe = keepLastDe(-1)
+                崗 = 墹(-1)
             Else
                 Throw New WorkFrameException("63324,UndoDeManager")
             End If
-            endLineOperation()
-            afterDeleteDe()
+            畭()
+            跚()
         End If
         If 跼() Then
-            If keepLastEDe(-1) <> NewFocusDeE Then
-                NewFocusDeE = keepLastEDe(-1)
+            If 墅(-1) <> 崕 Then
+                崕 = 墅(-1)
             End If
-            beginLineOperation(oldBeforePxDeE)
+            當(oldBeforePxDeE)
             If oldBeforePxDeKindE = PX_KIND_BODY Then
-                If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+                If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                     Throw New WorkFrameException("63330,UndoDeManager")
                 End If
-                If NewFocusDeE >= 0 Then
-                    resetRow(NewFocusDeE)
-                    If NewFocusDeE < De Then
-                        setFocusDe(De - 1)
+                If 崕 >= 0 Then
+                    塰(崕)
+                    If 崕 < De Then
+                        疆(De - 1)
                     End If
                 End If
-                settleFocusDe(oldBeforePxDeE)
-                NewFocusDeE = keepLastEDe(-1)
-                commitRows()
-                restoreRow(oldBeforePxDeE)
-                If deActivateRowsKeeperE(oldBeforePxDeE) Then
-                    NewFocusDeE = oldBeforePxDeE
+                塹(oldBeforePxDeE)
+                崕 = 墅(-1)
+                塢()
+                堽(oldBeforePxDeE)
+                If 墟(oldBeforePxDeE) Then
+                    崕 = oldBeforePxDeE
                 Else
                     DerivedOrigin = String.Empty
                     recalcEdDeWithTrigger(True)
                 End If
-                NewFocusDeE = keepLastEDe(-1)
+                崕 = 墅(-1)
             Else
                 Throw New WorkFrameException("63334,UndoDeManager")
             End If
-            endLineOperation()
-            afterDeleteDeELine()
+            畭()
+            跖()
         End If
     End Sub
 
-    Friend Overrides Sub CopyDeManager()
+    Friend Overrides Sub 跪()
         If Mode = 3 Then
             Throw New WorkFrameException("63410,CopyDeManager")
         End If
         If 跫() Then
             ' The new row is filled from the one above it, so row 0 and rows below an inactive row
             ' cannot be copied.
-            If De = 0 OrElse deActivateRowsKeepered(De - 1) Then
+            If De = 0 OrElse 墫(De - 1) Then
                 Throw New WorkFrameException("63420,CopyDeManager")
             End If
-            beforeInsertDe()
-            If keepLastDe(-1) <> NewFocusDe Then
-                NewFocusDe = keepLastDe(-1)
+            畸()
+            If 墹(-1) <> 崗 Then
+                崗 = 墹(-1)
             End If
-            If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+            If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                 Throw New WorkFrameException("63424,CopyDeManager")
             End If
-            If NewFocusDe >= 0 Then
-                resetRow(NewFocusDe)
-                If NewFocusDe < De Then
-                    setFocusDe(De - 1)
+            If 崗 >= 0 Then
+                塰(崗)
+                If 崗 < De Then
+                    疆(De - 1)
                 End If
             ElseIf LastDe > MaxDe Then
                 Throw New WorkFrameException("63426,CopyDeManager")
             End If
-            settleFocusDe(De)
-            markFocusDe(De - 1)
-            restoreRow(De)
-            commitRows()
+            塹(De)
+            塒(De - 1)
+            堽(De)
+            塢()
             Dim spx As Integer = BodyPx + (BodyV * De)
             Dim j As Integer
             For j = 0 To BodyV - 1 Step 1
                 Dim tgtLn As Integer = spx + j
-                nb(tgtLn).duplicate()
+                nb(tgtLn).咼()
             Next j
 
-            NewFocusDe = -1
+            崗 = -1
             DerivedOrigin = String.Empty
             PxDe = BodyV * De
             PxEDe = EBodyV * De
             recalcBdDeWithTrigger(True)
-            endLineOperation()
+            畭()
             ' Past capacity, afterDeleteDe is skipped.
             If LastDe > MaxDe Then
                 Exit Sub
             End If
-            afterDeleteDe()
+            跚()
         End If
         If 跣() Then
-            If De = 0 OrElse deActivateRowsKeeperE(De - 1) Then
+            If De = 0 OrElse 墟(De - 1) Then
                 Throw New WorkFrameException("63430,CopyDeManager")
             End If
-            beforeInsertDe()
-            If keepLastEDe(-1) <> NewFocusDeE Then
-                NewFocusDeE = keepLastEDe(-1)
+            畸()
+            If 墅(-1) <> 崕 Then
+                崕 = 墅(-1)
             End If
-            If Not (ifCentralEditable AndAlso Not RunOptionLocalPiece AndAlso isEnterableLocalPiece) Then
+            If Not (崔 AndAlso Not RunOptionLocalPiece AndAlso 嫂) Then
                 Throw New WorkFrameException("63434,CopyDeManager")
             End If
-            If NewFocusDeE >= 0 Then
-                resetRow(NewFocusDeE)
-                If NewFocusDeE < De Then
-                    setFocusDe(De - 1)
+            If 崕 >= 0 Then
+                塰(崕)
+                If 崕 < De Then
+                    疆(De - 1)
                 End If
             ElseIf LastEDe > MaxEDe Then
                 Throw New WorkFrameException("63436,CopyDeManager")
             End If
-            settleFocusDe(De)
-            markFocusDe(De - 1)
-            restoreRow(De)
-            commitRows()
+            塹(De)
+            塒(De - 1)
+            堽(De)
+            塢()
             Dim spx As Integer = EBodyPx + (EBodyV * De)
             Dim j As Integer
             For j = 0 To EBodyV - 1 Step 1
                 Dim tgtLn As Integer = spx + j
-                nb(tgtLn).duplicate()
+                nb(tgtLn).咼()
             Next j
 
-            NewFocusDeE = -1
+            崕 = -1
             DerivedOrigin = String.Empty
             PxDe = BodyV * De
             PxEDe = EBodyV * De
             recalcEdDeWithTrigger(True)
-            endLineOperation()
+            畭()
             If LastEDe > MaxEDe Then
                 Exit Sub
             End If
-            afterDeleteDeELine()
+            跖()
         End If
         InitValStatus = 0
     End Sub
@@ -2311,7 +2311,7 @@ Public MustInherit Class FormCentral
     Private Function recalcBdWithTrigger(ByVal p_f As Boolean) As Integer
         婉 = p_f
         Dim Rtn As Integer
-        Rtn = RecalcBdHelper()
+        Rtn = RecalcBaseCall()
         婉 = False
         Return Rtn
     End Function
@@ -2319,7 +2319,7 @@ Public MustInherit Class FormCentral
     Private Function recalcEdWithTrigger(ByVal p_f As Boolean) As Integer
         婉 = p_f
         Dim Rtn As Integer
-        Rtn = RecalcEdHelper()
+        Rtn = RecalcEBaseCall()
         婉 = False
         Return Rtn
     End Function
@@ -2327,7 +2327,7 @@ Public MustInherit Class FormCentral
     Private Function recalcBdDeWithTrigger(ByVal p_f As Boolean) As Integer
         婉 = p_f
         Dim Rtn As Integer
-        Rtn = RecalcBdDeHelper()
+        Rtn = RecalcBdDeCall()
         婉 = False
         Return Rtn
     End Function
@@ -2335,7 +2335,7 @@ Public MustInherit Class FormCentral
     Private Function recalcEdDeWithTrigger(ByVal p_f As Boolean) As Integer
         婉 = p_f
         Dim Rtn As Integer
-        Rtn = RecalcEdDeHelper()
+        Rtn = RecalcEdDeCall()
         婉 = False
         Return Rtn
     End Function
