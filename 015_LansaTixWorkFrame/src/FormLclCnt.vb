@@ -21,7 +21,7 @@ Partial Public MustInherit Class FormLclCnt
     Friend 猝 As Object
     Friend 猖 As Object
     Private watchAliveInitialized As Boolean
-    Friend 猜 As Boolean
+    Friend watchAliveFlag As Boolean
 
     Protected watchAliveInterval As Int32
 
@@ -89,7 +89,7 @@ Partial Public MustInherit Class FormLclCnt
     Protected Sub New(parentLGC As FormBase, parentFORM As System.Windows.Forms.Form)
         MyBase.New(parentLGC, parentFORM)
         watchAliveInitialized = False
-        Me.猜 = False
+        Me.watchAliveFlag = False
         Me.watchAliveInterval = 0
         狃 = -1 'FormLclcnt中にてより値が設定されるため-1にてinitialize
     End Sub
