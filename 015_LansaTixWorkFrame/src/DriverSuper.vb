@@ -1628,7 +1628,7 @@ Section_End1:
     '**************************************************
     '*  ReCalcBase-Error  Driver
     '**************************************************
-    Friend Function RecalcBaseErrorCall(ByVal code As Integer, ByVal ex As System.Exception, ByVal text As String) As Integer
+    Friend Function 瓊(ByVal code As Integer, ByVal ex As System.Exception, ByVal text As String) As Integer
 
         Dim i_RBaseError As Integer = 0
 
