@@ -53,10 +53,10 @@ Partial Public MustInherit Class FormLocalOrOp
                 tagText = String.Empty
                 ' A missing control or a Nothing Tag gives an empty string, so 踵 never gets
                 ' Nothing.
-                If tx < 0 OrElse 嵬(tx).Tag Is Nothing Then
+                If tx < 0 OrElse 闌(tx).Tag Is Nothing Then
                     tagText = String.Empty
                 Else
-                    tagText = CStr(嵬(tx).Tag)
+                    tagText = CStr(闌(tx).Tag)
                 End If
                 item = nb(px)
                 n4(px, item.踵(tagText), opKind)
@@ -215,7 +215,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 ' A remote close is held back by cancelling the event, and only when event
                 ' args exist.
                 If e IsNot Nothing Then
-                    FormPlatform.瀑(e, True) 'Closeを中止する
+                    FormPlatform.ClosingStatus(e, True) 'Closeを中止する
                 End If
             End If
         End If
@@ -286,7 +286,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     閧 = True
                     ' With CloseReason.None the event's cancel state is left untouched.
                     If e.CloseReason <> System.Windows.Forms.CloseReason.None Then
-                        FormPlatform.瀑(e, False)
+                        FormPlatform.ClosingStatus(e, False)
                     End If
                 End If
             End If
@@ -680,7 +680,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     If (Tx - BodyTx) \ BodyN + TopDe <= LastDe Then
                         絹()
                         If Px >= 0 AndAlso Tx >= 0 Then
-                            嵳(nb(Px), 嵬(Tx))
+                            嵳(nb(Px), 闌(Tx))
                         End If
                         mv = 1
                     End If
@@ -688,7 +688,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     If (Tx - EBodyTx) \ EBodyN + TopEDe <= LastEDe Then
                         絹()
                         If Px >= 0 AndAlso Tx >= 0 Then
-                            嵳(nb(Px), 嵬(Tx))
+                            嵳(nb(Px), 闌(Tx))
                         End If
                         mv = 1
                     End If
@@ -988,7 +988,7 @@ Partial Public MustInherit Class FormLocalOrOp
                         DOPL.碪(ex.ToString)
                     End Try
                     If Px >= 0 AndAlso Tx >= 0 Then
-                        嵳(nb(Px), 嵬(Tx))
+                        嵳(nb(Px), 闌(Tx))
                     End If
                 Else
                     Beep()

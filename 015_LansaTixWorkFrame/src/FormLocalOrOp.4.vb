@@ -37,7 +37,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						LastDe = SaveLastDe
 					Else
 						DerivedOrigin = ""
-						RefreshBodyScrl(True) '3.0C
+						験(True) '3.0C
 					End If
 					崗 = 墹(-1) '3.0C
 				Else
@@ -65,7 +65,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						Exit Sub
 					End If
 				End If
-				If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
+				If 崔 AndAlso RunOptionLocalPiece AndAlso 嫂 Then
 					譌(UndoDeNo, UndoDeOp) '3.1
 					堽(UndoDeNo)
 					If 墫(UndoDeNo) Then
@@ -88,7 +88,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						崗 = UndoDeNo
 					Else
 						DerivedOrigin = ""
-						RefreshBodyScrl(True) '3.0C
+						験(True) '3.0C
 					End If
 				End If
 				崗 = 墹(-1) '3.0C
@@ -114,7 +114,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						LastEDe = SaveLastDe
 					Else
 						DerivedOrigin = ""
-						RefreshEBodyScrl(True) '3.0C
+						元(True) '3.0C
 					End If
 					崕 = 墅(-1) '3.0C
 				Else
@@ -139,7 +139,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						Exit Sub
 					End If
 				End If
-				If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
+				If 崔 AndAlso RunOptionLocalPiece AndAlso 嫂 Then
 					譌(UndoEDeNo, UndoEDeOp) '3.1
 					堽(UndoEDeNo)
 					If 墟(UndoEDeNo) Then
@@ -159,7 +159,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						崕 = UndoEDeNo
 					Else
 						DerivedOrigin = ""
-						RefreshEBodyScrl(True) '3.0C
+						元(True) '3.0C
 					End If
 				End If
 				崕 = 墅(-1) '3.0C
@@ -235,7 +235,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					Exit Sub
 				End If
 			End If
-			If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
+			If 崔 AndAlso RunOptionLocalPiece AndAlso 嫂 Then
 				譏() '3.1
 				' These are the controls of row De. For example, BodyPx 10, BodyV 4 and De 2 give
 				' controls 18 to 21.
@@ -271,7 +271,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				DerivedOrigin = ""
 				PxDe = BodyV * De
 				PxEDe = EBodyV * De
-				RefreshBodyScrl(True)
+				験(True)
 			End If
 			畭()
 			' An over-capacity list skips the title update without a message.
@@ -293,7 +293,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					Exit Sub
 				End If
 			End If
-			If ItemAutoClear AndAlso RunOptionLocalPiece AndAlso YokudeLocal Then
+			If 崔 AndAlso RunOptionLocalPiece AndAlso 嫂 Then
 				譏()
 				Dim DePx As Integer = EBodyPx + EBodyV * De
 				Dim EBV As Integer
@@ -325,7 +325,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				DerivedOrigin = ""
 				PxDe = BodyV * De
 				PxEDe = EBodyV * De
-				RefreshEBodyScrl(True) '3.0C
+				元(True) '3.0C
 			End If
 			畭()
 			If LastEDe > MaxEDe Then Exit Sub 'セーフティつき。 Msg不要
@@ -410,7 +410,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				崗 = -1
 				If LastDe > 壞 Then LastDe = LastDe - 1
 				CursorDirection = 4 '3.0C
-				WorkBool = PutDe(Tx)
+				WorkBool = 癆(Tx)
 			ElseIf De < 壞 Then
 				崗 = -1
 			Else
@@ -447,7 +447,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				崕 = -1
 				If LastEDe > 墺 Then LastEDe = LastEDe - 1
 				CursorDirection = 4 '3.0C
-				WorkBool = PutDe(Tx)
+				WorkBool = 癆(Tx)
 			ElseIf De < 墺 Then
 				崕 = -1
 			Else
@@ -513,7 +513,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					塰(EmptyDe)
 					If EmptyDe < De Then
 						CursorDirection = 4
-						WorkBool = PutDe(Tx)
+						WorkBool = 癆(Tx)
 						If 崗 > EmptyDe Then 崗 = 崗 - 1
 						AdjustScrlCount()
 						Exit Sub
@@ -542,7 +542,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					塰(EmptyDe)
 					If EmptyDe < De Then
 						CursorDirection = 4
-						WorkBool = PutDe(Tx)
+						WorkBool = 癆(Tx)
 						If 崕 > EmptyDe Then 崕 = 崕 - 1
 						AdjustEScrlCount()
 						Exit Sub
@@ -555,9 +555,9 @@ Partial Public MustInherit Class FormLocalOrOp
 		' With Help set, the item is cleared but no input value is queued.
 		If Help Then Exit Sub
 		If LaterUpdateNoSet Then
-			EnQueueInputValueForP(WorkcuVal, 8, Alt, False) '3.0E
+			蚫(WorkcuVal, 8, Alt, False) '3.0E
 		Else
-			EnQueueInputValueForP(WorkcuVal, 8, Alt, True) '3.0E
+			蚫(WorkcuVal, 8, Alt, True) '3.0E
 		End If
 	End Sub
 
@@ -595,9 +595,9 @@ Partial Public MustInherit Class FormLocalOrOp
 			PxDe = BodyV * De
 			PxEDe = EBodyV * De
 			If LaterUpdateNoSet Then
-				EnQueueInputValueForP(UndoVal, UndoStatus, False, False)
+				蚫(UndoVal, UndoStatus, False, False)
 			Else
-				EnQueueInputValueForP(UndoVal, UndoStatus, False, True)
+				蚫(UndoVal, UndoStatus, False, True)
 			End If
 		End If
 		' The other value and status are stored back, so a second undo returns to the state before
@@ -801,7 +801,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				sListCom = Nothing
 				ExitNum = 9 '3.1
 				SListPx = -1
-				NowClearingOTBPiece = True '3.0C
+				sListNow = True '3.0C
 				If Me.Mode <> 3 Then
 					Dim aTempItem As ItemBase = nb(Px)
 					'----* Object を Valueに変換する
@@ -978,7 +978,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			Rtn = 蛬(NewMode, 0, False)
 		ElseIf WkInt = 15 Then
 			Rtn = 鍵(NewMode, True)
-		ElseIf AutoSelectAppend AndAlso NewMode = 1 AndAlso Mode = 1 Then
+		ElseIf 炙 AndAlso NewMode = 1 AndAlso Mode = 1 Then
 			' Mode is switched to 2 first because AppendManager returns 0 at once for Mode 1
 			' without AppendC or MultiRecordMode.
 			Mode = 2
@@ -986,10 +986,10 @@ Partial Public MustInherit Class FormLocalOrOp
 		Else
 			Rtn = 鍵(NewMode, False)
 		End If
-		ResetInitValStatus()
+		瀉()
 		寶 = 0
 		kj()
-		If Mode = 2 Then ActivateAdvanceKey()
+		If Mode = 2 Then 濱()
 		Return Rtn
 	End Function
 
@@ -1100,10 +1100,10 @@ CheckIntBR:
 						赳(True, True) '3.0C
 						疇 = False '3.0C
 					End If
-					ResetInitValStatus()
+					瀉()
 					寶 = 0
 					kj()
-					If Mode = 1 Then ActivateAdvanceKey()
+					If Mode = 1 Then 濱()
 					myForm.Activate()
 					Return 1
 				Else
@@ -1124,7 +1124,7 @@ CheckIntBRContinuing:
 			SetMode(1) '3.0C
 			If AppendC Then '3.0C
 				WkInt = 弦() '3.0C
-				ReAppendCPostProcess() '3.0C
+				ItemChain() '3.0C
 			Else
 				跂(False, False)
 				WkInt = 1 '3.0G
@@ -1133,10 +1133,10 @@ CheckIntBRContinuing:
 			SetMode(NewMode) '3.0C
 			WkInt = 0 '3.0G
 		End If
-		ResetInitValStatus()
+		瀉()
 		寶 = 0
 		kj() '3.1
-		If Mode = 1 Then ActivateAdvanceKey()
+		If Mode = 1 Then 濱()
 		Return WkInt
 	End Function
 

@@ -110,7 +110,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
         now_recalc_AllHdBdEd = True
         ' The body redraw passes False as pm_FromTo, so the op routine sees m_dy_FromTo False.
-        Call DspBody(False)
+        Call 顕(False)
         now_recalc_AllHdBdEd = False
 
     End Sub
@@ -148,7 +148,7 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
 
         now_recalc_AllHdBdEd = True
-        Call DspBodyDe(False)
+        Call 験(False)
         now_recalc_AllHdBdEd = False
 
 Point1:
@@ -175,7 +175,7 @@ Point1:
         If now_recalc_AllHdBdEd = True Then Throw New WorkFrameException("43950,RecalcEd")
 
         now_recalc_AllHdBdEd = True
-        Call DspEBody(False)
+        Call 鹸(False)
         now_recalc_AllHdBdEd = False
 
     End Sub
@@ -209,7 +209,7 @@ Point1:
         End If
 
         now_recalc_AllHdBdEd = True
-        Call DspEBodyDe(False)
+        Call 元(False)
         now_recalc_AllHdBdEd = False
 
 Point1:
@@ -275,7 +275,7 @@ Point1:
     End Function
 
 
-    Private Function DspBody(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 顕(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
         AndAlso DOPL.祕(zc, 3) = "R"c Then   'ローカルオペ連係ならば
@@ -285,9 +285,9 @@ Point1:
             If DOPL.祕(zc.ToUpper(), 3) = "R"c Then  'オペプロならば
                 ' m_dy_FromTo carries pm_FromTo to the op routine only for this call. It is
                 ' cleared afterwards, so later op redraws see False.
-                m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
+                婉 = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = RecalcBaseCall()   'ボディ部の表示ルーチン
-                m_dy_FromTo = False             'FromTo フラグのクリア
+                婉 = False             'FromTo フラグのクリア
 
                 Return ir_Fl
             End If
@@ -296,7 +296,7 @@ Point1:
     End Function
 
 
-    Private Function DspBodyDe(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 験(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
         AndAlso DOPL.祕(zc, 3) = "R"c Then   'ローカルオペ連係ならば
@@ -306,9 +306,9 @@ Point1:
 
         Else
             If DOPL.祕(zc.ToUpper(), 3) = "R"c Then  'オペプロならば
-                m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
+                婉 = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = RecalcBdDeCall()   'ボディ部の表示ルーチン
-                m_dy_FromTo = False             'FromTo フラグのクリア
+                婉 = False             'FromTo フラグのクリア
 
                 Return ir_Fl
             End If
@@ -317,7 +317,7 @@ Point1:
     End Function
 
 
-    Private Function DspEBody(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 鹸(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
         AndAlso DOPL.祕(zc, 4) = "R"c Then   'ローカルオペ連係ならば
@@ -325,9 +325,9 @@ Point1:
 
         Else
             If DOPL.祕(zc.ToUpper(), 4) = "R"c Then  'オペプロならば
-                m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
+                婉 = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = RecalcEBaseCall()   'EBody部の表示ルーチン
-                m_dy_FromTo = False             'FromTo フラグのクリア
+                婉 = False             'FromTo フラグのクリア
 
                 Return ir_Fl
             End If
@@ -336,7 +336,7 @@ Point1:
     End Function
 
 
-    Private Function DspEBodyDe(ByVal pm_FromTo As Boolean) As Integer
+    Private Function 元(ByVal pm_FromTo As Boolean) As Integer
 
         If RunOptionLocalPiece = True _
         AndAlso DOPL.祕(zc, 4) = "R"c Then   'ローカルオペ連係ならば
@@ -344,9 +344,9 @@ Point1:
 
         Else
             If DOPL.祕(zc.ToUpper(), 4) = "R"c Then  'オペプロならば
-                m_dy_FromTo = pm_FromTo         'FromTo フラグの設定
+                婉 = pm_FromTo         'FromTo フラグの設定
                 Dim ir_Fl As Integer = RecalcEdDeCall()   'EBody部の表示ルーチン
-                m_dy_FromTo = False             'FromTo フラグのクリア
+                婉 = False             'FromTo フラグのクリア
 
                 Return ir_Fl
             End If
@@ -396,7 +396,7 @@ Point1:
             If 譽("FirstC") = True Then Return 0 '初段を抑止するモードならば無視する
         End If
 
-        Call ItemChainByMode(Me.Mode)
+        Call 蛩(Me.Mode)
         Call 屮(痞, False, True, False)
 
         ' Index 15 of m_HdChars chooses how FirstC runs: "C" takes the linked path, "L" calls
@@ -513,7 +513,7 @@ Point1:
             If 譽("NextC") = True Then Return 0 '初段を抑止するモードならば無視する
         End If
 
-        Call ItemChainByMode(Me.Mode)
+        Call 蛩(Me.Mode)
         Call 屮(痞, False, True, False)
 
         ch = DOPL.祕(za, 17)                             'NextC が有効か?
@@ -721,7 +721,7 @@ Point1:
                 If 譽("EndCk") = True Then                          'そのオーバーライドルーチンが実装されていれば
 
                     ' pm_e can be Nothing; closing is then stopped only through DialogResult.
-                    If Not (pm_e Is Nothing) Then Call FormPlatform.ClosingEventArgsSetCancel(pm_e, True)
+                    If Not (pm_e Is Nothing) Then Call FormPlatform.ClosingStatus(pm_e, True)
 
                     ' Setting DialogResult to None keeps a modal form open even when the close
                     ' came from a DialogResult assignment.
@@ -732,7 +732,7 @@ Point1:
             Else
                 If 譽("EndCm") = True Then                          'そのオーバーライドルーチンが実装されていれば
 
-                    If Not (pm_e Is Nothing) Then Call FormPlatform.ClosingEventArgsSetCancel(pm_e, True)
+                    If Not (pm_e Is Nothing) Then Call FormPlatform.ClosingStatus(pm_e, True)
 
                     myForm.DialogResult = DialogResult.None
                     Exit Sub
@@ -757,7 +757,7 @@ Point1:
             If 譽("PrevC") = True Then Return 0 '初段を抑止するモードならば無視する
         End If
 
-        Call ItemChainByMode(Me.Mode)
+        Call 蛩(Me.Mode)
         Call 屮(痞, False, True, False)
 
         ch = DOPL.祕(za, 18)                             'PrevC が有効か?
@@ -859,7 +859,7 @@ Point1:
             If 譽("LastC") = True Then Return 0 '初段を抑止するモードならば無視する
         End If
 
-        Call ItemChainByMode(Me.Mode)
+        Call 蛩(Me.Mode)
         Call 屮(痞, False, True, False)
 
         ch = DOPL.祕(za, 16)                             'LastC が有効か?
@@ -1245,7 +1245,7 @@ Point1:
 
         ' While now_SetGetProp is True, the change is queued as a PropertyBlock instead of
         ' applied now. Kind 16 is used here for Enabled and 32 for Visible.
-        If Me.now_SetGetProp = True Then
+        If Me.濔 = True Then
 
             Dim lp_PropBlock As PropertyBlock = _
             New PropertyBlock(pm_control, _
@@ -1267,7 +1267,7 @@ Point1:
             Throw New WorkFrameException("｢パラメタの MenuItem が指定されていません (SetEnabled)｣")
         End If
 
-        If Me.now_SetGetProp = True Then
+        If Me.濔 = True Then
 
             Dim lp_PropBlock As PropertyBlock = _
             New PropertyBlock(pm_control, _
@@ -1289,7 +1289,7 @@ Point1:
             Throw New WorkFrameException("｢パラメタの ToolStripItem が指定されていません (SetEnabled)｣")
         End If
 
-        If Me.now_SetGetProp = True Then
+        If Me.濔 = True Then
 
             Dim lp_PropBlock As PropertyBlock = _
             New PropertyBlock(pm_control, _
@@ -1336,7 +1336,7 @@ Point1:
 
         Do Until lo_Ctrl Is Nothing
 
-            If Me.now_SetGetProp = True Then
+            If Me.濔 = True Then
 
                 Dim lp_PropBlock As PropertyBlock = _
                 New PropertyBlock(lo_Ctrl, _
@@ -1381,7 +1381,7 @@ Point1:
             Throw New WorkFrameException("｢パラメタのコントロールが指定されていません (SetVisible)｣")
         End If
 
-        If Me.now_SetGetProp = True Then
+        If Me.濔 = True Then
 
             Dim lp_PropBlock As PropertyBlock = _
             New PropertyBlock(pm_control, _
@@ -1402,7 +1402,7 @@ Point1:
             Throw New WorkFrameException("｢パラメタの MenuItem が指定されていません (SetVisible)｣")
         End If
 
-        If Me.now_SetGetProp = True Then
+        If Me.濔 = True Then
 
             Dim lp_PropBlock As PropertyBlock = _
             New PropertyBlock(pm_control, _
@@ -1423,7 +1423,7 @@ Point1:
             Throw New WorkFrameException("｢パラメタの ToolStripItem が指定されていません (SetVisible)｣")
         End If
 
-        If Me.now_SetGetProp = True Then
+        If Me.濔 = True Then
 
             Dim lp_PropBlock As PropertyBlock = _
             New PropertyBlock(pm_control, _

@@ -485,7 +485,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     帷(pm_Ct)
                 End If
             Case 79                 '' O
-                If TypeOf 嵬(pm_Ct) Is System.Windows.Forms.Label Then
+                If TypeOf 闌(pm_Ct) Is System.Windows.Forms.Label Then
                     鑚(pm_Ct, pm_TpStr)
                 End If
             ' An r item belongs to the radio group that starts at the nearest R item at or before
@@ -993,7 +993,7 @@ Partial Public MustInherit Class FormLocalOrOp
             If Ct >= 0 Then
                 pm_Item.囈(Ct)
 
-                嵳(pm_Item, 嵬(Ct))
+                嵳(pm_Item, 闌(Ct))
             End If
         End If
         If (寞 And 512) <> 0 Then
