@@ -147,7 +147,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
         End If
         ' The console copy is written only when 瓊 returns 0. The message is stored in
         ' CentralHookException below in every case.
-        If k2(1, ex, _
+        If 瓊(1, ex, _
          str + DOPL.脣 + ex.Message + DOPL.脣 + DOPL.StackTraceOf(ex)) = 0 Then
             Console.WriteLine(str)
             Console.WriteLine(ex.Message)
@@ -1338,10 +1338,10 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     End Sub
 
     '-----
-    Friend Function 闕() As Integer
+    Friend Function getRowsForTransit() As Integer
         ' 疔 is restored after 甍 unless its saved value was -1. 崋 ends as 213 on every path.
         Dim pvvp_ci As Integer = 疔
-        闕 = 甍(痞)
+        getRowsForTransit = 甍(痞)
         If pvvp_ci <> -1 Then
             疔 = pvvp_ci
         End If

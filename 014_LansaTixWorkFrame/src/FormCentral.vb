@@ -100,7 +100,7 @@ Public MustInherit Class FormCentral
         '
         parentFB = p_fBase
         baseFB = p_fBase.baseFB
-        tpx = p_fBase.getCommon()
+        孰 = p_fBase.getCommon()
         WL = p_fBase.WL
         '
         If Not (IsCentralFormBase()) Then
@@ -116,7 +116,7 @@ Public MustInherit Class FormCentral
             Throw New WorkFrameException("846685,setParentFB")
         End If
 
-        setCommonSub()
+        崑()
     End Sub
 
     ' ローカル画面による watchAlive 監視が正常であることを確認する
@@ -199,7 +199,7 @@ Public MustInherit Class FormCentral
         ' Always throws; exp_invokedEmergencyExit is set first, so the flag survives the
         ' exception.
         疚("EmergencyExit")
-        exp_invokedEmergencyExit = True
+        痙 = True
         Throw New WorkFrameException("EmergencyExit")
     End Sub
 
@@ -432,7 +432,7 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If showExceptionMessage(3, e, msg2 + DOPL.CrLf + DOPL.StackTraceOf(e)) = 0 Then
+        If 瓊(3, e, msg2 + DOPL.CrLf + DOPL.StackTraceOf(e)) = 0 Then
             ' Reached when showExceptionMessage returns 0; the message and detail then also go to
             ' the console.
             Console.WriteLine(msg2)
@@ -466,7 +466,7 @@ Public MustInherit Class FormCentral
         ByVal p_EBodY As Integer, _
         ByVal p_TailY As Integer)
         ' メソッドの中身はセントラルとローカルの場合で異なる
-        setBodyHelper(p_EBodyV, p_BodY, p_EBodY, p_TailY)
+        婀(p_EBodyV, p_BodY, p_EBodY, p_TailY)
         ' Layout invariant: the tail starts right after the last extended-body row. With EBodyPx
         ' 100, EBodyV 4 and MaxEDe 9, TailPx must be 140.
         If (TailPx <> (EBodyPx + (EBodyV * (MaxEDe + 1)))) Then
@@ -518,16 +518,16 @@ Public MustInherit Class FormCentral
                 ' formSerialNo was read by getTargetFB for code 63 and is resolved in the assembly
                 ' given through InformAssembly. CreateInstance returns Nothing when no type of
                 ' that name exists.
-                Dim newFB As FormBase = CType(informedAssembly.CreateInstance(formSerialNo), FormBase)
+                Dim newFB As FormBase = CType(informedAssembly.CreateInstance(PieceKey2), FormBase)
                 '
                 If newFB Is Nothing Then
-                    Throw New WorkFrameException("｢インスタンス """ + formSerialNo + """ の作成ができません｣")
+                    Throw New WorkFrameException("｢インスタンス """ + PieceKey2 + """ の作成ができません｣")
                 End If
                 '
-                preParentFBId = ReadUsInt29(pm_reader) - 1
-                If preParentFBId >= 0 Then    ' セントラル画面側
-                    newFB.setParentFB(getTheDescendantAtTheTime(preParentFBId).myFormBase)
-                ElseIf preParentFBId = -1 Then       ' ローカル画面側
+                PieceNo = ReadUsInt29(pm_reader) - 1
+                If PieceNo >= 0 Then    ' セントラル画面側
+                    newFB.setParentFB(getTheDescendantAtTheTime(PieceNo).墻)
+                ElseIf PieceNo = -1 Then       ' ローカル画面側
                     newFB.setParentFB(baseFB)
                 Else
                     Throw New WorkFrameException("76816,DeSerializePostHelper")
@@ -541,7 +541,7 @@ Public MustInherit Class FormCentral
                 ' VerifyAndInitialize reads the rest of the stream and reports failure by
                 ' returning a non-empty message.
                 If Not (vcm Is Nothing OrElse vcm.Length = 0) Then
-                    Throw New WorkFrameException("｢インスタンス '" + formSerialNo + "' の VerifyAndInitialize でエラー " + _
+                    Throw New WorkFrameException("｢インスタンス '" + PieceKey2 + "' の VerifyAndInitialize でエラー " + _
                         "(" + vcm + ")｣")
                 End If
                 ' 後処理
@@ -713,12 +713,12 @@ Public MustInherit Class FormCentral
         WriteUsInt15(pm_writer, 崋)
         ' Reset after writing, so a status never carries over into the next response.
         崋 = 0
-        Dim pb As FormSuper.PropertyBlock = getNextPropertyBlock()
+        Dim pb As FormSuper.PropertyBlock = 堊()
         ' Queued property changes are drained here; kind 0 ends the list.
         Do While (Not pb Is Nothing)
             WriteStreamByte(pm_writer, pb.埆)
             WriteStreamString(pm_writer, pb.埒)
-            pb = getNextPropertyBlock()
+            pb = 堊()
         Loop
         WriteStreamByte(pm_writer, 0)   ' None を書く
         '
@@ -736,7 +736,7 @@ Public MustInherit Class FormCentral
         End If
         ' Queued as property kind 16 and sent with the next response.
         Dim pb As FormSuper.PropertyBlock = New FormSuper.PropertyBlock(ps_ControlName, pm_Enabled, 16)
-        addPropertyStack(pb)
+        埖(pb)
     End Sub
 
     Public Sub SetVisible(ByVal ps_ControlName As String, _
@@ -746,7 +746,7 @@ Public MustInherit Class FormCentral
         End If
         ' Queued as property kind 32 and sent with the next response.
         Dim pb As FormSuper.PropertyBlock = New FormSuper.PropertyBlock(ps_ControlName, pm_Visible, 32)
-        addPropertyStack(pb)
+        埖(pb)
     End Sub
 
     Friend Sub setNoToShowMessage()
@@ -1213,8 +1213,8 @@ Public MustInherit Class FormCentral
     ''' </summary>
     Private Function getTargetFB(ByVal pm_RequestCode As Byte, ByVal pm_reader As BinaryReader) As FormBase
         If pm_RequestCode = 63 Then
-            itemSerialNo = 熄(pm_reader)
-            formSerialNo = 熄(pm_reader)
+            PieceKey1 = 熄(pm_reader)
+            PieceKey2 = 熄(pm_reader)
         End If
         targetFBId = -1
         If pm_RequestCode <> 65 Then
@@ -1362,7 +1362,7 @@ Public MustInherit Class FormCentral
                         ' and an odd value turns on recoverMode. 3 sets both, 1 only recoverMode.
                         Dim recOn As Boolean = (犲 >= 2)
                         Dim recoverMode As Boolean = ((犲 Mod 2) = 1)
-                        returnAllHookJump(recOn, recoverMode)
+                        跂(recOn, recoverMode)
                     Case 72
                         Select Case 牋
                             ' recalcingBunch 2 and 3 name a single row of the body or extended
@@ -1433,7 +1433,7 @@ Public MustInherit Class FormCentral
                         跪()
                         setResultToShowMessage(0)
                     Case 66
-                        Dim tmp20 As Boolean = standingUpForCentral()
+                        Dim tmp20 As Boolean = 盒()
                         setResultToShowMessage(tmp20)
                     Case 65
                     ' Callback answers only store the client's values; invokeLocalSide checks for
@@ -1457,7 +1457,7 @@ Public MustInherit Class FormCentral
             猊(responseServiceCode, centralSideRequestCode, writer)
             responseServiceCode = 91
             If ShowTransferDataSize Then
-                logBuffer("■■ 転送バイト数 (下り) : " + DOPL.誥(DOPL.硼(bufferStream)))
+                DebugOut("■■ 転送バイト数 (下り) : " + DOPL.誥(DOPL.硼(bufferStream)))
             End If
             writer.Close()
         Catch e As Exception
@@ -1516,7 +1516,7 @@ Public MustInherit Class FormCentral
             If Px = -1 Then
                 Throw New WorkFrameException("76411,invokeHookMethod")
             End If
-            Dim kindChar As Char = DOPL.祕(itemKindFlags, GetQxFromPx(Px))
+            Dim kindChar As Char = DOPL.祕(zn, GetQxFromPx(Px))
             If kindChar = "="c Then
                 Throw New WorkFrameException("76412,invokeHookMethod")
             End If
@@ -1526,22 +1526,22 @@ Public MustInherit Class FormCentral
             ' hookReturnValue.
             Select Case nb(Px).嚆
                 Case 1, 3, 5, 6, 7
-                    value = toItemValue(犢)
-                    setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
+                    value = na(犢)
+                    setResultToShowMessage(妛(Px, value, num, flag1, flag2))
                 Case 10
                     If 犢 Is Nothing OrElse 犢.Length = 0 Then
                         value = Nothing
                     Else
-                        value = WrpInteger.valueOf(DOPL.ToInteger(犢))
+                        value = WrpInteger.valueOf(DOPL.誦(犢))
                     End If
-                    setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
+                    setResultToShowMessage(妛(Px, value, num, flag1, flag2))
                 Case 12, 14
                     If 犢 Is Nothing OrElse 犢.Length = 0 Then
                         value = Nothing
                     Else
                         value = New WrpDecimal(犢)
                     End If
-                    setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
+                    setResultToShowMessage(妛(Px, value, num, flag1, flag2))
                 Case 21
                     If 犢 Is Nothing OrElse 犢.Length = 0 Then
                         value = Nothing
@@ -1552,7 +1552,7 @@ Public MustInherit Class FormCentral
                     Else
                         Throw New WorkFrameException("76414,invokeHookMethod")
                     End If
-                    setResultToShowMessage(invokeActionHook(Px, value, num, flag1, flag2))
+                    setResultToShowMessage(妛(Px, value, num, flag1, flag2))
                 Case 31
                 Case Else
                     Throw New WorkFrameException("76415,invokeHookMethod")
@@ -1562,7 +1562,7 @@ Public MustInherit Class FormCentral
         ElseIf hookCode = 4700 Then
         ElseIf hookCode = 4100 Then
             Qx = 犲
-            hookSwitch = 犹
+            寫 = 犹
             ' The client's Recalc mode applies only while the hook runs; the form's own mode is
             ' put back afterwards.
             Dim saveMode As Boolean = RecalcMode
@@ -1572,7 +1572,7 @@ Public MustInherit Class FormCentral
             setResultToShowMessage(0)
         ElseIf hookCode = 4600 Then
             Qx = 犲
-            hookSwitch = 犹
+            寫 = 犹
             Dim saveMode As Boolean = RecalcMode
             RecalcMode = 犒
             盥()
@@ -1580,7 +1580,7 @@ Public MustInherit Class FormCentral
             setResultToShowMessage(0)
         ElseIf hookCode = 3600 Then
             Qx = 犲
-            hookSwitch = 犹
+            寫 = 犹
             Dim saveMode As Boolean = RecalcMode
             RecalcMode = 犒
             盥()
@@ -1774,7 +1774,7 @@ Public MustInherit Class FormCentral
                 responseServiceCode = 88
             End If
         ElseIf hookCode = 4200 Then
-            Dim optChar As Char = DOPL.祕(optionFlags, 41)
+            Dim optChar As Char = DOPL.祕(za, 41)
             Dim hookRtn As Object = 譯(optChar, 犖, CInt(犲))
             setJumpTargetToShowMessage(hookRtn)
         ElseIf hookCode = 3500 Then
@@ -1789,7 +1789,7 @@ Public MustInherit Class FormCentral
             Qx = tgtQx
             Px = tgtPx
             ' A negative De2 (no row) maps to row 0.
-            De2 = getDe2FromPx(Px)
+            De2 = 娑(Px)
             If De2 < 0 Then
                 De = 0
             Else
@@ -1888,7 +1888,7 @@ Public MustInherit Class FormCentral
 
     Public Function invokeLocal(ByVal pm_RmObject As Object) As Object
         疚("invokeLocal")
-        If I_TransitCntSaver AndAlso inNavigationHook Then
+        If I_TransitCntSaver AndAlso 寳 Then
             Throw New WorkFrameException("｢転送回数最少化の指定がされているので､ フックメソッド Current, Nexth, Prev, First, Last の中では使用できません (invokeLocal)｣")
         End If
         Dim rtn As Object = invokeLocalHelper(pm_RmObject, -1)
@@ -1908,10 +1908,10 @@ Public MustInherit Class FormCentral
         If baseFB.CurrentFormBaseId <> FormBaseId Then
             Throw New WorkFrameException("｢他の画面または他の画面の項目なので使用できません (invokeLocal)｣")
         End If
-        If ifInCentralHook Then
+        If 瘠 Then
             Throw New WorkFrameException("｢フックメソッド Central の中なので使用できません (invokeLocal)｣")
         End If
-        If Not ignoresStatus Then
+        If Not 媽 Then
             If RecalcMode OrElse DerivedByInitVal Then
                 Throw New WorkFrameException("｢I/R 処理中 (初期値派生処理中または Recalc モード) なので使用できません (invokeLocal)｣")
             End If
