@@ -27,7 +27,7 @@ Public MustInherit Class DriverLocalOrOp
 
   Public PartialDisplayMode As Boolean = False
   Public Tx As Integer = -1   'クライアント側で今フォーカスのあるコントロールを指す内部番号､現在のカーソルの位置
-  Friend PreviousTx As Integer
+  Friend 濶 As Integer
   Public ExTx As Integer
   Friend SavedTx As Integer
   Friend BodyEndTx As Integer
@@ -70,11 +70,11 @@ Public MustInherit Class DriverLocalOrOp
   Friend OptNoCursorLookahead As Boolean
   Friend OptBit02 As Boolean
   Friend OptUseExTx As Boolean
-  Friend OptBit03 As Boolean
+  Friend 鑞 As Boolean
   Friend 鑢 As Boolean
   Friend OptCursorInBatch As Boolean
   Friend 鑛 As Boolean
-  Friend OptBit09 As Boolean
+  Friend 鑄 As Boolean
   Friend 鑒 As Boolean
   Friend 鑁 As Boolean
   Friend 鐺 As Boolean
@@ -83,32 +83,32 @@ Public MustInherit Class DriverLocalOrOp
   Friend OptBit18 As Boolean
   Friend OptBit19 As Boolean
   Friend 鐐 As Boolean
-  Friend OptBit06 As Boolean
+  Friend 鐚 As Boolean
   Friend OptBit21 As Boolean
-  Friend OptBit22 As Boolean
+  Friend 鐓 As Boolean
   Friend 鐔 As Boolean
-  Friend OptBit27 As Boolean
-  Friend OptBit26 As Boolean
+  Friend 鐃 As Boolean
+  Friend 鏤 As Boolean
   Friend OptBit24 As Boolean
   Friend OptBit25 As Boolean
   Friend OptRetryOppositeDirection As Boolean
   Friend OptBit31 As Boolean
   Friend OptBit08 As Boolean
-  Friend OptBit10 As Boolean
-  Friend OptBit11 As Boolean
-  Friend OptBit28 As Boolean
+  Friend 鏗 As Boolean
+  Friend 鎔 As Boolean
+  Friend 鍼 As Boolean
   Friend IsAnimated As Boolean = False
   Private FadeInForPopupMode As Boolean = False
   Friend InputAssistEnabled As Boolean = False
-  Friend WorkFlagA As Boolean = True
-  Friend WorkFlagB As Boolean = False
-  Friend WorkFlagC As Boolean = False
+  Friend 鍮 As Boolean = True
+  Friend 鍜 As Boolean = False
+  Friend 錻 As Boolean = False
   Friend BodyLinkMode As Integer
   Friend BlockLayoutMode As Boolean
   Friend QS1 As Boolean = False
   Friend QS2 As Boolean = False
   Friend QS3 As Boolean = False
-  Friend WorkFlagD As Boolean = True
+  Friend 銜 As Boolean = True
   Friend WorkFlagE As Boolean = False
   Friend WorkFlagF As Boolean = False
   Public DeAppendable As Boolean = True
@@ -667,23 +667,23 @@ Public MustInherit Class DriverLocalOrOp
     itemStatusF \= 2
     OptBit02 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit03 = itemStatusF Mod 2 = 1
+    鑞 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     鑢 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptCursorInBatch = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit06 = itemStatusF Mod 2 = 1
+    鐚 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     鑛 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptBit08 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit09 = itemStatusF Mod 2 = 1
+    鑄 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit10 = itemStatusF Mod 2 = 1
+    鏗 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit11 = itemStatusF Mod 2 = 1
+    鎔 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptUseExTx = itemStatusF Mod 2 = 1
     itemStatusF \= 2
@@ -705,7 +705,7 @@ Public MustInherit Class DriverLocalOrOp
     itemStatusF \= 2
     OptBit21 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit22 = itemStatusF Mod 2 = 1
+    鐓 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     鐔 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
@@ -713,11 +713,11 @@ Public MustInherit Class DriverLocalOrOp
     itemStatusF \= 2
     OptBit25 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit26 = itemStatusF Mod 2 = 1
+    鏤 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit27 = itemStatusF Mod 2 = 1
+    鐃 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
-    OptBit28 = itemStatusF Mod 2 = 1
+    鍼 = itemStatusF Mod 2 = 1
     itemStatusF \= 2
     OptRetryOppositeDirection = itemStatusF Mod 2 = 1
     itemStatusF \= 2
@@ -921,7 +921,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub DeriveItems()
+  Friend Sub 鋩()
     Try
       疥(202)
       Dim savedPx As Integer = Px
@@ -1028,7 +1028,7 @@ Public MustInherit Class DriverLocalOrOp
     Return result
   End Function
 
-  Friend Function CallGetNewCursor() As Object
+  Friend Function 銖() As Object
     疂 = 疔
     Dim result As Object
     Dim savedPx As Integer = 疔
@@ -1062,7 +1062,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub CallInputDataOnSYMD(ByVal pm_Tx As Integer, ByVal pm_Char As Char)
+  Friend Sub 皹(ByVal pm_Tx As Integer, ByVal pm_Char As Char)
     InInputDataOnSYMD = True
     If DOPL.祕(z5, Qx) = "F"c Then
       疂 = 疔
@@ -1117,7 +1117,7 @@ Public MustInherit Class DriverLocalOrOp
     Return result
   End Function
 
-  Friend Sub Front()
+  Friend Sub 皰()
     LoadInputAssist()
     If DOPL.祕(za, 0) = "L"c Then
       疂 = 疔
@@ -1200,7 +1200,7 @@ Public MustInherit Class DriverLocalOrOp
     Return False
   End Function
 
-  Friend Sub CheckItemValue()
+  Friend Sub 皙()
     Dim ctl As System.Windows.Forms.Control = control(Tx)
     If TypeOf ctl Is System.Windows.Forms.TextBox Then
       Dim textBox1 As System.Windows.Forms.TextBox = CType(ctl, System.Windows.Forms.TextBox)
@@ -1507,7 +1507,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Function CanMoveTo(ByVal pm_TypeA As Integer, ByVal pm_Tx As Integer) As Boolean
+  Friend Function 癪(ByVal pm_TypeA As Integer, ByVal pm_Tx As Integer) As Boolean
     If pm_Tx < BodyTx Then
     ElseIf pm_Tx < EBodyTx Then
       Dim de As Integer = (pm_Tx - BodyTx) \ BodyN
@@ -1805,7 +1805,7 @@ Public MustInherit Class DriverLocalOrOp
             t = TailTx
           End If
         End If
-        If t < ControlsC AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
+        If t < ControlsC AndAlso 癪(nb(鑷(t)).TypeA, t) Then
           Dim oldTx As Integer = Tx
           Dim movedTx As Integer = MoveCursorTo(t)
           If movedTx <> oldTx Then
@@ -1850,7 +1850,7 @@ Public MustInherit Class DriverLocalOrOp
             End If
             If t >= EBodyTx Then
               Do
-                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
+                If 癪(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -1893,7 +1893,7 @@ Public MustInherit Class DriverLocalOrOp
             End If
             If t >= BodyTx Then
               Do
-                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
+                If 癪(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -1924,7 +1924,7 @@ Public MustInherit Class DriverLocalOrOp
             End If
           End If
         End If
-        If t >= 0 AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
+        If t >= 0 AndAlso 癪(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Return True
         End If
@@ -2113,7 +2113,7 @@ Public MustInherit Class DriverLocalOrOp
                     Exit Do
                   End If
                   Dim item As ItemBase = nb(鑷(t))
-                  If CanMoveTo(item.TypeA, t) Then
+                  If 癪(item.TypeA, t) Then
                     MoveCursorTo(t)
                     Return True
                   End If
@@ -2183,7 +2183,7 @@ Public MustInherit Class DriverLocalOrOp
                     Exit Do
                   End If
                   Dim eItem As ItemBase = nb(鑷(t))
-                  If CanMoveTo(eItem.TypeA, t) Then
+                  If 癪(eItem.TypeA, t) Then
                     MoveCursorTo(t)
                     Return True
                   End If
@@ -2233,7 +2233,7 @@ Public MustInherit Class DriverLocalOrOp
             t = TailTx
           End If
         End If
-        If t < ControlsC AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
+        If t < ControlsC AndAlso 癪(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Return True
         End If
@@ -2273,7 +2273,7 @@ Public MustInherit Class DriverLocalOrOp
                 t = lastTx
               End If
               Do While t >= EBodyTx
-                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
+                If 癪(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -2317,7 +2317,7 @@ Public MustInherit Class DriverLocalOrOp
                 t = lastTx
               End If
               Do While t >= BodyTx
-                If CanMoveTo(nb(鑷(t)).TypeA, t) Then
+                If 癪(nb(鑷(t)).TypeA, t) Then
                   MoveCursorTo(t)
                   Return True
                 End If
@@ -2342,7 +2342,7 @@ Public MustInherit Class DriverLocalOrOp
             t = BodyTx - 1
           End If
         End If
-        If t >= 0 AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
+        If t >= 0 AndAlso 癪(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Return True
         End If
@@ -2351,7 +2351,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Function
 
-  Friend Sub CursorFirst()
+  Friend Sub 癈()
     If Mode = 3 AndAlso Not OptCursorInBatch Then
       FocusTx(10000)
     Else
@@ -2364,7 +2364,7 @@ Public MustInherit Class DriverLocalOrOp
         If EBodyN > 0 AndAlso t = EBodyEndTx Then
           t = TailTx
         End If
-        If t < ControlsC AndAlso CanMoveTo(nb(鑷(t)).TypeA, t) Then
+        If t < ControlsC AndAlso 癪(nb(鑷(t)).TypeA, t) Then
           MoveCursorTo(t)
           Exit Sub
         End If

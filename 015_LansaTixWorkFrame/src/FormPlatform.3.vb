@@ -26,7 +26,7 @@ Partial Public MustInherit Class FormPlatform
             Select Case ComLib.蕈(DOPL.GetControlName(WorkControl))
                 Case 1, 3, 5, 7
                 Case Else
-                    DOPL.setBackTx(WorkControl, wkControlsC)
+                    DOPL.AssignTx(WorkControl, wkControlsC)
                     wkControlsC = wkControlsC + 1
             End Select
         Next

@@ -414,7 +414,7 @@ EH_Return:
                     If typeA = 82 OrElse typeA = 114 Then
                     ElseIf typeA = 75 Then
                     Else
-                        MoveCursorTo(對)
+                        SetCursor(對)
                         嶬 = False
                         GoTo EH_Return
                     End If

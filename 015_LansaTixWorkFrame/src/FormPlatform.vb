@@ -211,7 +211,7 @@ Partial Public MustInherit Class FormPlatform
     Private ProcessingMouseInDisp As Boolean = False
 
     '一覧呼び出し処理用変数<必須>--------------------20110127
-    Friend listChoiceIdx As Integer
+    Friend 閻 As Integer
 
     Public sListCom As Object = Nothing
 
