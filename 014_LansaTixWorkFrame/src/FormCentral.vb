@@ -545,7 +545,7 @@ Public MustInherit Class FormCentral
                         "(" + vcm + ")｣")
                 End If
                 ' 後処理
-                newFB.initializeCommon()
+                newFB.盡()
                 ' The child receives the same assembly, so it can create forms in turn.
                 newFB.InformAssembly(informedAssembly)
 
@@ -1291,7 +1291,7 @@ Public MustInherit Class FormCentral
                 Qx = 0
                 setInProcess(True)
                 syncDisplay()
-                initializeCommon()
+                盡()
             Else
                 猗(pm_RequestCode, centralSideRequestCode, pm_upStream, pm_reader)
                 ' Closing the BinaryReader also closes the underlying stream.
@@ -1901,7 +1901,7 @@ Public MustInherit Class FormCentral
     ''' neither in Recalc mode nor deriving initial values. Without central-lead mode the call
     ''' always throws.
     ''' </summary>
-    Friend Overrides Function invokeLocalHelper(ByVal rm_item As Object, ByVal p_no As Integer) As Object
+    Friend Function invokeLocalHelper(ByVal rm_item As Object, ByVal p_no As Integer) As Object
         If ifFinishing Then
             Throw New WorkFrameException("｢すでに終了処理を実施中なので使用できません (invokeLocal)｣")
         End If

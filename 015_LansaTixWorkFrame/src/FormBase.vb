@@ -140,7 +140,7 @@ Public MustInherit Class FormBase
         lp_ItemBase = nb(p_Px)
 
         '' 設定
-        nb(p_PxFrom).SetStaticAttributesHt(lp_ItemBase, p_Px)
+        nb(p_PxFrom).MovIB(lp_ItemBase, p_Px)
         lp_ItemBase.Incoherent = False
 
     End Sub
@@ -190,7 +190,7 @@ Public MustInherit Class FormBase
         ''**
 
         Dim lp_Return As Integer
-        lp_Return = nb(p_Px).getItemName(p_ItemNo, p_Flg)
+        lp_Return = nb(p_Px).RelCheckFunc(p_ItemNo, p_Flg)
 
         Return lp_Return
 
