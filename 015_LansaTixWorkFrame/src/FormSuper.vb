@@ -1892,6 +1892,10 @@ Public MustInherit Class FormSuper
 		屬 = False
 	End Sub
 
+	Friend Sub ExitInitSub()
+		屬 = False
+	End Sub
+
 	Public Sub InitValBd()
 		Dim Ca_cm As FormSuper = Me
 		疚("InitValBd")
