@@ -572,7 +572,7 @@ skip_change:
                     evaDcLen = 0
                 End If
             ElseIf 嚏.鍮 AndAlso 咬() AndAlso 嚀 = 1 AndAlso evaDcLen > 1 Then
-                evaDcLen = 嚏.崘(argVW, evaDcLen)
+                evaDcLen = 嚏.AdjustCursorPosition(argVW, evaDcLen)
             End If
 
             If Not argVW.Equals(DcOLD) Then
@@ -747,7 +747,7 @@ skip_change:
             Select Case StatusC
                 Case 2
                     readStrA = DOPL.禹(嚏.潼(setColorPk))
-                    If readStrA Is Nothing OrElse readStrA.Length = 0 OrElse 嚏.鍖 OrElse TypeA = 75 Then
+                    If readStrA Is Nothing OrElse readStrA.Length = 0 OrElse 嚏.BlockLayoutMode OrElse TypeA = 75 Then
                         嚏.廂(setColorPk, 嚏.ForeColors(setColorIX))
                         嚏.漓(setColorPk, 嚏.灣(StatusC))
                     Else
@@ -756,7 +756,7 @@ skip_change:
                     End If
                 Case 3, 4, 5
                     readStrA = DOPL.禹(嚏.潼(setColorPk))
-                    If readStrA Is Nothing OrElse readStrA.Length = 0 OrElse 嚏.鍖 Then
+                    If readStrA Is Nothing OrElse readStrA.Length = 0 OrElse 嚏.BlockLayoutMode Then
                         嚏.廂(setColorPk, 嚏.ForeColors(setColorIX))
                         嚏.漓(setColorPk, 嚏.灣(StatusC))
                     Else
@@ -778,7 +778,7 @@ skip_change:
         ElseIf TypeA = 79 AndAlso 嚏.嫖 Then
             嚏.廂(setColorPk, 嚏.ForeColors(setColorIX))
             ' Only TypeA 79 with 嚏.嫖 is coloured here; other types are left unchanged.
-            If 嚏.鍖 OrElse Not 啗() AndAlso modeS <= 1 AndAlso setColorCE = 0 Then
+            If 嚏.BlockLayoutMode OrElse Not 啗() AndAlso modeS <= 1 AndAlso setColorCE = 0 Then
                 setColorCEHelper(setColorPk)
             Else
                 setColorCELine(setColorCE, setColorPk)
