@@ -238,8 +238,8 @@ Public MustInherit Class FormLocal
                 If requestCode = 61 Then
                     Select Case rCode
                         Case 91, 92, 93, 94, 95, 96
-                            If Not 猜 Then
-                                猜 = True
+                            If Not watchAliveFlag Then
+                                watchAliveFlag = True
                                 watchAliveInterval = ReadUsInt15(brd)  ' WatchAlive発行間隔
                                 StartWatchTimer()
                             End If
@@ -289,17 +289,17 @@ Public MustInherit Class FormLocal
                 End If
                 resultText = 熄(brd)
                 If resultText Is Nothing OrElse resultText.Length = 0 Then
-                    baseFB.嵋 = True
+                    baseFB.SingleInstanceMode = True
                 End If
             ElseIf requestCode = 61 AndAlso rCode = 99 Then
                 resultText = 熄(brd)
-                baseFB.嵒 = True
+                baseFB.SingleInstanceReleased = True
             Else
                 Select Case rCode
                     Case 99
 
                     Case 88, 89, 90, 91, 92, 93, 94, 95, 96
-                        baseFB.嵋 = True
+                        baseFB.SingleInstanceMode = True
                         Dim message As String = 熄(brd)
                         If message IsNot Nothing AndAlso message.Length <> 0 Then
 
@@ -369,7 +369,7 @@ Public MustInherit Class FormLocal
                             End If
                         Else
                             If requestCode = 61 Then
-                                baseFB.嵎 = True
+                                baseFB.DisposePending = True
                             End If
                         End If
                     Case Else

@@ -908,7 +908,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     Try
                         myForm.Cursor = Cursors.WaitCursor
 
-                        嶇()
+                        テンキーのtrigger()
 
 
                         myForm.Cursor = Cursors.Default

@@ -437,7 +437,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 ' A cmx of 1000 runs 険 and always reports 1. A cmx of -1 runs 幻(False), 0 runs 弦,
                 ' and any other value gives 0.
                 If cmx = 1000 Then
-                    険(False, False)
+                    DspHdTl(False, False)
                     rtn = 1
                 ElseIf cmx = -1 Then
                     rtn = 幻(False)
@@ -681,7 +681,7 @@ Partial Public MustInherit Class FormLocalOrOp
             SetMode(寶)
             If Me.Mode = 寶 Then
                 If cmx = 1000 Then
-                    険(False, False)
+                    DspHdTl(False, False)
                     rtn = 1
                 ElseIf cmx = -1 Then
                     rtn = 幻(False)

@@ -14,6 +14,12 @@ Partial Public MustInherit Class FormLocalOrOp
     ''' <summary>
     '''   オーバーラップで突き合わされているカレント行を色分けするかの内部変数 (FormLocalOrOp だけでの値) (v10.6対応)</summary>
     Friend now_Indicate As Boolean
+    ''' <summary> Recalc 系メソッドの再入防止 (RecalcAll ～ RecalcTl で共有) </summary>
+    Friend now_recalc_AllHdBdEd As Boolean
+    ''' <summary> FirstC フック (gl) の呼出し中 </summary>
+    Friend now_FC As Boolean
+    ''' <summary> 順送り制御の結果 (Central と共有) </summary>
+    Friend I_TransitCntSaver As Boolean
 
 #End Region
 
@@ -418,7 +424,7 @@ Point1:
                 ' only code 213 is accepted; it redraws without header and tail and returns at
                 ' once.
                 If Me.LastDe = 0 _
-                OrElse m_tx_Sequential = False Then
+                OrElse I_TransitCntSaver = False Then
                     If 崋 <> 116 Then Throw New WorkFrameException("18720,FirstManager")
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
@@ -526,7 +532,7 @@ Point1:
                 Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 If Me.LastDe = 0 _
-                OrElse m_tx_Sequential = False Then
+                OrElse I_TransitCntSaver = False Then
                     If 崋 <> 118 Then Throw New WorkFrameException("18730,NextCmManager")
 
                 Else                            'プログラムフロント及び順送り制御の結果が真ならば
@@ -625,7 +631,7 @@ Point1:
                 Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 If Me.LastDe = 0 _
-                OrElse m_tx_Sequential = False Then
+                OrElse I_TransitCntSaver = False Then
 
                     ' Here both 120 and 213 are accepted on the zero or non-sequential path.
                     If 崋 <> 120 Then
@@ -771,7 +777,7 @@ Point1:
                 Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
 
                 If Me.LastDe = 0 _
-                OrElse m_tx_Sequential = False Then
+                OrElse I_TransitCntSaver = False Then
 
                     If 崋 <> 119 Then Throw New WorkFrameException("18750,PrevManager")
 
@@ -871,7 +877,7 @@ Point1:
                 Call 將(Me.LastDe)                            '連係用の ブラインド・フロント・グローバルバッファの設定
                 Call 尅(Me.LastEDe)                          '連係用の ブラインド・フロント・グローバルバッファの設定
                 If Me.LastDe = 0 _
-                OrElse m_tx_Sequential = False Then
+                OrElse I_TransitCntSaver = False Then
                     If 崋 <> 117 Then
                         Throw New WorkFrameException("18760,LastManager")
                     End If
@@ -1058,7 +1064,7 @@ Point1:
         ' Opacity 0 and the fade-in flag is set.
         If DOPL.IsPlainMode() = False Then
             myForm.Opacity = 0
-            now_Fadein = True
+            IsAnimated = True
         End If
     End Sub
 
@@ -1073,7 +1079,7 @@ Point1:
 
         ' Input assist is switched on only outside plain mode.
         If DOPL.IsPlainMode() = False Then
-            now_InputAssist = True
+            InputAssistEnabled = True
         End If
     End Sub
 
@@ -1317,13 +1323,13 @@ Point1:
         ' numbered names Name_0, Name_1 and so on tried in turn. With no "Btn" but "Btn_0" and
         ' "Btn_1" present, both are set, and the lookup of "Btn_2" returning Nothing ends the
         ' loop.
-        Dim lo_Ctrls As Object = TheBasicFields(ps_ControlName)
+        Dim lo_Ctrls As Object = 灑(ps_ControlName)
 
         Dim lo_Ctrl As Object, i As Integer = 0
         Dim ls_Control As String = ps_ControlName & "_" & DOPL.誥(i)
 
         If lo_Ctrls Is Nothing Then
-            lo_Ctrl = TheBasicFields(ls_Control)
+            lo_Ctrl = 灑(ls_Control)
         Else
             lo_Ctrl = lo_Ctrls
         End If
@@ -1365,7 +1371,7 @@ Point1:
                 i += 1
                 ls_Control = ps_ControlName & "_" & DOPL.誥(i)
 
-                lo_Ctrl = TheBasicFields(ls_Control)
+                lo_Ctrl = 灑(ls_Control)
             Else
                 lo_Ctrl = Nothing
             End If

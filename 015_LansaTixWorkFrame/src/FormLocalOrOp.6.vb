@@ -7,7 +7,7 @@ Partial Public MustInherit Class FormLocalOrOp
   '* Undo *
   '********
 
-  Public Sub SetVisible(ByVal ps_ControlName As String, ByVal pm_Visible As Boolean)
+  Public Overloads Sub SetVisible(ByVal ps_ControlName As String, ByVal pm_Visible As Boolean)
     Dim ico_Control As Object
     Dim li_ControlIndex As Integer
     Dim ls_ControlName As String

@@ -969,7 +969,7 @@ Partial Public MustInherit Class FormLocalOrOp
                         Then
                             ' After a selection was removed, the caret is mapped onto the
                             ' reformatted text with 崘.
-                            wPos = 崘(wItem.TpStr, wPos)
+                            wPos = AdjustCursorPosition(wItem.TpStr, wPos)
                         End If
 
                         wLen = wItem.TpStr.Length

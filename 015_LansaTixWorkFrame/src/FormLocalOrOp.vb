@@ -707,7 +707,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
     Public Overrides Sub EmergencyExit()
         Call 疚("EmergencyExit")
-        If Not baseFB Is Nothing AndAlso baseFB.嵋 Then
+        If Not baseFB Is Nothing AndAlso baseFB.SingleInstanceMode Then
             Call 鑵()
             If RunOptionLocalPiece Then baseFB.謐(4500)
         End If
@@ -1222,7 +1222,7 @@ Partial Public MustInherit Class FormLocalOrOp
     Private Sub 蠣(ByVal pm_Ct As Integer, ByVal pm_Item As ItemBase)
         If pm_Ct >= 0 AndAlso pm_Item.囹 Then
             If SelValid AndAlso (Not pm_Item.嚊) Then
-                幄(pm_Ct, 0, 潼(pm_Ct).Length)
+                SetCtStLnOnFcsTx(pm_Ct, 0, 潼(pm_Ct).Length)
             Else
                 Dim pm_Pos As Integer
                 pm_Pos = 潘(pm_Ct)
@@ -1230,11 +1230,11 @@ Partial Public MustInherit Class FormLocalOrOp
                     pm_Pos -= 1
                     If 錮(DOPL.祓(潼(pm_Ct), pm_Pos + 1), pm_Item.KeyInOkClass) Then
                         幀(pm_Ct, pm_Pos)
-                        幢(pm_Ct, 濮)
+                        SetCtSelectionLenisTx(pm_Ct, 濮)
                         Exit Sub
                     End If
                 Loop
-                幔(pm_Ct, 濮)
+                SetCtLnOnFcsTx(pm_Ct, 濮)
             End If
         End If
         Exit Sub
