@@ -133,8 +133,8 @@ Public MustInherit Class DriverLocalOrOp
   Friend VerticalMoving As Boolean
   Friend 癶 As Boolean = False
   Public CursorSet As Boolean = False
-  Friend LastCursorTarget As Integer = 10000
-  Friend PendingCursorTx As Integer = -1
+  Friend 癲 As Integer = 10000
+  Friend PendingTx As Integer = -1
   Friend InputAssistList As FrmInputAssistList
 
 #End Region
@@ -959,7 +959,7 @@ Public MustInherit Class DriverLocalOrOp
     畴(202)
   End Sub
 
-  Friend Sub CallSelectDetailOnSTR(ByVal pm_Key As String)
+  Friend Sub SetSenderName(ByVal pm_Key As String)
     If SelectDetailEnabled Then
       Try
         疝(ComLib.蕘(pm_Key))
@@ -970,7 +970,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub CallSelectDetailOnSTRMenuItem(ByVal pm_Key As Object)
+  Friend Sub SetSenderMenu(ByVal pm_Key As Object)
     If SelectDetailEnabled Then
       Try
         疝("Some*MenuItem")
@@ -1344,8 +1344,8 @@ Public MustInherit Class DriverLocalOrOp
         Case CURSOR_SavedTx
           MoveCursorTo(SavedTx)
         Case CURSOR_Pending
-          MoveCursorTo(PendingCursorTx)
-          PendingCursorTx = -1
+          MoveCursorTo(PendingTx)
+          PendingTx = -1
         Case CURSOR_SavedPx
           If 疔 <> -1 Then
             MoveCursorTo(贄(疔))
@@ -1706,7 +1706,7 @@ Public MustInherit Class DriverLocalOrOp
         Else
           FormPlatform.SetCtTabStop(FocusSinkTextBox(), False)
           If Not CursorSet Then
-            LastCursorTarget = newTx
+            癲 = newTx
             證(newTx)
           End If
           result = Tx

@@ -14,7 +14,7 @@ Partial Public MustInherit Class FormPlatform
     ''' One context menu instance is attached to every control ControlLoad handles except
     ''' labels, so all rows share it.
     ''' </summary>
-    Private 蚋 As ContextMenu
+    Private ctxMenu As ContextMenu
     ''' <summary>
     ''' Slots 1 to 8 are filled in n1 and slot 0 is never set there, so the array must hold at
     ''' least 9 elements before n1 runs.
@@ -48,7 +48,7 @@ Partial Public MustInherit Class FormPlatform
             ' menu are reset.
             If pm_Index = 0 Then
                 l_control = CType(pm_control, TextBox)
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
             Else
                 Dim l_controlSource As TextBox
@@ -78,7 +78,7 @@ Partial Public MustInherit Class FormPlatform
                 l_control.TextAlign = l_controlSource.TextAlign
                 l_control.ScrollBars = l_controlSource.ScrollBars
                 l_control.TabStop = l_controlSource.TabStop
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 l_control.Visible = l_controlSource.Visible
                 l_control.BorderStyle = l_controlSource.BorderStyle
@@ -121,7 +121,7 @@ Partial Public MustInherit Class FormPlatform
             Dim l_control As ComboBox
             If pm_Index = 0 Then
                 l_control = CType(pm_control, ComboBox)
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
             Else
                 Dim l_controlSource As ComboBox
@@ -140,7 +140,7 @@ Partial Public MustInherit Class FormPlatform
                 l_control.Cursor = l_controlSource.Cursor
                 l_control.RightToLeft = l_controlSource.RightToLeft
                 l_control.TabStop = l_controlSource.TabStop
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 l_control.Visible = l_controlSource.Visible
                 Dim nn As String
@@ -219,7 +219,7 @@ Partial Public MustInherit Class FormPlatform
 
             If pm_Index = 0 Then
                 l_control = CType(pm_control, CheckBoxTC)
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 ' With AutoCheck off, a click does not toggle the box by itself.
                 If 鍜 Then
@@ -241,7 +241,7 @@ Partial Public MustInherit Class FormPlatform
                 l_control.Cursor = l_controlSource.Cursor
                 l_control.RightToLeft = l_controlSource.RightToLeft
                 l_control.TabStop = l_controlSource.TabStop
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 l_control.Visible = l_controlSource.Visible
                 l_control.OutLine = l_controlSource.OutLine
@@ -280,7 +280,7 @@ Partial Public MustInherit Class FormPlatform
 
             If pm_Index = 0 Then
                 l_control = CType(pm_control, CheckBox)
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 If 鍜 Then
                     l_control.AutoCheck = False
@@ -301,7 +301,7 @@ Partial Public MustInherit Class FormPlatform
                 l_control.Cursor = l_controlSource.Cursor
                 l_control.RightToLeft = l_controlSource.RightToLeft
                 l_control.TabStop = l_controlSource.TabStop
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 l_control.Visible = l_controlSource.Visible
                 Dim nn As String
@@ -339,7 +339,7 @@ Partial Public MustInherit Class FormPlatform
             Dim l_control As RadioButton
             If pm_Index = 0 Then
                 l_control = CType(pm_control, RadioButton)
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
             Else
                 l_control = New RadioButton
                 ' Only index 0 is accepted for a radio button; any other index throws 63003.
@@ -359,7 +359,7 @@ Partial Public MustInherit Class FormPlatform
             Dim l_control As TextBoxBase
             If pm_Index = 0 Then
                 l_control = CType(pm_control, TextBoxBase)
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
             Else
                 Dim l_controlSource As TextBoxBase
@@ -383,7 +383,7 @@ Partial Public MustInherit Class FormPlatform
                 l_control.Multiline = l_controlSource.Multiline
                 l_control.RightToLeft = l_controlSource.RightToLeft
                 l_control.TabStop = l_controlSource.TabStop
-                l_control.ContextMenu = 蚋
+                l_control.ContextMenu = ctxMenu
                 l_control.Text = String.Empty
                 l_control.Visible = l_controlSource.Visible
                 l_control.BorderStyle = l_controlSource.BorderStyle

@@ -15,12 +15,12 @@ Partial Public MustInherit Class FormPlatform
     '================================================================================== 
     Private Sub PageScrollBar_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Every handler in this file returns at once while ModActive is set.
-        If ModActive Then Exit Sub
+        If 絃 Then Exit Sub
 
         ' kHandling counts nested handler depth and must end at its saved value on every path. The
         ' restore sits after End Try, so each Exit Sub inside Try has to restore it first.
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -38,7 +38,7 @@ Partial Public MustInherit Class FormPlatform
                     Dim FH As Integer = myForm.Height
                     If FH > Me.FormHeight Then FH = Me.FormHeight
                     myForm.Size = New System.Drawing.Size(FW, FH)
-                ElseIf myForm.WindowState = FormWindowState.Maximized AndAlso Me.IsSubWindow Then
+                ElseIf myForm.WindowState = FormWindowState.Maximized AndAlso Me.嫐 Then
                     myForm.WindowState = FormWindowState.Normal
                     myForm.Size = New System.Drawing.Size(FormWidth, FormHeight)
                 End If
@@ -50,7 +50,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
@@ -60,11 +60,11 @@ Partial Public MustInherit Class FormPlatform
     '==================================================================================
 
     'コントロールのイベント処理、全てここを通る
-    Private Sub EH_Any(ByVal sender As Object, ByVal e As System.EventArgs)
-        If ModActive Then Exit Sub
+    Private Sub CmButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -76,7 +76,7 @@ Partial Public MustInherit Class FormPlatform
                 If Me.Operable AndAlso Not Prohibited Then
                     Dim Nm As String = DOPL.GetControlName(CType(sender, Control))
                     SetSenderName(Nm)
-                    Me.ExecEvent(109)
+                    Me.嵶(109)
                 End If
             ElseIf TypeOf sender Is ToolStripButton Then
                 PxDe = BodyV * De
@@ -86,7 +86,7 @@ Partial Public MustInherit Class FormPlatform
                     ' DOPL.getID.
                     Dim Nm As String = CType(sender, ToolStripButton).Name
                     SetSenderName(Nm)
-                    Me.ExecEvent(109)
+                    Me.嵶(109)
                 End If
             End If
 
@@ -95,27 +95,27 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
     'コントロールのひとつがイベントを発生する、ただしDataGridを除く　！！！親Class参照
-    Private Sub EH_Page(ByVal sender As Object, ByVal e As System.EventArgs)
-        If ModActive Then Exit Sub
+    Private Sub CmButton_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
             ' In a sub-window, only the button whose number is 10 is passed on to EH_Any. Other
             ' buttons, and every sender on a main window, do nothing here.
-            If Me.IsSubWindow AndAlso TypeOf sender Is Windows.Forms.Button Then
+            If Me.嫐 AndAlso TypeOf sender Is Windows.Forms.Button Then
 
                 Dim B As Windows.Forms.Button = CType(sender, Windows.Forms.Button)
 
                 If ComLib.蕈(DOPL.GetControlName(B)) = 10 Then
-                    EH_Any(sender, Nothing)
+                    CmButton_Click(sender, Nothing)
                 End If
 
             End If
@@ -127,17 +127,17 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
 
     'クリックした時qFldLen入力補正をNeglectしてくれる
-    Private Sub EH_Click_NeglectLostFocusCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        If ModActive Then Exit Sub
+    Private Sub CmButton_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
             If TypeOf sender Is Button Then
@@ -150,16 +150,16 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
     'クリックしたらNeglectを解除
-    Private Sub EH_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        If ModActive Then Exit Sub
+    Private Sub CmButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -169,8 +169,8 @@ Partial Public MustInherit Class FormPlatform
                 NeglectLostFocusCheck = False
 
                 '2009.11.04 エラー発生時Click処理を受け付けない
-                If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
-                    kHandling = SavedHandling
+                If Me.嫐 AndAlso Not DOPL.getVI(myForm) Then
+                    現 = SavedHandling
                     Exit Sub
                 End If
 
@@ -186,18 +186,18 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
 
     '78 System.Windows.Forms.MenuItem, C# ブロック、被呼出し - EH_MenuDisplay(),EH_ToolMenuDisplay()
-    Private Sub EH_Menu(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ContextMenuClick(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        If ModActive Then Exit Sub
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -259,10 +259,10 @@ Partial Public MustInherit Class FormPlatform
                         ' MenuQx indexes the flag strings, and a negative value hides Help, lookup
                         ' list, related info and master. The flags are upper-cased first, so a
                         ' lower-case letter also switches an item on.
-                        Dim MenuQx As Integer = GetQx(DOPL.稾(DOPL.getSourceControl(ctxMenu)))
+                        Dim MenuQx As Integer = 鑽(DOPL.稾(DOPL.getSourceControl(ctxMenu)))
 
                         'ヘルプ
-                        If MenuQx >= 0 AndAlso DOPL.祕(HelpFlags.ToUpper(), MenuQx) = "H"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(zq.ToUpper(), MenuQx) = "H"c Then
                             DOPL.setVisible(mnuHelp, True)
                             ' Help is enabled only when the right-clicked control is the current
                             ' field. Any of the three help buttons that exists and is disabled
@@ -270,7 +270,7 @@ Partial Public MustInherit Class FormPlatform
                             DOPL.setEnabled(mnuHelp, DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx)
                             If ButtonHelp IsNot Nothing AndAlso Not DOPL.getVI(ButtonHelp) Then
                                 DOPL.setEnabled(mnuHelp, False)
-                            ElseIf ButtonHelpToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonHelpToolStrip) Then
+                            ElseIf ButtonHelpToolStrip IsNot Nothing AndAlso Not 潸(ButtonHelpToolStrip) Then
                                 DOPL.setEnabled(mnuHelp, False)
                             ElseIf ButtonHelpPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonHelpPicture) Then
                                 DOPL.setEnabled(mnuHelp, False)
@@ -280,7 +280,7 @@ Partial Public MustInherit Class FormPlatform
                         End If
 
                         '検索リスト
-                        If MenuQx >= 0 AndAlso DOPL.祕(SListFlags.ToUpper(), MenuQx) = "S"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(z4.ToUpper(), MenuQx) = "S"c Then
                             ' The lookup list is offered only on TextBox sources. To be enabled it
                             ' needs bSListEnabled, a Mode other than 3 unless bFreeEdit is set,
                             ' and the source item must be the current item.
@@ -288,19 +288,19 @@ Partial Public MustInherit Class FormPlatform
                                 DOPL.setVisible(mnuSList, True)
                                 If ButtonSList IsNot Nothing AndAlso Not DOPL.getVI(ButtonSList) Then
                                     DOPL.setEnabled(mnuSList, False)
-                                ElseIf ButtonSListToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonSListToolStrip) Then
+                                ElseIf ButtonSListToolStrip IsNot Nothing AndAlso Not 潸(ButtonSListToolStrip) Then
                                     DOPL.setEnabled(mnuSList, False)
                                 ElseIf ButtonSListPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonSListPicture) Then
                                     DOPL.setEnabled(mnuSList, False)
-                                ElseIf bSListEnabled AndAlso (bFreeEdit OrElse Mode <> 3) Then
-                                    Dim SPx As Integer = GetPx(DOPL.稾(DOPL.getSourceControl(ctxMenu)))
+                                ElseIf bSListEnabled AndAlso (孀 OrElse Mode <> 3) Then
+                                    Dim SPx As Integer = 鑷(DOPL.稾(DOPL.getSourceControl(ctxMenu)))
                                     If SPx = Px Then
-                                        Dim SItem As ItemBase = getItemBase(SPx)
+                                        Dim SItem As ItemBase = nb(SPx)
                                         ' Writable items in input mode qualify. In free edit, an
                                         ' item that only allows default writing also qualifies.
                                         If SItem.啖() AndAlso SItem.啜() Then
                                             DOPL.setEnabled(mnuSList, True)
-                                        ElseIf bFreeEdit AndAlso SItem.啗() AndAlso SItem.啜() Then
+                                        ElseIf 孀 AndAlso SItem.啗() AndAlso SItem.啜() Then
                                             DOPL.setEnabled(mnuSList, True)
                                         Else
                                             DOPL.setEnabled(mnuSList, False)
@@ -319,12 +319,12 @@ Partial Public MustInherit Class FormPlatform
                         End If
 
                         '関連情報
-                        If MenuQx >= 0 AndAlso DOPL.祕(RelInfFlags.ToUpper(), MenuQx) = "H"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(zt.ToUpper(), MenuQx) = "H"c Then
                             DOPL.setVisible(mnuRelInf, True)
                             DOPL.setEnabled(mnuRelInf, DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx)
                             If ButtonRelInf IsNot Nothing AndAlso Not DOPL.getVI(ButtonRelInf) Then
                                 DOPL.setEnabled(mnuRelInf, False)
-                            ElseIf ButtonRelInfToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonRelInfToolStrip) Then
+                            ElseIf ButtonRelInfToolStrip IsNot Nothing AndAlso Not 潸(ButtonRelInfToolStrip) Then
                                 DOPL.setEnabled(mnuRelInf, False)
                             ElseIf ButtonRelInfPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonRelInfPicture) Then
                                 DOPL.setEnabled(mnuRelInf, False)
@@ -334,12 +334,12 @@ Partial Public MustInherit Class FormPlatform
                         End If
 
                         'マスター
-                        If MenuQx >= 0 AndAlso DOPL.祕(MasterFlags.ToUpper(), MenuQx) = "H"c Then
+                        If MenuQx >= 0 AndAlso DOPL.祕(zv.ToUpper(), MenuQx) = "H"c Then
                             DOPL.setVisible(mnuMaster, True)
                             DOPL.setEnabled(mnuMaster, DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx)
                             If ButtonMaster IsNot Nothing AndAlso Not DOPL.getVI(ButtonMaster) Then
                                 DOPL.setEnabled(mnuMaster, False)
-                            ElseIf ButtonMasterToolStrip IsNot Nothing AndAlso Not IsToolStripEnabled(ButtonMasterToolStrip) Then
+                            ElseIf ButtonMasterToolStrip IsNot Nothing AndAlso Not 潸(ButtonMasterToolStrip) Then
                                 DOPL.setEnabled(mnuMaster, False)
                             ElseIf ButtonMasterPicture IsNot Nothing AndAlso Not DOPL.getVI(ButtonMasterPicture) Then
                                 DOPL.setEnabled(mnuMaster, False)
@@ -385,9 +385,9 @@ Partial Public MustInherit Class FormPlatform
                             ' was checked to equal Tx. Outside free edit the item must also not be
                             ' ReadOnlyField.
                             If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
-                                Dim CutItem As ItemBase = getItemBase(Px)
+                                Dim CutItem As ItemBase = nb(Px)
                                 If CutItem.啖() AndAlso CutItem.啜() Then
-                                    If bFreeEdit Then
+                                    If 孀 Then
                                         CanCut = True
                                     ElseIf Not CutItem.嚊 Then
                                         CanCut = True
@@ -407,9 +407,9 @@ Partial Public MustInherit Class FormPlatform
                         ElseIf DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
                             Dim CanCommand10 As Boolean = False
                             If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx AndAlso GetBodyCount(Tx) > 0 Then
-                                Dim C10Item As ItemBase = getItemBase(Px)
+                                Dim C10Item As ItemBase = nb(Px)
                                 If C10Item.啖() AndAlso C10Item.啜() Then
-                                    If bFreeEdit Then
+                                    If 孀 Then
                                         CanCommand10 = True
                                     ElseIf Not C10Item.嚊 Then
                                         CanCommand10 = True
@@ -427,9 +427,9 @@ Partial Public MustInherit Class FormPlatform
                         ' Paste also needs DOPL.canPaste(); unlike Cut, it does not need existing
                         ' text.
                         If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
-                            Dim PasteItem As ItemBase = getItemBase(Px)
+                            Dim PasteItem As ItemBase = nb(Px)
                             If PasteItem.啖() AndAlso PasteItem.啜() Then
-                                If bFreeEdit Then
+                                If 孀 Then
                                     CanPaste = True
                                 ElseIf Not PasteItem.嚊 Then
                                     CanPaste = True
@@ -441,9 +441,9 @@ Partial Public MustInherit Class FormPlatform
                         DOPL.setVisible(mnuCommand33, True)
                         Dim CanCommand33 As Boolean = False
                         If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
-                            Dim C33Item As ItemBase = getItemBase(Px)
+                            Dim C33Item As ItemBase = nb(Px)
                             If C33Item.啖() AndAlso C33Item.啜() Then
-                                If bFreeEdit Then
+                                If 孀 Then
                                     CanCommand33 = True
                                 ElseIf Not C33Item.嚊 Then
                                     CanCommand33 = True
@@ -456,10 +456,10 @@ Partial Public MustInherit Class FormPlatform
                         DOPL.setVisible(mnuDelete, True)
                         Dim CanDelete As Boolean = False
                         If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
-                            Dim DelItem As ItemBase = getItemBase(Px)
+                            Dim DelItem As ItemBase = nb(Px)
                             ' Delete does not depend on text. In free edit it needs IsWritable,
                             ' otherwise AllowModify, and input mode in both cases.
-                            If bFreeEdit Then
+                            If 孀 Then
                                 If DelItem.啖() AndAlso DelItem.啜() Then
                                     CanDelete = True
                                 End If
@@ -472,8 +472,8 @@ Partial Public MustInherit Class FormPlatform
                         DOPL.setVisible(mnuCommand44, True)
                         Dim CanCommand44 As Boolean = False
                         If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
-                            Dim C44Item As ItemBase = getItemBase(Px)
-                            If bFreeEdit Then
+                            Dim C44Item As ItemBase = nb(Px)
+                            If 孀 Then
                                 If C44Item.啖() AndAlso C44Item.啜() Then
                                     CanCommand44 = True
                                 End If
@@ -499,26 +499,26 @@ Partial Public MustInherit Class FormPlatform
 
                 ' Menu clicks do nothing while the page is not operable or is prohibited.
                 If Not Operable OrElse Prohibited Then
-                    kHandling = SavedHandling
+                    現 = SavedHandling
                     Exit Sub
                 End If
 
                 If sender Is mnuHelp Then
-                    ExecCommand(23)
+                    mv(23)
                 ElseIf sender Is mnuSList Then
                     ' On the current field, the lookup list goes through ExecCommand(42). For
                     ' another field, a tag from 0 to ControlsC - 1 opens the list there directly;
                     ' any other tag is ignored.
                     Dim STx As Integer = DOPL.稾(DOPL.getSourceControl(ctxMenu))
                     If STx = Tx Then
-                        ExecCommand(42)
+                        mv(42)
                     ElseIf STx >= 0 AndAlso STx < ControlsC Then
-                        ShowSListAt(STx, False)
+                        nr(STx, False)
                     End If
                 ElseIf sender Is mnuRelInf Then
-                    ExecCommand(37)
+                    mv(37)
                 ElseIf sender Is mnuMaster Then
-                    ExecCommand(28)
+                    mv(28)
                 ElseIf sender Is mnuCopy Then
                     Try
                         DOPL.諛(DOPL.getSourceControl(ctxMenu))
@@ -533,71 +533,71 @@ Partial Public MustInherit Class FormPlatform
                     Catch CutEx As Exception
                         DOPL.碪(CutEx.ToString())
                     End Try
-                    ExecCommand(5)
+                    mv(5)
                     SetCursor(0)
                 ElseIf sender Is mnuPaste Then
                     ' The checks made when the menu was built are repeated, because the clipboard
                     ' or field state can change between opening the menu and clicking.
                     If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.canPaste() AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx Then
-                        Dim PItem As ItemBase = getItemBase(Px)
+                        Dim PItem As ItemBase = nb(Px)
                         If PItem.啖() AndAlso PItem.啜() Then
-                            PItem.嚶(CType(GetControl(Tx), TextBoxBase))
+                            PItem.嚶(CType(闌(Tx), TextBoxBase))
                         End If
                     End If
                 ElseIf sender Is mnuDelete Then
-                    ExecCommand(5)
+                    mv(5)
                     SetCursor(0)
                 ElseIf sender Is mnuCommand44 Then
-                    ExecCommand(44)
+                    mv(44)
                 ElseIf sender Is mnuCommand6 Then
-                    ExecCommand(6)
+                    mv(6)
                 ElseIf sender Is mnuCommand10 Then
-                    ExecCommand(10)
+                    mv(10)
                 ElseIf sender Is mnuCommand33 Then
-                    ExecCommand(33)
+                    mv(33)
                 Else
                     Dim MI As MenuItem = CType(sender, MenuItem)
                     ' Outside free edit, an F4 item on a combo box field toggles its drop-down. An
                     ' open list gets DriverSuper.瘉 sent to it; a closed one is opened and
                     ' OnComboDropDown is called. Any other item is passed on as event 109.
-                    If Not bFreeEdit AndAlso DOPL.hasShortcut(MI, Shortcut.F4) AndAlso Tx >= 0 AndAlso TypeOf GetControl(Tx) Is ComboBox Then
-                        Dim CBo As ComboBox = CType(GetControl(Tx), ComboBox)
+                    If Not 孀 AndAlso DOPL.hasShortcut(MI, Shortcut.F4) AndAlso Tx >= 0 AndAlso TypeOf 闌(Tx) Is ComboBox Then
+                        Dim CBo As ComboBox = CType(闌(Tx), ComboBox)
                         If CBo.DroppedDown Then
                             DOPL.續(CBo, DriverSuper.瘉)
                         Else
                             CBo.DroppedDown = True
-                            OnComboDropDown(CBo)
+                            虎(CBo)
                         End If
                     Else
                         PxDe = BodyV * De
                         PxEDe = EBodyV * De
                         SetSenderMenu(MI)
-                        ExecEvent(109)
+                        嵶(109)
                     End If
                 End If
 
             ElseIf TypeOf sender Is ToolStripMenuItem Then
 
                 If Not Operable OrElse Prohibited Then
-                    kHandling = SavedHandling
+                    現 = SavedHandling
                     Exit Sub
                 End If
 
                 Dim TMI As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
                 ' This is the same F4 handling as for MenuItem, read from ShortcutKeys.
-                If Not bFreeEdit AndAlso TMI.ShortcutKeys = Keys.F4 AndAlso Tx >= 0 AndAlso TypeOf GetControl(Tx) Is ComboBox Then
-                    Dim CBo As ComboBox = CType(GetControl(Tx), ComboBox)
+                If Not 孀 AndAlso TMI.ShortcutKeys = Keys.F4 AndAlso Tx >= 0 AndAlso TypeOf 闌(Tx) Is ComboBox Then
+                    Dim CBo As ComboBox = CType(闌(Tx), ComboBox)
                     If CBo.DroppedDown Then
                         DOPL.續(CBo, DriverSuper.瘉)
                     Else
                         CBo.DroppedDown = True
-                        OnComboDropDown(CBo)
+                        虎(CBo)
                     End If
                 Else
                     PxDe = BodyV * De
                     PxEDe = EBodyV * De
                     SetSenderMenu(TMI)
-                    ExecEvent(109)
+                    嵶(109)
                 End If
 
             End If
@@ -606,7 +606,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
@@ -614,10 +614,10 @@ Partial Public MustInherit Class FormPlatform
     Private Sub Page_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         ' While LockObject is set, focus is ignored entirely.
         If LockObject IsNot Nothing Then Exit Sub
-        If ModActive Then Exit Sub
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -628,10 +628,10 @@ Partial Public MustInherit Class FormPlatform
             ' With PrpC at 0 there is no field to return to, so only the focus frame is hidden.
             If PrpC = 0 Then
                 De2 = -1
-                ShowFocusFrame(FocusFrame, False)
-            ElseIf FocusTx = 10000 Then
+                SetCtTabStop(CursorRest, False)
+            ElseIf 癲 = 10000 Then
                 Tx = -1
-                PrevTx = -1
+                濶 = -1
                 Px = -1
                 De2 = -1
                 ' A pending field is used once, and PendingTx is reset to -1 whether or not focus
@@ -643,18 +643,18 @@ Partial Public MustInherit Class FormPlatform
                         ' moving forward.
                         If PendingTx = 10000 Then
                             CursorDirection = 1
-                            bSkipCheck = False
-                            If EnterField(-1) Then
-                                ShowFocusFrame(FocusFrame, False)
+                            癶 = False
+                            If CursorNext(-1) Then
+                                SetCtTabStop(CursorRest, False)
                             End If
                         Else
-                            Dim PItem As ItemBase = getItemBase(GetPx(PendingTx))
+                            Dim PItem As ItemBase = nb(鑷(PendingTx))
                             ' Items with TypeA 79, 82 or 114 never get focus back here.
                             If PItem.TypeA <> 79 AndAlso PItem.TypeA <> 82 AndAlso PItem.TypeA <> 114 AndAlso IsFocusable(PendingTx) Then
-                                FocusTx = PendingTx
+                                癲 = PendingTx
                                 證(PendingTx)
                                 CursorOnDEnter = False
-                                ShowFocusFrame(FocusFrame, False)
+                                SetCtTabStop(CursorRest, False)
                             End If
                         End If
                     End If
@@ -668,17 +668,17 @@ Partial Public MustInherit Class FormPlatform
                 ' returns. Otherwise the focus frame is shown and all position state is cleared to
                 ' -1.
                 If Tx >= 0 Then
-                    Dim CItem As ItemBase = getItemBase(GetPx(Tx))
+                    Dim CItem As ItemBase = nb(鑷(Tx))
                     If CItem.TypeA <> 79 AndAlso CItem.TypeA <> 82 AndAlso CItem.TypeA <> 114 AndAlso IsFocusable(Tx) Then
                         證(Tx)
-                        ShowFocusFrame(FocusFrame, False)
-                        kHandling = SavedHandling
+                        SetCtTabStop(CursorRest, False)
+                        現 = SavedHandling
                         Exit Sub
                     End If
                 End If
-                ShowFocusFrame(FocusFrame, True)
+                SetCtTabStop(CursorRest, True)
                 Tx = -1
-                PrevTx = -1
+                濶 = -1
                 Px = -1
                 De2 = -1
                 PendingTx = -1
@@ -688,7 +688,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
@@ -703,22 +703,22 @@ Partial Public MustInherit Class FormPlatform
             DOPL.窿(e, True)
             Exit Sub
         End If
-        If ModActive Then
+        If 絃 Then
             DOPL.窿(e, True)
             Exit Sub
         End If
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
             ' KeyDownMode records the mode at key-down, before HandleKeyDown can change it.
             KeyDownMode = Mode
 
-            If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
+            If Me.嫐 AndAlso Not DOPL.getVI(myForm) Then
                 DOPL.窿(e, True)
-                kHandling = SavedHandling
+                現 = SavedHandling
                 Exit Sub
             End If
 
@@ -727,7 +727,7 @@ Partial Public MustInherit Class FormPlatform
             ' 3.
             Dim ShiftState As Integer = CInt(e.KeyData) \ 65536
             ' The key is marked handled only when HandleKeyDown says it took it.
-            If HandleKeyDown(e.KeyCode, ShiftState) Then
+            If 貊(e.KeyCode, ShiftState) Then
                 DOPL.窿(e, True)
             End If
 
@@ -735,7 +735,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
@@ -746,16 +746,16 @@ Partial Public MustInherit Class FormPlatform
             Exit Sub
         End If
         ' Unlike KeyDown, a key press during ModActive is left unhandled.
-        If ModActive Then Exit Sub
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
-            If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
+            If Me.嫐 AndAlso Not DOPL.getVI(myForm) Then
                 DOPL.窿(e, True)
-                kHandling = SavedHandling
+                現 = SavedHandling
                 Exit Sub
             End If
 
@@ -772,7 +772,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
@@ -782,10 +782,10 @@ Partial Public MustInherit Class FormPlatform
     'チェックボックス ここから
 
     Private Sub 胡(ByVal sender As Object, ByVal e As System.EventArgs)
-        If ModActive Then Exit Sub
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -797,21 +797,21 @@ Partial Public MustInherit Class FormPlatform
             Dim CB As Windows.Forms.CheckBox = CType(sender, Windows.Forms.CheckBox)
             Dim CTx As Integer = DOPL.稾(CB)
             CursorSet = False
-            Dim CPx As Integer = GetPx(CTx)
-            Dim CItem As ItemBase = getItemBase(CPx)
+            Dim CPx As Integer = 鑷(CTx)
+            Dim CItem As ItemBase = nb(CPx)
 
-            If Me.IsSubWindow AndAlso Not DOPL.getVI(myForm) Then
-                kHandling = SavedHandling
+            If Me.嫐 AndAlso Not DOPL.getVI(myForm) Then
+                現 = SavedHandling
                 Exit Sub
             End If
 
             ' Changes that arrive while bSupplying is set are not treated as user input.
-            If Not bSupplying Then
+            If Not 疇 Then
 
                 ButtonClick = True
 
                 If Not Operable OrElse Prohibited Then
-                    kHandling = SavedHandling
+                    現 = SavedHandling
                     Exit Sub
                 End If
 
@@ -829,13 +829,13 @@ Partial Public MustInherit Class FormPlatform
                     ' The row comes from the tag. With BodyTx 20, BodyN 4 and TopDe 10, tag 29
                     ' gives 9 \ 4 = 2, so row 12. Any extension happens before supply.
                     CDe = (CTx - BodyTx) \ BodyN + TopDe
-                    If ExecuteCheckBox AndAlso CDe >= LastDe Then
-                        ExtendBodyDe(CDe + 1)
+                    If 鍜 AndAlso CDe >= LastDe Then
+                        將(CDe + 1)
                     End If
                 ElseIf CTx < TailTx Then
                     CDe = (CTx - EBodyTx) \ EBodyN + TopEDe
-                    If ExecuteCheckBox AndAlso CDe >= LastEDe Then
-                        ExtendEBodyDe(CDe + 1)
+                    If 鍜 AndAlso CDe >= LastEDe Then
+                        尅(CDe + 1)
                     End If
                 ElseIf CTx < ControlsC Then
                     CDe = -1
@@ -858,19 +858,19 @@ Partial Public MustInherit Class FormPlatform
                 CItem.咼()
                 CItem.TpStr = S
                 CursorDirection = 1
-                bSkipCheck = False
-                CurrentCursorDirection = 9
+                癶 = False
+                發 = 9
                 X = CItem.踵()
-                supply(CPx, X, False)
+                豢(CPx, X, False)
 
                 ' The follow-up runs only when CheckCode is 0 after supply. AutoEnter bit 1 enters
                 ' the field (3 qualifies, 2 does not); otherwise bAutoMove advances, else
                 ' AfterCheck runs.
                 If CheckCode = 0 AndAlso (CItem.AutoEnter And 1) = 1 Then
-                    EnterField(CTx)
+                    CursorNext(CTx)
                 ElseIf CheckCode = 0 Then
-                    If bAutoMove Then
-                        AdvanceField(CTx)
+                    If 鐔 Then
+                        瀁(CTx)
                     Else
                         CItem.囈(CTx)
                     End If
@@ -882,7 +882,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 
@@ -896,10 +896,10 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub 菰(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        If ModActive Then Exit Sub
+        If 絃 Then Exit Sub
 
-        Dim SavedHandling As Integer = kHandling
-        kHandling += 1
+        Dim SavedHandling As Integer = 現
+        現 += 1
 
         Try
 
@@ -912,7 +912,7 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             If Not Me.Operable OrElse Prohibited Then
-                kHandling = SavedHandling
+                現 = SavedHandling
                 Exit Sub
             End If
 
@@ -948,11 +948,11 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             Dim Px As Integer
-            Px = GetPx(Tx)
+            Px = 鑷(Tx)
 
             ' In a sub-window, clicks on fields that are not in input mode are ignored.
-            If Me.IsSubWindow AndAlso Not getItemBase(Px).啜() Then
-                kHandling = SavedHandling
+            If Me.嫐 AndAlso Not nb(Px).啜() Then
+                現 = SavedHandling
                 Exit Sub
             End If
 
@@ -967,7 +967,7 @@ Partial Public MustInherit Class FormPlatform
 
                 ' With ExecuteCheckBox set, a click on the current field's box with AutoCheck off
                 ' toggles it here, which raises CheckStateChanged.
-                If ExecuteCheckBox AndAlso Me.Tx = Tx Then
+                If 鍜 AndAlso Me.Tx = Tx Then
                     Dim CB As Windows.Forms.CheckBox = CType(C, Windows.Forms.CheckBox)
                     If Not CB.AutoCheck Then
                         CB.Checked = Not CB.Checked
@@ -981,7 +981,7 @@ Partial Public MustInherit Class FormPlatform
                     SelectedControlGot = False
                     Me.SetCursor(0)
 
-                ElseIf Not bSupplying Then
+                ElseIf Not 疇 Then
 
                     ButtonClick = True
 
@@ -996,15 +996,15 @@ Partial Public MustInherit Class FormPlatform
                     Me.Tx = Tx - iKey
                     Me.Px = Px - iKey
 
-                    Dim RBItem As ItemBase = getItemBase(Me.Px)
+                    Dim RBItem As ItemBase = nb(Me.Px)
 
                     RBItem.咼()
                     ' The clicked button's index within its group becomes the item's text value.
                     RBItem.TpStr = DOPL.誥(iKey)
                     CursorDirection = 1
-                    Me.CurrentCursorDirection = 9
+                    Me.發 = 9
                     Dim X As Object = RBItem.踵()
-                    supply(Me.Px, X, False)
+                    豢(Me.Px, X, False)
 
                     'Par Control
                     Me.Tx = sPreTx
@@ -1019,13 +1019,13 @@ Partial Public MustInherit Class FormPlatform
 
                     ' AdjBodyDe and AdjBodyDeEnd bracket the link handling for both body ranges
                     ' and must stay paired.
-                    AdjBodyDe(Dex) '1行も見せていない 2008/09/30
+                    當(Dex) '1行も見せていない 2008/09/30
 
                 End If
 
                 ' Link actions run only outside free edit, and only for items that do not allow
                 ' default writing.
-                If Not bFreeEdit AndAlso Not getItemBase(Px).啗() Then
+                If Not 孀 AndAlso Not nb(Px).啗() Then
 
                     ' 10000 leaves fields outside the body ranges unlimited. In the body ranges
                     ' the limit is the last row minus its compensation, compared with De as it was
@@ -1045,7 +1045,7 @@ Partial Public MustInherit Class FormPlatform
                         Dim sPrePrevTx, sPreTx, sPreDe, sPrePx As Integer
                         Dim sPreQx As Integer = Qx
                         sPreTx = Me.Tx
-                        sPrePrevTx = PrevTx
+                        sPrePrevTx = 濶
                         sPrePx = Me.Px
                         sPreDe = De
                         sPreDe2 = De2
@@ -1054,9 +1054,9 @@ Partial Public MustInherit Class FormPlatform
                         ' back afterwards, PxDe and PxEDe included. Any value changed here must
                         ' also be saved and restored. De becomes 0 when the field has no row.
                         Me.Tx = Tx
-                        PrevTx = Tx
+                        濶 = Tx
                         Me.Px = Px
-                        De2 = GetDeOfPx(Me.Px)
+                        De2 = 娑(Me.Px)
                         If De2 < 0 Then
                             De = 0
                         Else
@@ -1064,22 +1064,22 @@ Partial Public MustInherit Class FormPlatform
                         End If
                         PxDe = BodyV * De
                         PxEDe = EBodyV * De
-                        Qx = GetQx(Me.Tx)
-                        Flag = DOPL.祕(LinkFlags, Qx)
+                        Qx = 鑽(Me.Tx)
+                        Flag = DOPL.祕(z7, Qx)
 
                         ' Link flags are case-sensitive here. G calls CallLocal, and only when
                         ' RunOptionLocalPiece is set; g runs event 17. CShort throws
                         ' OverflowException for Px above 32767, and that exception reaches ni.
                         If RunOptionLocalPiece AndAlso Flag = "G"c Then
-                            CallLocal(3500, CShort(Me.Px))
+                            賻(3500, CShort(Me.Px))
                         ElseIf Flag = "g"c Then
                             讖(Qx)
-                            ExecEvent(17)
+                            嵶(17)
                         End If
 
                         Qx = sPreQx
                         Me.Tx = sPreTx
-                        PrevTx = sPrePrevTx
+                        濶 = sPrePrevTx
                         Me.Px = sPrePx
                         De = sPreDe
                         De2 = sPreDe2
@@ -1093,7 +1093,7 @@ Partial Public MustInherit Class FormPlatform
                 'Par Control
                 If Vex = 3 Or Vex = 5 Then
 
-                    AdjBodyDeEnd()
+                    畭()
 
                 End If
 
@@ -1102,8 +1102,8 @@ Partial Public MustInherit Class FormPlatform
                 Dim CBo As ComboBox = CType(C, ComboBox)
                 ' An open drop-down is passed to OnComboDropDown.
                 If CBo.DroppedDown Then
-                    OnComboDropDown(CBo)
-                ElseIf bAutoMove AndAlso IsFocusable(Tx) Then
+                    虎(CBo)
+                ElseIf 鐔 AndAlso IsFocusable(Tx) Then
                 End If
 
             End If
@@ -1112,7 +1112,7 @@ Partial Public MustInherit Class FormPlatform
             ni(excpt)
         End Try
 
-        kHandling = SavedHandling
+        現 = SavedHandling
 
     End Sub
 

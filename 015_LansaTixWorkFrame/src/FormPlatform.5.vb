@@ -8,9 +8,7 @@ Partial Public MustInherit Class FormPlatform
     Inherits DriverLocalOrOp
 
 #Region " Windows Form デザイナ定義 "
-    Friend 炬 As System.Windows.Forms.TextBox
 
-    Private ReadOnly 賢 As System.Windows.Forms.Control
 #End Region
 
     ' 操作可能ならばtrue
@@ -303,7 +301,7 @@ EH_Return:
             ExTx = Tx
 
             If ExTx = -1 Then
-                SetCtTabStop(炬, False)
+                SetCtTabStop(CursorRest, False)
             End If
             Dim cnt As Control
             If TypeOf sender Is Control Then
@@ -501,7 +499,7 @@ EH_Return:
             ElseIf yellow = "p"c Then
                 梗 = 讙()
             End If
-            If 梗 IsNot Nothing AndAlso 賢 IsNot Nothing Then
+            If 梗 IsNot Nothing AndAlso LbButton22 IsNot Nothing Then
                 Dim oPageInfo As String = 軒()
                 ' The status text is written only when there is no page info or 鍵() differs from
                 ' 痼.
@@ -770,7 +768,7 @@ EH_Return:
 
         Try
             Dim kya As Control = DOPL.龝(myForm)
-            If kya Is 炬 Then
+            If kya Is CursorRest Then
                 ' Setting IsInputKey delivers Tab to the control's key handling instead of moving
                 ' focus. On 炬 this happens only in Mode 3 with all three flags set.
                 If 鑁 AndAlso 鑒 AndAlso 鑢 AndAlso Mode = 3 AndAlso e.KeyCode = Keys.Tab Then

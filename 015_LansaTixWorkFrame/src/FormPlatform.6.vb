@@ -580,7 +580,7 @@ Partial Public MustInherit Class FormPlatform
             If TypeOf CTL Is ComboBox Then                        ' コンボボックスの時
                 CMB = CType(CTL, ComboBox)
                 If 澁(CMB) Then
-                    幢(myTx, 0)
+                    SetCtSelectionLenisTx(myTx, 0)
                 End If
             End If
             '   拡張動作のとき

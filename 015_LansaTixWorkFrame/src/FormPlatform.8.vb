@@ -3,17 +3,12 @@ Partial Public MustInherit Class FormPlatform
 
 	Friend ReadOnly 烱 As Control
 
-	Private 蛩 As MenuItem
-	Private 蛬 As MenuItem
-	Private 権 As MenuItem
-	Private 牽 As MenuItem
 
 	Private 康 As Integer
 	Private 弘 As Integer
 	Private 拘 As Boolean
 
 	Private 甲 As Boolean
-	Private 航 As Boolean
 
 	'==============================================================================
 	'               アクション文的処理
@@ -422,7 +417,7 @@ Partial Public MustInherit Class FormPlatform
 						鑼(烱, "")
 					End If
 					贍(0, ControlsC - 1, 0)
-					SetCtTabStop(炬, False)
+					SetCtTabStop(CursorRest, False)
 					全項目再設定()
 				End If
 			Case 2
@@ -432,7 +427,7 @@ Partial Public MustInherit Class FormPlatform
 						鑼(烱, "")
 					End If
 					贍(0, ControlsC - 1, 0)
-					SetCtTabStop(炬, False)
+					SetCtTabStop(CursorRest, False)
 					全項目再設定()
 				End If
 			Case 3
@@ -443,7 +438,7 @@ Partial Public MustInherit Class FormPlatform
 						鑼(烱, "")
 					End If
 					贍(0, ControlsC - 1, 0)
-					SetCtTabStop(炬, True)
+					SetCtTabStop(CursorRest, True)
 					全項目再設定()
 				End If
 			Case 4
@@ -453,7 +448,7 @@ Partial Public MustInherit Class FormPlatform
 						鑼(烱, "")
 					End If
 					贍(0, ControlsC - 1, 0)
-					SetCtTabStop(炬, False)
+					SetCtTabStop(CursorRest, False)
 					全項目再設定()
 				End If
 			Case Else
@@ -578,7 +573,7 @@ Partial Public MustInherit Class FormPlatform
 		End Try
 	End Sub
 
-	Friend Sub フォーカスセットセット(ByVal Px As Integer)
+	Friend Sub 嵶(ByVal Px As Integer)
 		If Me.疔 >= 0 AndAlso Me.疔 < Me.PrpC Then
 			Dim cx As Integer = 贄(Me.疔)
 			If cx < 0 Then
@@ -607,7 +602,7 @@ Partial Public MustInherit Class FormPlatform
 				If cx = Tx Then
 					譛(cx)
 				Else
-					SetCtTabStop(炬, False)
+					SetCtTabStop(CursorRest, False)
 					Me.癲 = cx
 					證(cx)
 				End If
@@ -810,17 +805,17 @@ Partial Public MustInherit Class FormPlatform
 		End If
 
 		If pm_ForAllForms Then
-			baseFB.鎬 = True
+			baseFB.bExtMenu = True
 		Else
-			鎭 = True
+			bExtMenu = True
 		End If
 
-		If Not 航 Then
-			航 = True
-			DOPL.AddDynamicMenuItemTo(蚋, 蛩)
-			DOPL.AddDynamicMenuItemTo(蚋, 蛬)
-			DOPL.AddDynamicMenuItemTo(蚋, 権)
-			DOPL.AddDynamicMenuItemTo(蚋, 牽)
+		If Not ItemCopy1Used Then
+			ItemCopy1Used = True
+			DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSepExt)
+			DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand6)
+			DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand10)
+			DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand33)
 		End If
 	End Sub
 End Class

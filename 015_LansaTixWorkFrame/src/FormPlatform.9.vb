@@ -4,29 +4,21 @@ Imports LansaTix.Controls
 Partial Public MustInherit Class FormPlatform
     Inherits DriverLocalOrOp
 
-    ''' <summary>
-    ''' Focus is held here while the form is disabled by DisableObjectsInForm.
-    ''' </summary>
-    Friend OptionTextBox As System.Windows.Forms.TextBox
-    ''' <summary>
-    ''' コントロール の Undo を考慮した Undo を処理するため の ContextMenu
-    ''' </summary>
-    Private FormContextMenu As System.Windows.Forms.ContextMenu
-    Private MenuItemHelp As System.Windows.Forms.MenuItem
-    Private MenuItemSList As System.Windows.Forms.MenuItem
-    Private MenuItemRelInf As System.Windows.Forms.MenuItem
-    Private MenuItemMaster As System.Windows.Forms.MenuItem
-    Private MenuItemCopy As System.Windows.Forms.MenuItem
-    Private MenuItemCut As System.Windows.Forms.MenuItem
-    Private MenuItemPaste As System.Windows.Forms.MenuItem
-    Private MenuItemClear As System.Windows.Forms.MenuItem
-    Private MenuItemUndo As System.Windows.Forms.MenuItem
-    Private MenuItemSeparator1 As System.Windows.Forms.MenuItem
-    Private MenuItemEsc As System.Windows.Forms.MenuItem
-    Private MenuItemSeparator2 As System.Windows.Forms.MenuItem
-    Private MenuItemCopy1 As System.Windows.Forms.MenuItem
-    Private MenuItemCut1 As System.Windows.Forms.MenuItem
-    Private MenuItemPaste1 As System.Windows.Forms.MenuItem
+    Private mnuHelp As System.Windows.Forms.MenuItem
+    Private mnuSList As System.Windows.Forms.MenuItem
+    Private mnuRelInf As System.Windows.Forms.MenuItem
+    Private mnuMaster As System.Windows.Forms.MenuItem
+    Private mnuCopy As System.Windows.Forms.MenuItem
+    Private mnuCut As System.Windows.Forms.MenuItem
+    Private mnuPaste As System.Windows.Forms.MenuItem
+    Private mnuDelete As System.Windows.Forms.MenuItem
+    Private mnuCommand44 As System.Windows.Forms.MenuItem
+    Private mnuSeparator1 As System.Windows.Forms.MenuItem
+    Private mnuSeparator2 As System.Windows.Forms.MenuItem
+    Private mnuSepExt As System.Windows.Forms.MenuItem
+    Private mnuCommand6 As System.Windows.Forms.MenuItem
+    Private mnuCommand10 As System.Windows.Forms.MenuItem
+    Private mnuCommand33 As System.Windows.Forms.MenuItem
     Friend BeginError As Boolean
     Private ImeWindowHandle As IntPtr
     Private BlankF6Enable As Boolean
@@ -108,66 +100,66 @@ Partial Public MustInherit Class FormPlatform
         ' New MenuItem objects are built on every call from the stored captions, which keep
         ' the last non-empty value given. Handlers attached to earlier instances are not
         ' carried over.
-        MenuItemCopy = New MenuItem(ItemCopyS)
-        MenuItemCut = New MenuItem(ItemCutS)
-        MenuItemPaste = New MenuItem(ItemPasteS)
-        MenuItemClear = New MenuItem(ItemClearS)
-        MenuItemUndo = New MenuItem(ItemUndoS)
-        MenuItemHelp = New MenuItem(ItemHelpS)
-        MenuItemSList = New MenuItem(SListS)
-        MenuItemRelInf = New MenuItem(RelInfS)
-        MenuItemMaster = New MenuItem(MasterS)
-        MenuItemSeparator1 = New MenuItem(SeparatorS)
-        MenuItemEsc = New MenuItem(EscS)
-        MenuItemSeparator2 = New MenuItem(SeparatorS)
-        MenuItemCopy1 = New MenuItem(ItemCopy1S)
-        MenuItemCut1 = New MenuItem(ItemCut1S)
-        MenuItemPaste1 = New MenuItem(ItemPaste1S)
+        mnuCopy = New MenuItem(ItemCopyS)
+        mnuCut = New MenuItem(ItemCutS)
+        mnuPaste = New MenuItem(ItemPasteS)
+        mnuDelete = New MenuItem(ItemClearS)
+        mnuCommand44 = New MenuItem(ItemUndoS)
+        mnuHelp = New MenuItem(ItemHelpS)
+        mnuSList = New MenuItem(SListS)
+        mnuRelInf = New MenuItem(RelInfS)
+        mnuMaster = New MenuItem(MasterS)
+        mnuSeparator1 = New MenuItem(SeparatorS)
+        mnuSeparator2 = New MenuItem(EscS)
+        mnuSepExt = New MenuItem(SeparatorS)
+        mnuCommand6 = New MenuItem(ItemCopy1S)
+        mnuCommand10 = New MenuItem(ItemCut1S)
+        mnuCommand33 = New MenuItem(ItemPaste1S)
         ' The menu is rebuilt from scratch. Only items whose caption argument is non-empty in
         ' this call are added again; a caption kept from an earlier call alone does not bring
         ' its item back.
-        FormContextMenu.MenuItems.Clear()
+        ctxMenu.MenuItems.Clear()
         If Not ItemHelp Is Nothing AndAlso ItemHelp.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemHelp)
-            AddHandler MenuItemHelp.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuHelp)
+            AddHandler mnuHelp.Click, AddressOf ContextMenuClick
         End If
         If Not SList Is Nothing AndAlso SList.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemSList)
-            AddHandler MenuItemSList.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSList)
+            AddHandler mnuSList.Click, AddressOf ContextMenuClick
         End If
         If Not RelInf Is Nothing AndAlso RelInf.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemRelInf)
-            AddHandler MenuItemRelInf.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuRelInf)
+            AddHandler mnuRelInf.Click, AddressOf ContextMenuClick
         End If
         If Not Master Is Nothing AndAlso Master.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemMaster)
-            AddHandler MenuItemMaster.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuMaster)
+            AddHandler mnuMaster.Click, AddressOf ContextMenuClick
         End If
         If Not ItemCopy Is Nothing AndAlso ItemCopy.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCopy)
-            AddHandler MenuItemCopy.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCopy)
+            AddHandler mnuCopy.Click, AddressOf ContextMenuClick
         End If
         If Not ItemCut Is Nothing AndAlso ItemCut.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCut)
-            AddHandler MenuItemCut.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCut)
+            AddHandler mnuCut.Click, AddressOf ContextMenuClick
         End If
         If Not ItemPaste Is Nothing AndAlso ItemPaste.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemPaste)
-            AddHandler MenuItemPaste.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuPaste)
+            AddHandler mnuPaste.Click, AddressOf ContextMenuClick
         End If
         If Not ItemClear Is Nothing AndAlso ItemClear.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemClear)
-            AddHandler MenuItemClear.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuDelete)
+            AddHandler mnuDelete.Click, AddressOf ContextMenuClick
         End If
         If Not ItemUndo Is Nothing AndAlso ItemUndo.Length > 0 Then
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemUndo)
-            AddHandler MenuItemUndo.Click, AddressOf ContextMenuClick
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand44)
+            AddHandler mnuCommand44.Click, AddressOf ContextMenuClick
         End If
         If Not Esc Is Nothing AndAlso Esc.Length > 0 Then
             ' The separator and the cancel item are added as a pair, and only when Esc is
             ' given. No Click handler is attached to the cancel item here.
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemSeparator1)
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemEsc)
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSeparator1)
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSeparator2)
         End If
     End Sub
 
@@ -190,8 +182,8 @@ Partial Public MustInherit Class FormPlatform
 
         ' Unless NewProc is set, SetContextMenuExtension must have been called on baseFB
         ' first; otherwise this throws WorkFrameException.
-        If Not NewProc Then
-            If Not baseFB.ExtensionCalled Then
+        If Not bExtMenu Then
+            If Not baseFB.bExtMenu Then
                 Throw New WorkFrameException("｢このメソッド呼出しの前にメソッド SetContextMenuExtension を呼び出すことが必要です (SetContextMenuCaption)｣")
             End If
         End If
@@ -214,18 +206,18 @@ Partial Public MustInherit Class FormPlatform
         ' appended only once. The Clear inside the call above runs before this check.
         If Not ItemCopy1Used Then
             ItemCopy1Used = True
-            DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemSeparator2)
+            DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSepExt)
             If Not Copy Is Nothing AndAlso Copy.Length > 0 Then
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCopy1)
-                AddHandler MenuItemCopy1.Click, AddressOf ContextMenuClick
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand6)
+                AddHandler mnuCommand6.Click, AddressOf ContextMenuClick
             End If
             If Not Cut Is Nothing AndAlso Cut.Length > 0 Then
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCut1)
-                AddHandler MenuItemCut1.Click, AddressOf ContextMenuClick
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand10)
+                AddHandler mnuCommand10.Click, AddressOf ContextMenuClick
             End If
             If Not Paste Is Nothing AndAlso Paste.Length > 0 Then
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemPaste1)
-                AddHandler MenuItemPaste1.Click, AddressOf ContextMenuClick
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand33)
+                AddHandler mnuCommand33.Click, AddressOf ContextMenuClick
             End If
         End If
 
@@ -237,45 +229,45 @@ Partial Public MustInherit Class FormPlatform
     Protected Sub SetContextMenu()
         ' Every item is added with its current caption, and no Click handlers are attached
         ' here.
-        FormContextMenu = New ContextMenu
+        ctxMenu = New ContextMenu
 
-        MenuItemHelp = New MenuItem(ItemHelpS)
-        MenuItemSList = New MenuItem(SListS)
-        MenuItemRelInf = New MenuItem(RelInfS)
-        MenuItemMaster = New MenuItem(MasterS)
-        MenuItemCopy = New MenuItem(ItemCopyS)
-        MenuItemCut = New MenuItem(ItemCutS)
-        MenuItemPaste = New MenuItem(ItemPasteS)
-        MenuItemClear = New MenuItem(ItemClearS)
-        MenuItemUndo = New MenuItem(ItemUndoS)
-        MenuItemSeparator1 = New MenuItem(SeparatorS)
-        MenuItemEsc = New MenuItem(EscS)
-        MenuItemSeparator2 = New MenuItem(SeparatorS)
-        MenuItemCopy1 = New MenuItem(ItemCopy1S)
-        MenuItemCut1 = New MenuItem(ItemCut1S)
-        MenuItemPaste1 = New MenuItem(ItemPaste1S)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemHelp)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemSList)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemRelInf)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemMaster)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCopy)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCut)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemPaste)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemClear)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemUndo)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemSeparator1)
-        DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemEsc)
+        mnuHelp = New MenuItem(ItemHelpS)
+        mnuSList = New MenuItem(SListS)
+        mnuRelInf = New MenuItem(RelInfS)
+        mnuMaster = New MenuItem(MasterS)
+        mnuCopy = New MenuItem(ItemCopyS)
+        mnuCut = New MenuItem(ItemCutS)
+        mnuPaste = New MenuItem(ItemPasteS)
+        mnuDelete = New MenuItem(ItemClearS)
+        mnuCommand44 = New MenuItem(ItemUndoS)
+        mnuSeparator1 = New MenuItem(SeparatorS)
+        mnuSeparator2 = New MenuItem(EscS)
+        mnuSepExt = New MenuItem(SeparatorS)
+        mnuCommand6 = New MenuItem(ItemCopy1S)
+        mnuCommand10 = New MenuItem(ItemCut1S)
+        mnuCommand33 = New MenuItem(ItemPaste1S)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuHelp)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSList)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuRelInf)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuMaster)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCopy)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCut)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuPaste)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuDelete)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand44)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSeparator1)
+        DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSeparator2)
 
 
         ' The text-string Copy/Cut/Paste items appear only under NewProc or after
         ' SetContextMenuExtension, guarded once by ItemCopy1Used.
-        If NewProc OrElse baseFB.ExtensionCalled Then
+        If bExtMenu OrElse baseFB.bExtMenu Then
             If Not ItemCopy1Used Then
                 ItemCopy1Used = True
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemSeparator2)
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCopy1)
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemCut1)
-                DOPL.AddDynamicMenuItemTo(FormContextMenu, MenuItemPaste1)
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSepExt)
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand6)
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand10)
+                DOPL.AddDynamicMenuItemTo(ctxMenu, mnuCommand33)
             End If
         End If
 
@@ -893,7 +885,7 @@ Partial Public MustInherit Class FormPlatform
 
         ' Focus is moved to OptionTextBox before anything is disabled, so it does not stay on
         ' a control that is about to be disabled. OptionTextBox must already be assigned.
-        OptionTextBox.Focus()
+        CursorRest.Focus()
 
         DisableControls(myForm)
 
@@ -1011,7 +1003,7 @@ Partial Public MustInherit Class FormPlatform
 
         ' OptionTextBox holds focus while the form is disabled, so it is neither recorded nor
         ' disabled. myForm itself is never disabled either.
-        If pm_control Is OptionTextBox Then
+        If pm_control Is CursorRest Then
         ElseIf p_valid AndAlso pm_control IsNot myForm Then
             ' The prior Enabled state is recorded before disabling, so controls that were
             ' already disabled stay disabled after EnableObjectsInForm.

@@ -17,7 +17,7 @@ Partial Public MustInherit Class FormPlatform
     Public myTimer As System.Windows.Forms.Timer
 
     '実処理のためのダミー送り項目 67670
-    Friend dummyInv As System.Windows.Forms.TextBox
+    Friend CursorRest As System.Windows.Forms.TextBox
     Friend ReadOnly LbButtons22 As System.Windows.Forms.Control
     Private ReadOnly components As System.ComponentModel.IContainer
     Friend ReadOnly 炯 As System.Windows.Forms.VScrollBar
@@ -184,7 +184,7 @@ Partial Public MustInherit Class FormPlatform
     ''前画面復帰中フラグ
     Private fstBack As Boolean = False
     ''前画面復帰中フラグ
-    Private middleMove As Boolean = False
+    Private SelectedControlGot As Boolean = False
     ''Fキー復帰中フラグ
     Friend FTransing As Boolean = False
     ''マウス処理中フラグ
@@ -415,7 +415,7 @@ Partial Public MustInherit Class FormPlatform
         If LbButton22 Is Nothing Then
             Return System.Drawing.Color.Empty
         Else
-            Return GetControlColor(LbButton22)
+            Return 候(LbButton22)
         End If
     End Function
 
@@ -429,7 +429,7 @@ Partial Public MustInherit Class FormPlatform
     ''' Returns dummyInv as it stands, which is Nothing until that field is assigned.
     ''' </summary>
     Friend Overrides Function FocusSinkTextBox() As System.Windows.Forms.TextBox
-        Return dummyInv
+        Return CursorRest
     End Function
 
     ''' <summary>
@@ -638,7 +638,7 @@ Partial Public MustInherit Class FormPlatform
     Public Sub ConnectToTsMenuEH(ByVal pm_Menu As ToolStripMenuItem, ByVal ps_MenuAbbr As String)
         尹("ConnectToTsMenuEH")
         疚("ConnectToTsMenuEH")
-        AddHandler pm_Menu.Click, AddressOf MenuItem_Click
+        AddHandler pm_Menu.Click, AddressOf ContextMenuClick
     End Sub
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
@@ -647,8 +647,8 @@ Partial Public MustInherit Class FormPlatform
         疚("ConnectToMenuEH")
         ' The same handler runs both when the menu opens and when it is clicked, so
         ' MenuItem_Click sees both events.
-        AddHandler pm_Menu.Popup, AddressOf MenuItem_Click
-        AddHandler pm_Menu.Click, AddressOf MenuItem_Click
+        AddHandler pm_Menu.Popup, AddressOf ContextMenuClick
+        AddHandler pm_Menu.Click, AddressOf ContextMenuClick
         ' Both handlers are attached before this point, so a Nothing abbreviation throws on
         ' ToUpper after the menu is already wired.
         If sMenuExtArray Is Nothing Then
