@@ -35,6 +35,8 @@ Public MustInherit Class FormLocal
     Friend 煕 As Byte()
 
     Private readExtraValue As Boolean = False
+    ''' <summary> エンドコード (62) 送信済み </summary>
+    Private 嵌 As Boolean
 
     Protected MustOverride Function k7(ByVal data As Byte()) As Byte()
 

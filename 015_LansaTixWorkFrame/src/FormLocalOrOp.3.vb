@@ -385,7 +385,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 ' 3.
                 Dim Backupovx As Integer = 疔
                 If 譽("Current") Then
-                    原()
+                    AdjustScrlDsp()
                     娚()
                 Else
                     跂(痞, False)
@@ -401,7 +401,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     Return 1
                 End If
             ElseIf 崋 = 213 Then
-                原(False)
+                AdjustScrlDsp(False)
                 娚()
                 瀉()
                 寶 = 0
@@ -589,7 +589,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 Dim backupovx As Integer
                 backupovx = 疔
                 If 譽("Current") Then
-                    原()
+                    AdjustScrlDsp()
                     娚()
                 Else
                     跂(痞, False)
@@ -625,7 +625,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     Return 1
                 End If
             ElseIf 崋 = 213 Then
-                原(False)
+                AdjustScrlDsp(False)
                 娚()
                 ' Under code 213 the mode must still be 4 after 原/娚, otherwise 17710 is thrown.
                 If Me.Mode <> 4 Then

@@ -223,7 +223,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				WorkBool = 譽("CopyDe")
 				Exit Sub
 			End If
-			ResetDeStatus()
+			畸()
 			If 墹(-1) <> 崗 Then 崗 = 墹(-1)
 			' A pending row is deleted before the insert below, so the row count only grows, and
 			' capacity only matters, when there is none.
@@ -283,7 +283,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				WorkBool = 譽("CopyDe")
 				Exit Sub
 			End If
-			ResetDeStatus()
+			畸()
 			If 墅(-1) <> 崕 Then 崕 = 墅(-1)
 			If 崕 >= 0 Then
 			Else
@@ -382,7 +382,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				Exit Sub
 			End If
 			If 墹(-1) <> 崗 Then 崗 = 墹(-1)
-			ResetDeStatus()
+			畸()
 			If 崗 >= 0 Then
 				塰(崗)
 				If 崗 < De Then 疆(De - 1)
@@ -425,7 +425,7 @@ Partial Public MustInherit Class FormLocalOrOp
 				Exit Sub
 			End If
 			If 墅(-1) <> 崕 Then 崕 = 墅(-1)
-			ResetDeStatus()
+			畸()
 			If 崕 >= 0 Then
 				塰(崕)
 				If 崕 < De Then 疆(De - 1)
@@ -507,7 +507,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			' An empty row found above De is deleted. The pending row index then drops by one
 			' because rows below it shifted up. This early return also skips the E-list part and
 			' the queued input.
-			If AutoDeleteEmptyDe Then
+			If 鑄 Then
 				EmptyDe = 墹(De)
 				If EmptyDe >= 0 Then
 					塰(EmptyDe)
@@ -536,7 +536,7 @@ Partial Public MustInherit Class FormLocalOrOp
 			Else
 				崕 = De
 			End If
-			If AutoDeleteEmptyDe Then
+			If 鑄 Then
 				EmptyDe = 墅(De)
 				If EmptyDe >= 0 Then
 					塰(EmptyDe)
@@ -789,17 +789,17 @@ Partial Public MustInherit Class FormLocalOrOp
 			' Lost-focus checks are suppressed while the selection list runs.
 			NeglectLostFocusCheck = True
 
-			Dim WorkObject As Object = GetEntityManager() '3.0E
+			Dim WorkObject As Object = 銖() '3.0E
 			WorkObject = ReformatValue(SListPx, WorkObject) '3.0E
 			NeglectLostFocusCheck = False
 			CursorDirection = 1 '3.0C
-			ChangeSnd = False
+			癶 = False
 			' A cancelled list or a Nothing result leaves the item unchanged and records Tx as the
 			' cancelled entry.
 			If Not SListCanceled AndAlso Not WorkObject Is Nothing Then '3.0C
 				SListCanceled = False
 				sListCom = Nothing
-				ExitNum = 9 '3.1
+				發 = 9 '3.1
 				SListPx = -1
 				sListNow = True '3.0C
 				If Me.Mode <> 3 Then
@@ -829,7 +829,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						End Select
 					End If
 					aTempItem.嚴 = 2
-					If NoBufClr Then aTempItem.圀 = True '3.0E
+					If 鍼 Then aTempItem.圀 = True '3.0E
 
 					' NowControlClear is saved and restored rather than reset, so a caller that
 					' already had it set keeps it.
@@ -842,7 +842,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					Dim VarObject As Object = aTempItem.踵(潼(Tx)) '3.0G
 					aTempItem.咆 = aTempItem.咐 '3.0E
 
-					If AutoEnterYenOrWquoted Then
+					If 錻 Then
 						If aTempItem.AutoEnter = 1 Then '3.0E
 							豢(Px, VarObject, True)
 						Else
@@ -851,15 +851,15 @@ Partial Public MustInherit Class FormLocalOrOp
 					Else
 						豢(Px, VarObject, True)
 					End If
-					If NoBufClr Then aTempItem.圀 = False '3.0E
+					If 鍼 Then aTempItem.圀 = False '3.0E
 				End If
 			Else
-				ExitNum = 0
-				EntryCancelTx = Tx '3.0B
+				發 = 0
+				癲 = Tx '3.0B
 			End If
 		Else
 			' 3.0D S以外
-			If TypeOf ConArray(Tx) Is System.Windows.Forms.ComboBox Then
+			If TypeOf 闌(Tx) Is System.Windows.Forms.ComboBox Then
 			Else
 				Beep()
 			End If
@@ -1067,7 +1067,7 @@ NoSendEventForC:
 				' When the handler allows append, CmAppC_F is set and this is not a re-append, the
 				' case depends on entry type 13. If neither type is L, IntBR must be 214; every
 				' other case requires IntBR 106 and throws on anything else.
-				If AppendMode AndAlso CmAppC_F Then
+				If AppendMode AndAlso I_TransitCntSaver Then
 					If AppendC Then GoTo NoCheckReturnCodesOrTypeX
 				Else
 					GoTo NoCheckReturnCodesOrTypeX
@@ -1124,7 +1124,7 @@ CheckIntBRContinuing:
 			SetMode(1) '3.0C
 			If AppendC Then '3.0C
 				WkInt = 弦() '3.0C
-				ItemChain() '3.0C
+				娚() '3.0C
 			Else
 				跂(False, False)
 				WkInt = 1 '3.0G

@@ -20,6 +20,18 @@ Partial Public MustInherit Class FormLocalOrOp
     Friend now_FC As Boolean
     ''' <summary> 順送り制御の結果 (Central と共有) </summary>
     Friend I_TransitCntSaver As Boolean
+    ''' <summary> セントラル側主導機能 (応答 92～96) の処理中 </summary>
+    Friend 嶮 As Boolean
+    ''' <summary> 直前に Enter 処理をしたときのモード </summary>
+    Friend 已 As Integer
+    Friend 濺 As Boolean
+    Friend 皎 As Boolean
+    Friend 癸 As Boolean
+    ''' <summary> 起動処理 (豺) の完了 </summary>
+    Friend 銷 As Boolean
+    Friend 鈩 As Boolean
+    Friend LaterUpdateNoSet As Boolean
+    Friend ClctImagLink As Boolean
 
 #End Region
 
@@ -431,7 +443,7 @@ Point1:
                     If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
-                        Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                        Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
                         If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
@@ -492,12 +504,12 @@ Point1:
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-                Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
             End If
         Else
             Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-            Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+            Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
         End If
         If irSAVEDeTP <> -1 Then                    '再表示を完遂してのリターン
@@ -539,7 +551,7 @@ Point1:
                     If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
-                        Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                        Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
                         If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
@@ -592,12 +604,12 @@ Point1:
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-                Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
             End If
         Else
             Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-            Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+            Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
         End If
         If lb_EVersion <> -1 Then                    '再表示を完遂してのリターン
@@ -643,7 +655,7 @@ Point1:
                     If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
-                        Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                        Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
                         If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
@@ -694,12 +706,12 @@ Point1:
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-                Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
             End If
         Else
             Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-            Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+            Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
         End If
         If irSAVEDeTP <> -1 Then                    '再表示を完遂してのリターン
@@ -785,7 +797,7 @@ Point1:
                     If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
-                        Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                        Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
                         If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
@@ -839,12 +851,12 @@ Point1:
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-                Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
             End If
         Else
             Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-            Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+            Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
         End If
         If lb_EVersion <> -1 Then                    '再表示を完遂してのリターン
@@ -886,7 +898,7 @@ Point1:
                     If 崋 = 213 Then
 
                         Call AdjustScrlDsp(False)   'ヘッダとテールは表示しない
-                        Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                        Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
                         If 疔 <> -1 Then Return 3   '再表示を完遂してのリターン
                         Return 1
 
@@ -936,12 +948,12 @@ Point1:
 
             Else
                 Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-                Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+                Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
             End If
         Else
             Call AdjustScrlDsp()        'カレントはあるはずなので、Body をする。
-            Call ItemChain()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
+            Call 娚()            '項目チェインのセット、前後移動色分け、ステータスメッセージ
 
         End If
         If irSaveEx_Y <> -1 Then                    '再表示を完遂してのリターン
@@ -994,7 +1006,7 @@ Point1:
         ColorMayInput22 = pm_ColorMayInput22
 
         For i As Integer = 0 To ControlsC - 1
-            Dim lb_Item As ItemBase = ItemOf(ControlAt(i))
+            Dim lb_Item As ItemBase = nb(鑷(i))
             Call lb_Item.囈(i)
         Next
     End Sub

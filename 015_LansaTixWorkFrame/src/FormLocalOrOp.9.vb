@@ -17,7 +17,7 @@ Partial Public MustInherit Class FormLocalOrOp
     '   BeginPrg 完了前、Close 完了後、I/R 処理中、フックメソッドの中
     '   およびセントラル側主導機能の処理中は使用できません。
     '-----------------------------------------------------------------------
-    Friend Function [invokeCentral](ByVal arg As Object, ByVal px As Integer) As Object
+    Friend Function 炳(ByVal arg As Object, ByVal px As Integer) As Object
 
         'invokeCentral の使用条件チェック
         Dim subject As String
