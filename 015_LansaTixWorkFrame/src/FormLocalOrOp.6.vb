@@ -256,7 +256,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
     If (li_OldEx >= 0 AndAlso li_OldEx < EBodyTx) OrElse li_OldEx >= EBodyEndTx Then
       If pb_SetCursor Then
-        SetCursor(li_OldEx)
+        MoveCursorTo(li_OldEx)
       End If
       GoTo PerformEScrl_Exit
     End If
@@ -287,7 +287,7 @@ Partial Public MustInherit Class FormLocalOrOp
         For i = li_Sign To EBodyEndTx - 1 Step EBodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            SetCursor(j)
+            MoveCursorTo(j)
             GoTo PerformEScrl_Exit
           End If
         Next
@@ -296,7 +296,7 @@ Partial Public MustInherit Class FormLocalOrOp
         For i = li_Sign To ControlsC - 1
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            SetCursor(j)
+            MoveCursorTo(j)
             GoTo PerformEScrl_Exit
           End If
         Next
@@ -308,7 +308,7 @@ Partial Public MustInherit Class FormLocalOrOp
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          SetCursor(i)
+          MoveCursorTo(i)
           Exit For
         End If
       Next
@@ -318,14 +318,14 @@ Partial Public MustInherit Class FormLocalOrOp
         For i = li_Sign To EBodyN Step -EBodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            SetCursor(j)
+            MoveCursorTo(j)
             GoTo PerformEScrl_Exit
           End If
         Next
         CursorDirection = 2
         For i = li_Sign To 0 Step -1
           If 癪(nb(鑷(i)).TypeA, i) Then
-            SetCursor(i)
+            MoveCursorTo(i)
             GoTo PerformEScrl_Exit
           End If
         Next
@@ -336,7 +336,7 @@ Partial Public MustInherit Class FormLocalOrOp
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          SetCursor(i)
+          MoveCursorTo(i)
           Exit For
         End If
       Next
@@ -559,7 +559,7 @@ PerformEScrl_Exit:
 
     If (li_OldEx >= 0 AndAlso li_OldEx < BodyTx) OrElse li_OldEx >= BodyEndTx Then
       If pb_SetCursor Then
-        SetCursor(li_OldEx)
+        MoveCursorTo(li_OldEx)
       End If
       GoTo PerformScrl_Exit
     End If
@@ -590,7 +590,7 @@ PerformEScrl_Exit:
         For i = li_Sign To BodyEndTx - 1 Step BodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            SetCursor(j)
+            MoveCursorTo(j)
             GoTo PerformScrl_Exit
           End If
         Next
@@ -599,7 +599,7 @@ PerformEScrl_Exit:
         For i = li_Sign To ControlsC - 1
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            SetCursor(j)
+            MoveCursorTo(j)
             GoTo PerformScrl_Exit
           End If
         Next
@@ -611,7 +611,7 @@ PerformEScrl_Exit:
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          SetCursor(i)
+          MoveCursorTo(i)
           Exit For
         End If
       Next
@@ -621,14 +621,14 @@ PerformEScrl_Exit:
         For i = li_Sign To BodyN Step -BodyN
           j = i
           If 癪(nb(鑷(j)).TypeA, j) Then
-            SetCursor(j)
+            MoveCursorTo(j)
             GoTo PerformScrl_Exit
           End If
         Next
         CursorDirection = 2
         For i = li_Sign To 0 Step -1
           If 癪(nb(鑷(i)).TypeA, i) Then
-            SetCursor(i)
+            MoveCursorTo(i)
             GoTo PerformScrl_Exit
           End If
         Next
@@ -639,7 +639,7 @@ PerformEScrl_Exit:
           Exit For
         End If
         If 癪(nb(鑷(i)).TypeA, i) Then
-          SetCursor(i)
+          MoveCursorTo(i)
           Exit For
         End If
       Next

@@ -1135,7 +1135,7 @@ L1:
 
                 ' The first index that 癪 accepts goes to 癩; if none is found, 癧(-1) runs.
                 If tx1 >= 0 AndAlso 癪(nb(鑷(tx1)).TypeA, tx1) Then
-                    SetCursor(tx1)
+                    MoveCursorTo(tx1)
                     Exit Sub
                 End If
 
