@@ -8,7 +8,7 @@ Public MustInherit Class DriverLocalOrOp
 
 #Region "コントロール対応表"
   '【コントロールを Tx 順に並べたもの】
-  Friend control() As System.Windows.Forms.Control
+  Friend ControlsA() As System.Windows.Forms.Control
 
   '【各 Region の開始位置 (Tx 順)】
   Public BodyTx, EBodyTx, TailTx As Integer
@@ -416,7 +416,7 @@ Public MustInherit Class DriverLocalOrOp
   End Sub
 
   Friend Sub 鑚(ByVal pm_Tx As Integer, ByVal pm_Text As String)
-    鑼(control(pm_Tx), pm_Text)
+    鑼(ControlsA(pm_Tx), pm_Text)
   End Sub
 
   Friend Function 鑽(ByVal pm_Tx As Integer) As Integer
@@ -1201,7 +1201,7 @@ Public MustInherit Class DriverLocalOrOp
   End Function
 
   Friend Sub 皙()
-    Dim ctl As System.Windows.Forms.Control = control(Tx)
+    Dim ctl As System.Windows.Forms.Control = ControlsA(Tx)
     If TypeOf ctl Is System.Windows.Forms.TextBox Then
       Dim textBox1 As System.Windows.Forms.TextBox = CType(ctl, System.Windows.Forms.TextBox)
       Dim item As ItemBase = nb(Px)

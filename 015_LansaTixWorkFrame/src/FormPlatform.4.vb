@@ -742,7 +742,7 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub Page_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         If LockObject IsNot Nothing Then
-            DOPL.窿(e, True)
+            DOPL.竄(e, True)
             Exit Sub
         End If
         ' Unlike KeyDown, a key press during ModActive is left unhandled.
@@ -754,7 +754,7 @@ Partial Public MustInherit Class FormPlatform
         Try
 
             If Me.嫐 AndAlso Not DOPL.getVI(myForm) Then
-                DOPL.窿(e, True)
+                DOPL.竄(e, True)
                 現 = SavedHandling
                 Exit Sub
             End If
@@ -762,9 +762,9 @@ Partial Public MustInherit Class FormPlatform
             ' Every key press that gets this far is marked handled; outside Mode 3 the cursor also
             ' moves with SetCursor(1).
             If Mode = 3 Then
-                DOPL.窿(e, True)
+                DOPL.竄(e, True)
             Else
-                DOPL.窿(e, True)
+                DOPL.竄(e, True)
                 SetCursor(1)
             End If
 

@@ -9,6 +9,7 @@ Partial Public MustInherit Class FormPlatform
 	Private 拘 As Boolean
 
 	Private 甲 As Boolean
+	Friend bExtMenu As Boolean
 
 	'==============================================================================
 	'               アクション文的処理
@@ -245,7 +246,7 @@ Partial Public MustInherit Class FormPlatform
 		If IsCentralFormBase() Then
 			Throw New WorkFrameException("43990,StatusClearHelper")
 		End If
-		If Not 賢 Is Nothing Then
+		If Not LbButton22 Is Nothing Then
 			If IsStatusClearColor(statusColor) OrElse statusColor.Equals(鍵()) Then
 				遣(String.Empty)
 			End If
@@ -277,7 +278,7 @@ Partial Public MustInherit Class FormPlatform
 	End Sub
 
 	Friend Overrides Sub 譴(ByVal StatusMessage As String, ByVal statusColor As System.Drawing.Color, ByVal errFlag As Boolean)
-		If Not Me.賢 Is Nothing Then
+		If Not Me.LbButton22 Is Nothing Then
 			険(statusColor)
 			遣(" " & StatusMessage)
 		End If

@@ -19,8 +19,6 @@ Partial Public MustInherit Class FormPlatform
     Private mnuCommand6 As System.Windows.Forms.MenuItem
     Private mnuCommand10 As System.Windows.Forms.MenuItem
     Private mnuCommand33 As System.Windows.Forms.MenuItem
-    Friend BeginError As Boolean
-    Private ImeWindowHandle As IntPtr
     Private BlankF6Enable As Boolean
     Private ItemHelpS As String
     Private SListS As String
@@ -284,8 +282,8 @@ Partial Public MustInherit Class FormPlatform
 
         ' The request index and state code 10000 are set before Focus(), so they are already
         ' in place if focus events run during that call.
-        FocusRequestIndex = index
-        FocusStateCode = 10000
+        PendingTx = index
+        癲 = 10000
 
         ' A failed focus is only logged and never rethrown to the caller.
         Try
@@ -495,7 +493,7 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             px = 鑷(C)
-            t = GetItemBase(px)
+            t = nb(px)
 
             ' Mode 1 resets and mode 2 restores the item state. Mode 3 or any other value only
             ' reapplies enabling from the current state.
@@ -543,14 +541,14 @@ Partial Public MustInherit Class FormPlatform
 
         ' The IME context is released only when one was assigned and the handle is non-zero.
         If ImeContextAssigned AndAlso hIMC <> 0 Then
-            DOPL.ImmReleaseContext(ImeWindowHandle, hIMC)
+            DOPL.ImmReleaseContext(江, hIMC)
         End If
 
         Dim frame As Boolean = False
 
-        If OwnerId = -1 OrElse FormBaseId = -1 Then
+        If 閠 = -1 OrElse FormBaseId = -1 Then
 
-            If ExtendedStart AndAlso DOPL.祟(StartFlags) = "1"c AndAlso DOPL.祓(StartFlags, 6) = "1"c Then
+            If 嫐 AndAlso DOPL.祟(婬) = "1"c AndAlso DOPL.祓(婬, 6) = "1"c Then
                 ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
                 ForAi21.ParentHandle = ForAi21.GetParentWindowHandle()
                 ForAi21.Create_Bright_Result = ForAi21.Decrypt(ForAi21.Create_Bright_Rectangle_X, ForAi21.ParentHandle, ForAi21.CodeTable)
@@ -560,12 +558,12 @@ Partial Public MustInherit Class FormPlatform
             If RunOptionLocalPiece Then
                 ' On BeginError or ExitRequested, neither a close request nor CauseDispose
                 ' happens.
-                If BeginError OrElse ExitRequested Then
+                If 嶽 OrElse 瘟 Then
                 ElseIf baseFB.SingleInstanceMode AndAlso Not baseFB.SingleInstanceReleased Then
                     ' A single-instance form that has not been released is asked to close with
                     ' code 4500 and is disposed now. Otherwise disposal is deferred through
                     ' DisposePending.
-                    baseFB.RequestClose(4500S)
+                    baseFB.謐(4500S)
                     frame = True
                 Else
                     DisposePending = True
@@ -580,15 +578,15 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf RunOptionLocalPiece Then
             ' The close message 4400 is sent before the owner is released.
-            SendCloseMessage(4400)
+            謖(4400)
             frame = True
-            ReleaseOwner()
+            賤()
         Else
             frame = True
         End If
 
         If frame Then
-            CauseDispose()
+            屎()
         End If
 
         ' Always returns Nothing.
@@ -598,7 +596,7 @@ Partial Public MustInherit Class FormPlatform
 
     Private Function GetTextAlign(ByVal px As Integer) As HorizontalAlignment
         Dim t As ItemBase
-        t = GetItemBase(px)
+        t = nb(px)
 
         ' AlignKind 0 is left and 1 is right. LeftAlignOverride forces left for DataKind 1
         ' even when AlignKind is 1. Any other AlignKind throws.
@@ -614,7 +612,7 @@ Partial Public MustInherit Class FormPlatform
 
     Private Function GetTextAlign(ByVal px As Integer, ByVal current As ContentAlignment) As ContentAlignment
         Dim t As ItemBase
-        t = GetItemBase(px)
+        t = nb(px)
 
         ' The vertical position of the current alignment is kept and only the horizontal part
         ' is replaced. Center is replaced too; for example, MiddleCenter with AlignKind 1
@@ -672,7 +670,7 @@ Partial Public MustInherit Class FormPlatform
         Dim t As ItemBase
 
         px = 鑷(pm_Tx)
-        t = GetItemBase(px)
+        t = nb(px)
 
         If TypeOf pm_control Is TextBoxBase Then
             Dim ipTextbase As TextBoxBase
