@@ -166,7 +166,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' * t2 check2 '<-Central.check2
     ' *
     ' */
-    Friend Sub 盪(ByVal ppvp As Boolean)
+    Friend Sub setInProcess(ByVal ppvp As Boolean)
         ' When the flag at position 45 of za is not "C", the hook is skipped without an exception.
         If 痙 Then Exit Sub
         If DOPL.祕(za, 45) = "C"c Then

@@ -220,11 +220,11 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43810,RecalcAll")
         End If
         ' Guards against nesting: any Recalc method called while this flag is set throws.
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 0) = "R"c Then
             ' recalcFlags enables each part by position, compared upper-case: 0 all, 1 header, 2
@@ -232,7 +232,7 @@ Public MustInherit Class FormCentral
             甍(False)
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' RecalcHd
@@ -249,16 +249,16 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43820,RecalcHd")
         End If
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 1) = "R"c Then
             RecalcBaseInitCall()
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' RecalcBd
@@ -275,16 +275,16 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43830,RecalcBd")
         End If
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 3) = "R"c Then
             RecalcBaseCall()
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' RecalcBdDe
@@ -301,7 +301,7 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43840,RecalcBdDe")
         End If
         ' Outside the body rows the call returns without recalculating and without touching the
@@ -309,13 +309,13 @@ Public MustInherit Class FormCentral
         If Not (Px >= BodyPx AndAlso Px < EBodyPx) Then
             Exit Sub
         End If
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 3) = "R"c Then
             RecalcBdDeCall()
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' RecalcEd
@@ -332,16 +332,16 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43850,RecalcEd")
         End If
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 4) = "R"c Then
             RecalcEBaseCall()
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' RecalcEdDe
@@ -357,7 +357,7 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43860,RecalcEdDe")
         End If
         ' Outside the extended-body rows the call returns without recalculating and without
@@ -365,13 +365,13 @@ Public MustInherit Class FormCentral
         If Not (Px >= EBodyPx AndAlso Px < TailPx) Then
             Exit Sub
         End If
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 4) = "R"c Then
             RecalcEdDeCall()
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' RecalcTl
@@ -387,16 +387,16 @@ Public MustInherit Class FormCentral
             End If
         End If
         '
-        If ifInConfirmationChatScheduler Then
+        If now_recalc_AllHdBdEd Then
             Throw New WorkFrameException("43870,RecalcTl")
         End If
-        ifInConfirmationChatScheduler = True
+        now_recalc_AllHdBdEd = True
         '
         If DOPL.祕(zc.ToUpper(), 2) = "R"c Then
             RecalcEndCall()
         End If
         '
-        ifInConfirmationChatScheduler = False
+        now_recalc_AllHdBdEd = False
     End Sub
 
     ' systemException
@@ -749,6 +749,16 @@ Public MustInherit Class FormCentral
         埖(pb)
     End Sub
 
+    ''' <summary>
+    ''' Marks every item for the next answer, so the client redraws the whole form from it.
+    ''' </summary>
+    Friend Sub syncDisplay()
+        Dim i As Integer
+        For i = 0 To PrpC - 1
+            nb(i).Incoherent = True
+        Next i
+    End Sub
+
     Friend Sub setNoToShowMessage()
         岾 = -1
     End Sub
@@ -802,7 +812,7 @@ Public MustInherit Class FormCentral
         If Prohibited Then
             Return Nothing
         End If
-        checkSystemMethod("request")
+        DebugOut("request")
         ' watchAliveFlag stays False while a request is in progress; every return and throw in
         ' this method sets it back to True first.
         watchAliveFlag = False
@@ -1471,8 +1481,8 @@ Public MustInherit Class FormCentral
         End Try
         '
         If Not (Me Is Nothing) Then
-            workPx = 0
-            workBaseV = 0
+            學 = 0
+            孵 = 0
         End If
         '
         Return bufferStream.ToArray()
@@ -1812,14 +1822,14 @@ Public MustInherit Class FormCentral
                 If FormBaseId = -1 Then
                     DOPL.EndApplication()
                 End If
-                finishForm()
+                屎()
             End If
             setResultToShowMessage(String.Empty)
         ElseIf hookCode = 4500 Then
             If Not exitProcessed Then
                 exitProcessed = True
                 DOPL.EndApplication()
-                finishForm()
+                屎()
             End If
             setResultToShowMessage(String.Empty)
         Else

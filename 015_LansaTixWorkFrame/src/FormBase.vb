@@ -158,7 +158,7 @@ Public MustInherit Class FormBase
 
         lp_ItemBase = nb(p_PxFrom)
 
-        initSub()
+        mz()
 
         '' 設定
         Px = p_PxFrom
@@ -399,10 +399,10 @@ Public MustInherit Class FormBase
         If WorkWrpString Is Nothing Then
 
             result = String.Empty
-        ElseIf getMon = True AndAlso WorkItemBase.嚀 = 1 Then
+        ElseIf 嫺 = True AndAlso WorkItemBase.嚀 = 1 Then
             result = DOPL.Decimal_Spacing(WorkWrpString)
 
-        ElseIf getPAD = True AndAlso WorkItemBase.嚀 = 0 Then
+        ElseIf 嫣 = True AndAlso WorkItemBase.嚀 = 0 Then
             result = DOPL.齋(WorkWrpString)
         Else
             result = WorkWrpString
@@ -437,10 +437,10 @@ Public MustInherit Class FormBase
 
         If WorkWrpString Is Nothing Then
             result = String.Empty
-        ElseIf getMon = True AndAlso WorkItemBase.嚀 = 1 Then
+        ElseIf 嫺 = True AndAlso WorkItemBase.嚀 = 1 Then
             result = DOPL.Decimal_Spacing(WorkWrpString)
 
-        ElseIf getPAD = True AndAlso WorkItemBase.嚀 = 0 Then
+        ElseIf 嫣 = True AndAlso WorkItemBase.嚀 = 0 Then
             result = DOPL.齋(WorkWrpString)
         Else
             result = WorkWrpString
@@ -1540,7 +1540,7 @@ Public MustInherit Class FormBase
                         ' SetIFc(512) sets and keeps the other 15 bits.
                         lp_ItemBase.AndIFc(65023)         ''パターンを設定しない場合
                     End If
-                    SetCsQxAry(p_Px, Not ps_FormatChr.Equals("5"))
+                    賁(p_Px, Not ps_FormatChr.Equals("5"))
                     Call kl(4)
                 ElseIf DOPL.祓(婬, 8) = "1"c Then
                     ' When the eighth character of conf_ItCtrl is "1", body items are marked
@@ -1550,7 +1550,7 @@ Public MustInherit Class FormBase
                     Else
                         lp_ItemBase.AndIFc(65023)         ''パターンを設定しない場合
                     End If
-                    SetCsQxAry(p_Px, Not ps_FormatChr.Equals("5"))
+                    賁(p_Px, Not ps_FormatChr.Equals("5"))
                 ElseIf p_De = 0 Then
                     ' Otherwise, a declaration for row 0 marks this column in every row, and
                     ' declarations for any other row mark nothing.
@@ -1571,7 +1571,7 @@ Public MustInherit Class FormBase
                             Else
                                 lp_ItemBaseX.AndIFc(65023)         ''パターンを設定しない場合
                             End If
-                            SetCsQxAry(w_Qx + tmp_i * BodyV, Not ps_FormatChr.Equals("5"))
+                            賁(w_Qx + tmp_i * BodyV, Not ps_FormatChr.Equals("5"))
                             tmp_i += 1
 
                         End While
@@ -1587,7 +1587,7 @@ Public MustInherit Class FormBase
                             Else
                                 lp_ItemBaseX.AndIFc(65023)         ''パターンを設定しない場合
                             End If
-                            SetCsQxAry(w_Qx + tmp_i * EBodyV, Not ps_FormatChr.Equals("5"))
+                            賁(w_Qx + tmp_i * EBodyV, Not ps_FormatChr.Equals("5"))
                             tmp_i += 1
 
                         End While
