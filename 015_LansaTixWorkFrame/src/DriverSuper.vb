@@ -469,7 +469,7 @@ Public MustInherit Class DriverSuper
     '**************************************************
     '*    FormInitDriver
     '**************************************************
-    Protected Overridable Sub FormInitDriver(ByVal mode As Integer)
+    Protected Overridable Sub kl(ByVal mode As Integer)
     End Sub
 
     '**************************************************
