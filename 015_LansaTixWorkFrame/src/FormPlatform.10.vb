@@ -7,17 +7,16 @@ Partial Public MustInherit Class FormPlatform
     Inherits DriverLocalOrOp
 
     Partial Friend Class ControlEnabled
-        Friend State As Boolean
 
         Friend Sub Apply()
             ' Menu and toolbar items aren't controls, so each needs its own branch; other
             ' targets are silently ignored.
             If TypeOf Target Is Windows.Forms.Control Then
-                CType(Target, Windows.Forms.Control).Enabled = State
+                CType(Target, Windows.Forms.Control).Enabled = PreviousEnabled
             ElseIf TypeOf Target Is Windows.Forms.MenuItem Then
-                CType(Target, Windows.Forms.MenuItem).Enabled = State
+                CType(Target, Windows.Forms.MenuItem).Enabled = PreviousEnabled
             ElseIf TypeOf Target Is Windows.Forms.ToolStripItem Then
-                CType(Target, Windows.Forms.ToolStripItem).Enabled = State
+                CType(Target, Windows.Forms.ToolStripItem).Enabled = PreviousEnabled
             End If
         End Sub
     End Class

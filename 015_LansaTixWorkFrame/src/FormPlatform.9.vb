@@ -512,13 +512,13 @@ Partial Public MustInherit Class FormPlatform
               t.TypeA = Asc("r"c) Then
                 ' For R and r the control itself stays disabled, and the check control follows
                 ' IsEnabled.
-                EnableControl(C, False)
-                EnableCheckControl(C, t.啗())
+                SetCtTabStoPnTx(C, False)
+                廈(C, t.啗())
             ElseIf t.TypeA = Asc("K"c) Then
-                EnableCheckControl(C, t.啗())
+                廈(C, t.啗())
             Else
                 ' Other items are enabled only when both enabled and input-allowed.
-                EnableControl(C, t.啗() AndAlso t.啜())
+                SetCtTabStoPnTx(C, t.啗() AndAlso t.啜())
             End If
         Next
 
@@ -600,7 +600,7 @@ Partial Public MustInherit Class FormPlatform
 
         ' AlignKind 0 is left and 1 is right. LeftAlignOverride forces left for DataKind 1
         ' even when AlignKind is 1. Any other AlignKind throws.
-        If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
+        If t.嚀 = 0 OrElse (孀 AndAlso t.嚆 = 1) Then
             GetTextAlign = HorizontalAlignment.Left
         ElseIf t.嚀 = 1 Then
             GetTextAlign = HorizontalAlignment.Right
@@ -619,7 +619,7 @@ Partial Public MustInherit Class FormPlatform
         ' becomes MiddleRight.
         If current = ContentAlignment.BottomLeft OrElse current = ContentAlignment.BottomRight OrElse current = ContentAlignment.BottomCenter Then
 
-            If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
+            If t.嚀 = 0 OrElse (孀 AndAlso t.嚆 = 1) Then
                 GetTextAlign = ContentAlignment.BottomLeft
             ElseIf t.嚀 = 1 Then
                 GetTextAlign = ContentAlignment.BottomRight
@@ -629,7 +629,7 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf current = ContentAlignment.MiddleLeft OrElse current = ContentAlignment.MiddleRight OrElse current = ContentAlignment.MiddleCenter Then
 
-            If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
+            If t.嚀 = 0 OrElse (孀 AndAlso t.嚆 = 1) Then
                 GetTextAlign = ContentAlignment.MiddleLeft
             ElseIf t.嚀 = 1 Then
                 GetTextAlign = ContentAlignment.MiddleRight
@@ -639,7 +639,7 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf current = ContentAlignment.TopLeft OrElse current = ContentAlignment.TopRight OrElse current = ContentAlignment.TopCenter Then
 
-            If t.嚀 = 0 OrElse (LeftAlignOverride AndAlso t.嚆 = 1) Then
+            If t.嚀 = 0 OrElse (孀 AndAlso t.嚆 = 1) Then
                 GetTextAlign = ContentAlignment.TopLeft
             ElseIf t.嚀 = 1 Then
                 GetTextAlign = ContentAlignment.TopRight
@@ -679,12 +679,12 @@ Partial Public MustInherit Class FormPlatform
             ' A mismatch between the control type and the item's TypeA is reported through
             ' ShowDesignError, and setup continues.
             If pm_De = 0 AndAlso t.TypeA <> Asc("C"c) Then
-                ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
+                貳("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
             End If
 
             ipTextbase = CType(pm_control, TextBoxBase)
             DOPL.AssignTx(ipTextbase, pm_Tx)
-            ApplyMultiLineAttribute(ipTextbase, t.GetMultiLineAttribute())
+            廁(ipTextbase, t.嚮())
             ' Only a plain TextBox gets alignment and casing; other TextBoxBase controls skip
             ' them.
             If TypeOf pm_control Is TextBox Then
@@ -693,11 +693,11 @@ Partial Public MustInherit Class FormPlatform
                 ' CaseKind must be L, U or -. Any other value throws.
                 Dim jW As Short = getRI(GetQxFromPx(px)).吽
                 If jW = Asc("L"c) Then
-                    ApplyCasing(ipTextBox, DOPL.CasingLower)
+                    廐(ipTextBox, DOPL.CasingLower)
                 ElseIf jW = Asc("U"c) Then
-                    ApplyCasing(ipTextBox, DOPL.CasingUpper)
+                    廐(ipTextBox, DOPL.CasingUpper)
                 ElseIf jW = Asc("-"c) Then
-                    ApplyCasing(ipTextBox, DOPL.CasingNormal)
+                    廐(ipTextBox, DOPL.CasingNormal)
                 Else
                     Throw New WorkFrameException("22810,ControlSetup")
                 End If
@@ -708,7 +708,7 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf TypeOf pm_control Is Label Then
             If pm_De = 0 AndAlso t.TypeA <> Asc("O"c) Then
-                ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
+                貳("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
             End If
 
             Dim ipLabel As Label
@@ -719,7 +719,7 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf TypeOf pm_control Is ListBox Then
             If pm_De = 0 AndAlso t.TypeA <> Asc("L"c) Then
-                ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
+                貳("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
             End If
 
             Dim ipListBox As ListBox
@@ -729,65 +729,65 @@ Partial Public MustInherit Class FormPlatform
 
         ElseIf TypeOf pm_control Is ComboBox Then
             If pm_De = 0 Then
-                If EditableComboClass(CType(pm_control, ComboBox)) Then
+                If 澁(CType(pm_control, ComboBox)) Then
                     If t.TypeA <> Asc("C"c) Then
-                        ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
+                        貳("コントロール " & DOPL.GetControlName(pm_control) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
                     End If
 
-                ElseIf DropDownListComboClass(CType(pm_control, ComboBox)) Then
+                ElseIf 口(CType(pm_control, ComboBox)) Then
                     If t.TypeA <> Asc("I"c) Then
-                        ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
+                        貳("コントロール " & DOPL.GetControlName(pm_control) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
                     End If
 
                 Else
                     ' A Simple DropDownStyle is reported as unsupported but is still
                     ' registered below.
-                    ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " のプロパティ DropDownStyle の値 Simple はサポートされていないものなので､ これを変更してからプログラムの再合成を行うことが必要です。")
+                    貳("コントロール " & DOPL.GetControlName(pm_control) & " のプロパティ DropDownStyle の値 Simple はサポートされていないものなので､ これを変更してからプログラムの再合成を行うことが必要です。")
                 End If
             End If
 
             Dim ipCombobox As ComboBox
             ipCombobox = CType(pm_control, ComboBox)
             DOPL.AssignTx(ipCombobox, pm_Tx)
-            ApplyMultiLineAttribute(ipCombobox, t.GetMultiLineAttribute())
+            廁(ipCombobox, t.嚮())
             ControlsA(pm_Tx) = ipCombobox
 
         ElseIf TypeOf pm_control Is CheckBox Then
             Dim ipCheckBox As CheckBox
             ipCheckBox = CType(pm_control, CheckBox)
             If pm_De = 0 Then
-                If CheckBoxClass(ipCheckBox) Then
+                If 効(ipCheckBox) Then
                     If t.TypeA <> Asc("K"c) Then
-                        ShowDesignError("コントロール " & DOPL.GetControlName(ipCheckBox) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
+                        貳("コントロール " & DOPL.GetControlName(ipCheckBox) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
                     End If
-                ElseIf RadioButtonClass(ipCheckBox) Then
+                ElseIf 勾(ipCheckBox) Then
                     If t.TypeA <> Asc("K"c) Then
-                        ShowDesignError("コントロール " & DOPL.GetControlName(ipCheckBox) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
+                        貳("コントロール " & DOPL.GetControlName(ipCheckBox) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
                     End If
-                ElseIf PushLikeClass(ipCheckBox) Then
+                ElseIf 厚(ipCheckBox) Then
                     If t.TypeA <> Asc("K"c) Then
-                        ShowDesignError("コントロール " & DOPL.GetControlName(ipCheckBox) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
+                        貳("コントロール " & DOPL.GetControlName(ipCheckBox) & " の種類またはプロパティが変更されたので､ プログラムの再合成とビルドが必要です。")
                     End If
                 Else
                     ' A FlatStyle of System is reported as unsupported but is still registered
                     ' below.
-                    ShowDesignError("コントロール " & DOPL.GetControlName(ipCheckBox) & " のプロパティ FlatStyle の値 System はサポートされていないものなので､ これを変更してからプログラムの再合成を行うことが必要です。")
+                    貳("コントロール " & DOPL.GetControlName(ipCheckBox) & " のプロパティ FlatStyle の値 System はサポートされていないものなので､ これを変更してからプログラムの再合成を行うことが必要です。")
                 End If
             End If
 
             DOPL.AssignTx(ipCheckBox, pm_Tx)
-            ApplyMultiLineAttribute(ipCheckBox, t.GetMultiLineAttribute())
+            廁(ipCheckBox, t.嚮())
             ControlsA(pm_Tx) = ipCheckBox
 
         ElseIf TypeOf pm_control Is RadioButton Then
             If pm_De = 0 AndAlso t.TypeA <> Asc("R"c) AndAlso t.TypeA <> Asc("r"c) Then
-                ShowDesignError("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
+                貳("コントロール " & DOPL.GetControlName(pm_control) & " の種類が変更されたので､ プログラムの再合成とビルドが必要です。")
             End If
 
             Dim ipRadioButton As RadioButton
             ipRadioButton = CType(pm_control, RadioButton)
             DOPL.AssignTx(ipRadioButton, pm_Tx)
-            ApplyMultiLineAttribute(ipRadioButton, t.GetMultiLineAttribute())
+            廁(ipRadioButton, t.嚮())
             ControlsA(pm_Tx) = ipRadioButton
 
         Else
@@ -1104,7 +1104,7 @@ Partial Public MustInherit Class FormPlatform
         ' Entries are restored in the order they were recorded, children before their parents.
         ' DisabledList is then cleared so DisableObjectsInForm can be called again.
         For index = 0 To DisabledList.GetCount() - 1
-            CType(DisabledList.GetItem(index), ControlEnabled).Restore()
+            CType(DisabledList.GetItem(index), ControlEnabled).Apply()
         Next
 
         DisabledList = Nothing
@@ -1112,7 +1112,7 @@ Partial Public MustInherit Class FormPlatform
         ' SavedPx of -1 or below means no item had focus when disabling began, so focus is not
         ' moved.
         If SavedPx >= 0 Then
-            ControlsA(GetTxFromPx(SavedPx)).Focus()
+            ControlsA(贄(SavedPx)).Focus()
         End If
 
     End Sub
