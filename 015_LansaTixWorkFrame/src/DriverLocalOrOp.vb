@@ -29,6 +29,7 @@ Public MustInherit Class DriverLocalOrOp
   Public Tx As Integer = -1   'クライアント側で今フォーカスのあるコントロールを指す内部番号､現在のカーソルの位置
   Friend 濶 As Integer
   Public ExTx As Integer
+  Friend 闊 As Integer 'ExTx before the last focus entry (the Enter handler saves it before ExTx is overwritten)
   Friend SavedTx As Integer
   Friend BodyEndTx As Integer
   Friend EBodyEndTx As Integer
@@ -96,6 +97,7 @@ Public MustInherit Class DriverLocalOrOp
   Friend OptBit08 As Boolean
   Friend 鏗 As Boolean
   Friend 鎔 As Boolean
+  Friend 鎰 As Integer 'one-shot scroll bits: 2 makes the next 貶 scroll leave the cursor alone, 4 the next 賈
   Friend 鍼 As Boolean
   Friend IsAnimated As Boolean = False
   Private FadeInForPopupMode As Boolean = False
@@ -592,7 +594,7 @@ Public MustInherit Class DriverLocalOrOp
         Try
           msg += DOPL.脣 + "このプログラムを AE_Exit によって停止させようとしましたが､ 停止させることができません。"
           msg += DOPL.脣 + "タスクマネージャなどを用いて､ 手動でプログラムを停止させてください。"
-          CType(Me, FormBase).MessageBoxShow(myForm, msg, "異常状態 - " + MyTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+          CType(Me, FormLocalOrOp).MessageBoxShow(myForm, msg, "異常状態 - " + MyTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
           System.Threading.Thread.Sleep(3000)
@@ -1004,7 +1006,7 @@ Public MustInherit Class DriverLocalOrOp
     End Try
   End Sub
 
-  Friend Sub CallExistsSelectOnZY()
+  Friend Sub 銛()
     Try
       疥(20)
       WorkBool = i5()
@@ -1246,7 +1248,7 @@ Public MustInherit Class DriverLocalOrOp
     疉(5)
   End Sub
 
-  Friend Function CallExistsSelectOnSYMD() As Boolean
+  Friend Function 皓() As Boolean
     Dim result As Boolean = False
     Dim z3Char As Char = DOPL.祕(z3, Qx)
     If z3Char = "s"c Then
@@ -2373,6 +2375,11 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
+  ' Per-tick cursor step of the form timer (FormPlatform.7 nk runs it after the queued
+  ' 巓 steps). This platform has nothing left to do there; 019 keeps the same empty slot.
+  Friend Sub 錏()
+  End Sub
+
 #End Region
 
 #Region "Input Assist"
@@ -2404,7 +2411,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub SaveInputAssist()
+  Friend Sub 瘻()
     If InputAssistEnabled Then
       For qx1 As Integer = 0 To HeadV + BodyV + EBodyV + TailV - 1
         Dim ri As RepItem = getRI(qx1)

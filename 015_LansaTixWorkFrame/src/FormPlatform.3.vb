@@ -761,9 +761,9 @@ Partial Public MustInherit Class FormPlatform
 
     End Sub
 
-    Friend Function getObjeById(ByVal arg_ID As String) As Object
+    Friend Function 灑(ByVal arg_ID As String) As Object
         If deployControlHash Is Nothing Then
-            getObjeById = Nothing
+            灑 = Nothing
 
         Else
             Dim ct_obje As Object
@@ -779,13 +779,13 @@ Partial Public MustInherit Class FormPlatform
                                         Or Reflection.BindingFlags.NonPublic _
                                         Or Reflection.BindingFlags.Instance)
                 If myProperty Is Nothing OrElse Not myProperty.PropertyType.Equals(GetType(MenuItem)) Then
-                    getObjeById = Nothing
+                    灑 = Nothing
                     Exit Function
                 End If
-                getObjeById = myProperty.GetValue(myForm, Nothing)
+                灑 = myProperty.GetValue(myForm, Nothing)
 
             Else
-                getObjeById = ct_obje
+                灑 = ct_obje
 
             End If
         End If

@@ -10,6 +10,23 @@ Imports System.Runtime.Serialization.Formatters.Soap
 Partial Public MustInherit Class FormPlatform
     Inherits DriverLocalOrOp
 
+    ' State of the page-level handlers below (no other copy declares them).
+    Private bLoadingFinished As Boolean      'the first resize event only marks loading as finished
+    Private bCursorSetting As Boolean        'True while the page click runs SetCursor(0)
+    Private CursorOnDEnter As Boolean        'cleared whenever the page hands focus back to a field
+    Friend LockObject As Object              'while set, page focus and key presses are ignored
+    Friend bAlwaysReturn As Boolean          'page focus returns to PendingTx even in Mode 3
+    Private LastMode As Integer              'Mode at the last page focus without a pending field
+    Friend bSListEnabled As Boolean          'the context menu may enable the lookup list
+
+    ''' <summary>
+    ''' Clears the status line text (LbButton22) when the page itself takes focus; the buffered
+    ''' status message of DriverSuper is not touched.
+    ''' </summary>
+    Private Sub ClearStatus()
+        遣(String.Empty)
+    End Sub
+
     '==================================================================================
     '   ページスクロールバーの移動時の処理 20091124
     '================================================================================== 
@@ -229,9 +246,9 @@ Partial Public MustInherit Class FormPlatform
                             DOPL.setVisible(mnuCommand33, False)
                         End If
 
-                    ElseIf DOPL.getSourceControl(ctxMenu) Is EditBox1 OrElse DOPL.getSourceControl(ctxMenu) Is EditBox2 Then
+                    ElseIf DOPL.getSourceControl(ctxMenu) Is LbButton22 OrElse DOPL.getSourceControl(ctxMenu) Is 烱 Then
 
-                        ' For EditBox1 and EditBox2, only Copy and the separators can show, and
+                        ' For the two message controls (LbButton22, 烱), only Copy and the separators can show, and
                         ' only when the trimmed text is not empty.
                         DOPL.setVisible(mnuHelp, False)
                         DOPL.setVisible(mnuSList, False)
@@ -369,8 +386,8 @@ Partial Public MustInherit Class FormPlatform
                             DOPL.setEnabled(mnuCommand6, False)
                         Else
                             ' The source must be the current field, with non-blank text and
-                            ' GetBodyCount(Tx) above 0.
-                            DOPL.setEnabled(mnuCommand6, DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 AndAlso GetBodyCount(Tx) > 0)
+                            ' 澎(Tx) (the selection length) above 0.
+                            DOPL.setEnabled(mnuCommand6, DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 AndAlso 澎(Tx) > 0)
                         End If
 
                         '切り取り
@@ -406,7 +423,7 @@ Partial Public MustInherit Class FormPlatform
                             DOPL.setEnabled(mnuCommand10, False)
                         ElseIf DOPL.禹(DOPL.諍(DOPL.getSourceControl(ctxMenu))).Length <> 0 Then
                             Dim CanCommand10 As Boolean = False
-                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx AndAlso GetBodyCount(Tx) > 0 Then
+                            If TypeOf DOPL.getSourceControl(ctxMenu) Is TextBoxBase AndAlso DOPL.稾(DOPL.getSourceControl(ctxMenu)) = Tx AndAlso 澎(Tx) > 0 Then
                                 Dim C10Item As ItemBase = nb(Px)
                                 If C10Item.啖() AndAlso C10Item.啜() Then
                                     If 孀 Then
@@ -622,7 +639,7 @@ Partial Public MustInherit Class FormPlatform
         Try
 
             ClearStatus()
-            SetStatusVisible(False)
+            EnableAssistButtons(False)
             kq()
 
             ' With PrpC at 0 there is no field to return to, so only the focus frame is hidden.

@@ -292,7 +292,7 @@ EH_Return:
             End If
 
             顧 = DOPL.礬()
-            钁 = False
+            SettingText = False
             嶬 = True
             碁 = False
             闊 = ExTx
@@ -329,7 +329,7 @@ EH_Return:
             ' already been updated above.
             If (Not Operable OrElse Prohibited) Then
                 If TypeOf sender Is TextBox Then
-                    幤(CType(sender, TextBox), 0)
+                    SetCtSelectionLenist(CType(sender, TextBox), 0)
                 End If
                 嶬 = False
                 GoTo EH_Return
@@ -370,6 +370,7 @@ EH_Return:
             If DOPL.祕(z5, Qx) = "F"c Then
                 江 = cnt.Handle
                 hIMC = DOPL.ImmGetContext(江)
+                ImeContextAssigned = True
             End If
 
             Dim ib As ItemBase = nb(Px)
@@ -680,7 +681,7 @@ EH_Return:
     ''' every mode but 2. Update is enabled only in Mode 3, and indicate and delete only in Mode 4.
     ''' Record navigation is enabled in Modes 3 and 4.
     ''' </summary>
-    Friend Sub UpdateModeButtons()
+    Friend Sub 瀉()
         If 鏤 Then
             If Not ButtonAppendC Is Nothing Then
                 If 孀 Then

@@ -71,7 +71,7 @@ Partial Public MustInherit Class FormPlatform
             End If
             '-------------------------------------
 
-            钁 = False
+            SettingText = False
 
             '     カーソル移動を行わない場合の処理-->
             If Tx < 0 Then
@@ -270,7 +270,7 @@ Partial Public MustInherit Class FormPlatform
                     ' so it never reaches 貉. It is also not passed to DOPL.窿.
                     If pm = Windows.Forms.DialogResult.OK Then
                         發 = 6
-                        myPItm.TpStr = DOPL.諍(CType(癇.埃, Control))
+                        myPItm.TpStr = DOPL.諍(CType(InputAssistList.txtInput, Control))
                         myPItm.嚴 = 2
                         ' 疇 is forced True only around 贏. The restore is not in a Finally, so if 贏
                         ' throws, 疇 keeps the value True.
@@ -309,7 +309,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' 鍼 is tested first. Mode 3 gives 0 only when 鍼 is clear.
     ''' </summary>
-    Friend Sub UpdateKeyInStatus()
+    Friend Sub 濱()
         If 鍼 Then
             濮 = 0
         ElseIf Mode = 3 Then
@@ -762,7 +762,7 @@ Partial Public MustInherit Class FormPlatform
                 Dim myLb As ListBox = CType(CTL, ListBox)
                 構 = DOPL.稾(myLb)
             ElseIf TypeOf CTL Is RadioButton Then       '拡張オペレーティング用
-                癰 = ExTx
+                SavedTx = ExTx
             End If
         Catch ex As Exception
             ni(ex)

@@ -252,7 +252,7 @@ Partial Public MustInherit Class FormPlatform
         Try
 
             NeglectLostFocusCheck22 = False
-            鑾 = True
+            TextChangedDuringSet = True
             濬 -= 1
             If Not 控 Then 現 = savedDepth : Exit Sub
 
@@ -304,12 +304,12 @@ Partial Public MustInherit Class FormPlatform
                 If 向(multiCtl) Then  'Multiline設定がTrueのコントロール
                     isMultiline = True
                     ' A multiline box is handled here only while 巛 is above zero. Each event
-                    ' uses one count, and if 钁 is set that event is skipped and 钁 cleared.
+                    ' uses one count, and if SettingText is set that event is skipped and SettingText cleared.
                     ' With 巛 at zero the box falls through to the general path below.
                     If 巛 > 0 Then
                         巛 -= 1
-                        If 钁 Then
-                            钁 = False
+                        If SettingText Then
+                            SettingText = False
                         Else
                             Dim curItem As ItemBase = nb(Px)
                             If curItem.嚀 = 1 Then

@@ -1,7 +1,6 @@
 Partial Public MustInherit Class FormPlatform
 	Inherits DriverLocalOrOp
 
-	Friend ReadOnly 烱 As Control
 
 
 	Private 康 As Integer
@@ -126,7 +125,7 @@ Partial Public MustInherit Class FormPlatform
 	Friend Shared Sub SetCtTabStop(ByVal ct As Control, ByVal flag As Boolean)
 		ct.TabStop = flag
 	End Sub
-	Friend Sub SetCtTabStoPnTx(ByVal ItmN As Integer, ByVal flag As Boolean)
+	Friend Sub 帛(ByVal ItmN As Integer, ByVal flag As Boolean)
 		SetCtTabStop(闌(ItmN), flag)
 	End Sub
 
@@ -188,13 +187,13 @@ Partial Public MustInherit Class FormPlatform
 		SetCtTop(闌(ItmN), top)
 	End Sub
 
-	Friend Sub 前更新項目移動設定(ByVal itmN As Integer, ByVal flg As Boolean)
+	Friend Sub 巵(ByVal itmN As Integer, ByVal flg As Boolean)
 		DOPL.SetVisible(闌(itmN), flg)
 	End Sub
 	Friend Overrides Sub 賁(ByVal itmN As Integer, ByVal flag As Boolean)
 		Dim tx As Integer = 贄(itmN)
 		If tx >= 0 Then
-			前更新項目移動設定(tx, flag)
+			巵(tx, flag)
 		End If
 	End Sub
 
@@ -601,7 +600,7 @@ Partial Public MustInherit Class FormPlatform
 				End If
 			ElseIf IsFocusable(cx) Then
 				If cx = Tx Then
-					譛(cx)
+					SetFocusTo(cx)
 				Else
 					SetCtTabStop(CursorRest, False)
 					Me.癲 = cx

@@ -20,6 +20,8 @@ Partial Public MustInherit Class FormPlatform
     Private mnuCommand10 As System.Windows.Forms.MenuItem
     Private mnuCommand33 As System.Windows.Forms.MenuItem
     Private BlankF6Enable As Boolean
+    Private ControlArrayReady As Boolean 'ControlsA exists (set once ControlSetup may store into it)
+    Friend AllowEmptyText As Boolean 'AdjustCursorPosition keeps any position on an empty text
     Private ItemHelpS As String
     Private SListS As String
     Private RelInfS As String
@@ -512,13 +514,13 @@ Partial Public MustInherit Class FormPlatform
               t.TypeA = Asc("r"c) Then
                 ' For R and r the control itself stays disabled, and the check control follows
                 ' IsEnabled.
-                SetCtTabStoPnTx(C, False)
+                帛(C, False)
                 廈(C, t.啗())
             ElseIf t.TypeA = Asc("K"c) Then
                 廈(C, t.啗())
             Else
                 ' Other items are enabled only when both enabled and input-allowed.
-                SetCtTabStoPnTx(C, t.啗() AndAlso t.啜())
+                帛(C, t.啗() AndAlso t.啜())
             End If
         Next
 

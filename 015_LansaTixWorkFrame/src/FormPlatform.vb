@@ -18,7 +18,7 @@ Partial Public MustInherit Class FormPlatform
 
     '実処理のためのダミー送り項目 67670
     Friend CursorRest As System.Windows.Forms.TextBox
-    Friend ReadOnly LbButtons22 As System.Windows.Forms.Control
+    Friend ReadOnly 烱 As System.Windows.Forms.Control
     Private ReadOnly components As System.ComponentModel.IContainer
     Friend ReadOnly 炯 As System.Windows.Forms.VScrollBar
     Friend ReadOnly 炒 As System.Windows.Forms.VScrollBar
@@ -122,7 +122,7 @@ Partial Public MustInherit Class FormPlatform
 
     ' 20180604(E)
 
-    Friend zoomOn As Boolean = False
+    Friend 炙 As Boolean = False
     Private orHeight As Integer
     Private orWidth As Integer
     Private orminBpp As Integer
@@ -132,7 +132,7 @@ Partial Public MustInherit Class FormPlatform
     Public FormWidth As Integer
 
     '反映結果(colorPalatte.BPP)
-    Friend kindOfColor(8) As System.Drawing.Color
+    Friend ListSources(8) As System.Drawing.Color
 
     ''' <summary>
     ''' VB array bounds are inclusive, so ForeColors(9) holds 10 colors, indices 0 to 9.
@@ -149,18 +149,18 @@ Partial Public MustInherit Class FormPlatform
     '一行の文字数高さ()
     Private lineHeight As Integer = 2
 
-    Friend sendEnterKey As Boolean = False
+    Friend now_BrightCaption As Boolean = False
 
 
-    Friend ぎ性_枠色 As Color
-    Friend ぎ性_背景色_編集 As Color
-    Friend ぎ性_文字色_編集 As Color
-    Friend ぎ性_背景色_マスター保守起動中 As Color
-    Friend blackFrame As Boolean = False
-    Friend ぎ性_枠色_常時表示 As Color
-    Friend ぎ性_背景色_常時表示 As Color
-    Friend ぎ性_背景色_編集_変更 As Color
-    Friend ぎ性_背景色_マスター保守起動中_変更 As Color
+    Friend m_BackColorNormalLabel As Color
+    Friend m_BackColorBrightLabel As Color
+    Friend m_BackColorNormalButton As Color
+    Friend m_BackColorBrightButton As Color
+    Friend now_BrightForeColor As Boolean = False
+    Friend m_ForeColorNormalLabel As Color
+    Friend m_ForeColorBrightLabel As Color
+    Friend m_ForeColorNormalButton As Color
+    Friend m_ForeColorBrightButton As Color
 
     Private lastMouseMove As Control = Nothing
     Private lt_LastMouseMove As Control = Nothing
@@ -285,6 +285,7 @@ Partial Public MustInherit Class FormPlatform
     Private hIMCtmp As Integer = -1
 
     Protected hIMC As Integer
+    Private ImeContextAssigned As Boolean 'hIMC came from ImmGetContext; Dispose releases it
 
     Private hIMCset As IntPtr
 
@@ -383,7 +384,7 @@ Partial Public MustInherit Class FormPlatform
         MyBase.New(baseForm, ownerForm)
         components = container
         LbButton22 = buttonControl
-        LbButtons22 = buttonsControl
+        烱 = buttonsControl
         炯 = scroll
         炒 = eScroll
     End Sub
