@@ -789,7 +789,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub CallAE_Before()
+  Friend Sub LocalFormFocusOut()
     If DOPL.祕(za, 47) = "L"c Then
       Try
         nz(148)
@@ -804,7 +804,7 @@ Public MustInherit Class DriverLocalOrOp
     End If
   End Sub
 
-  Friend Sub CallAE_After()
+  Friend Sub DeviceAttributesChanged()
     If DOPL.祕(za, 48) = "L"c Then
       Try
         nz(149)

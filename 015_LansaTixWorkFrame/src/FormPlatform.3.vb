@@ -5,13 +5,38 @@ Imports System.ComponentModel
 Partial Public MustInherit Class FormPlatform
     Inherits DriverLocalOrOp
 
+    ' Form-level state of ns and the form event handlers below. No other copy declares these
+    ' (019's ns uses its own undeclared names); the options stay False unless set here.
+    Private SetFormDone As Boolean
+    Friend TABLET As Boolean                 'also handle FormClosing (019 OperationUse)
+    Friend TOUSYOKA As Boolean               'form-level KeyDown preview (019 KeyOperationUse)
+    Friend SizeFixed As Boolean                'keep the designed row pitch (019 SizeFixed)
+    Friend JR As Boolean                     'tail start limits the body rows (019 TailCancel)
+    Friend SpHenkan As Boolean               'page by MaxDspC rows instead of MaxDspC + 1
+    Friend FitBodyMarker As Boolean          'body A always shows MaxDsp rows
+    Friend FitEbodyMarker As Boolean         'body B always shows MaxEDsp rows
+    Friend ExpScrollFixed As Boolean         'body B scroll bar stays disabled and unsized
+    Private IsFirstActivated As Boolean
+    Friend WorkModeOrPartialMode As Integer  '0: refresh the taskbar button, 2: activate the taskbar tab
+    Private focusC As Boolean                'next activation moves the cursor to the first field
+    Private PrevTx As Integer = -1           'Tx when the form was deactivated
+    Private PrevCursor As Color              'its back colour then
+    Private AddinDisUnLoadForm As Boolean    'the form is closed by an add-in: only 豸 runs
+
+    ''' <summary>
+    ''' Control attributes of ns. 019 sets the WPF background image here; Windows Forms keeps the
+    ''' designer's background, so there is nothing to apply.
+    ''' </summary>
+    Private Sub set_control_attribute()
+    End Sub
+
     ''' <summary>
     ''' Formの標準化処理です｡
     ''' </summary>
     ''' <param name="arg_PieceSabun"> 表示倍率の指定 ("現状" の場合は座標をそのまま使用) </param>
     ''' <param name="arg_BodyColumnWidth"> ボディ部Ａの列単位の横幅 </param>
     ''' <param name="arg_EBodyColumnWidth"> ボディ部Ｂの列単位の横幅 </param>
-    Protected Sub SetForm(ByVal arg_PieceSabun As String, ByVal arg_BodyColumnWidth As Integer, ByVal arg_EBodyColumnWidth As Integer)
+    Protected Sub ns(ByVal arg_PieceSabun As String, ByVal arg_BodyColumnWidth As Integer, ByVal arg_EBodyColumnWidth As Integer)
         SetFormDone = False
         '==============================
         '  Formの設定
@@ -36,14 +61,14 @@ Partial Public MustInherit Class FormPlatform
         AddHandler myForm.VisibleChanged, AddressOf myForm_VisibleChanged
         AddHandler myForm.Closed, AddressOf myForm_Closed
 
-        If JYOUKI OrElse TABLET Then
+        If RunOptionLocalPiece OrElse TABLET Then
             'EventHandler を追加
             AddHandler myForm.FormClosing, AddressOf myForm_FormClosing
-        ElseIf KEY Then
+        ElseIf 嫐 Then
             AddHandler myForm.FormClosing, AddressOf myForm_FormClosing
         End If
 
-        If KEY OrElse TOUSYOKA Then
+        If 嫐 OrElse TOUSYOKA Then
             myForm.KeyPreview = True
             AddHandler myForm.KeyDown, AddressOf myForm_KeyDown
         End If
@@ -51,43 +76,43 @@ Partial Public MustInherit Class FormPlatform
         AddHandler myForm.Resize, AddressOf myForm_Resize
 
         'ポップアップメニュー系イベントハンドラの追加
-        AddHandler miTxPopup.Popup, AddressOf miComRight_Click
-        AddHandler miComRight_Jyosyo.Click, AddressOf miComRight_Click
-        AddHandler miComRight_HairetuHenkou.Click, AddressOf miComRight_Click
-        AddHandler miComRight_Sort.Click, AddressOf miComRight_Click
-        AddHandler miComRight_Kesson.Click, AddressOf miComRight_Click
-        AddHandler miComRight_SakujyoKaijyo.Click, AddressOf miComRight_Click
-        AddHandler miComRight_Shukei.Click, AddressOf miComRight_Click
-        AddHandler miComRight_Wariai.Click, AddressOf miComRight_Click
-        AddHandler miComRight_CloseRenketu.Click, AddressOf miComRight_Click
-        AddHandler miComRight_KensakuHyouji.Click, AddressOf miComRight_Click
-        AddHandler miComRight_ManyEdit.Click, AddressOf miComRight_Click
-        AddHandler miMarkerMenu.Click, AddressOf miComRight_Click
-        AddHandler miMarkerMenuAll.Click, AddressOf miComRight_Click
+        AddHandler ctxMenu.Popup, AddressOf ContextMenuClick
+        AddHandler mnuHelp.Click, AddressOf ContextMenuClick
+        AddHandler mnuSList.Click, AddressOf ContextMenuClick
+        AddHandler mnuRelInf.Click, AddressOf ContextMenuClick
+        AddHandler mnuMaster.Click, AddressOf ContextMenuClick
+        AddHandler mnuCopy.Click, AddressOf ContextMenuClick
+        AddHandler mnuCut.Click, AddressOf ContextMenuClick
+        AddHandler mnuPaste.Click, AddressOf ContextMenuClick
+        AddHandler mnuDelete.Click, AddressOf ContextMenuClick
+        AddHandler mnuCommand44.Click, AddressOf ContextMenuClick
+        AddHandler mnuCommand6.Click, AddressOf ContextMenuClick
+        AddHandler mnuCommand10.Click, AddressOf ContextMenuClick
+        AddHandler mnuCommand33.Click, AddressOf ContextMenuClick
 
         Dim wkTB As TextBoxBase
-        If controlM Is Nothing Then
-        ElseIf TypeOf controlM Is TextBoxBase Then
-            wkTB = CType(controlM, TextBoxBase)
-            SetTextBox(wkTB, True)
-            DOPL.setContextMenu(wkTB, miTxPopup)
-            AddHandler wkTB.Enter, AddressOf TextBoxBase_Enter
-            AddHandler wkTB.KeyDown, AddressOf myText_KeyDown
-            AddHandler wkTB.KeyPress, AddressOf myText_KeyPress
+        If LbButton22 Is Nothing Then
+        ElseIf TypeOf LbButton22 Is TextBoxBase Then
+            wkTB = CType(LbButton22, TextBoxBase)
+            庚(wkTB, True)
+            DOPL.setContextMenu(wkTB, ctxMenu)
+            AddHandler wkTB.Enter, AddressOf 鯉
+            AddHandler wkTB.KeyDown, AddressOf 交
+            AddHandler wkTB.KeyPress, AddressOf 佼
         Else
-            DOPL.setContextMenu(controlM, miTxPopup)
+            DOPL.setContextMenu(LbButton22, ctxMenu)
         End If
 
-        If controlS Is Nothing Then
-        ElseIf TypeOf controlS Is TextBoxBase Then
-            wkTB = CType(controlS, TextBoxBase)
-            SetTextBox(wkTB, True)
-            DOPL.setContextMenu(wkTB, miTxPopup)
-            AddHandler wkTB.Enter, AddressOf TextBoxBase_Enter
-            AddHandler wkTB.KeyDown, AddressOf myText_KeyDown
-            AddHandler wkTB.KeyPress, AddressOf myText_KeyPress
+        If 烱 Is Nothing Then
+        ElseIf TypeOf 烱 Is TextBoxBase Then
+            wkTB = CType(烱, TextBoxBase)
+            庚(wkTB, True)
+            DOPL.setContextMenu(wkTB, ctxMenu)
+            AddHandler wkTB.Enter, AddressOf 鯉
+            AddHandler wkTB.KeyDown, AddressOf 交
+            AddHandler wkTB.KeyPress, AddressOf 佼
         Else
-            DOPL.setContextMenu(controlS, miTxPopup)
+            DOPL.setContextMenu(烱, ctxMenu)
         End If
 
 
@@ -108,53 +133,53 @@ Partial Public MustInherit Class FormPlatform
         DOPL.setForeColor(CursorRest, System.Drawing.SystemColors.ControlText)
 
         '全角・半角制御は隠しテキストには適用しない
-        setImeMode(CursorRest, ImeMode.Disable)
+        廁(CursorRest, ImeMode.Disable)
 
-        setPit(CursorRest, 3200, 3200)
-        setKanji(CursorRest, 0)
-        setBaseSx(CursorRest, "Tx_CursorRest")
+        广(CursorRest, 3200, 3200)
+        幸(CursorRest, 0)
+        麼(CursorRest, "Tx_CursorRest")
         CursorRest.RightToLeft = RightToLeft.No
 
-        setPosition(CursorRest, 17, 27)
+        SetCtSize(CursorRest, 17, 27)
         DOPL.AssignTx(CursorRest, ControlsC)
 
-        setText(CursorRest, String.Empty)
+        鑼(CursorRest, String.Empty)
 
         DOPL.addControl(myForm, CursorRest)
 
         ' カーソルが隠しテキストへ入った時と, 抜け出た時のイベント設定
-        AddHandler CursorRest.Enter, AddressOf CursorRest_Enter
-        AddHandler CursorRest.Leave, AddressOf CursorRest_Leave
-        AddHandler CursorRest.PreviewKeyDown, AddressOf CursorRest_PreviewKeyDown
-        AddHandler CursorRest.KeyDown, AddressOf CursorRest_KeyDown
-        AddHandler CursorRest.KeyPress, AddressOf CursorRest_KeyPress
+        AddHandler CursorRest.Enter, AddressOf Page_GotFocus
+        AddHandler CursorRest.Leave, AddressOf Page_LostFocus
+        AddHandler CursorRest.PreviewKeyDown, AddressOf 互
+        AddHandler CursorRest.KeyDown, AddressOf Page_KeyDown
+        AddHandler CursorRest.KeyPress, AddressOf Page_KeyPress
 
         'スクロールバー系初期化
         If BodyN > 0 Then
-            AddHandler VScrollBar.Scroll, AddressOf VScrollBar_Scroll
+            AddHandler 炯.Scroll, AddressOf 乞
         End If
         If EBodyN > 0 Then
-            AddHandler ExpVScrollBar.Scroll, AddressOf VScrollBar_Scroll
+            AddHandler 炒.Scroll, AddressOf 乞
         End If
 
         'テーブルカーソル点滅の設定
-        myTimer = New System.Windows.Forms.Timer(MyComponent)
-        setInterval(myTimer, 1)
-        AddHandler myTimer.Tick, AddressOf myTimer_Tick
+        myTimer = New System.Windows.Forms.Timer(components)
+        帚(myTimer, 1)
+        AddHandler myTimer.Tick, AddressOf nk
 
-        SYSTEM_INIT_FLG = True
+        屁 = True
 
         If AppType.Equals("E") OrElse AppType.Equals("EU") Then
             Mode = 3
 
-            If (Not controlS Is Nothing) Then
-                setText(controlS, "")
+            If (Not 烱 Is Nothing) Then
+                鑼(烱, "")
             End If
         ElseIf AppType.Equals("U") OrElse AppType.Equals("I") Then
             Mode = 1
 
-            If (Not controlS Is Nothing) Then
-                setText(controlS, "")
+            If (Not 烱 Is Nothing) Then
+                鑼(烱, "")
             End If
         End If
 
@@ -174,6 +199,8 @@ Partial Public MustInherit Class FormPlatform
         Dim EBodyFruffPitch_Base As Integer
         Dim MaxBPxI As Integer
         Dim MaxEBPxI As Integer
+        Dim MinBPxI, MinEBPxI As Integer                 '最上行 (body A / body B)
+        Dim BodyFruffPitch, EBodyFruffPitch As Integer   '１行の高さ (body A / body B)
 
         'ボディ部の配列サイズを決定する。
         ReDim MaxBLenI(BodyN)
@@ -182,10 +209,10 @@ Partial Public MustInherit Class FormPlatform
         '..................
         '. ボディ部の計算
         '..................
-        MinBPxI = getHeight(myForm)
+        MinBPxI = 濆(myForm)
         BodyFruffPitch_Base = MinBPxI
         For J = BodyTx To (BodyTx + BodyN - 1)
-            Z = GetPx(J)
+            Z = 功(J)
 
             '.最上行を求める
             If Z < MinBPxI Then
@@ -194,18 +221,18 @@ Partial Public MustInherit Class FormPlatform
             MaxBLenI(J - BodyTx) = Z
 
             '.最小の高さを求める
-            If BodyFruffPitch_Base > GetPy(J) Then
-                BodyFruffPitch_Base = GetPy(J)
+            If BodyFruffPitch_Base > 倖(J) Then
+                BodyFruffPitch_Base = 倖(J)
             End If
         Next
 
         '..................
         '. 拡張領域の計算
         '..................
-        MinEBPxI = getHeight(myForm)
+        MinEBPxI = 濆(myForm)
         EBodyFruffPitch_Base = MinEBPxI
         For J = EBodyTx To (EBodyTx + EBodyN - 1)
-            Z = GetPx(J)
+            Z = 功(J)
 
             '.最上行を求める
             If Z < MinEBPxI Then
@@ -214,8 +241,8 @@ Partial Public MustInherit Class FormPlatform
             MaxBLenEI(J - EBodyTx) = Z
 
             '.最小の高さを求める
-            If EBodyFruffPitch_Base > GetPy(J) Then
-                EBodyFruffPitch_Base = GetPy(J)
+            If EBodyFruffPitch_Base > 倖(J) Then
+                EBodyFruffPitch_Base = 倖(J)
             End If
         Next
 
@@ -225,16 +252,16 @@ Partial Public MustInherit Class FormPlatform
 
         'テイル部の開始位置を求める。
         ' 但し, ラジオボタンは対象外。
-        PrevY = getHeight(myForm)
+        PrevY = 濆(myForm)
         If TailN > 0 Then
             If JR Then
                 For J = TailTx To ControlsC - 1
 
-                    If J >= 0 AndAlso TypeOf GetControlByTx(J) Is RadioButton Then
+                    If J >= 0 AndAlso TypeOf 闌(J) Is RadioButton Then
                         Continue For
                     End If
 
-                    Z = GetPx(J)
+                    Z = 功(J)
                     If Z < PrevY Then
                         PrevY = Z
                     End If
@@ -251,14 +278,14 @@ Partial Public MustInherit Class FormPlatform
             MaxDspC = -1
 
             'ボディ部Ａの入力項目なし
-            Cn_Rn_Ln_Limited = BodyTx
+            BodyEndTx = BodyTx
 
             'ボディ部Ａの行単位の移動幅は１にしておく
-            MaxDispC_SpUnit = 1
+            巉 = 1
 
             '.ボディ部スクロールバーは使用不可にする
-            If Not VScrollBar Is Nothing Then
-                DOPL.setEnabled(VScrollBar, False)
+            If Not 炯 Is Nothing Then
+                DOPL.SetVisible(炯, False)
             End If
         Else
             '.ボディ部Ａ領域がある場合の処理
@@ -267,15 +294,15 @@ Partial Public MustInherit Class FormPlatform
             X = 0
             For I = BodyTx To (BodyTx + BodyN - 1)
                 '.項目の高さを求める。
-                LineHeight = GetPy(I)
+                LineHeight = 倖(I)
 
-                If CONSOLE OrElse arg_PieceSabun.Equals("現状") Then
+                If SizeFixed OrElse arg_PieceSabun.Equals("現状") Then
                     Z = MaxBLenI(X)
                 Else
                     Dim rate As Integer
                     rate = DOPL.誦(arg_PieceSabun)
 
-                    If KEY Then
+                    If 嫐 Then
                         Dim pVistaBai As Integer
                         pVistaBai = rate * Screen.PrimaryScreen.Bounds.Height \ 9000
                         Z = MinBPxI + (pVistaBai - 1) * (((MaxBLenI(X) - MinBPxI) + pVistaBai \ 2) \ pVistaBai)
@@ -287,7 +314,7 @@ Partial Public MustInherit Class FormPlatform
                     If Z <> MaxBLenI(X) Then
                         '.テーブル情報に設定し直す。
                         MaxBLenI(X) = Z
-                        SetPx(I, Z)
+                        SetCtTopTx(I, Z)
                     End If
                 End If
 
@@ -312,7 +339,7 @@ Partial Public MustInherit Class FormPlatform
 
             'ボディ部Ａが何行表示可能かを変数に設定する。
             ' 但し, フィットさせる場合は, 業務毎に決定された最大表示行数を採用する。
-            If Not FitBodyMarker AndAlso ABodyFflex = 0 Then
+            If Not FitBodyMarker AndAlso BodyBlockCount = 0 Then
 
                 MaxDspC = ((PrevY - AddWidth - MinBPxI) \ BodyFruffPitch) - 1
                 If MaxDspC < 0 Then
@@ -329,41 +356,41 @@ Partial Public MustInherit Class FormPlatform
 
             If DebugConfig Then
                 If MaxDspC <> MaxDsp Then
-                    ShowMessageBox(myForm, DOPL.舂() & "フォーム " & MainFormObj & " に十分なスペースがないために､ ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    豁(myForm, DOPL.舂() & "フォーム " & MainFormObj & " に十分なスペースがないために､ ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
 
-            Cn_Rn_Ln_Limited = BodyTx + (BodyN * (MaxDspC + 1))
+            BodyEndTx = BodyTx + (BodyN * (MaxDspC + 1))
 
             'ボディ部Ａの行単位の移動幅を決定する
             If SpHenkan Then
-                MaxDispC_SpUnit = CShort(MaxDspC)
+                巉 = CShort(MaxDspC)
             Else
-                MaxDispC_SpUnit = CShort(MaxDspC + 1)
+                巉 = CShort(MaxDspC + 1)
             End If
-            If MaxDispC_SpUnit = 0 Then
-                MaxDispC_SpUnit = 1
+            If 巉 = 0 Then
+                巉 = 1
             End If
 
             '.スクロールバーの位置を設定する。
             Z = MinBPxI
-            setTop(VScrollBar, Z)
+            SetCtTop(炯, Z)
 
             X = BodyFruffPitch * (MaxDspC + 1)
-            If ABodyFflex = 0 Then
-                setHeight(VScrollBar, X + 1)
+            If BodyBlockCount = 0 Then
+                宏(炯, X + 1)
             Else
-                setHeight(VScrollBar, (X \ (ABodyFflex + 1)) + 1)
+                宏(炯, (X \ (BodyBlockCount + 1)) + 1)
             End If
 
             '縦スクロールの適用範囲を設定
-            setVisible(VScrollBar, False)
-            setMinimum(VScrollBar, 0)
-            setMaximum(VScrollBar, MaxDispC_SpUnit - 1)
-            setLargeChange(VScrollBar, MaxDispC_SpUnit)
+            DOPL.SetEnabled(炯, False)
+            并(炯, 0)
+            幺(炯, 巉 - 1)
+            広(炯, 巉)
 
             If MaxDspC = MaxDe Then
-                DOPL.setEnabled(VScrollBar, False)
+                DOPL.SetVisible(炯, False)
             End If
         End If
 
@@ -372,22 +399,22 @@ Partial Public MustInherit Class FormPlatform
             MaxEDspC = -1
 
             'ボディ部Ｂの入力項目なし
-            Cn_Rn_Ln_EBodyLimited = EBodyTx
+            EBodyEndTx = EBodyTx
 
             'ボディ部Ｂの行単位の移動幅は１にしておく
-            MaxEDispC_SpUnit = 1
+            嶼 = 1
 
             'ボディ部スクロールバーは使用不可にする
-            If Not ExpVScrollBar Is Nothing Then
-                DOPL.setEnabled(ExpVScrollBar, False)
+            If Not 炒 Is Nothing Then
+                DOPL.SetVisible(炒, False)
             End If
         Else
             '.ボディ部Ｂ領域がある場合の処理
 
             '..ボディ部スクロールバーは利用不能にしておく。
             If ExpScrollFixed Then
-                If Not ExpVScrollBar Is Nothing Then
-                    DOPL.setEnabled(ExpVScrollBar, False)
+                If Not 炒 Is Nothing Then
+                    DOPL.SetVisible(炒, False)
                 End If
             End If
 
@@ -395,15 +422,15 @@ Partial Public MustInherit Class FormPlatform
             X = 0
             For I = EBodyTx To (EBodyTx + EBodyN - 1)
                 '.項目の高さを求める。
-                LineHeight = GetPy(I)
+                LineHeight = 倖(I)
 
-                If CONSOLE OrElse arg_PieceSabun.Equals("現状") Then
+                If SizeFixed OrElse arg_PieceSabun.Equals("現状") Then
                     Z = MaxBLenEI(X)
                 Else
                     Dim rate As Integer
                     rate = DOPL.誦(arg_PieceSabun)
 
-                    If KEY Then
+                    If 嫐 Then
                         Dim pVistaBai As Integer
                         pVistaBai = rate * Screen.PrimaryScreen.Bounds.Height \ 9000
                         Z = MinEBPxI + (pVistaBai - 1) * (((MaxBLenEI(X) - MinEBPxI) + pVistaBai \ 2) \ pVistaBai)
@@ -415,7 +442,7 @@ Partial Public MustInherit Class FormPlatform
                     If Z <> MaxBLenEI(X) Then
                         '.テーブル情報にも設定し直す。
                         MaxBLenEI(X) = Z
-                        SetPx(I, Z)
+                        SetCtTopTx(I, Z)
                     End If
                 End If
 
@@ -440,7 +467,7 @@ Partial Public MustInherit Class FormPlatform
 
             'ボディ部Ｂが何行表示可能かを変数に設定する。
             'フィットさせない場合は, テイル部が開始する座標を超えない範囲まで表示行を広げる。
-            If Not FitEbodyMarker AndAlso EBodyFflex = 0 Then
+            If Not FitEbodyMarker AndAlso EBodyBlockCount = 0 Then
                 MaxEDspC = ((PrevY - AddWidthB - MinEBPxI) \ EBodyFruffPitch) - 1
                 If MaxEDspC < 0 Then
                     MaxEDspC = -1
@@ -456,57 +483,57 @@ Partial Public MustInherit Class FormPlatform
 
             If DebugConfig Then
                 If MaxEDspC <> MaxEDsp Then
-                    ShowMessageBox(myForm, DOPL.舂() & "フォーム " & MainFormObj & " に十分なスペースがないために､ 拡張ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
+                    豁(myForm, DOPL.舂() & "フォーム " & MainFormObj & " に十分なスペースがないために､ 拡張ボディ部の明細行の一部を展開できません。", MsgBoxStyle.Exclamation, "デバッグ支援情報", Nothing)
                 End If
             End If
 
-            Cn_Rn_Ln_EBodyLimited = EBodyTx + (EBodyN * (MaxEDspC + 1))
+            EBodyEndTx = EBodyTx + (EBodyN * (MaxEDspC + 1))
 
             'ボディ部Ｂの行単位の移動幅を決定する
             If SpHenkan Then
-                MaxEDispC_SpUnit = CShort(MaxEDspC)
+                嶼 = CShort(MaxEDspC)
             Else
-                MaxEDispC_SpUnit = CShort(MaxEDspC + 1)
+                嶼 = CShort(MaxEDspC + 1)
             End If
-            If MaxEDispC_SpUnit = 0 Then
-                MaxEDispC_SpUnit = 1
+            If 嶼 = 0 Then
+                嶼 = 1
             End If
 
             If Not ExpScrollFixed Then
                 '.スクロールバーの位置を設定する。
                 Z = MinEBPxI
-                setTop(ExpVScrollBar, Z)
+                SetCtTop(炒, Z)
 
                 X = EBodyFruffPitch * (MaxEDspC + 1)
 
-                If EBodyFflex = 0 Then
-                    setHeight(ExpVScrollBar, X + 1)
+                If EBodyBlockCount = 0 Then
+                    宏(炒, X + 1)
                 Else
-                    setHeight(ExpVScrollBar, (X \ (EBodyFflex + 1)) + 1)
+                    宏(炒, (X \ (EBodyBlockCount + 1)) + 1)
                 End If
 
                 If MaxEDspC = MaxEDe Then
-                    DOPL.setEnabled(ExpVScrollBar, False)
+                    DOPL.SetVisible(炒, False)
                 End If
 
                 'ボディ部Ｂの行単位の移動幅と最大表示数を設定する
-                setVisible(ExpVScrollBar, False)
-                setMinimum(ExpVScrollBar, 0)
-                setMaximum(ExpVScrollBar, MaxEDispC_SpUnit - 1)
-                setLargeChange(ExpVScrollBar, MaxEDispC_SpUnit)
+                DOPL.SetEnabled(炒, False)
+                并(炒, 0)
+                幺(炒, 嶼 - 1)
+                広(炒, 嶼)
 
             End If
         End If
 
-        setControlsVisible(0, ControlsC - 1, 1)
+        贍(0, ControlsC - 1, 1)
 
-        setVisible(CursorRest, False)
+        DOPL.SetEnabled(CursorRest, False)
 
-        setVisible(controlS, False)
+        DOPL.SetEnabled(烱, False)
 
-        If Not controlM Is Nothing Then
-            If TypeOf controlM Is TextBoxBase Then
-                setVisible(CType(controlM, TextBoxBase), False)
+        If Not LbButton22 Is Nothing Then
+            If TypeOf LbButton22 Is TextBoxBase Then
+                DOPL.SetEnabled(CType(LbButton22, TextBoxBase), False)
             End If
             StatusClear(STATUSCLEAR_AllClear)
         End If
@@ -518,17 +545,17 @@ Partial Public MustInherit Class FormPlatform
         Dim PT, XX, Y As Integer
 
         'ボディ部の明細行の位置を設定する
-        If BodyN > 0 AndAlso ABodyFflex = 0 Then
+        If BodyN > 0 AndAlso BodyBlockCount = 0 Then
             PageCount = (BodyFruffPitch + 9) \ BodyFruffPitch_Base
 
-            If CONSOLE Then
+            If SizeFixed Then
                 BodyFruffPitch = (BodyFruffPitch_Base - 1) * PageCount + 1
             End If
 
             For PageControlT = 1 To MaxDspC
                 I = 0
                 Do While I < BodyN
-                    If CONSOLE Then
+                    If SizeFixed Then
                         '描画位置を設定する
                         J = BodyTx + BodyN * PageControlT + I
 
@@ -539,28 +566,28 @@ Partial Public MustInherit Class FormPlatform
                         Else
                             PT = MinBPxI + (Y * BodyFruffPitch_Base)
                         End If
-                        SetPx(J, PT + (BodyFruffPitch - 1) * PageControlT)
+                        SetCtTopTx(J, PT + (BodyFruffPitch - 1) * PageControlT)
 
                         'サイズを求める
-                        X = GetPy(I + BodyTx)
+                        X = 倖(I + BodyTx)
 
                         XX = ((X + 9) \ BodyFruffPitch_Base)
 
                         PT = XX * BodyFruffPitch_Base
                         If XX = 0 Then PT = 0 Else PT += 1
-                        SetPy(J, PT)
+                        工(J, PT)
 
                     Else
                         J = BodyTx + BodyN * PageControlT + I
-                        SetPx(J, MaxBLenI(I) + BodyFruffPitch * PageControlT)
+                        SetCtTopTx(J, MaxBLenI(I) + BodyFruffPitch * PageControlT)
                     End If
 
                     I = I + 1
                 Loop
             Next PageControlT
-        ElseIf BodyN > 0 AndAlso ABodyFflex > 0 Then
+        ElseIf BodyN > 0 AndAlso BodyBlockCount > 0 Then
 
-            For ColumCount = 0 To ABodyFflex
+            For ColumCount = 0 To BodyBlockCount
                 Dim rateY As Integer
 
                 rateY = 0
@@ -569,19 +596,19 @@ Partial Public MustInherit Class FormPlatform
                     rateY = 1
                 End If
 
-                For PageControlT = rateY To ((MaxDspC + 1) \ (ABodyFflex + 1)) - 1
+                For PageControlT = rateY To ((MaxDspC + 1) \ (BodyBlockCount + 1)) - 1
 
                     Dim pVistaBai As Integer
                     For I = 0 To BodyN - 1
                         '描画位置を設定する
-                        J = BodyTx + BodyN * (PageControlT + ((MaxDspC + 1) \ (ABodyFflex + 1)) * ColumCount) + I
-                        SetPx(J, MaxBLenI(I) + BodyFruffPitch * PageControlT)
+                        J = BodyTx + BodyN * (PageControlT + ((MaxDspC + 1) \ (BodyBlockCount + 1)) * ColumCount) + I
+                        SetCtTopTx(J, MaxBLenI(I) + BodyFruffPitch * PageControlT)
 
-                        If KEY Then
+                        If 嫐 Then
                             pVistaBai = arg_BodyColumnWidth * Screen.PrimaryScreen.Bounds.Width \ 800
-                            SetGx(J, GetGx(J) + (pVistaBai * ColumCount))
+                            巷(J, 光(J) + (pVistaBai * ColumCount))
                         Else
-                            SetGx(J, GetGx(J) + (arg_BodyColumnWidth * ColumCount))
+                            巷(J, 光(J) + (arg_BodyColumnWidth * ColumCount))
                         End If
                     Next I
                 Next PageControlT
@@ -589,11 +616,11 @@ Partial Public MustInherit Class FormPlatform
         End If
 
         'ボディＢの明細行の位置を設定する
-        If EBodyN > 0 AndAlso EBodyFflex = 0 Then
+        If EBodyN > 0 AndAlso EBodyBlockCount = 0 Then
 
             PageCount = (EBodyFruffPitch + 9) \ EBodyFruffPitch_Base
 
-            If CONSOLE Then
+            If SizeFixed Then
                 EBodyFruffPitch = (EBodyFruffPitch_Base * PageCount) + 1
             End If
 
@@ -601,23 +628,23 @@ Partial Public MustInherit Class FormPlatform
 
                 For I = 0 To EBodyN - 1
 
-                    If CONSOLE Then
+                    If SizeFixed Then
 
                         '描画位置を設定する
                         J = EBodyTx + EBodyN * PageControlT + I
 
-                        SetPx(J, MaxBLenEI(I) + EBodyFruffPitch * PageControlT)
+                        SetCtTopTx(J, MaxBLenEI(I) + EBodyFruffPitch * PageControlT)
 
                     Else
                         J = EBodyTx + EBodyN * PageControlT + I
 
-                        SetPx(J, MaxBLenEI(I) + EBodyFruffPitch * PageControlT)
+                        SetCtTopTx(J, MaxBLenEI(I) + EBodyFruffPitch * PageControlT)
                     End If
                 Next
             Next
-        ElseIf EBodyN > 0 AndAlso EBodyFflex > 0 Then
+        ElseIf EBodyN > 0 AndAlso EBodyBlockCount > 0 Then
 
-            For ColumCount = 0 To EBodyFflex
+            For ColumCount = 0 To EBodyBlockCount
                 Dim rateY As Integer
 
                 rateY = 0
@@ -626,33 +653,33 @@ Partial Public MustInherit Class FormPlatform
                     rateY = 1
                 End If
 
-                For PageControlT = rateY To ((MaxEDspC + 1) \ (EBodyFflex + 1)) - 1
+                For PageControlT = rateY To ((MaxEDspC + 1) \ (EBodyBlockCount + 1)) - 1
 
                     Dim vistaBai As Integer
                     For I = 0 To EBodyN - 1
 
                         '描画位置を設定する
-                        J = EBodyTx + EBodyN * (PageControlT + ((MaxEDspC + 1) \ (EBodyFflex + 1)) * ColumCount) + I
-                        SetPx(J, MaxBLenEI(I) + EBodyFruffPitch * PageControlT)
+                        J = EBodyTx + EBodyN * (PageControlT + ((MaxEDspC + 1) \ (EBodyBlockCount + 1)) * ColumCount) + I
+                        SetCtTopTx(J, MaxBLenEI(I) + EBodyFruffPitch * PageControlT)
 
-                        If KEY Then
+                        If 嫐 Then
                             vistaBai = arg_EBodyColumnWidth * Screen.PrimaryScreen.Bounds.Width \ 800
 
-                            SetGx(J, GetGx(J) + (vistaBai * ColumCount))
+                            巷(J, 光(J) + (vistaBai * ColumCount))
                         Else
-                            SetGx(J, GetGx(J) + (arg_EBodyColumnWidth * ColumCount))
+                            巷(J, 光(J) + (arg_EBodyColumnWidth * ColumCount))
                         End If
                     Next
                 Next PageControlT
             Next
         End If
 
-        If KEY Then
+        If 嫐 Then
 
             '透過色をYellowに設定
             BackColors(9) = Color.Yellow
 
-            If DOPL.祟(STINFO) = "1"c AndAlso DOPL.祓(STINFO, 4) = "1"c AndAlso ForAi21.Create_Bright_Step = 0 Then
+            If DOPL.祟(婬) = "1"c AndAlso DOPL.祓(婬, 4) = "1"c AndAlso ForAi21.Create_Bright_Step = 0 Then
 
                 ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
                 ForAi21.Create_Bright_Rectangle_Y = DOPL.諢(" "c, 15)
@@ -666,11 +693,11 @@ Partial Public MustInherit Class FormPlatform
                 End If
             End If
 
-            FormWidth = getWidth(myForm)
-            FormHeight = getHeight(myForm)
+            FormWidth = 潯(myForm)
+            FormHeight = 濆(myForm)
 
             '親ウィンドウに合わせてフォームの位置とサイズを設定する
-            If DOPL.祟(STINFO) = "1"c AndAlso DOPL.祓(STINFO, 5) = "1"c Then
+            If DOPL.祟(婬) = "1"c AndAlso DOPL.祓(婬, 5) = "1"c Then
                 If ForAi21.ParentWindowName Is Nothing OrElse DOPL.禹(ForAi21.ParentWindowName).Length = 0 Then
                     ForAi21.ParentHandle = ForAi21.GetParentWindowHandle()
                     ForAi21.Create_Bright_Rectangle_X = DOPL.諢(" "c, 10)
@@ -678,14 +705,14 @@ Partial Public MustInherit Class FormPlatform
                     ForAi21.CheckResult(ForAi21.Create_Bright_Result, ForAi21.Create_Bright_Rectangle_X)
                     If ForAi21.Create_Bright_Result = 0 Then
                         ForAi21.ParentWindowName = MainForm
-                        setPit(myForm, ForAi21.ParentWidth, ForAi21.ParentHeight)
-                        setPosition(myForm, ForAi21.ParentLeft, ForAi21.ParentTop)
+                        广(myForm, ForAi21.ParentWidth, ForAi21.ParentHeight)
+                        SetCtSize(myForm, ForAi21.ParentLeft, ForAi21.ParentTop)
                     End If
                 End If
             End If
 
             'システムメニューの削除
-            If DOPL.祓(STINFO, 7) = "1"c Then
+            If DOPL.祓(婬, 7) = "1"c Then
 
                 Dim SysMenu As Integer
                 SysMenu = DOPL.GetSystemMenu(myForm.Handle, 0)
@@ -768,7 +795,7 @@ Partial Public MustInherit Class FormPlatform
         Else
             Dim ct_obje As Object
 
-            ct_obje = deployControlHash.Item(arg_ID)
+            ct_obje = deployControlHash.GetValue(arg_ID)
 
             If ct_obje Is Nothing Then
                 Dim myType As Type = myForm.GetType()
@@ -798,9 +825,9 @@ Partial Public MustInherit Class FormPlatform
     '================================================================================
 
     Public Shared Sub NeglectEvents()
-        processingEvent = True
+        絃 = True
         DOPL.DoEvents()
-        processingEvent = False
+        絃 = False
 
     End Sub
 
@@ -810,34 +837,34 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
 
-        If processingEvent Then
+        If 絃 Then
             Return
         End If
 
-        Dim saveNestCount As Integer = eventNestCount
-        eventNestCount = eventNestCount + 1
+        Dim saveNestCount As Integer = 現
+        現 = 現 + 1
 
         Try
             Dim ConsoleRet As Char
-            ConsoleRet = DOPL.祕(LoadString, 46)
+            ConsoleRet = DOPL.祕(za, 46)
             If RunOptionLocalPiece AndAlso ConsoleRet = "C"c Then
-                ConsoleGroup(5100, DOPL.getVisible(myForm))
+                謚(5100, DOPL.getVisible(myForm))
             ElseIf ConsoleRet = "L"c Then
-                LocalFormVisibleChanged(DOPL.getVisible(myForm))
+                讌(DOPL.getVisible(myForm))
             Else
                 WorkBool = True
             End If
 
             If Not DOPL.getVisible(myForm) Then
 
-                ConsoleRet = DOPL.祕(LoadString, 40)
+                ConsoleRet = DOPL.祕(za, 40)
                 If RunOptionLocalPiece AndAlso ConsoleRet = "C"c Then
-                    ConsoleEvent(5200)
+                    謖(5200)
                 ElseIf ConsoleRet = "L"c Then
-                    LocalFormClosed()
+                    譫()
                 End If
 
-                Select Case DOPL.祕(LoadString, 47)
+                Select Case DOPL.祕(za, 47)
                     Case "L"c
                         LocalFormFocusOut()
                     Case Else
@@ -846,10 +873,10 @@ Partial Public MustInherit Class FormPlatform
             End If
         Catch ex As Exception
 
-            Bug(ex)
+            ni(ex)
         End Try
 
-        eventNestCount = saveNestCount
+        現 = saveNestCount
 
     End Sub
 
@@ -857,7 +884,7 @@ Partial Public MustInherit Class FormPlatform
 
         If TypeOf sender Is Control AndAlso (Tx >= 0 AndAlso Tx < ControlsC) Then
             PrevTx = Tx
-            PrevCursor = GetCursorColor(Tx)
+            PrevCursor = 澪(Tx)
         Else
             PrevTx = -1
         End If
@@ -866,12 +893,12 @@ Partial Public MustInherit Class FormPlatform
 
     Private Sub myForm_Activated(ByVal sender As Object, ByVal e As EventArgs)
 
-        If processingEvent Then
+        If 絃 Then
             Return
         End If
 
-        Dim saveNestCount As Integer = eventNestCount
-        eventNestCount = eventNestCount + 1
+        Dim saveNestCount As Integer = 現
+        現 = 現 + 1
 
         Dim ConsoleRet As Char
 
@@ -898,7 +925,7 @@ Partial Public MustInherit Class FormPlatform
                     ElseIf WorkModeOrPartialMode = 2 Then
                         '   マルチUI制御用
                         Try
-                            ChangeCurrentUserInterface()
+                            ActivateTaskbarTab()
                         Catch ex1 As Exception
                             DOPL.碪(ex1.ToString)
                         End Try
@@ -916,8 +943,8 @@ Partial Public MustInherit Class FormPlatform
 
                             Dim K As Integer
                             K = BodyTx + (BodyN * J) + I
-                            SetPy(K, GetPy(BodyTx + I))
-                            setEnabled(K, getEnabled(BodyTx + I))
+                            工(K, 倖(BodyTx + I))
+                            巵(K, 喉(BodyTx + I))
 
                             I = I + 1
                         Loop
@@ -934,8 +961,8 @@ Partial Public MustInherit Class FormPlatform
 
                             Dim K As Integer
                             K = EBodyTx + (EBodyN * J) + I
-                            SetPy(K, GetPy(EBodyTx + I))
-                            setEnabled(K, getEnabled(EBodyTx + I))
+                            工(K, 倖(EBodyTx + I))
+                            巵(K, 喉(EBodyTx + I))
 
                             I = I + 1
                         Loop
@@ -943,7 +970,7 @@ Partial Public MustInherit Class FormPlatform
                     Loop
                 End If
 
-                If KEY Then
+                If 嫐 Then
 
                     Dim K As Integer
                     Dim PageControlT As Integer
@@ -951,12 +978,12 @@ Partial Public MustInherit Class FormPlatform
                     K = 0
                     Do While K < ControlsC
 
-                        PageControlT = getControlPositionInFormArray(K)
+                        PageControlT = 鑷(K)
 
-                        If getEnabled(K) Then
-                            COBJE(PageControlT).OrAutoEnter(768)
+                        If 喉(K) Then
+                            nb(PageControlT).SetIFc(768)
                         Else
-                            COBJE(PageControlT).AndAutoEnter(64767)
+                            nb(PageControlT).AndIFc(64767)
                         End If
 
                         K += 1
@@ -970,7 +997,7 @@ Partial Public MustInherit Class FormPlatform
                             Do While K < BodyV
                                 Dim L As Integer
                                 L = BodyPx + (BodyV * I) + K
-                                COBJE(L).AutoEnter = COBJE(BodyPx + K).AutoEnter
+                                nb(L).AutoEnter = nb(BodyPx + K).AutoEnter
                                 K = K + 1
                             Loop
                             I = I + 1
@@ -985,7 +1012,7 @@ Partial Public MustInherit Class FormPlatform
                             Do While K < EBodyV
                                 Dim L As Integer
                                 L = EBodyPx + (EBodyV * I) + K
-                                COBJE(L).AutoEnter = COBJE(EBodyPx + K).AutoEnter
+                                nb(L).AutoEnter = nb(EBodyPx + K).AutoEnter
                                 K = K + 1
                             Loop
                             I = I + 1
@@ -997,16 +1024,16 @@ Partial Public MustInherit Class FormPlatform
             ElseIf 0 <= Tx AndAlso Tx < ControlsC Then
                 If Tx = PrevTx Then
                     '再アクティベート
-                    SetCursorColor(Tx, PrevCursor)
+                    漓(Tx, PrevCursor)
                 End If
 
             End If
 
-            ConsoleRet = DOPL.祕(LoadString, 43)
+            ConsoleRet = DOPL.祕(za, 43)
             If RunOptionLocalPiece AndAlso ConsoleRet = "C"c Then
-                ConsoleEvent(5000)
+                謖(5000)
             ElseIf ConsoleRet = "L"c Then
-                LocalFormActivated()
+                讎()
             Else
                 WorkBool = True
             End If
@@ -1014,55 +1041,55 @@ Partial Public MustInherit Class FormPlatform
             'フォーカス制御
             If focusC Then
                 focusC = False
-                SET_FOCUS()
+                癈()
             End If
 
             If ActivatedCursorPosition >= 0 Then
-                CSRPS(ActivatedCursorPosition)
+                SetCursor(ActivatedCursorPosition)
                 ActivatedCursorPosition = -1
             End If
 
-            If (0 <= Tx AndAlso Tx < ControlsC) AndAlso (TypeOf TxControls(Tx) Is ComboBox) Then
+            If (0 <= Tx AndAlso Tx < ControlsC) AndAlso (TypeOf 闌(Tx) Is ComboBox) Then
 
                 Dim controlC As ComboBox
-                controlC = TxControls(Tx)
+                controlC = 闌(Tx)
 
-                If CBXENT(controlC) Then
-                    CBXLST(Tx, Cbxtop)
-                    CBXSEL(Tx, Cbxind)
+                If 澀(controlC) Then
+                    幀(Tx, 弘)
+                    SetCtSelectionLenisTx(Tx, 康)
                 End If
             End If
 
         Catch ex As Exception
 
-            Bug(ex)
+            ni(ex)
         End Try
-        eventNestCount = saveNestCount
+        現 = saveNestCount
     End Sub
 
     Private Sub myForm_Closed(ByVal sender As Object, ByVal e As EventArgs)
 
         If Not AddinDisUnLoadForm Then
             CloseCode = 11
-            FormClosingProcess(Nothing, True)
+            謇(Nothing, True)
         Else
             'アドインでのフォームのクローズはこちら
             AddinDisUnLoadForm = False
-            AddinEH_FormClosed()
+            豸()
         End If
 
     End Sub
 
     Private Sub myForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
 
-        CatchErr("EH_FormClosing")
+        疚("EH_FormClosing")
 
         'アプリケーション終了の命令の場合は本来の処理が行われる
         If e.CloseReason = CloseReason.ApplicationExitCall Then
             Return
         End If
 
-        If newwindowopen OrElse systemreturn Then
+        If 閭 OrElse 閧 Then
             Return
         End If
 
@@ -1070,24 +1097,24 @@ Partial Public MustInherit Class FormPlatform
 
         ClosingStatus(e, True)
 
-        If CheckApplicationDirectEnd() Then
+        If kh() Then
             'アプリケーション終了
-            ApplicationDirectEnd(e)
+            ClosingStatus(e, False)
         End If
 
 
-        SetKeyEvent(110)
+        嵶(110)
 
     End Sub
 
     Friend Sub HalfTransparent()
 
-        If STINFO_1A AndAlso WindowUnMovable Then
+        If 鐔 AndAlso now_BrightCaption Then
             If pre_background_LB IsNot Nothing Then
-                DOPL.續(pre_background_LB, pre_background_color_lb)
+                DOPL.續(pre_background_LB, m_BackColorNormalLabel)
 
-                If fore_change Then
-                    DOPL.setForeColor(pre_background_LB, pre_foreground_color_lb)
+                If now_BrightForeColor Then
+                    DOPL.setForeColor(pre_background_LB, m_ForeColorNormalLabel)
                 End If
 
                 pre_background_LB = Nothing
@@ -1095,10 +1122,10 @@ Partial Public MustInherit Class FormPlatform
             End If
 
             If pre_background_CS IsNot Nothing Then
-                DOPL.續(pre_background_CS, pre_background_color)
+                DOPL.續(pre_background_CS, m_BackColorNormalButton)
 
-                If fore_change Then
-                    DOPL.setForeColor(pre_background_CS, pre_foreground_color)
+                If now_BrightForeColor Then
+                    DOPL.setForeColor(pre_background_CS, m_ForeColorNormalButton)
                 End If
 
                 pre_background_CS = Nothing
@@ -1108,7 +1135,7 @@ Partial Public MustInherit Class FormPlatform
             If BrightOn Then
 
                 BrightOn = False
-                Select Case DOPL.祕(LoadString, 48)
+                Select Case DOPL.祕(za, 48)
                     Case "L"c
                         DeviceAttributesChanged()
                 End Select
@@ -1118,35 +1145,35 @@ Partial Public MustInherit Class FormPlatform
 
     End Sub
 
-    Friend Sub HalfTransparent_Off(ByVal arg_Tx As Integer)
+    Friend Sub 瀁(ByVal arg_Tx As Integer)
 
-        If STINFO_1A Then
+        If 鐔 Then
             '共通部分の取り出し
             HalfTransparent()
 
-            SetItemBackColor(arg_Tx, DriverSuper.痰)
+            漓(arg_Tx, 巒)
 
-            If WindowUnMovable Then
+            If now_BrightCaption Then
                 Dim RepI As RepItem
-                RepI = getRI(TxToQx(arg_Tx))
+                RepI = getRI(鑽(arg_Tx))
 
 
                 If Not RepI.LB Is Nothing _
                 AndAlso DOPL.getVI(RepI.LB) _
                 AndAlso DOPL.繿(RepI.LB) Then
 
-                    If Not back_color_lb.Equals(pre_background_color_lb) Then
+                    If Not m_BackColorBrightLabel.Equals(m_BackColorNormalLabel) Then
 
                         DOPL.setEvent(RepI.LB)
-                        DOPL.續(RepI.LB, back_color_lb)
+                        DOPL.續(RepI.LB, m_BackColorBrightLabel)
 
                     End If
 
-                    If Not fore_change Then
-                    ElseIf Not fore_color_lb.Equals(pre_foreground_color_lb) Then
+                    If Not now_BrightForeColor Then
+                    ElseIf Not m_ForeColorBrightLabel.Equals(m_ForeColorNormalLabel) Then
 
                         DOPL.setEvent(RepI.LB)
-                        DOPL.setForeColor(RepI.LB, fore_color_lb)
+                        DOPL.setForeColor(RepI.LB, m_ForeColorBrightLabel)
 
                     End If
 
@@ -1159,18 +1186,18 @@ Partial Public MustInherit Class FormPlatform
                   AndAlso DOPL.繿(RepI.CS) Then
 
 
-                    If Not back_color_cs.Equals(pre_background_color) Then
+                    If Not m_BackColorBrightButton.Equals(m_BackColorNormalButton) Then
 
                         DOPL.setEvent(RepI.CS)
-                        DOPL.續(RepI.CS, back_color_cs)
+                        DOPL.續(RepI.CS, m_BackColorBrightButton)
 
                     End If
 
-                    If Not fore_change Then
-                    ElseIf Not fore_color_cs.Equals(pre_foreground_color) Then
+                    If Not now_BrightForeColor Then
+                    ElseIf Not m_ForeColorBrightButton.Equals(m_ForeColorNormalButton) Then
 
                         DOPL.setEvent(RepI.CS)
-                        DOPL.setForeColor(RepI.CS, fore_color_cs)
+                        DOPL.setForeColor(RepI.CS, m_ForeColorBrightButton)
 
                     End If
 
@@ -1185,7 +1212,7 @@ Partial Public MustInherit Class FormPlatform
                 LbLabel = RepI.LB
                 CsButton = RepI.CS
 
-                Select Case DOPL.祕(LoadString, 48)
+                Select Case DOPL.祕(za, 48)
                     Case "L"c
                         DeviceAttributesChanged()
                 End Select
@@ -1200,14 +1227,14 @@ Partial Public MustInherit Class FormPlatform
     Public Function IsComboBoxOperation() As Boolean
         Dim controlC As ComboBox
 
-        If (Tx >= 0) AndAlso TypeOf GetControlByTx(Tx) Is ComboBox Then
-            controlC = GetControlByTx(Tx)
+        If (Tx >= 0) AndAlso TypeOf 闌(Tx) Is ComboBox Then
+            controlC = 闌(Tx)
             If controlC.DroppedDown Then
                 controlC.DroppedDown = False
-                DOPL.續(controlC, DriverSuper.痰)
+                DOPL.續(controlC, 巒)
             Else
                 controlC.DroppedDown = True
-                SetCBXBackColors(controlC)
+                虎(controlC)
             End If
 
             Return True
@@ -1224,43 +1251,43 @@ Partial Public MustInherit Class FormPlatform
 
 
     Private Sub myForm_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If processingEvent Then
+        If 絃 Then
             DOPL.窿(e, True)
             Return
         End If
 
-        Dim saveNestCount As Integer = eventNestCount
-        eventNestCount = eventNestCount + 1
+        Dim saveNestCount As Integer = 現
+        現 = 現 + 1
 
         Try
-            escape = False
+            跨 = False
 
-            NEXTOFFSET = True
+            鈷 = True
 
-            aregoro = False
+            雇 = False
 
             'Key対応
-            If KEY AndAlso (Not DOPL.getVI(myForm)) Then
+            If 嫐 AndAlso (Not DOPL.getVI(myForm)) Then
 
                 'ファンクションキーを消す
                 DOPL.窿(e, True)
-                eventNestCount = saveNestCount
+                現 = saveNestCount
 
                 Return
             End If
 
-            Qx = TxToQx(Tx)
+            Qx = 鑽(Tx)
 
             PxDe = BodyV * De
             PxEDe = EBodyV * De
 
-            consoleKeyDown(e)
+            CallKeyDown(e)
 
         Catch ex As Exception
 
-            Bug(ex)
+            ni(ex)
         End Try
-        eventNestCount = saveNestCount
+        現 = saveNestCount
     End Sub
 
 End Class

@@ -30,7 +30,7 @@ Partial Public MustInherit Class FormPlatform
     '==================================================================================
     '   ページスクロールバーの移動時の処理 20091124
     '================================================================================== 
-    Private Sub PageScrollBar_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub myForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Every handler in this file returns at once while ModActive is set.
         If 絃 Then Exit Sub
 

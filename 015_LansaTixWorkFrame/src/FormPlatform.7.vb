@@ -1008,13 +1008,6 @@ Partial Public MustInherit Class FormPlatform
         DOPL.續(闌(index), value)
     End Sub
 
-    ''' <summary>
-    ''' Paints the control at index with the current-field colour 巒.
-    ''' </summary>
-    Friend Sub 瀁(ByVal index As Integer)
-        DOPL.續(闌(index), 巒)
-    End Sub
-
     Friend Sub 漾(ByVal index As Integer, ByVal value As Boolean)
         If TypeOf 闌(index) Is RadioButton Then
             CType(闌(index), RadioButton).Checked = value

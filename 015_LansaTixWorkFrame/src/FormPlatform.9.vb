@@ -226,7 +226,7 @@ Partial Public MustInherit Class FormPlatform
     ''' <summary>
     ''' Setup undo FormContextMenu
     ''' </summary>
-    Protected Sub SetContextMenu()
+    Protected Sub nq()
         ' Every item is added with its current caption, and no Click handlers are attached
         ' here.
         ctxMenu = New ContextMenu
@@ -705,7 +705,7 @@ Partial Public MustInherit Class FormPlatform
                 End If
             End If
             ' pm_Tx must lie within 0 to ControlsC - 1 of the array allocated in
-            ' SetContextMenu.
+            ' nq.
             ControlsA(pm_Tx) = ipTextbase
 
         ElseIf TypeOf pm_control Is Label Then

@@ -140,7 +140,7 @@ Partial Public MustInherit Class FormPlatform
     Public ForeColors(9) As System.Drawing.Color   '反映結果(colorPalatte.SystemColorIndex)
     Public BackColors(9) As System.Drawing.Color
 
-    Private controlKind22 As DOPL.HashWrapper = Nothing
+    Private deployControlHash As DOPL.HashWrapper = Nothing
     Private lastFocusProperty As Integer = 0
     Private easyTenkey As Boolean = False
     Private easyImeMode As ImeMode
@@ -162,8 +162,8 @@ Partial Public MustInherit Class FormPlatform
     Friend m_ForeColorNormalButton As Color
     Friend m_ForeColorBrightButton As Color
 
-    Private lastMouseMove As Control = Nothing
-    Private lt_LastMouseMove As Control = Nothing
+    Private pre_background_LB As Control = Nothing
+    Private pre_background_CS As Control = Nothing
 
     '場外表示
     Public BrightOn As Boolean = False
