@@ -70,7 +70,9 @@ Public MustInherit Class FormCentral
     Private handleAppEvents As New List(Of IAppEventHandler)
 
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
-    Public MustOverride Function VerifyAndInitialize(ByVal pm_stream As MemoryStream) As String
+    Public Overridable Function VerifyAndInitialize(ByVal pm_stream As MemoryStream) As String
+        Return Nothing
+    End Function
 
     Protected Shared DelayForTest As Integer = 0
 

@@ -2805,7 +2805,7 @@ Public MustInherit Class FormBase
     ''' <summary>
     ''' Shows an OK box titled with MyTitle and returns the result as a DialogResult.
     ''' </summary>
-    Public Function MessageBoxShow(ByVal ps_Message As String) As DialogResult
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String) As DialogResult
         疚("MsgBox")
 
         Dim ls_MsgTitle As String
@@ -2818,7 +2818,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String) As DialogResult
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String) As DialogResult
 
         疚("MessageBoxShow")
 
@@ -2826,7 +2826,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons) As DialogResult
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons) As DialogResult
 
         疚("MessageBoxShow")
 
@@ -2836,7 +2836,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon) As DialogResult
 
         疚("MessageBoxShow")
@@ -2849,7 +2849,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon, ByVal pm_DefaultButton As MessageBoxDefaultButton) As DialogResult
 
         疚("MessageBoxShow")
@@ -2858,7 +2858,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon, ByVal pm_DefaultButton As MessageBoxDefaultButton, ByVal pm_Option As MessageBoxOptions) As DialogResult
 
         疚("MessageBoxShow")
@@ -2867,7 +2867,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
+    Public Overloads Function MessageBoxShow(ByVal ps_Message As String, ByVal ps_MsgTitle As String, ByVal pm_Buttons As MessageBoxButtons _
     , ByVal pm_Icon As MessageBoxIcon, ByVal pm_DefaultButton As MessageBoxDefaultButton, ByVal pm_Option As MessageBoxOptions, ByVal pm_auxiliary As Object) As DialogResult
 
         疚("MessageBoxShow")
