@@ -2715,7 +2715,7 @@ Public MustInherit Class FormBase
     ''' <summary>
     ''' Shows an OK box titled with MyTitle.
     ''' </summary>
-    Public Function MsgBox(ByVal ps_Message As String) As MsgBoxResult
+    Public Overloads Function MsgBox(ByVal ps_Message As String) As MsgBoxResult
 
         Dim ls_MsgTitle As String
         Dim pm_MsgStyle As MsgBoxStyle = MsgBoxStyle.OkOnly
@@ -2727,7 +2727,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle) As MsgBoxResult
+    Public Overloads Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle) As MsgBoxResult
 
         Dim ls_MsgTitle As String
         ls_MsgTitle = MyTitle
@@ -2740,7 +2740,7 @@ Public MustInherit Class FormBase
     ''' The central form shows the box through ShowCentralMsgBox. Any other form passes its own
     ''' myForm as the owner window.
     ''' </summary>
-    Public Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle, ByVal ps_MsgTitle As String) As MsgBoxResult
+    Public Overloads Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle, ByVal ps_MsgTitle As String) As MsgBoxResult
 
         疚("MsgBox")
 
@@ -2769,7 +2769,7 @@ Public MustInherit Class FormBase
 
     End Function
 
-    Public Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle, ByVal ps_MsgTitle As String _
+    Public Overloads Function MsgBox(ByVal ps_Message As String, ByVal pm_MsgStyle As MsgBoxStyle, ByVal ps_MsgTitle As String _
     , ByVal pm_auxiliary As Object) As MsgBoxResult
 
         疚("MsgBox")
