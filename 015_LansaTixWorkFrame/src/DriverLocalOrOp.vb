@@ -144,9 +144,14 @@ Public MustInherit Class DriverLocalOrOp
 #Region "MustOverride"
   Friend MustOverride Sub 謇(ByVal e As System.Windows.Forms.FormClosingEventArgs, ByVal pm_System As Boolean)
   Protected MustOverride Function mw() As Integer
-  Protected MustOverride Function ka(ByVal pm_Char As Char, ByVal pm_Code As Short) As Boolean
-  Protected MustOverride Function kc(ByVal pm_Key As String) As Boolean
-  Protected MustOverride Sub ke()
+  Protected Overridable Function ka(ByVal pm_Char As Char, ByVal pm_Code As Short) As Boolean
+    Return True
+  End Function
+  Protected Overridable Function kc(ByVal pm_Key As String) As Boolean
+    Return False
+  End Function
+  Protected Overridable Sub ke()
+  End Sub
   Friend MustOverride Function IsFocusable(ByVal pm_Tx As Integer) As Boolean
   Friend MustOverride Sub 證(ByVal pm_Tx As Integer)
   Friend MustOverride Function FocusSinkTextBox() As System.Windows.Forms.TextBox

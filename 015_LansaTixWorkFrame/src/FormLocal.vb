@@ -38,7 +38,9 @@ Public MustInherit Class FormLocal
     ''' <summary> エンドコード (62) 送信済み </summary>
     Private 嵌 As Boolean
 
-    Protected MustOverride Function k7(ByVal data As Byte()) As Byte()
+    Protected Overridable Function k7(ByVal data As Byte()) As Byte()
+        Return Nothing
+    End Function
 
     Protected Sub New(ByVal ownerBase As FormBase, ByVal hostForm As Form, ByVal container As System.ComponentModel.IContainer, ByVal firstControl As Control, ByVal secondControl As Control, ByVal firstScrollBar As VScrollBar, ByVal secondScrollBar As VScrollBar)
         MyBase.New(ownerBase, hostForm, container, firstControl, secondControl, firstScrollBar, secondScrollBar)
