@@ -130,7 +130,7 @@ Public MustInherit Class FormBase
     ''' Copies static attributes from the item at p_PxFrom onto the item at p_Px, then clears
     ''' Incoherent on the target. That undoes the flag set by DD and DP.
     ''' </summary>
-    Protected Sub SetStaticAttributesHt_protected(ByVal p_PxFrom As Integer, ByVal p_Px As Integer)
+    Protected Sub nc(ByVal p_PxFrom As Integer, ByVal p_Px As Integer)
         ''**
         '' システム内部処理用
         ''**
@@ -169,9 +169,9 @@ Public MustInherit Class FormBase
     End Sub
 
     ''' <summary>
-    ''' Writes to the item at Px, so it must come after setInitValue_protected, which sets Px.
+    ''' Writes to the item at Px, so it must come after mr or setInitValue_protected, which set Px.
     ''' </summary>
-    Protected Sub setInitValueNext_protected(ByVal pm_Status As Integer, ByVal pm_value As Object)
+    Protected Sub qd(ByVal pm_Status As Integer, ByVal pm_value As Object)
         ''**
         '' システム内部処理用
         '' プログラムから呼ばれる。直前は 初期値設定処理

@@ -1878,6 +1878,10 @@ Public MustInherit Class FormSuper
 		Return result
 	End Function
 
+	Protected Sub m9(ByVal pm_Item As ItemBase, ByVal pm_Value As Object, ByVal pm_Status As Short)
+		m9(pm_Item.CpPx, pm_Value, pm_Status)
+	End Sub
+
 	Protected Sub m9(ByVal pm_Px As Integer, ByVal pm_Value As Object, ByVal pm_Status As Short)
 		疚("m9")
 		Dim ro_hi As ItemBase = nb(pm_Px)
@@ -3066,6 +3070,10 @@ Public MustInherit Class FormSuper
 			娑 = -1
 		End If
 	End Function
+
+	Protected Sub n6(ByVal pm_Item As ItemBase)
+		n6(pm_Item.CpPx)
+	End Sub
 
 	Protected Sub n6(ByVal pm_Px As Integer)
 		If Not (疼) Then

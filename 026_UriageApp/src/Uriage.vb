@@ -262,6 +262,39 @@ Public Class Uriage
 		Return True
 	End Function
 
+	''' <summary>
+	''' Shows the message of a slip-number check code (売上伝票番号), which no item's Response shows;
+	''' other codes show nothing.
+	''' </summary>
+	Public Function ErrorMsg(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal ErrorCode As Integer) As Boolean
+		Dim msg As String = Nothing
+		Select Case ErrorCode
+			Case 売上伝票番号.DENNUMBER_ALREADY_EXISTS
+				msg = "この伝票番号の伝票は既に存在します。"
+			Case 売上伝票番号.DENNUMBER_NOT_FOUND
+				msg = "この伝票番号の伝票は見つかりませんでした。"
+			Case 売上伝票番号.WRONG_DENNUMBER
+				msg = "伝票番号を入力して下さい。"
+			Case 売上伝票番号.FAILED_TO_GEN_DENNUMBER
+				msg = "伝票番号を採番できませんでした。"
+		End Select
+		If msg IsNot Nothing Then
+			FB.StatusOut(msg, Color.Red, True)
+		End If
+		Return True
+	End Function
+
+	' Master maintenance of the customer (得意先コード) and the product (商品コード).
+	Public Function 得意先コード_Master(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
+		ExecuteFile(FB, "TokMasterMnt")
+		Return True
+	End Function
+
+	Public Function 商品コード_Master(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
+		ExecuteFile(FB, "ShoMasterMnt")
+		Return True
+	End Function
+
 	'*****************************************************************************
 	'*
 	'*	Name	:	Central

@@ -97,10 +97,10 @@ Public Class UriageFormBase
     '
     ' End of Worker variables
     '
-    Protected Overrides Function AE_HookReadupAndCheck() As Integer
+    Protected Overrides Function ie() As Integer
 
         Dim ReadStatus As Integer
-        ReadStatus = MyBase.AE_HookReadupAndCheck()
+        ReadStatus = MyBase.ie()
         ' A chain that started from a header item, with an origin beginning with "H", is kept. Any
         ' other origin, such as one from a body item, is cleared before the derived pass. The test
         ' is case-sensitive.
@@ -109,7 +109,7 @@ Public Class UriageFormBase
         ' Px is saved and put back, so the derived pass leaves the current item position as it
         ' found it.
         Dim orgPx As Integer = Me.Px
-        AE_DerivedCalc()
+        m7()
         Px = orgPx
         Return ReadStatus
     End Function
@@ -120,174 +120,174 @@ Public Class UriageFormBase
     ''' give the line tax, and the totals come last. Moving a step above its inputs would compute it
     ''' from stale values.
     ''' </summary>
-    Protected Overrides Sub AE_DerivedCalc()
+    Protected Overrides Sub m7()
 
         ' Derived fields - Begin
         ' BD_商品コード 
-        If DerivedItemCheck(0, Me.PxDe + 21) Then
-            RbMsgOut(1, Hm(Me.bi_単位.Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)))))
+        If mr(0, Me.PxDe + 21) Then
+            qd(1, na(Me.bi_単位.Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)))))
         End If
-        If DerivedItemCheck(0, Me.PxDe + 19) Then
-            RbMsgOut(1, Hm(Me.bi_商品名称.Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)))))
+        If mr(0, Me.PxDe + 19) Then
+            qd(1, na(Me.bi_商品名称.Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)))))
         End If
-        If DerivedItemCheck(0, Me.PxDe + 22) Then
+        If mr(0, Me.PxDe + 22) Then
             ' The price also depends on the header rank, item 10, so the rank must be filled from
             ' the customer before lines are priced.
-            RbMsgOut(1, Me.bi_売上単価.Derived(Me, Db2H(Me.P_Item(Me.PxDe + 22).cuVal), Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)), Db2S(Me.P_Item(10).cuVal, Me.P_Item(10))))
+            qd(1, Me.bi_売上単価.Derived(Me, md(Me.nb(Me.PxDe + 22).cuVal), mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)), mh(Me.nb(10).cuVal, Me.nb(10))))
         End If
-        If DerivedItemCheck(0, Me.PxDe + 25) Then
-            RbMsgOut(1, Me.HmItem(Me.bi_uriage.Uriage_数量入力可否区分_Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)), Me.De2), Me.P_Item(Me.PxDe + 25)))
+        If mr(0, Me.PxDe + 25) Then
+            qd(1, Me.ny(Me.bi_uriage.Uriage_数量入力可否区分_Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)), Me.De2), Me.nb(Me.PxDe + 25)))
         End If
-        If DerivedItemCheck(0, Me.PxDe + 26) Then
-            RbMsgOut(1, Me.bi_税率コード.Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18))))
+        If mr(0, Me.PxDe + 26) Then
+            qd(1, Me.bi_税率コード.Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18))))
         End If
         DerivedFrom = "Bd_売上単価"
-        If DerivedItemCheck(0, Me.PxDe + 23) Then
-            RbMsgOut(1, Me.bi_売上金額.DerivedLC(Db2H(Me.P_Item(Me.PxDe + 20).cuVal), Db2H(Me.P_Item(Me.PxDe + 22).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+        If mr(0, Me.PxDe + 23) Then
+            qd(1, Me.bi_売上金額.DerivedLC(md(Me.nb(Me.PxDe + 20).cuVal), md(Me.nb(Me.PxDe + 22).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
         End If
         DerivedFrom = "Bv_税率コード"
-        If DerivedItemCheck(0, Me.PxDe + 27) Then
-            RbMsgOut(1, Me.bi_税率.Derived(Me, Mg(Me.P_Item(Me.PxDe + 26).cuVal)))
+        If mr(0, Me.PxDe + 27) Then
+            qd(1, Me.bi_税率.Derived(Me, Mg(Me.nb(Me.PxDe + 26).cuVal)))
         End If
         DerivedFrom = "Bd_売上金額"
-        If DerivedItemCheck(0, 237) Then
+        If mr(0, 237) Then
             ' Sums the amount column over all 20 rows, not only the current row.
-            RbMsgOut(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.Db2HAll(23)))
+            qd(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.ml(23)))
         End If
         DerivedFrom = "Bv_税率"
-        If DerivedItemCheck(0, Me.PxDe + 24) Then
+        If mr(0, Me.PxDe + 24) Then
             ' Line tax uses the header tax period, digit and rounding settings (items 12, 14 and
             ' 15), which are all derived from the customer.
-            RbMsgOut(1, Me.bi_uriage.消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+            qd(1, Me.bi_uriage.消費税額_DerivedLC(mf(Me.nb(12).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
         End If
         DerivedFrom = "Bd_消費税額"
-        If DerivedItemCheck(0, 238) Then
-            RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+        If mr(0, 238) Then
+            qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
         End If
         ' Derived fields - End
     End Sub
     ''' <summary>
-    ''' Same save-and-restore pattern as AE_HookReadupAndCheck, but it marks the source as a
+    ''' Same save-and-restore pattern as ie, but it marks the source as a
     ''' recalculation and runs the header chain.
     ''' </summary>
-    Protected Overrides Function AE_HookRecalc() As Integer
+    Protected Overrides Function ic() As Integer
 
         Dim ReadStatus As Integer
-        ReadStatus = MyBase.AE_HookRecalc()
+        ReadStatus = MyBase.ic()
         DerivedFrom = "(Recalc)"
         If Not DerivedOrigin.StartsWith("H") Then DerivedOrigin = String.Empty
 
         Dim orgPx As Integer = Me.Px
-        AE_DerivedCalcRevised()
+        m5()
         Px = orgPx
         Return ReadStatus
     End Function
     ''' <summary>
-    ''' Header counterpart of AE_DerivedCalc. The customer code, item 4, feeds the payment day,
+    ''' Header counterpart of m7. The customer code, item 4, feeds the payment day,
     ''' rank, name, payment month, closing day and the three tax settings. Only after those are set
     ''' can the due date, the tax names and the total tax be derived.
     ''' </summary>
-    Protected Overrides Sub AE_DerivedCalcRevised()
+    Protected Overrides Sub m5()
 
         ' Derived fields - Begin
-        If DerivedItemCheck(0, 2) Then
-            RbMsgOut(1, Hm(Me.bi_伝票区分名称.DerivedLC(Db2I(Me.P_Item(1).cuVal))))
+        If mr(0, 2) Then
+            qd(1, na(Me.bi_伝票区分名称.DerivedLC(mf(Me.nb(1).cuVal))))
         End If
-        If DerivedItemCheck(0, 11) Then
-            RbMsgOut(1, Me.bi_支払日.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+        If mr(0, 11) Then
+            qd(1, Me.bi_支払日.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
         End If
-        If DerivedItemCheck(0, 10) Then
-            RbMsgOut(1, Hm(Me.bi_ランク.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4)))))
+        If mr(0, 10) Then
+            qd(1, na(Me.bi_ランク.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4)))))
         End If
-        If DerivedItemCheck(0, 5) Then
-            RbMsgOut(1, Hm(Me.bi_得意先名称.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4)))))
+        If mr(0, 5) Then
+            qd(1, na(Me.bi_得意先名称.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4)))))
         End If
-        If DerivedItemCheck(0, 13) Then
-            RbMsgOut(1, Me.bi_支払月区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+        If mr(0, 13) Then
+            qd(1, Me.bi_支払月区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
         End If
-        If DerivedItemCheck(0, 16) Then
-            RbMsgOut(1, Me.bi_締日.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+        If mr(0, 16) Then
+            qd(1, Me.bi_締日.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
         End If
-        If DerivedItemCheck(0, 12) Then
-            RbMsgOut(1, Me.bi_税期間区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+        If mr(0, 12) Then
+            qd(1, Me.bi_税期間区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
         End If
-        If DerivedItemCheck(0, 15) Then
-            RbMsgOut(1, Me.bi_税端数処理区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+        If mr(0, 15) Then
+            qd(1, Me.bi_税端数処理区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
         End If
-        If DerivedItemCheck(0, 14) Then
-            RbMsgOut(1, Me.bi_税端数桁区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+        If mr(0, 14) Then
+            qd(1, Me.bi_税端数桁区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
         End If
         DerivedFrom = "Hv_締日"
-        If DerivedItemCheck(0, 6) Then
+        If mr(0, 6) Then
             ' The due date needs the slip date plus the closing day, payment month and payment
             ' day. It must stay after the lookups that fill items 16, 13 and 11.
-            RbMsgOut(1, Hm(Me.bi_uriage.支払予定日_DerivedLC(Db2S(Me.P_Item(3).cuVal, Me.P_Item(3)), Db2I(Me.P_Item(16).cuVal), Db2I(Me.P_Item(13).cuVal), Db2I(Me.P_Item(11).cuVal))))
+            qd(1, na(Me.bi_uriage.支払予定日_DerivedLC(mh(Me.nb(3).cuVal, Me.nb(3)), mf(Me.nb(16).cuVal), mf(Me.nb(13).cuVal), mf(Me.nb(11).cuVal))))
         End If
         DerivedFrom = "Hv_税期間区分"
-        If DerivedItemCheck(0, 7) Then
-            RbMsgOut(1, Hm(Me.bi_税期間区分名称.DerivedLC(Db2I(Me.P_Item(12).cuVal))))
+        If mr(0, 7) Then
+            qd(1, na(Me.bi_税期間区分名称.DerivedLC(mf(Me.nb(12).cuVal))))
         End If
         DerivedFrom = "Hv_税端数桁区分"
-        If DerivedItemCheck(0, 238) Then
+        If mr(0, 238) Then
             ' Total tax is recomputed here because the customer's tax settings feed it. It reads
             ' the amount and rate of the current row.
-            RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+            qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
         End If
         DerivedFrom = "Hv_税端数処理区分"
-        If DerivedItemCheck(0, 9) Then
-            RbMsgOut(1, Hm(Me.bi_税端数処理区分名称.DerivedLC(Db2I(Me.P_Item(15).cuVal))))
+        If mr(0, 9) Then
+            qd(1, na(Me.bi_税端数処理区分名称.DerivedLC(mf(Me.nb(15).cuVal))))
         End If
         DerivedFrom = "Hv_税端数桁区分"
-        If DerivedItemCheck(0, 8) Then
-            RbMsgOut(1, Hm(Me.bi_税端数桁区分名称.DerivedLC(Db2I(Me.P_Item(14).cuVal))))
+        If mr(0, 8) Then
+            qd(1, na(Me.bi_税端数桁区分名称.DerivedLC(mf(Me.nb(14).cuVal))))
         End If
         ' Derived fields - End
     End Sub
     ''' <summary>
-    ''' Each Abd method hands the action to bi_uriage and returns its result unchanged.
+    ''' Each data hook hands the action to bi_uriage and returns its result unchanged.
     ''' </summary>
-    Protected Overrides Function AbdAppend() As Integer
+    Protected Overrides Function gf() As Integer
 
         Return Me.bi_uriage.Append(Me)
     End Function
-    Protected Overrides Function AbdClose() As Boolean
+    Protected Overrides Function h4() As Boolean
 
         Return Me.bi_uriage.CloseBLcl()
     End Function
-    Protected Overrides Function AbdCentral(ByVal p9 As Object) As Object
+    Protected Overrides Function h2(ByVal p9 As Object) As Object
 
         Return Me.bi_uriage.Central(Me, p9)
     End Function
-    Protected Overrides Function AbdCurrent() As Integer
+    Protected Overrides Function gh() As Integer
 
         Return Me.bi_uriage.Current(Me)
     End Function
-    Protected Overrides Function AbdDelete() As Integer
+    Protected Overrides Function gi() As Integer
 
         Return Me.bi_uriage.Delete(Me)
     End Function
-    Protected Overrides Function AbdFirst() As Integer
+    Protected Overrides Function gl() As Integer
 
         Return Me.bi_uriage.First(Me)
     End Function
-    Protected Overrides Function AbdLast() As Integer
+    Protected Overrides Function gr() As Integer
 
         Return Me.bi_uriage.Last(Me)
     End Function
-    Protected Overrides Function AbdNextRev() As Integer
+    Protected Overrides Function gs() As Integer
 
         ' The next-record action is served by NextFh.
         Return Me.bi_uriage.NextFh(Me)
     End Function
-    Protected Overrides Function AbdOpen() As Boolean
+    Protected Overrides Function h5() As Boolean
 
         Return Me.bi_uriage.OpenALcl(Me)
     End Function
-    Protected Overrides Function AbdPrev() As Integer
+    Protected Overrides Function gt() As Integer
 
         Return Me.bi_uriage.Prev(Me)
     End Function
-    Protected Overrides Function AbdUpdate() As Integer
+    Protected Overrides Function gy() As Integer
 
         Return Me.bi_uriage.Update(Me)
     End Function
@@ -296,32 +296,32 @@ Public Class UriageFormBase
     ''' check. Qx is the item index without the row offset, so body checks read the current row
     ''' through PxDe.
     ''' </summary>
-    Protected Overrides Function AE_HookGotoItemCheck() As Integer
+    Protected Overrides Function il() As Integer
 
         Dim ReadStatus As Integer
         If Qx = 0 Then
             ' Hd_売上伝票番号 (売上伝票番号)
-            ReadStatus = Me.bi_売上伝票番号.Check(Mg(Me.I_Screen), Me)
+            ReadStatus = Me.bi_売上伝票番号.Check(Mg(Me.sy), Me)
         ElseIf Qx = 1 Then
             ' Hd_伝票区分 (伝票区分)
-            ReadStatus = Me.bi_伝票区分.CheckLC(Mg(Me.I_Screen))
+            ReadStatus = Me.bi_伝票区分.CheckLC(Mg(Me.sy))
         ElseIf Qx = 3 Then
             ' Hd_伝票日付 (伝票日付)
-            ReadStatus = Me.bi_伝票日付.CheckLC(Db2S(Me.I_Screen, Me.P_Item(3)))
+            ReadStatus = Me.bi_伝票日付.CheckLC(mh(Me.sy, Me.nb(3)))
         ElseIf Qx = 4 Then
             ' Hd_得意先コード (得意先コード)
-            ReadStatus = Me.bi_得意先コード.Check(Me, Db2S(Me.I_Screen, Me.P_Item(4)))
+            ReadStatus = Me.bi_得意先コード.Check(Me, mh(Me.sy, Me.nb(4)))
         ElseIf Qx = 10 Then
             ' Hd_ランク (ランク)
-            ReadStatus = Me.bi_ランク.CheckLC(Db2S(Me.I_Screen, Me.P_Item(10)))
+            ReadStatus = Me.bi_ランク.CheckLC(mh(Me.sy, Me.nb(10)))
         ElseIf Qx = 18 Then
             ' Bd_商品コード (商品コード)
-            ReadStatus = Me.bi_商品コード.Check(Me, Db2S(Me.I_Screen, Me.P_Item(Me.PxDe + 18)))
+            ReadStatus = Me.bi_商品コード.Check(Me, mh(Me.sy, Me.nb(Me.PxDe + 18)))
         ElseIf Qx = 23 Then
             ' Bd_売上金額 (売上金額)
-            ReadStatus = Me.bi_売上金額.CheckLC(Me, Db2H(Me.I_Screen), Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)))
+            ReadStatus = Me.bi_売上金額.CheckLC(Me, md(Me.sy), mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)))
         Else
-            ReadStatus = MyBase.AE_HookGotoItemCheck()
+            ReadStatus = MyBase.il()
         End If
         Return ReadStatus
     End Function
@@ -330,15 +330,15 @@ Public Class UriageFormBase
     ''' derives them again in dependency order. This way no dependent keeps a value computed from
     ''' the old input. For a handled item with a lower p1 nothing changes and 0 is returned.
     ''' </summary>
-    Protected Overrides Function AE_HookRefCommit(ByVal p1 As Integer) As Integer
+    Protected Overrides Function iu(ByVal p1 As Integer) As Integer
 
         If Qx = 1 Then
             ' Hd_伝票区分 (伝票区分)
             If p1 >= 2 Then
                 DerivedOrigin = "HD_伝票区分"
-                DerivedItemClear(Me.P_Item(2))
-                If DerivedItemCheck(0, 2) Then
-                    RbMsgOut(1, Hm(Me.bi_伝票区分名称.DerivedLC(Db2I(Me.P_Item(1).cuVal))))
+                n6(Me.nb(2))
+                If mr(0, 2) Then
+                    qd(1, na(Me.bi_伝票区分名称.DerivedLC(mf(Me.nb(1).cuVal))))
                 End If
             End If
             Return 0
@@ -346,9 +346,9 @@ Public Class UriageFormBase
             ' Hd_伝票日付 (伝票日付)
             If p1 >= 2 Then
                 DerivedOrigin = "HD_伝票日付"
-                DerivedItemClear(Me.P_Item(6))
-                If DerivedItemCheck(0, 6) Then
-                    RbMsgOut(1, Hm(Me.bi_uriage.支払予定日_DerivedLC(Db2S(Me.P_Item(3).cuVal, Me.P_Item(3)), Db2I(Me.P_Item(16).cuVal), Db2I(Me.P_Item(13).cuVal), Db2I(Me.P_Item(11).cuVal))))
+                n6(Me.nb(6))
+                If mr(0, 6) Then
+                    qd(1, na(Me.bi_uriage.支払予定日_DerivedLC(mh(Me.nb(3).cuVal, Me.nb(3)), mf(Me.nb(16).cuVal), mf(Me.nb(13).cuVal), mf(Me.nb(11).cuVal))))
                 End If
             End If
             Return 0
@@ -358,62 +358,62 @@ Public Class UriageFormBase
                 DerivedOrigin = "HD_得意先コード"
                 ' A new customer clears the whole header chain and also the total tax, item 238,
                 ' because the tax settings it uses come from the customer.
-                DerivedItemClear(Me.P_Item(10))
-                DerivedItemClear(Me.P_Item(5))
-                DerivedItemClear(Me.P_Item(11))
-                DerivedItemClear(Me.P_Item(13))
-                DerivedItemClear(Me.P_Item(12))
-                DerivedItemClear(Me.P_Item(15))
-                DerivedItemClear(Me.P_Item(14))
-                DerivedItemClear(Me.P_Item(16))
-                DerivedItemClear(Me.P_Item(6))
-                DerivedItemClear(Me.P_Item(7))
-                DerivedItemClear(Me.P_Item(238))
-                DerivedItemClear(Me.P_Item(9))
-                DerivedItemClear(Me.P_Item(8))
-                If DerivedItemCheck(0, 10) Then
-                    RbMsgOut(1, Hm(Me.bi_ランク.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4)))))
+                n6(Me.nb(10))
+                n6(Me.nb(5))
+                n6(Me.nb(11))
+                n6(Me.nb(13))
+                n6(Me.nb(12))
+                n6(Me.nb(15))
+                n6(Me.nb(14))
+                n6(Me.nb(16))
+                n6(Me.nb(6))
+                n6(Me.nb(7))
+                n6(Me.nb(238))
+                n6(Me.nb(9))
+                n6(Me.nb(8))
+                If mr(0, 10) Then
+                    qd(1, na(Me.bi_ランク.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4)))))
                 End If
-                If DerivedItemCheck(0, 5) Then
-                    RbMsgOut(1, Hm(Me.bi_得意先名称.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4)))))
+                If mr(0, 5) Then
+                    qd(1, na(Me.bi_得意先名称.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4)))))
                 End If
-                If DerivedItemCheck(0, 11) Then
-                    RbMsgOut(1, Me.bi_支払日.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+                If mr(0, 11) Then
+                    qd(1, Me.bi_支払日.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
                 End If
-                If DerivedItemCheck(0, 13) Then
-                    RbMsgOut(1, Me.bi_支払月区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+                If mr(0, 13) Then
+                    qd(1, Me.bi_支払月区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
                 End If
-                If DerivedItemCheck(0, 12) Then
-                    RbMsgOut(1, Me.bi_税期間区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+                If mr(0, 12) Then
+                    qd(1, Me.bi_税期間区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
                 End If
-                If DerivedItemCheck(0, 15) Then
-                    RbMsgOut(1, Me.bi_税端数処理区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+                If mr(0, 15) Then
+                    qd(1, Me.bi_税端数処理区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
                 End If
-                If DerivedItemCheck(0, 14) Then
-                    RbMsgOut(1, Me.bi_税端数桁区分.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+                If mr(0, 14) Then
+                    qd(1, Me.bi_税端数桁区分.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
                 End If
-                If DerivedItemCheck(0, 16) Then
-                    RbMsgOut(1, Me.bi_締日.Derived(Me, Db2S(Me.P_Item(4).cuVal, Me.P_Item(4))))
+                If mr(0, 16) Then
+                    qd(1, Me.bi_締日.Derived(Me, mh(Me.nb(4).cuVal, Me.nb(4))))
                 End If
                 DerivedFrom = "Hv_締日"
-                If DerivedItemCheck(0, 6) Then
-                    RbMsgOut(1, Hm(Me.bi_uriage.支払予定日_DerivedLC(Db2S(Me.P_Item(3).cuVal, Me.P_Item(3)), Db2I(Me.P_Item(16).cuVal), Db2I(Me.P_Item(13).cuVal), Db2I(Me.P_Item(11).cuVal))))
+                If mr(0, 6) Then
+                    qd(1, na(Me.bi_uriage.支払予定日_DerivedLC(mh(Me.nb(3).cuVal, Me.nb(3)), mf(Me.nb(16).cuVal), mf(Me.nb(13).cuVal), mf(Me.nb(11).cuVal))))
                 End If
                 DerivedFrom = "Hv_税期間区分"
-                If DerivedItemCheck(0, 7) Then
-                    RbMsgOut(1, Hm(Me.bi_税期間区分名称.DerivedLC(Db2I(Me.P_Item(12).cuVal))))
+                If mr(0, 7) Then
+                    qd(1, na(Me.bi_税期間区分名称.DerivedLC(mf(Me.nb(12).cuVal))))
                 End If
                 DerivedFrom = "Hv_税端数桁区分"
-                If DerivedItemCheck(0, 238) Then
-                    RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+                If mr(0, 238) Then
+                    qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
                 End If
                 DerivedFrom = "Hv_税端数処理区分"
-                If DerivedItemCheck(0, 9) Then
-                    RbMsgOut(1, Hm(Me.bi_税端数処理区分名称.DerivedLC(Db2I(Me.P_Item(15).cuVal))))
+                If mr(0, 9) Then
+                    qd(1, na(Me.bi_税端数処理区分名称.DerivedLC(mf(Me.nb(15).cuVal))))
                 End If
                 DerivedFrom = "Hv_税端数桁区分"
-                If DerivedItemCheck(0, 8) Then
-                    RbMsgOut(1, Hm(Me.bi_税端数桁区分名称.DerivedLC(Db2I(Me.P_Item(14).cuVal))))
+                If mr(0, 8) Then
+                    qd(1, na(Me.bi_税端数桁区分名称.DerivedLC(mf(Me.nb(14).cuVal))))
                 End If
             End If
             Return 0
@@ -423,50 +423,50 @@ Public Class UriageFormBase
                 DerivedOrigin = "BD_商品コード"
                 ' A new product clears the row's unit, name, price, flag, rate code, amount, rate
                 ' and line tax, plus both totals, since all of them follow from the product.
-                DerivedItemClear(Me.P_Item(Me.PxDe + 21))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 19))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 22))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 25))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 26))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 23))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 27))
-                DerivedItemClear(Me.P_Item(237))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 24))
-                DerivedItemClear(Me.P_Item(238))
-                If DerivedItemCheck(0, Me.PxDe + 21) Then
-                    RbMsgOut(1, Hm(Me.bi_単位.Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)))))
+                n6(Me.nb(Me.PxDe + 21))
+                n6(Me.nb(Me.PxDe + 19))
+                n6(Me.nb(Me.PxDe + 22))
+                n6(Me.nb(Me.PxDe + 25))
+                n6(Me.nb(Me.PxDe + 26))
+                n6(Me.nb(Me.PxDe + 23))
+                n6(Me.nb(Me.PxDe + 27))
+                n6(Me.nb(237))
+                n6(Me.nb(Me.PxDe + 24))
+                n6(Me.nb(238))
+                If mr(0, Me.PxDe + 21) Then
+                    qd(1, na(Me.bi_単位.Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)))))
                 End If
-                If DerivedItemCheck(0, Me.PxDe + 19) Then
-                    RbMsgOut(1, Hm(Me.bi_商品名称.Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)))))
+                If mr(0, Me.PxDe + 19) Then
+                    qd(1, na(Me.bi_商品名称.Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)))))
                 End If
-                If DerivedItemCheck(0, Me.PxDe + 22) Then
-                    RbMsgOut(1, Me.bi_売上単価.Derived(Me, Db2H(Me.P_Item(Me.PxDe + 22).cuVal), Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)), Db2S(Me.P_Item(10).cuVal, Me.P_Item(10))))
+                If mr(0, Me.PxDe + 22) Then
+                    qd(1, Me.bi_売上単価.Derived(Me, md(Me.nb(Me.PxDe + 22).cuVal), mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)), mh(Me.nb(10).cuVal, Me.nb(10))))
                 End If
-                If DerivedItemCheck(0, Me.PxDe + 25) Then
-                    RbMsgOut(1, Me.HmItem(Me.bi_uriage.Uriage_数量入力可否区分_Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18)), Me.De2), Me.P_Item(Me.PxDe + 25)))
+                If mr(0, Me.PxDe + 25) Then
+                    qd(1, Me.ny(Me.bi_uriage.Uriage_数量入力可否区分_Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18)), Me.De2), Me.nb(Me.PxDe + 25)))
                 End If
-                If DerivedItemCheck(0, Me.PxDe + 26) Then
-                    RbMsgOut(1, Me.bi_税率コード.Derived(Me, Db2S(Me.P_Item(Me.PxDe + 18).cuVal, Me.P_Item(Me.PxDe + 18))))
+                If mr(0, Me.PxDe + 26) Then
+                    qd(1, Me.bi_税率コード.Derived(Me, mh(Me.nb(Me.PxDe + 18).cuVal, Me.nb(Me.PxDe + 18))))
                 End If
                 DerivedFrom = "Bd_売上単価"
-                If DerivedItemCheck(0, Me.PxDe + 23) Then
-                    RbMsgOut(1, Me.bi_売上金額.DerivedLC(Db2H(Me.P_Item(Me.PxDe + 20).cuVal), Db2H(Me.P_Item(Me.PxDe + 22).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                If mr(0, Me.PxDe + 23) Then
+                    qd(1, Me.bi_売上金額.DerivedLC(md(Me.nb(Me.PxDe + 20).cuVal), md(Me.nb(Me.PxDe + 22).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
                 DerivedFrom = "Bv_税率コード"
-                If DerivedItemCheck(0, Me.PxDe + 27) Then
-                    RbMsgOut(1, Me.bi_税率.Derived(Me, Mg(Me.P_Item(Me.PxDe + 26).cuVal)))
+                If mr(0, Me.PxDe + 27) Then
+                    qd(1, Me.bi_税率.Derived(Me, Mg(Me.nb(Me.PxDe + 26).cuVal)))
                 End If
                 DerivedFrom = "Bd_売上金額"
-                If DerivedItemCheck(0, 237) Then
-                    RbMsgOut(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.Db2HAll(23)))
+                If mr(0, 237) Then
+                    qd(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.ml(23)))
                 End If
                 DerivedFrom = "Bv_税率"
-                If DerivedItemCheck(0, Me.PxDe + 24) Then
-                    RbMsgOut(1, Me.bi_uriage.消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                If mr(0, Me.PxDe + 24) Then
+                    qd(1, Me.bi_uriage.消費税額_DerivedLC(mf(Me.nb(12).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
                 DerivedFrom = "Bd_消費税額"
-                If DerivedItemCheck(0, 238) Then
-                    RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+                If mr(0, 238) Then
+                    qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
                 End If
             End If
             Return 0
@@ -476,23 +476,23 @@ Public Class UriageFormBase
                 DerivedOrigin = "BD_売上数量"
                 ' Quantity and price share the same chain: amount, then line tax, then both
                 ' totals.
-                DerivedItemClear(Me.P_Item(Me.PxDe + 23))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 24))
-                DerivedItemClear(Me.P_Item(237))
-                DerivedItemClear(Me.P_Item(238))
-                If DerivedItemCheck(0, Me.PxDe + 23) Then
-                    RbMsgOut(1, Me.bi_売上金額.DerivedLC(Db2H(Me.P_Item(Me.PxDe + 20).cuVal), Db2H(Me.P_Item(Me.PxDe + 22).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                n6(Me.nb(Me.PxDe + 23))
+                n6(Me.nb(Me.PxDe + 24))
+                n6(Me.nb(237))
+                n6(Me.nb(238))
+                If mr(0, Me.PxDe + 23) Then
+                    qd(1, Me.bi_売上金額.DerivedLC(md(Me.nb(Me.PxDe + 20).cuVal), md(Me.nb(Me.PxDe + 22).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
                 DerivedFrom = "Bd_売上金額"
-                If DerivedItemCheck(0, Me.PxDe + 24) Then
-                    RbMsgOut(1, Me.bi_uriage.消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                If mr(0, Me.PxDe + 24) Then
+                    qd(1, Me.bi_uriage.消費税額_DerivedLC(mf(Me.nb(12).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
-                If DerivedItemCheck(0, 237) Then
-                    RbMsgOut(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.Db2HAll(23)))
+                If mr(0, 237) Then
+                    qd(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.ml(23)))
                 End If
                 DerivedFrom = "Bd_消費税額"
-                If DerivedItemCheck(0, 238) Then
-                    RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+                If mr(0, 238) Then
+                    qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
                 End If
             End If
             Return 0
@@ -500,23 +500,23 @@ Public Class UriageFormBase
             ' Bd_売上単価 (売上単価)
             If p1 >= 2 Then
                 DerivedOrigin = "BD_売上単価"
-                DerivedItemClear(Me.P_Item(Me.PxDe + 23))
-                DerivedItemClear(Me.P_Item(Me.PxDe + 24))
-                DerivedItemClear(Me.P_Item(237))
-                DerivedItemClear(Me.P_Item(238))
-                If DerivedItemCheck(0, Me.PxDe + 23) Then
-                    RbMsgOut(1, Me.bi_売上金額.DerivedLC(Db2H(Me.P_Item(Me.PxDe + 20).cuVal), Db2H(Me.P_Item(Me.PxDe + 22).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                n6(Me.nb(Me.PxDe + 23))
+                n6(Me.nb(Me.PxDe + 24))
+                n6(Me.nb(237))
+                n6(Me.nb(238))
+                If mr(0, Me.PxDe + 23) Then
+                    qd(1, Me.bi_売上金額.DerivedLC(md(Me.nb(Me.PxDe + 20).cuVal), md(Me.nb(Me.PxDe + 22).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
                 DerivedFrom = "Bd_売上金額"
-                If DerivedItemCheck(0, Me.PxDe + 24) Then
-                    RbMsgOut(1, Me.bi_uriage.消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                If mr(0, Me.PxDe + 24) Then
+                    qd(1, Me.bi_uriage.消費税額_DerivedLC(mf(Me.nb(12).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
-                If DerivedItemCheck(0, 237) Then
-                    RbMsgOut(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.Db2HAll(23)))
+                If mr(0, 237) Then
+                    qd(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.ml(23)))
                 End If
                 DerivedFrom = "Bd_消費税額"
-                If DerivedItemCheck(0, 238) Then
-                    RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+                If mr(0, 238) Then
+                    qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
                 End If
             End If
             Return 0
@@ -526,18 +526,18 @@ Public Class UriageFormBase
                 DerivedOrigin = "BD_売上金額"
                 ' A typed amount is kept; only the line tax and the two totals are derived from it
                 ' again.
-                DerivedItemClear(Me.P_Item(Me.PxDe + 24))
-                DerivedItemClear(Me.P_Item(237))
-                DerivedItemClear(Me.P_Item(238))
-                If DerivedItemCheck(0, Me.PxDe + 24) Then
-                    RbMsgOut(1, Me.bi_uriage.消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal)))
+                n6(Me.nb(Me.PxDe + 24))
+                n6(Me.nb(237))
+                n6(Me.nb(238))
+                If mr(0, Me.PxDe + 24) Then
+                    qd(1, Me.bi_uriage.消費税額_DerivedLC(mf(Me.nb(12).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), md(Me.nb(Me.PxDe + 23).cuVal)))
                 End If
-                If DerivedItemCheck(0, 237) Then
-                    RbMsgOut(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.Db2HAll(23)))
+                If mr(0, 237) Then
+                    qd(1, Me.bi_uriage.合計売上金額_DerivedLC(Me.ml(23)))
                 End If
                 DerivedFrom = "Bd_消費税額"
-                If DerivedItemCheck(0, 238) Then
-                    RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+                If mr(0, 238) Then
+                    qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
                 End If
             End If
             Return 0
@@ -546,50 +546,50 @@ Public Class UriageFormBase
             If p1 >= 2 Then
                 DerivedOrigin = "BD_消費税額"
                 ' A typed line tax is kept; only the total tax is derived again.
-                DerivedItemClear(Me.P_Item(238))
-                If DerivedItemCheck(0, 238) Then
-                    RbMsgOut(1, Me.bi_uriage.合計消費税額_DerivedLC(Db2I(Me.P_Item(12).cuVal), Db2H(Me.P_Item(Me.PxDe + 23).cuVal), Db2I(Me.P_Item(14).cuVal), Db2I(Me.P_Item(15).cuVal), Db2H(Me.P_Item(Me.PxDe + 27).cuVal), Me.Db2HAll(23), Me.Db2HAll(24)))
+                n6(Me.nb(238))
+                If mr(0, 238) Then
+                    qd(1, Me.bi_uriage.合計消費税額_DerivedLC(mf(Me.nb(12).cuVal), md(Me.nb(Me.PxDe + 23).cuVal), mf(Me.nb(14).cuVal), mf(Me.nb(15).cuVal), md(Me.nb(Me.PxDe + 27).cuVal), Me.ml(23), Me.ml(24)))
                 End If
             End If
             Return 0
         Else
-            Return MyBase.AE_HookRefCommit(p1)
+            Return MyBase.iu(p1)
         End If
     End Function
-    Protected Overrides Sub AE_HookInitItem()
+    Protected Overrides Sub j3()
 
-        MyBase.AE_HookInitItem()
+        MyBase.j3()
     End Sub
     ''' <summary>
     ''' Sets initial values only when Ie is true, and only for the slip kind, slip date and line
     ''' number. The line number is taken from De2.
     ''' </summary>
-    Protected Overrides Sub AE_HookModeInit(ByVal p1 As Integer, ByVal p3 As Short)
+    Protected Overrides Sub ik(ByVal p1 As Integer, ByVal p3 As Short)
 
         If Qx = 1 Then
             ' Hd_伝票区分 (伝票区分)
-            If Ie Then
-                ItemValueSet(Me.P_Item(1), Me.bi_伝票区分.InitValLC(Mg(Me.P_Item(1).cuVal), Me), p3)
+            If mz() Then
+                m9(Me.nb(1), Me.bi_伝票区分.InitValLC(Mg(Me.nb(1).cuVal), Me), p3)
             End If
         ElseIf Qx = 3 Then
             ' Hd_伝票日付 (伝票日付)
-            If Ie Then
-                ItemValueSet(Me.P_Item(3), Hm(Me.bi_伝票日付.InitValLC(Me)), p3)
+            If mz() Then
+                m9(Me.nb(3), na(Me.bi_伝票日付.InitValLC(Me)), p3)
             End If
         ElseIf Qx = 17 Then
             ' Bd_行番号 (行番号)
-            If Ie Then
-                ItemValueSet(Me.P_Item(Me.PxDe + 17), New LansaTix.WorkFrame.WrpInteger(Me.bi_行番号.InitValLC(Me.De2)), p3)
+            If mz() Then
+                m9(Me.nb(Me.PxDe + 17), New LansaTix.WorkFrame.WrpInteger(Me.bi_行番号.InitValLC(Me.De2)), p3)
             End If
         End If
     End Sub
-    Protected Overrides Sub AE_HookEndrun()
+    Protected Overrides Sub j1()
 
-        MyBase.AE_HookEndrun()
+        MyBase.j1()
     End Sub
-    Protected Overrides Function AE_HookAddInitMsg() As String
+    Protected Overrides Function ix() As String
 
-        Return MyBase.AE_HookAddInitMsg()
+        Return MyBase.ix()
     End Function
     Public Overrides Function VerifyAndInitialize(ByVal pm_stream As IO.MemoryStream) As String
 
@@ -614,29 +614,29 @@ Public Class UriageFormBase
             Me.MyTitle = "売上伝票入力"
             Me.MyTool = "MANDALA.net 2005 V8"
             aeBase = New Hanbai.HanbaiMsgLib(Me)
-            MyBase.AE_Allocator(20, 8, 0, 0, 1, 0, 20, 0, 0, 0)
-            Me.AE_Allocator2(11, 8, 0, 3, 17, 237, 237, 240)
-            MyBase.AE_Allocator3(1275092992, 374612861, 2071422, 2944)
+            MyBase.n5(20, 8, 0, 0, 1, 0, 20, 0, 0, 0)
+            Me.nj(11, 8, 0, 3, 17, 237, 237, 240)
+            MyBase.kz(1275092992, 374612861, 2071422, 2944)
             Me.RunOptionSpecSubID = String.Empty
-            MyBase.Th = "-LLLCLC--L-CL--CCCCCL----------------CCC-C"
-            MyBase.Tb = "L--LLL-LC--------------C-M-M----------LM"
-            MyBase.Tn = "Kk-kK-----kkkkkkk-K----k-kK"
-            MyBase.Tr = "RR-R"
-            MyBase.Tf = "ii-i"
-            MyBase.Te = "-i-i-------------i"
-            MyBase.Th2 = "-d-dD------dddddd-D-d-ddd-Dd"
-            MyBase.Tb2 = "----1-----1-1-11"
-            MyBase.Te2 = "-d-dD------dddddd-D-d-ddd-Dd"
+            MyBase.za = "-LLLCLC--L-CL--CCCCCL----------------CCC-C"
+            MyBase.zb = "L--LLL-LC--------------C-M-M----------LM"
+            MyBase.zn = "Kk-kK-----kkkkkkk-K----k-kK"
+            MyBase.zc = "RR-R"
+            MyBase.zf = "ii-i"
+            MyBase.zp = "-i-i-------------i"
+            MyBase.zg = "-d-dD------dddddd-D-d-ddd-Dd"
+            MyBase.zk = "----1-----1-1-11"
+            MyBase.zl = "-d-dD------dddddd-D-d-ddd-Dd"
             Me.MainFormFile = "FR_URIAGE.DESIGNER.VB"
             ' Uses colours from aeBase, so aeBase must already be created.
-            Me.AE_Allocator4(aeBase.COLOR_BrightON, aeBase.COLOR_Incomplete, aeBase.COLOR_CheckError, aeBase.COLOR_RelCheck, aeBase.COLOR_Checked, aeBase.COLOR_Indicator, aeBase.COLOR_NormalBack, aeBase.COLOR_PromptStatus, aeBase.COLOR_ErrorStatus)
+            Me.n2(aeBase.COLOR_BrightON, aeBase.COLOR_Incomplete, aeBase.COLOR_CheckError, aeBase.COLOR_RelCheck, aeBase.COLOR_Checked, aeBase.COLOR_Indicator, aeBase.COLOR_NormalBack, aeBase.COLOR_PromptStatus, aeBase.COLOR_ErrorStatus)
             Dim ws As New IO.BinaryReader(pm_stream)
             ' The stream must start with the stamp checked here, and the base library version must
             ' match. Otherwise nothing is built and the rebuild message is returned to the caller.
-            If Not Me.DeSerializeString(ws).Equals("2006年03月06日20時47分35秒") OrElse Not MyBase.GetVersion.Equals("V8.60.25") Then
+            If Not Me.DeSerializeString(ws).Equals("2006年03月06日20時47分35秒") OrElse Not MyBase.n1.Equals("V8.60.25") Then
                 Return "バージョンレベルなどが異なるので､ プログラムの再合成とビルドが必要です。"
             End If
-            baseFB.LoadDataDict("Uriage")
+            Me.n9("Uriage")
             '
             Dim items(30) As String
             ' Must equal the number of entries in items. Dim items(30) holds 31 entries; a smaller
@@ -689,13 +689,13 @@ Public Class UriageFormBase
                     ' must match the ii_ indices. For example, the twelfth entry, Hv_支払日, becomes
                     ' item 11, which is ii_支払日.
                     Case "HD_", "HV_"
-                        Me.AE_DictionaryItemSet(ihead, p1, ihead)
+                        Me.n3(ihead, p1, ihead)
                         ihead += 1
                     Case "BD_", "BV_"
                         ' Body entries start at item 17 and are numbered in list order, and each
                         ' must match its ii_ body base. For example, Bd_売上金額 is the seventh body
                         ' entry and becomes 23.
-                        Me.AE_DictionaryItemSet(ibody + 17, p1, ibody + 17)
+                        Me.n3(ibody + 17, p1, ibody + 17)
                         ibody += 1
                     Case "TL_", "TV_"
                         ' Row starts at 1 and is never reset, so row 0's eleven body items (17 to
@@ -705,7 +705,7 @@ Public Class UriageFormBase
                         While row <= 19
                             For i As Integer = 17 To 27
                                 Dim l As Integer = i + 11 * row
-                                AE_BodyItemCopy(Me.P_Item(i), Me.P_Item(l), l)
+                                nc(i, l)
                             Next
                             row += 1
                         End While
@@ -713,17 +713,17 @@ Public Class UriageFormBase
                         ' because the dictionary holds only one body row: 17 header entries plus
                         ' 11 body entries. Example: Tl_摘要 is n = 2, so it becomes screen item 239
                         ' and dictionary entry 30.
-                        Me.AE_DictionaryItemSet(itotl + 237, p1, itotl + 28)
+                        Me.n3(itotl + 237, p1, itotl + 28)
                         itotl += 1
                 End Select
             End While
             '
             If MyBase.parentFB Is Nothing Then
                 ' A local common object is created only for a form that has no parent.
-                Me.AE_SetLclCommon(New UriageLclCommon(Nothing))
+                Me.n8(New UriageLclCommon(Nothing))
             End If
             Dim wi As Integer = DeSerializeInteger(ws)
-            ' Every Abd method and every derived call goes through bi_uriage, so all of them
+            ' Every data hook and every derived call goes through bi_uriage, so all of them
             ' depend on this assignment having been reached.
             bi_uriage = New Uriage
             Me.myFormHook = bi_uriage
@@ -755,12 +755,12 @@ Public Class UriageFormBase
             bi_税端数桁区分名称 = New Hanbai.Item.税端数桁区分名称
             bi_締日 = New Hanbai.Item.締日
             bi_行番号 = New Hanbai.Item.行番号
-            Me.AE_ConstructF7(True)
+            Me.initializeCentralSideCtl(True)
             ' On success the result is CentralHookException. The exception path returns Nothing
             ' instead.
             Return CentralHookException
         Catch ex As Exception
-            Me.AE_CatchException(ex)
+            Me.ni(ex)
             Return Nothing
         Finally
             ' Runs on every exit, including the early return for a mismatched stream and the
@@ -769,21 +769,31 @@ Public Class UriageFormBase
             baseFB.CurrentFormBase = SavedFormBase
         End Try
     End Function
-    Protected Overrides Function AE_HookBPL() As Boolean
+    Protected Overrides Function z1() As Boolean
 
         Return bi_uriage.BeginPrgALcl(Me)
     End Function
-    Protected Overrides Sub AbdBeepOut()
+    Protected Overrides Sub k6()
 
         aeBase.AE_Beep()
     End Sub
-    Protected Overrides Function AbdLogOut(ByVal pm_LogCode As Integer, ByVal pm_ex As System.Exception, ByVal pm_LogMsg As String) As Integer
+    Protected Overrides Function k2(ByVal pm_LogCode As Integer, ByVal pm_ex As System.Exception, ByVal pm_LogMsg As String) As Integer
 
         Return aeBase.AE_Log(Me, pm_LogCode, pm_ex, pm_LogMsg)
     End Function
-    Protected Overrides Function AbdDoEvents(ByVal pm_DebugMessage As String, ByVal pm_AvoidBug As Boolean) As Boolean
+    Protected Overrides Sub k3(ByVal pm_DebugMessage As String)
 
-        ' Always returns False, since Nothing converts to the Boolean default.
-        Return Nothing
+    End Sub
+    Protected Overrides Function k7(ByVal pm_Bytes As Byte()) As Byte()
+        Return aeBase.AE_DoUpDownBytes(Me, pm_Bytes)
+    End Function
+    Protected Overrides Sub ke()
+        aeBase.AE_Exit(Me)
+    End Sub
+    Protected Overrides Function ka(ByVal pm_Char As Char, ByVal pm_KeyInOkClass As Short) As Boolean
+        Return aeBase.AE_KeyInOkChar(Me, pm_Char, pm_KeyInOkClass)
+    End Function
+    Protected Overrides Function kc(ByVal pm_MsgCode As String) As Boolean
+        Return aeBase.AE_MsgLibrary(Me, pm_MsgCode, String.Empty)
     End Function
 End Class

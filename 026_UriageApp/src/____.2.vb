@@ -3,6 +3,12 @@ Imports LansaTix.WorkFrame
 Public Class 売上金額
 	Inherits SyveTec.InteractiveItem
 
+	Public Function Open(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
+		Me.HelpSentence = New String() {"売上金額を入力して下さい。", _
+			"売上数量と売上単価が入力されていれば、その積が売上金額になります。"}
+		Return True
+	End Function
+
 	'*****************************************************************************
 	'*
 	'*	Name	:	DerivedLC

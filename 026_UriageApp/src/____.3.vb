@@ -1,6 +1,12 @@
 Public Class 売上単価
 	Inherits SyveTec.InteractiveItem
 
+	Public Function Open(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
+		Me.HelpSentence = New String() {"売上単価を入力して下さい。", _
+			"空欄のときは、得意先のランクに応じた商品マスタの単価が表示されます。"}
+		Return True
+	End Function
+
 	Public Interface Common
 		ReadOnly Property 商品マスタ() As Hanbai.商品マスタ
 	End Interface

@@ -66,6 +66,22 @@ Public Class 売上伝票番号
 	''' Returns Nothing when there is no row or 次番号 is null. Example: 次番号 41 is read, the first
 	''' UPDATE stores 42, and 42 is returned.
 	''' </summary>
+	Public Function Open(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
+		Me.AppendingHelpMessage = New String() {"伝票番号を入力して下さい。", "現在追加モードです。", _
+			"空欄のまま確定すると、新しい伝票番号が自動採番されます。"}
+		Me.SelectingHelpMessage = New String() {"伝票番号を入力して下さい。", "現在選択モードです。", _
+			"伝票番号を入力すると、該当する伝票を表示し、内容を編集することができるようになります。"}
+		Return True
+	End Function
+
+	Public Function Slist(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal CT_売上伝票番号 As System.Windows.Forms.Control) As WrpInteger
+		Return CType(MyBase.SlistObject(FB, CT_売上伝票番号), 売上伝票番号Slist).GetSelectedValue
+	End Function
+
+	Protected Overrides Function GetSlistWindow(ByVal FB As LansaTix.WorkFrame.FormBase) As AbstractSListBox2
+		Return New 売上伝票番号Slist(FB)
+	End Function
+
 	Private Function GetNextDenNumber(ByVal Conn As RDBConnection) As WrpInteger
 		Dim NextDenNumber As WrpInteger
 		Dim MyRS As RDBRowSet = Conn.ExecuteQuery("SELECT 次番号 FROM 自動採番マスタ WHERE 採番コード=1")

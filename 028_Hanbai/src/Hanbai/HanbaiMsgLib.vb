@@ -1,6 +1,6 @@
 Imports SyveTec
 
-Namespace Hanbai
+Namespace Global.Hanbai
 Friend Class HanbaiMsgLib : Inherits Ae_MsgL0
 
     Shared NewLine As String = System.Environment.NewLine

@@ -275,7 +275,7 @@ Namespace UriageApp
         ''' constructor leaves Operable False. Menu items that mirror a button call PerformClick, so
         ''' menu and button run the same click path.
         ''' </summary>
-        Protected Overrides Sub ko(ByVal pm_Menu As System.Windows.Forms.MenuItem)
+        Protected Overrides Sub ko(ByVal pm_Menu As Object)
             Dim o_ModeRtn As Integer = 0
 
             '操作可能か？
@@ -898,7 +898,7 @@ Namespace UriageApp
             ElseIf Me.Qx = 18 Then
                 ' The product list is keyed by 12 here and in km's CS_商品コード branch, not by its
                 ' item index 18.
-                Return Me.bi_商品コード.Slist(Me, Me.le(12))
+                Return Me.bi_商品コード.Slist(Me, Me.GetControlB(12))
             Else
                 Return MyBase.ij
             End If
@@ -948,22 +948,22 @@ Namespace UriageApp
                 Me.RunOptionSpecSubID = ""
                 Me.ActiveBlockNo = -1
 
-                Me.ba = "-LLLCLC--L-CL--CCCCCL----------------CCC-C"
-                Me.bb = "L--LLL-LC--------------C-M-M----------LM"
-                Me.bn = "Kk-kK-----kkkkkkk-K----k-kK"
-                Me.bc = "RR-R"
-                Me.bf = "ii-i"
-                Me.bp = "-i-i-------------i"
+                Me.za = "-LLLCLC--L-CL--CCCCCL----------------CCC-C"
+                Me.zb = "L--LLL-LC--------------C-M-M----------LM"
+                Me.zn = "Kk-kK-----kkkkkkk-K----k-kK"
+                Me.zc = "RR-R"
+                Me.zf = "ii-i"
+                Me.zp = "-i-i-------------i"
 
-                Me.bg = "-d-dD------dddddd-D-d-ddd-Dd"
-                Me.bk = "----1-----1-1-11"
-                Me.bl = "-d-dD------dddddd-D-d-ddd-Dd"
-                Me.bq = "hh-hhh----h-------hhhhhh------h"
-                Me.br = "----m-------------m"
-                Me.bw = "RR-RR-----R-------R"
+                Me.zg = "-d-dD------dddddd-D-d-ddd-Dd"
+                Me.zk = "----1-----1-1-11"
+                Me.zl = "-d-dD------dddddd-D-d-ddd-Dd"
+                Me.zq = "hh-hhh----h-------hhhhhh------h"
+                Me.zv = "----m-------------m"
+                Me.zw = "RR-RR-----R-------R"
 
-                Me.b8 = "pp-ppp----p-------pppppp------p"
-                Me.b4 = "SS--S-------------S"
+                Me.z8 = "pp-ppp----p-------pppppp------p"
+                Me.z4 = "SS--S-------------S"
 
                 '-----複ブロック指定の場合は最大ブロック数を設定
                 Me.MaxBlockNo = 1
@@ -1090,7 +1090,7 @@ Namespace UriageApp
                                     ' column 27 (税率) is 27 + 209 = 236, the last body index before
                                     ' the totals at 237.
                                     o_Pos = o_Col + 11 * o_MaxRec
-                                    Me.nc(Me.nb(o_Col), Me.nb(o_Pos), o_Pos)
+                                    Me.nc(o_Col, o_Pos)
                                 Next
                                 o_MaxRec = o_MaxRec + 1
                             Loop
@@ -1244,7 +1244,7 @@ Namespace UriageApp
             End If
         End Function
 
-        Protected Overrides Function kg(ByVal pm_owner As IWin32Window, ByVal pm_Message As String, ByVal pm_MsgStyle As Microsoft.VisualBasic.MsgBoxStyle, ByVal pm_MsgTitle As String) As Microsoft.VisualBasic.MsgBoxResult
+        Protected Overrides Function kg(ByVal pm_owner As IWin32Window, ByVal pm_Message As String, ByVal pm_MsgStyle As Microsoft.VisualBasic.MsgBoxStyle, ByVal pm_MsgTitle As String, ByVal pm_auxiliary As Object) As Microsoft.VisualBasic.MsgBoxResult
             Return aeBase.AE_MsgBox(pm_owner, pm_Message, pm_MsgStyle, pm_MsgTitle)
         End Function
 
@@ -1260,9 +1260,8 @@ Namespace UriageApp
             Return aeBase.AE_Log(Me, pm_LogCode, pm_ex, pm_LogMsg)
         End Function
 
-        Protected Overrides Function k3(ByVal pm_DebugMessage As String, ByVal pm_AvoidBug As Boolean) As Boolean
-            Return False
-        End Function
+        Protected Overrides Sub k3(ByVal pm_DebugMessage As String)
+        End Sub
 
 #End Region
 
