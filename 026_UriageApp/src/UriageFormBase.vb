@@ -784,16 +784,4 @@ Public Class UriageFormBase
     Protected Overrides Sub k3(ByVal pm_DebugMessage As String)
 
     End Sub
-    Protected Overrides Function k7(ByVal pm_Bytes As Byte()) As Byte()
-        Return aeBase.AE_DoUpDownBytes(Me, pm_Bytes)
-    End Function
-    Protected Overrides Sub ke()
-        aeBase.AE_Exit(Me)
-    End Sub
-    Protected Overrides Function ka(ByVal pm_Char As Char, ByVal pm_KeyInOkClass As Short) As Boolean
-        Return aeBase.AE_KeyInOkChar(Me, pm_Char, pm_KeyInOkClass)
-    End Function
-    Protected Overrides Function kc(ByVal pm_MsgCode As String) As Boolean
-        Return aeBase.AE_MsgLibrary(Me, pm_MsgCode, String.Empty)
-    End Function
 End Class
