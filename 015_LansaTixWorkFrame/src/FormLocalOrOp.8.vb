@@ -3,6 +3,35 @@ Partial Public MustInherit Class FormLocalOrOp
 
 #Region "コマンドキー処理"
 
+    ''' <summary>
+    ''' The Tab key, which a form's ProcessTabKey hands to its FormBase first (Tab option 鑁): when
+    ''' the focused control is the current item's, its text is taken as Enter takes it and True
+    ''' tells the form the focus is set; on the focus sink in mode 3 only the timer restarts.
+    ''' </summary>
+    Protected Function tk(ByVal forward As Boolean) As Boolean
+        If 鑁 Then
+            Dim active As Control = DOPL.龝(myForm)
+            If active Is CursorRest Then
+                If 鑒 AndAlso forward AndAlso 鑢 AndAlso Mode = 3 Then
+                    If 譽("IndicateE") Then
+                        Return False
+                    End If
+                    巓 = 9
+                    帚(myTimer, 10)
+                    帋(myTimer)
+                End If
+            ElseIf 0 <= Tx AndAlso Tx < ControlsC AndAlso 闌(Tx) Is active Then
+                Try
+                    舷(nb(Px), False)
+                Catch ex As Exception
+                    ni(ex)
+                End Try
+                Return True
+            End If
+        End If
+        Return False
+    End Function
+
     Private Sub 舷(ByVal item As ItemBase, ByVal padDisplay As Boolean)
 
         If DOPL.齋(item.TpStr).Equals(DOPL.齋(item.噤)) AndAlso _
