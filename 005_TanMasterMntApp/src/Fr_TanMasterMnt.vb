@@ -3,6 +3,10 @@ Partial Public Class Fr_TanMasterMnt
 
 #Region " FormBaseとそれに関連した部分 "
 
+    <STAThread()> Public Shared Sub Main()
+        Application.Run(My.Forms.Fr_TanMasterMnt)
+    End Sub
+
     Public Sub New()
         MyBase.New()
 
