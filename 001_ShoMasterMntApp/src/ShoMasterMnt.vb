@@ -1,6 +1,6 @@
 Imports LansaTix.WorkFrame
 
-Class ShoMasterMntLclCommon
+Partial Class ShoMasterMntLclCommon
 	Inherits CommonBase
 
 	'****************************************************************************
@@ -12,13 +12,13 @@ Class ShoMasterMntLclCommon
 
 End Class
 
-Public Class ShoMasterMnt
+Partial Public Class ShoMasterMnt
 	Inherits Hanbai.HanbaiDataInputApp
 
 
 End Class
 
-Public Class ShoMasterMnt_商品コード
+Partial Public Class ShoMasterMnt_商品コード
 	Inherits SyveTec.MainKeyItem
 
 	Public Const SHOCODE_FORMAT_ERROR As Integer = 30020

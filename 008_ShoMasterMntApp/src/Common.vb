@@ -1,4 +1,4 @@
-Option Strict On
+Option Strict Off
 Option Explicit On 
 Imports System
 Imports LansaTix
@@ -50,7 +50,7 @@ Class ShoMasterMntJcCommon
   Private pv_税率マスタ As Hanbai.税率マスタ
 End Class
 
-Class ShoMasterMntLclCommon
+Partial Class ShoMasterMntLclCommon
   Inherits WorkFrame.CommonBase
   Implements Hanbai.Item.単位.Common
   Implements Hanbai.Item.商品コード.Common
@@ -60,9 +60,6 @@ Class ShoMasterMntLclCommon
   Implements ShoMasterMnt.Common
   Implements ShoMasterMnt_商品コード.Common
   Implements Hanbai.Item.税率名称.Common
-  Friend Sub New(ByVal pm_fB As WorkFrame.FormBase)
-    MyBase.New(pm_fB)
-  End Sub
   Friend Property 商品マスタ() As Hanbai.商品マスタ Implements ShoMasterMnt.Common.商品マスタ
   Get
     Return pv_商品マスタ
@@ -97,7 +94,7 @@ Class ShoMasterMntLclCommon
 End Class
 
 '-----------------------------------------------------------------------------------------------------
-Public Class ShoMasterMnt
+Partial Public Class ShoMasterMnt
   Inherits Hanbai.HanbaiDataInputApp
 
   Public Overrides Function OpenALcl(ByVal fb As WorkFrame.FormBase) As Boolean
@@ -171,9 +168,8 @@ Public Class ShoMasterMnt
 
 End Class
 
-Public Class ShoMasterMnt_商品コード
+Partial Public Class ShoMasterMnt_商品コード
   Inherits SyveTec.MainKeyItem
-  Public Const SHOCODE_FORMAT_ERROR As Integer = 30020
   '商品マスタチェック()
   Public Function ShoMasterMnt_商品コード_Check(ByVal FB As WorkFrame.FormBase, ByVal 商品コード As String) As Integer
     Dim appCmn As Common = FB.getCommon()
