@@ -94,33 +94,6 @@ Partial Public MustInherit Class FormLocalOrOp
     End Sub
 
     ''' <summary>
-    ''' The form's Tab (ProcessTabKey), with the Tab option 鑁 on: on the current item's control it
-    ''' is that item's Tab key (貉; Shift for backward) and True is returned; on the focus sink in
-    ''' Mode 3 it restarts the timer as 舷 does. Otherwise False: the form moves the focus.
-    ''' </summary>
-    Protected Function tk(ByVal forward As Boolean) As Boolean
-        If Not 鑁 Then
-            Return False
-        End If
-        Dim ctlC As Control = DOPL.龝(myForm)
-        If ctlC Is FocusSinkTextBox() Then
-            If 鑒 AndAlso forward AndAlso 鑢 AndAlso Mode = 3 AndAlso Not 譽("IndicateE") Then
-                巓 = 9
-                帚(myTimer, 10)
-                帋(myTimer)
-            End If
-        ElseIf 0 <= Tx AndAlso Tx < ControlsC AndAlso 闌(Tx) Is ctlC Then
-            Try
-                貉(New KeyEventArgs(If(forward, Keys.Tab, Keys.Tab Or Keys.Shift)), If(forward, 0, 1), ctlC, False)
-            Catch ex As Exception
-                ni(ex)
-            End Try
-            Return True
-        End If
-        Return False
-    End Function
-
-    ''' <summary>
     ''' Returns the menu state as a sum of separate powers of two, so each term acts as one bit: 1
     ''' processing mode (Mode &gt;= 3), 2 execute, 4 body update, 8 select, 16 status, 32 restore,
     ''' 64 rows exist, 128 target row, 256 answers, 512 undo, 1024 select function, 2048 and 4096
