@@ -87,6 +87,26 @@ Public MustInherit Class FormBase
 
 #End Region
 
+    ''' <summary>
+    ''' The Select hook's results (SELECT_Select: normal select mode, SELECT_AppType: show the
+    ''' chosen record) and the update mode (MODE_Update) as the item classes name them.
+    ''' </summary>
+    Public Enum PrcMode
+        Normal = SELECT_Select
+        Select1 = SELECT_AppType
+        Modify = MODE_Update
+    End Enum
+
+    ''' <summary>
+    ''' CursorDirection values as the item classes' Skip hooks name them: Reverse sends the cursor
+    ''' back the way data entry runs (forwards).
+    ''' </summary>
+    Public Enum CsrDirection
+        Forwards = DIRECTION_Next
+        Backwards = DIRECTION_Prev
+        Reverse = DIRECTION_Next
+    End Enum
+
     Protected Sub New(ByVal pm_P As FormBase, ByVal pm_Form As Form, ByVal pm_CP As System.ComponentModel.IContainer, _
     ByVal pm_BodyCtl As Control, ByVal pm_EBodyCtl As Control, _
     ByVal pm_BodyVScrBar As VScrollBar, ByVal pm_EBodyVScrBar As VScrollBar)
@@ -2976,3 +2996,13 @@ Public MustInherit Class FormBase
 #End Region
 
 End Class ''End of Class
+
+''' <summary>
+''' Mode values as central item classes name them: append, select (the key chosen for display and
+''' update) and indicate.
+''' </summary>
+Public Enum FormMode
+    MdAppend = FormSuper.MODE_Append
+    MdUpdate = FormSuper.MODE_Select
+    MdView = FormSuper.MODE_Indicate
+End Enum
