@@ -89,7 +89,7 @@ Friend Class Ae_MsgL0
     Friend ReadOnly ch_Empty As Char = ControlChars.NullChar
     Friend ReadOnly ch_Return As Char = ControlChars.Cr
     Friend ReadOnly ch_Back As Char = ControlChars.Back
-    Friend ReadOnly ch_Escape As Char = ControlChars.Esc
+    Friend ReadOnly ch_Escape As Char = ChrW(27)
 
     ' *** Message Box ***
 

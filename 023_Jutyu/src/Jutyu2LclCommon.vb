@@ -55,7 +55,7 @@ Class Jutyu2LclCommon
     End Sub
 
 #Region "以降は、既存のグローバル変数を読み替えざるを得ない"
-    Friend Property 画面データキー() As String
+    Friend Property 画面データキー() As String Implements 受注業務.Common.画面データキー
         Get
             Return ca.画面データキー
         End Get

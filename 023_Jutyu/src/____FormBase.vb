@@ -336,7 +336,7 @@ Friend Class 受注業務FormBase
     End Function
 
     Protected Overrides Sub iy()
-        nf(1, nh(nb(1), bi_受注日付.後処理(Me, mh(nb(1).cuVal, nb(1)))))
+        SetValue_protected(1, MakeValue(nb(1), bi_受注日付.後処理(Me, mh(nb(1).cuVal, nb(1)))))
         Exit Sub
     End Sub
 
@@ -479,7 +479,7 @@ Friend Class 受注業務FormBase
             'LL-SKIP-LEVEL-1 - 8*1 + 1000 + 9 + 0
             Return bi_受注金額.スキップ(Me, mh(nb(5 + PxDe).cuVal, nb(5 + PxDe)), _
                                             md(nb(7 + PxDe).cuVal), _
-                                            nb(9 + PxDe), lg(9))
+                                            nb(9 + PxDe), GetBodyIndex(9))
         Else
             Return MyBase.ia()
         End If
@@ -700,14 +700,14 @@ Friend Class 受注業務FormBase
                 lc_Message = "CentralFormLoad"
                 ' parentFB must be an FR_ID here. Any other type makes CType throw, and the
                 ' outer Catch passes the exception to ni.
-                pl_PerformUpFlag = nu(Me.GetType().Namespace & ".受注業務FormBase", CType(parentFB, FR_ID).FormBaseId, ps_DateTime)
+                pl_PerformUpFlag = nu(Me.GetType().Namespace & ".受注業務FormBase", CType(parentFB, FormBase).FormBaseId, ps_DateTime)
             End If
             'FORMLOAD or FORMSHOWDIALOG
             If pl_PerformUpFlag IsNot Nothing AndAlso pl_PerformUpFlag.Length <> 0 Then
                 If pl_PerformUpFlag.IndexOf("EmergencyExit") >= 0 Then
                     '1990 ENDING
                     Me.nn()
-                ElseIf k2(3, Nothing, pl_PerformUpFlag) = wc_MgrOK Then
+                ElseIf k2(3, Nothing, pl_PerformUpFlag) = Ae_MsgL0.LOG_Standard Then
                     aeBase.AE_MsgLibrary(Me, lc_Message, pl_PerformUpFlag)
                 End If
             End If
