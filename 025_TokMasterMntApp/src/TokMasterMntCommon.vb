@@ -31,7 +31,7 @@ Friend Class TokMasterMntCommon
     ''' <summary>
     ''' Assigning here changes what both the employee code and employee name components read.
     ''' </summary>
-    Friend Property 従業員マスタ() As Hanbai.従業員マスタ
+    Friend Property 従業員マスタ() As Hanbai.従業員マスタ Implements TokMasterMnt.Common.従業員マスタ
         Get
             Return pv_従業員マスタ
         End Get
@@ -62,7 +62,7 @@ Friend Class TokMasterMntCommon
     ''' Assigning here changes what all ten customer item components read, because every getter
     ''' below goes through this one field.
     ''' </summary>
-    Friend Property 得意先マスタ() As Hanbai.得意先マスタ
+    Friend Property 得意先マスタ() As Hanbai.得意先マスタ Implements TokMasterMnt.Common.得意先マスタ
         Get
             Return pv_得意先マスタ
         End Get

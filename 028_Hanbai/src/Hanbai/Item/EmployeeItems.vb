@@ -6,6 +6,20 @@ Namespace Hanbai.Item
     Public Class 従業員コード
         Inherits SyveTec.InteractiveItem
 
+        ' The staff candidate window, made on first use and refreshed on each later call.
+        Private SlistWindow As 従業員コードSList
+
+        Public Function Slist(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal CT_従業員コード As System.Windows.Forms.Control) As LansaTix.WorkFrame.WrpInteger
+            If SlistWindow Is Nothing Then
+                SlistWindow = New 従業員コードSList(FB)
+            Else
+                SlistWindow.UpdateList(FB)
+            End If
+            SlistWindow.SetTargetControl(CT_従業員コード)
+            SlistWindow.ShowDialog()
+            Return SlistWindow.GetSelectedValue
+        End Function
+
         Public Interface Common
             ReadOnly Property 従業員マスタ() As 従業員マスタ
         End Interface
