@@ -43,8 +43,8 @@ Public Class 受注業務FormBase
     Friend Shared ReadOnly ii_受注合計金額 As New DecimalHdTl(180)
 
 #Region "派生処理"
-    Protected Overrides Function 派生処理I() As Integer
-        Dim wp_rtn As Integer = Me.派生開始()
+    Protected Overrides Function ie() As Integer
+        Dim wp_rtn As Integer = Me.m2()
 
         ' Origins from header fields start with "H" and are kept. Body origins such as "BD_商品コード"
         ' are cleared before a full derivation.
@@ -52,7 +52,7 @@ Public Class 受注業務FormBase
         ' Px is restored after the derivation, so the caller sees the same position whatever the
         ' steps do with it.
         Dim wp_Px As Integer = Px
-        Me.派生処理()
+        Me.m7()
         Px = wp_Px
         Return wp_rtn
     End Function
@@ -62,28 +62,28 @@ Public Class 受注業務FormBase
     ''' then the order total from column 9 of all rows, then the product name. Each step runs only
     ''' while its target is not yet fixed.
     ''' </summary>
-    Protected Overrides Sub 派生処理()
+    Protected Overrides Sub m7()
         ' Body fields are addressed as column plus PxDe, the detail base position. With PxDe at 0,
         ' column 8 is Fld(8).
-        If 派生行未確定(0, 8 + PxDe) Then
-            派生(1, bi_商品単価.派生値(Me, Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), Fmd(CType(Fld(8 + PxDe), ItemSuper).cuVal), Fmt(CType(Fld(10 + PxDe), ItemSuper).cuVal, Fld(10 + PxDe))))
+        If mr(0, 8 + PxDe) Then
+            qd(1, bi_商品単価.派生値(Me, mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), md(CType(nb(8 + PxDe), ItemSuper).cuVal), mh(CType(nb(10 + PxDe), ItemSuper).cuVal, nb(10 + PxDe))))
         End If
         DerivedFrom = "Bd_商品単価"
 
         '個数・単価→金額 
-        If 派生行未確定(0, 9 + PxDe) Then
-            派生(1, bi_受注金額.派生値双方(Me, Fmd(CType(Fld(7 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(8 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(9 + PxDe), ItemSuper).cuVal), Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), Fmt(CType(Fld(5 + PxDe), ItemSuper).exVal, Fld(5 + PxDe))))
+        If mr(0, 9 + PxDe) Then
+            qd(1, bi_受注金額.派生値双方(Me, md(CType(nb(7 + PxDe), ItemSuper).cuVal), md(CType(nb(8 + PxDe), ItemSuper).cuVal), md(CType(nb(9 + PxDe), ItemSuper).cuVal), mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), mh(CType(nb(5 + PxDe), ItemSuper).exVal, nb(5 + PxDe))))
         End If
         DerivedFrom = "Bd_受注金額"
 
         '明細行合計金額の算出
-        If 派生行未確定(0, 180) Then
-            派生(1, bi_受注合計金額.派生値双方(明細合計(9)))
+        If mr(0, 180) Then
+            qd(1, bi_受注合計金額.派生値双方(ml(9)))
         End If
 
         '商品名称の取得 
-        If 派生行未確定(0, 6 + PxDe) Then
-            派生(1, Fna(bi_商品名称.派生値(Me, Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)))))
+        If mr(0, 6 + PxDe) Then
+            qd(1, na(bi_商品名称.派生値(Me, mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)))))
         End If
     End Sub
 
@@ -91,21 +91,21 @@ Public Class 受注業務FormBase
 
 #Region "逆派生処理"
 
-    Protected Overrides Function 逆派生処理I() As Integer
-        Dim wp_rtn As Integer = Me.逆派生開始()
+    Protected Overrides Function ic() As Integer
+        Dim wp_rtn As Integer = Me.m1()
 
         DerivedFrom = "(Recalc)"
         If Not DerivedOrigin.StartsWith("H") Then DerivedOrigin = String.Empty
         Dim wp_Px As Integer = Px
-        Me.逆派生処理()
+        Me.m5()
         Px = wp_Px
         Return wp_rtn
     End Function
 
-    Protected Overrides Sub 逆派生処理()
+    Protected Overrides Sub m5()
         '発注元名称の取得
-        If 派生行未確定(0, 3) Then
-            派生(1, Fna(bi_発注元名称.派生値(Me, Fmt(CType(Fld(2), ItemSuper).cuVal, Fld(2)))))
+        If mr(0, 3) Then
+            qd(1, na(bi_発注元名称.派生値(Me, mh(CType(nb(2), ItemSuper).cuVal, nb(2)))))
         End If
 
     End Sub
@@ -113,75 +113,75 @@ Public Class 受注業務FormBase
 #End Region
 
 #Region "追加処理"
-    Protected Overrides Function 追加処理I() As Integer
+    Protected Overrides Function gf() As Integer
         Return bi_受注業務.追加処理(Me)
     End Function
 #End Region
 
 
 #Region "閉鎖現地前処理"
-    Protected Overrides Function 閉鎖現地前処理I() As Boolean
+    Protected Overrides Function h4() As Boolean
         Return bi_受注業務.閉鎖現地前(Me)
     End Function
 
 #End Region
 #Region "中央局処理"
-    Protected Overrides Function 中央局処理I(ByVal p9 As Object) As Object
+    Protected Overrides Function h2(ByVal p9 As Object) As Object
         Return bi_受注業務.中央局処理(Me, p9)
     End Function
 #End Region
 #Region "現画面に対して処理を実行"
-    Protected Overrides Function 現画面I() As Integer
+    Protected Overrides Function gh() As Integer
         Return bi_受注業務.現画面(Me)
     End Function
 #End Region
 #Region "行削除処理"
-    Protected Overrides Function 行削除処理I() As Integer
+    Protected Overrides Function gi() As Integer
         Return bi_受注業務.削除処理(Me)
     End Function
 #End Region
 #Region "先頭画面を表示"
-    Protected Overrides Function 先頭画面I() As Integer
+    Protected Overrides Function gl() As Integer
         Return bi_受注業務.先頭画面(Me)
     End Function
 #End Region
 #Region "最終画面を表示"
-    Protected Overrides Function 最終画面I() As Integer
+    Protected Overrides Function gr() As Integer
         Return bi_受注業務.最終画面(Me)
     End Function
 #End Region
 #Region "次画面を表示"
-    Protected Overrides Function 次画面I() As Integer
+    Protected Overrides Function gs() As Integer
         Return bi_受注業務.次画面(Me)
     End Function
 #End Region
 #Region "開設現地後処理"
-    Protected Overrides Function 開設現地後処理I() As Boolean
+    Protected Overrides Function h5() As Boolean
         Return bi_受注業務.開設現地後(Me)
     End Function
 #End Region
 #Region "前画面を表示"
-    Protected Overrides Function 前画面I() As Integer
+    Protected Overrides Function gt() As Integer
         Return bi_受注業務.前画面(Me)
     End Function
 #End Region
 #Region "更新処理"
-    Protected Overrides Function 更新処理I() As Integer
+    Protected Overrides Function gy() As Integer
         Return bi_受注業務.更新処理(Me)
     End Function
 #End Region
 
 #Region "後処理"
-    Protected Overrides Sub 後処理()
+    Protected Overrides Sub iy()
 
         ' Field 0 is replaced by the value the order-code handler returns from its
         ' post-processing.
-        SetFld(0, Fcv(Fld(0), bi_受注コード.後処理(Me, Fmt(CType(Fld(0), ItemSuper).cuVal, Fld(0)), Fld(0))))
+        SetValue_protected(0, MakeValue(nb(0), bi_受注コード.後処理(Me, mh(CType(nb(0), ItemSuper).cuVal, nb(0)), nb(0))))
 
     End Sub
 #End Region
 #Region "入力チェック"
-    Protected Overrides Function 入力チェックI() As Integer
+    Protected Overrides Function il() As Integer
         Dim wiResult As Integer
         Dim wsEdit As String
 
@@ -189,45 +189,45 @@ Public Class 受注業務FormBase
         ' checks read the current row through PxDe. Only the order-code check writes its edited
         ' text back into sy.
         If Qx = 0 Then
-            wsEdit = Fmt(sy, Fld(0))
-            wiResult = bi_受注コード.入力チェック(Me, wsEdit, Fmt(CType(Fld(0), ItemSuper).exVal, Fld(0)), Fld(0))
-            sy = Fna(wsEdit)
+            wsEdit = mh(sy, nb(0))
+            wiResult = bi_受注コード.入力チェック(Me, wsEdit, mh(CType(nb(0), ItemSuper).exVal, nb(0)), nb(0))
+            sy = na(wsEdit)
 
         ElseIf Qx = 1 Then
-            wiResult = bi_受注日付.入力チェック双方(Me, Fmt(sy, Fld(1)))
+            wiResult = bi_受注日付.入力チェック双方(Me, mh(sy, nb(1)))
 
         ElseIf Qx = 2 Then
-            wiResult = bi_発注元コード.入力チェック(Me, Fmt(sy, Fld(2)))
+            wiResult = bi_発注元コード.入力チェック(Me, mh(sy, nb(2)))
 
         ElseIf Qx = 5 Then
-            wiResult = bi_商品コード.入力チェック(Me, Fmt(sy, Fld(5 + PxDe)), Fmt(CType(Fld(5 + PxDe), ItemSuper).exVal, Fld(5 + PxDe)), De2)
+            wiResult = bi_商品コード.入力チェック(Me, mh(sy, nb(5 + PxDe)), mh(CType(nb(5 + PxDe), ItemSuper).exVal, nb(5 + PxDe)), De2)
 
         ElseIf Qx = 7 Then
-            wiResult = bi_受注個数.入力チェック(Fmd(sy))
+            wiResult = bi_受注個数.入力チェック(md(sy))
 
         ElseIf Qx = 8 Then
-            wiResult = bi_商品単価.入力チェック(Me, Fmd(sy), Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), De2)
+            wiResult = bi_商品単価.入力チェック(Me, md(sy), mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), De2)
 
         ElseIf Qx = 9 Then
-            wiResult = bi_受注金額.入力チェック(Fmd(sy))
+            wiResult = bi_受注金額.入力チェック(md(sy))
 
         Else
-            wiResult = MyBase.入力チェックI()
+            wiResult = MyBase.il()
         End If
         Return wiResult
     End Function
 #End Region
 #Region "閉鎖現地前"
-    Protected Overrides Function 閉鎖現地処理I() As Boolean
+    Protected Overrides Function je() As Boolean
         WorkBool = bi_受注コード.閉鎖現地前(Me)
         WorkBool = bi_発注元コード.閉鎖現地前(Me)
         WorkBool = bi_商品コード.閉鎖現地前(Me)
-        Return MyBase.閉鎖現地処理I()
+        Return MyBase.je()
     End Function
 #End Region
 
 #Region "中央局処理II"
-    Protected Overrides Function 中央局処理II(ByVal p9 As Object) As Object
+    Protected Overrides Function jb(ByVal p9 As Object) As Object
 
         If Qx = 2 Then                               '他の入力項目
             Return bi_発注元コード.中央局処理(Me, p9)
@@ -236,7 +236,7 @@ Public Class 受注業務FormBase
             Return bi_商品コード.中央局処理(Me, p9)
 
         Else
-            Return MyBase.中央局処理II(p9)
+            Return MyBase.jb(p9)
 
         End If
 
@@ -248,17 +248,17 @@ Public Class 受注業務FormBase
     ''' This handles a changed field and does nothing when p1 is below 2. Values derived from the
     ''' field are cleared and then derived again. Other Qx values go to the base.
     ''' </summary>
-    Protected Overrides Function 初期検出処理I(ByVal p1 As Integer) As Integer
+    Protected Overrides Function iu(ByVal p1 As Integer) As Integer
 
         If Qx = 2 Then                               '他の入力項目
             If p1 >= 2 Then
                 DerivedOrigin = "HD_発注元コード"
-                If 派生行存在(0) Then
-                    派生行削除(3)
+                If mx(0) Then
+                    n6(3)
                 End If
 
-                If 派生行未確定(0, 3) Then
-                    派生(1, Fna(bi_発注元名称.派生値(Me, Fmt(CType(Fld(2), ItemSuper).cuVal, Fld(2)))))
+                If mr(0, 3) Then
+                    qd(1, na(bi_発注元名称.派生値(Me, mh(CType(nb(2), ItemSuper).cuVal, nb(2)))))
 
                 End If
             End If
@@ -270,37 +270,37 @@ Public Class 受注業務FormBase
             ' them again with price before amount and amount before total.
             If p1 >= 2 Then
                 DerivedOrigin = "BD_商品コード"
-                If 派生行存在(0) Then
-                    派生行削除(8 + PxDe)
+                If mx(0) Then
+                    n6(8 + PxDe)
                 End If
-                If 派生行存在(0) Then
-                    派生行削除(6 + PxDe)
+                If mx(0) Then
+                    n6(6 + PxDe)
                 End If
-                If 派生行存在(0) Then
-                    派生行削除(9 + PxDe)
+                If mx(0) Then
+                    n6(9 + PxDe)
                 End If
                 '明細行合計金額の消去
-                If 派生行存在(0) Then
-                    派生行削除(180)
+                If mx(0) Then
+                    n6(180)
                 End If
 
-                If 派生行未確定(0, 8 + PxDe) Then
-                    派生(1, bi_商品単価.派生値(Me, Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), Fmd(CType(Fld(8 + PxDe), ItemSuper).cuVal), Fmt(CType(Fld(10 + PxDe), ItemSuper).cuVal, Fld(10 + PxDe))))
+                If mr(0, 8 + PxDe) Then
+                    qd(1, bi_商品単価.派生値(Me, mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), md(CType(nb(8 + PxDe), ItemSuper).cuVal), mh(CType(nb(10 + PxDe), ItemSuper).cuVal, nb(10 + PxDe))))
                 End If
                 '商品名称の取得 
-                If 派生行未確定(0, 6 + PxDe) Then
-                    派生(1, Fna(bi_商品名称.派生値(Me, Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)))))
+                If mr(0, 6 + PxDe) Then
+                    qd(1, na(bi_商品名称.派生値(Me, mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)))))
                 End If
                 DerivedFrom = "Bd_商品単価"
 
                 '個数・単価→金額 
-                If 派生行未確定(0, 9 + PxDe) Then
-                    派生(1, bi_受注金額.派生値双方(Me, Fmd(CType(Fld(7 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(8 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(9 + PxDe), ItemSuper).cuVal), Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), Fmt(CType(Fld(5 + PxDe), ItemSuper).exVal, Fld(5 + PxDe))))
+                If mr(0, 9 + PxDe) Then
+                    qd(1, bi_受注金額.派生値双方(Me, md(CType(nb(7 + PxDe), ItemSuper).cuVal), md(CType(nb(8 + PxDe), ItemSuper).cuVal), md(CType(nb(9 + PxDe), ItemSuper).cuVal), mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), mh(CType(nb(5 + PxDe), ItemSuper).exVal, nb(5 + PxDe))))
                 End If
                 DerivedFrom = "Bd_受注金額"
                 '明細行合計金額の算出
-                If 派生行未確定(0, 180) Then
-                    派生(1, bi_受注合計金額.派生値双方(明細合計(9)))
+                If mr(0, 180) Then
+                    qd(1, bi_受注合計金額.派生値双方(ml(9)))
                 End If
             End If
             Return 0
@@ -309,22 +309,22 @@ Public Class 受注業務FormBase
             ' and price stay.
             If p1 >= 2 Then
                 DerivedOrigin = "BD_受注個数"
-                If 派生行存在(0) Then
-                    派生行削除(9 + PxDe)
+                If mx(0) Then
+                    n6(9 + PxDe)
                 End If
                 '明細行合計金額の消去
-                If 派生行存在(0) Then
-                    派生行削除(180)
+                If mx(0) Then
+                    n6(180)
                 End If
 
                 '個数・単価→金額 
-                If 派生行未確定(0, 9 + PxDe) Then
-                    派生(1, bi_受注金額.派生値双方(Me, Fmd(CType(Fld(7 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(8 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(9 + PxDe), ItemSuper).cuVal), Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), Fmt(CType(Fld(5 + PxDe), ItemSuper).exVal, Fld(5 + PxDe))))
+                If mr(0, 9 + PxDe) Then
+                    qd(1, bi_受注金額.派生値双方(Me, md(CType(nb(7 + PxDe), ItemSuper).cuVal), md(CType(nb(8 + PxDe), ItemSuper).cuVal), md(CType(nb(9 + PxDe), ItemSuper).cuVal), mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), mh(CType(nb(5 + PxDe), ItemSuper).exVal, nb(5 + PxDe))))
                 End If
                 DerivedFrom = "Bd_受注金額"
                 '明細行合計金額の算出
-                If 派生行未確定(0, 180) Then
-                    派生(1, bi_受注合計金額.派生値双方(明細合計(9)))
+                If mr(0, 180) Then
+                    qd(1, bi_受注合計金額.派生値双方(ml(9)))
                 End If
             End If
             Return 0
@@ -333,22 +333,22 @@ Public Class 受注業務FormBase
             ' quantity change.
             If p1 >= 2 Then
                 DerivedOrigin = "BD_商品単価"
-                If 派生行存在(0) Then
-                    派生行削除(9 + PxDe)
+                If mx(0) Then
+                    n6(9 + PxDe)
                 End If
                 '明細行合計金額の消去
-                If 派生行存在(0) Then
-                    派生行削除(180)
+                If mx(0) Then
+                    n6(180)
                 End If
 
                 '個数・単価→金額 
-                If 派生行未確定(0, 9 + PxDe) Then
-                    派生(1, bi_受注金額.派生値双方(Me, Fmd(CType(Fld(7 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(8 + PxDe), ItemSuper).cuVal), Fmd(CType(Fld(9 + PxDe), ItemSuper).cuVal), Fmt(CType(Fld(5 + PxDe), ItemSuper).cuVal, Fld(5 + PxDe)), Fmt(CType(Fld(5 + PxDe), ItemSuper).exVal, Fld(5 + PxDe))))
+                If mr(0, 9 + PxDe) Then
+                    qd(1, bi_受注金額.派生値双方(Me, md(CType(nb(7 + PxDe), ItemSuper).cuVal), md(CType(nb(8 + PxDe), ItemSuper).cuVal), md(CType(nb(9 + PxDe), ItemSuper).cuVal), mh(CType(nb(5 + PxDe), ItemSuper).cuVal, nb(5 + PxDe)), mh(CType(nb(5 + PxDe), ItemSuper).exVal, nb(5 + PxDe))))
                 End If
                 DerivedFrom = "Bd_受注金額"
                 '明細行合計金額の算出
-                If 派生行未確定(0, 180) Then
-                    派生(1, bi_受注合計金額.派生値双方(明細合計(9)))
+                If mr(0, 180) Then
+                    qd(1, bi_受注合計金額.派生値双方(ml(9)))
                 End If
 
             End If
@@ -358,18 +358,18 @@ Public Class 受注業務FormBase
             ' A hand-entered amount clears and recomputes only the order total.
             If p1 >= 2 Then
                 DerivedOrigin = "BD_受注金額"
-                If 派生行存在(0) Then
-                    派生行削除(180)
+                If mx(0) Then
+                    n6(180)
                 End If
 
                 '明細行合計金額の算出
-                If 派生行未確定(0, 180) Then
-                    派生(1, bi_受注合計金額.派生値双方(明細合計(9)))
+                If mr(0, 180) Then
+                    qd(1, bi_受注合計金額.派生値双方(ml(9)))
                 End If
             End If
             Return 0
         Else                                        'その他の繰り返し項目
-            Return MyBase.初期検出処理I(p1)
+            Return MyBase.iu(p1)
 
         End If
 
@@ -378,20 +378,20 @@ Public Class 受注業務FormBase
 #End Region
 
 #Region "初期設定I"
-    Protected Overrides Sub 新規入力値I(ByVal p1 As Integer, ByVal p3 As Short)
+    Protected Overrides Sub ik(ByVal p1 As Integer, ByVal p3 As Short)
 
         If Qx = 0 Then
-            SetFldInit(0, Fna(bi_受注コード.初期値(Me, Fmt(CType(Fld(0), ItemSuper).cuVal, Fld(0)), Fld(0))), p3)
+            n4(0, na(bi_受注コード.初期値(Me, mh(CType(nb(0), ItemSuper).cuVal, nb(0)), nb(0))), p3)
 
         ElseIf Qx = 1 Then
             ' The date and line number are prefilled only when new entry is allowed, while the
             ' order code always gets its initial value. The line number is built from De2.
-            If 新規入力可() Then
-                SetFldNew(1, Fna(bi_受注日付.初期値双方(Me, Fmt(CType(Fld(1), ItemSuper).cuVal, Fld(1)), Fld(1))), p3)
+            If mz() Then
+                m9(1, na(bi_受注日付.初期値双方(Me, mh(CType(nb(1), ItemSuper).cuVal, nb(1)), nb(1))), p3)
             End If
         ElseIf Qx = 4 Then
-            If 新規入力可() Then
-                SetFldNew(4 + PxDe, bi_明細番号.初期値双方(De2), p3)
+            If mz() Then
+                m9(4 + PxDe, bi_明細番号.初期値双方(De2), p3)
             End If
         End If
     End Sub
@@ -399,19 +399,19 @@ Public Class 受注業務FormBase
 #End Region
 
 #Region "印刷処理I"
-    Protected Overrides Function 印刷処理I() As Boolean
+    Protected Overrides Function PrintDriver() As Boolean
 
-        Return MyBase.印刷処理I()
+        Return MyBase.PrintDriver()
     End Function
 
 #End Region
 #Region "初期化処理"
-    Protected Overrides Function 初期化処理I() As Boolean
+    Protected Overrides Function jf() As Boolean
 
-        WorkBool = bi_受注コード.開設現地後(Me, Fld(0))
+        WorkBool = bi_受注コード.開設現地後(Me, nb(0))
         WorkBool = bi_発注元コード.開設現地後(Me)
         WorkBool = bi_商品コード.開設現地後(Me)
-        Return MyBase.初期化処理I()
+        Return MyBase.jf()
     End Function
 #End Region
 #Region "検証と初期化"
@@ -444,31 +444,31 @@ Public Class 受注業務FormBase
             MyTool = "MANDALA.net 2010 V10"                             '   コーディングツール名称
             aeBase = New Ae_MsgL0(Me)
             RunOptionOptimizeLevel = 3                              '   実行時最適化ON
-            ndfltCommands(25, 8, 0, 0, 1, 0, 25, 0, 0, 0)           '   総体オプション
-            ndLayout(4, 6, 0, 2, 4, 179, 179, 181)
-            ndCommands(1811964961, 1448387453, 2071420, 2944)       '   帳票入出力オプション
+            n5(25, 8, 0, 0, 1, 0, 25, 0, 0, 0)           '   総体オプション
+            nj(4, 6, 0, 2, 4, 179, 179, 181)
+            kz(1811964961, 1448387453, 2071420, 2944)       '   帳票入出力オプション
             RunOptionSpecSubID = ""                                 '   SPECサブID指定の条件
-            SpecA = "--LLCLC--L-CL--CCCCCL----------------CCC-C"
-            SpecB = "-CL--L--CCM--L---------C-M-M-----CC-C-LM"
-            SpecN = "KkK--K-KKK"
-            SpecO = "S"
-            SpecC = "RR-R"
-            SpecF = "MM-i"
-            SpecP = "Ii--i"
-            SpecG = "--D--D-dddD"
-            SpecL = "--D--D-dddD"
+            za = "--LLCLC--L-CL--CCCCCL----------------CCC-C"
+            zb = "-CL--L--CCM--L---------C-M-M-----CC-C-LM"
+            zn = "KkK--K-KKK"
+            zo = "S"
+            zc = "RR-R"
+            zf = "MM-i"
+            zp = "Ii--i"
+            zg = "--D--D-dddD"
+            zl = "--D--D-dddD"
             MainFormFile = "FR_受注業務.VB"                               '   メインフォーム
             DelayForTest = 200                                      '   処理ステップ毎停止時間
-            ndClrKey(aeBase.COLOR_BrightON, aeBase.COLOR_Incomplete, aeBase.COLOR_CheckError, aeBase.COLOR_RelCheck, aeBase.COLOR_Checked, aeBase.COLOR_Indicator, aeBase.COLOR_NormalBack, aeBase.COLOR_PromptStatus, aeBase.COLOR_ErrorStatus)
+            n2(aeBase.COLOR_BrightON, aeBase.COLOR_Incomplete, aeBase.COLOR_CheckError, aeBase.COLOR_RelCheck, aeBase.COLOR_Checked, aeBase.COLOR_Indicator, aeBase.COLOR_NormalBack, aeBase.COLOR_PromptStatus, aeBase.COLOR_ErrorStatus)
 
             wb_reader = New System.IO.BinaryReader(pm_stream)
             ' The stream must start with this stamp, and the central version must be one of the
             ' two listed. Otherwise setup stops with a message and nothing further is read from
             ' the stream.
-            If Not (DeSerializeString(wb_reader).Equals("2009年10月07日11時27分16秒89") AndAlso (AeCentralVersion().Equals("V10.60.25") OrElse AeCentralVersion().Equals("V6.60.25"))) Then     'AE CENTRALのレベルチェック
+            If Not (DeSerializeString(wb_reader).Equals("2009年10月07日11時27分16秒89") AndAlso (n1().Equals("V10.60.25") OrElse n1().Equals("V6.60.25"))) Then     'AE CENTRALのレベルチェック
                 Return "バージョンレベルの不一致が検出されました。プログラムの再合成と ""リビルド"" を実施してください。"
             End If
-            ndFormId("受注業務")                         '   明細DE行の構成定義
+            n9("受注業務")                         '   明細DE行の構成定義
             ws_Command = New String() {"Hd_受注コード 2301 code 6 - A L Y 0D- - - 1 N 6 C N",
                                  "Hd_受注日付 3203 date 10 - A L Y W-U ggee-MM-dd - 1 N 10 C N",
                                  "Hd_発注元コード 3003 code 6 - A L N ADL - - 1 N 6 C N",
@@ -494,10 +494,10 @@ Public Class 受注業務FormBase
                 wi_iJ += 1
                 Select Case Strings.Left(s, 3).ToUpper
                     Case "HD_", "HV_"
-                        ndFields(wi_iHD, s, wi_iHD)
+                        n3(wi_iHD, s, wi_iHD)
                         wi_iHD += 1
                     Case "BD_", "BV_"
-                        ndFields(wi_iBD + 4, s, wi_iBD + 4)
+                        n3(wi_iBD + 4, s, wi_iBD + 4)
                         wi_iBD += 1
                     Case "TL_", "TV_"
                         ' This loop runs only for the first tail line, because wi_iFH stays at 25
@@ -507,24 +507,24 @@ Public Class 受注業務FormBase
                         Do While wi_iFH <= 24
                             For wi_iFB = 4 To 10
                                 wi_iK = wi_iFB + 7 * wi_iFH
-                                ndMapping(wi_iFB, wi_iK)
+                                nc(wi_iFB, wi_iK)
                             Next
                             wi_iFH += 1
                         Loop
-                        ndFields(wi_iI + 179, s, wi_iI + 11)
+                        n3(wi_iI + 179, s, wi_iI + 11)
                         wi_iI += 1
                 End Select
             Loop
-            ndGetAPLCObj("Jutyu2LclCommon")                 '共通情報の初期設定
+            a8("Jutyu2LclCommon")                 '共通情報の初期設定
             ' Without a parent form this form is the base module, so it supplies its own common
             ' object.
             If parentFB Is Nothing Then '帳票プログラムの基本モジュールとして利用される場合
-                ndSetCMN(New Jutyu2LclCommon(Nothing))
+                n8(New Jutyu2LclCommon(Nothing))
             End If
             ' The local state is read as a length-prefixed block directly after the stamp, so it
             ' must stay in this position in the stream.
             wi_size = Me.DeSerializeInteger(wb_reader)           '直列化された現地情報の読込
-            DeSerializeJI(New System.IO.MemoryStream(wb_reader.ReadBytes(wi_size)))
+            k5(New System.IO.MemoryStream(wb_reader.ReadBytes(wi_size)))
             ' The handler objects are created only here, after the local state is read. Every
             ' override that calls a bi_ member depends on this having run.
             bi_受注業務 = New 受注業務
@@ -540,10 +540,10 @@ Public Class 受注業務FormBase
             bi_発注元コード = New 発注元コード
             bi_発注元名称 = New 発注元名称
             bi_明細番号 = New 明細番号
-            ndFormBased(True)           '基本モジュールの処理を実行
+            initializeCentralSideCtl(True)           '基本モジュールの処理を実行
             Return CentralHookException
         Catch ex
-            ndException(ex)
+            ni(ex)
         Finally
             baseFB.CurrentFormBaseId = SavedFormBaseId  '基本モジュール保存
             baseFB.CurrentFormBase = SavedFormBase  '基本モジュール保存
@@ -555,29 +555,29 @@ Public Class 受注業務FormBase
 #End Region
 
     '   共通起動処理（実行開始時、前進操作で開設するごとに実行）
-    Protected Overrides Function 実行開始処理現地後() As Boolean
+    Protected Overrides Function z1() As Boolean
 
         Return bi_受注業務.実行開始処理現地後(Me)
 
     End Function
 
-    Protected Overrides Sub Ae_BeepI()
+    Protected Overrides Sub k6()
         aeBase.AE_Beep()
     End Sub
 
-    Protected Overrides Function Ae_LogI(ByVal pm_LogCode As Integer, ByVal pm_ex As System.Exception, ByVal ps_LogMsg As String) As Integer
+    Protected Overrides Function k2(ByVal pm_LogCode As Integer, ByVal pm_ex As System.Exception, ByVal ps_LogMsg As String) As Integer
         Return aeBase.AE_Log(Me, pm_LogCode, pm_ex, ps_LogMsg)
     End Function
 
-    Protected Overrides Sub Ae_DebugI(ByVal ps_DebugMessage As String)
+    Protected Overrides Sub k3(ByVal ps_DebugMessage As String)
         aeBase.AE_Debug(Me, ps_DebugMessage)
     End Sub
 
-    Protected Overrides Function SerializeJI() As System.IO.MemoryStream
+    Protected Overrides Function k4() As System.IO.MemoryStream
         Return CType(getCommon(), Jutyu2LclCommon).Serialize(Me)
     End Function
 
-    Protected Overrides Sub DeSerializeJI(ByVal pm_ObjStream As System.IO.MemoryStream)
+    Protected Overrides Sub k5(ByVal pm_ObjStream As System.IO.MemoryStream)
         CType(getCommon(), Jutyu2LclCommon).DeSerialize(pm_ObjStream, Me)
     End Sub
 End Class

@@ -59,7 +59,7 @@ Friend Class Jutyu2LclCommon
         If (coherent(2)) Then ca.有効日付 = fLcl.DeSerializeDate(strmRdr)
 
     End Sub
-    Friend Property 画面データキー() As String
+    Friend Property 画面データキー() As String Implements 受注業務.Common.画面データキー
         Get
             Return ca.画面データキー
         End Get
@@ -93,7 +93,7 @@ Friend Class Jutyu2LclCommon
         End Set
     End Property
 
-    Friend Property 追加モードに移行直後() As Boolean
+    Friend Property 追加モードに移行直後() As Boolean Implements 受注日付.Common.追加モードに移行直後
         Get
             Return ca.追加モードに移行直後
         End Get
@@ -134,7 +134,7 @@ Friend Class Jutyu2LclCommon
 
 #Region "CtrlBreak,DB常駐で業務毎に自由に使用できるレコード情報"
     Private pv_受注レコード As 受注Table
-    Friend Property 受注レコード() As 受注Table
+    Friend Property 受注レコード() As 受注Table Implements 受注業務.Common.受注レコード
         Get
             Return pv_受注レコード
         End Get
@@ -149,7 +149,7 @@ Friend Class Jutyu2LclCommon
         End Get
     End Property
     Private pv_受注明細レコード As 受注明細Table
-    Friend Property 受注明細レコード() As 受注明細Table
+    Friend Property 受注明細レコード() As 受注明細Table Implements 受注業務.Common.受注明細レコード
         Get
             Return pv_受注明細レコード
         End Get
@@ -158,7 +158,7 @@ Friend Class Jutyu2LclCommon
         End Set
     End Property
     Private pv_商品レコード As 商品Table
-    Friend Property 商品レコード() As 商品Table
+    Friend Property 商品レコード() As 商品Table Implements 商品コード.Common.商品レコード
         Get
             Return pv_商品レコード
         End Get
@@ -176,7 +176,7 @@ Friend Class Jutyu2LclCommon
         End Get
     End Property
     Private pv_発注元レコード As 発注元Table
-    Friend Property 発注元レコード() As 発注元Table
+    Friend Property 発注元レコード() As 発注元Table Implements 発注元コード.Common.発注元レコード
         Get
             Return pv_発注元レコード
         End Get

@@ -87,10 +87,10 @@ Friend Class 受注コード
       End If
 
     ElseIf fB.Mode = FormMode.MdAppend Then
-      ' In append mode a SelectEqual result of 10 returns 600. A found code needs
+      ' In append mode a code SelectEqual does not find returns 600. A found code needs
       ' ChOprtLater(3). If that is refused, the previous code is put back and 601 is returned.
       rtn = Common.受注レコード.SelectEqual(受注コード)
-      If rtn = 10 Then
+      If rtn <> 0 Then
         Return 600
       ElseIf rtn = 0 Then
         If fB.ChOprtLater(3) Then
@@ -104,7 +104,7 @@ Friend Class 受注コード
 
     ElseIf fB.Mode = FormMode.MdUpdate Then
       rtn2 = Common.受注レコード.SelectEqual(受注コード)
-      If rtn2 = 10 Then
+      If rtn2 <> 0 Then
         Return 600
       ElseIf rtn2 = 0 Then
         Common.画面データキー = 受注コード
@@ -112,7 +112,7 @@ Friend Class 受注コード
       End If
     End If
 
-    ' Any other SelectEqual result falls through as accepted.
+    ' In the other modes the code is accepted as it is.
     Return 0
   End Function
 
