@@ -352,7 +352,7 @@ Namespace Global.LansaTix
 				' and a trailing backslash gives an empty name.
 				rest = 諠(rest, found + 1)
 				offset += found
-				found = 秕(rest, "\")
+				found = 秕(rest, Path.DirectorySeparatorChar)
 				If found = 0 Then Exit Do
 			Loop
 
