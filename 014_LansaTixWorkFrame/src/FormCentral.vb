@@ -468,6 +468,10 @@ Public MustInherit Class FormCentral
         ByVal p_EBodY As Integer, _
         ByVal p_TailY As Integer)
         ' メソッドの中身はセントラルとローカルの場合で異なる
+        If Not IsCentralFormBase() Then
+            MyBase.nj(p_modeDe, p_maxBodyDe, p_maxEBodyDe, p_BodyV, p_EBodyV, p_BodY, p_EBodY, p_TailY)
+            Return
+        End If
         婀(p_EBodyV, p_BodY, p_EBodY, p_TailY)
         ' Layout invariant: the tail starts right after the last extended-body row. With EBodyPx
         ' 100, EBodyV 4 and MaxEDe 9, TailPx must be 140.

@@ -382,6 +382,8 @@ Partial Public MustInherit Class FormPlatform
     ''' </summary>
     Protected Sub New(ByVal baseForm As FormBase, ByVal ownerForm As System.Windows.Forms.Form, ByVal container As System.ComponentModel.IContainer, ByVal buttonsControl As System.Windows.Forms.Control, ByVal buttonControl As System.Windows.Forms.Control, ByVal scroll As System.Windows.Forms.VScrollBar, ByVal eScroll As System.Windows.Forms.VScrollBar)
         MyBase.New(baseForm, ownerForm)
+        ' The form's setup (n3, ControlLoad, ControlSetup, ConnectTo*EH) runs from here on.
+        屁 = True
         components = container
         LbButton22 = buttonControl
         烱 = buttonsControl

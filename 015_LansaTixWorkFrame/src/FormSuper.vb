@@ -3087,7 +3087,7 @@ Public MustInherit Class FormSuper
 	Private Function GetSmrPrm() As String
 		疚("プロパティ内部処理")
 		Dim result As String
-		Dim separatorPos As Integer = DOPL.秕(smrBuffer, "")
+		Dim separatorPos As Integer = DOPL.秕(smrBuffer, " ")
 		If separatorPos = 0 Then
 			result = String.Empty
 		ElseIf separatorPos >= 2 Then
