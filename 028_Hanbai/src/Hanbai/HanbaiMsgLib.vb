@@ -19,7 +19,7 @@ Friend Class HanbaiMsgLib : Inherits Ae_MsgL0
         End If
 
         '通信に使用するコンポーネントの配置先アセンブリの指定
-        Ae_MsgL0.CommunicatorAssemblyName = "LansaTix.Remoting8Sample"
+        Ae_MsgL0.CommunicatorAssemblyName = "LansaTix.Remoting"
         Dim DIApp As SyveTec.DataInputApp = CType(fB.myFormHook, DataInputApp)
         ' The URL is set on both the shared field and DataInputApp before base startup runs, so
         ' both hold the same address from the start.
