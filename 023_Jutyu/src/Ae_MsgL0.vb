@@ -139,7 +139,7 @@ Friend Class Ae_MsgL0
     ''' If they do not match, the connection stops with an error naming the type.
     ''' </summary>
     Friend Shared CommunicatorTypeName As String = "LansaTix.Remoting.Communicator"
-    Friend Shared CommunicatorAssemblyName As String = "LansaTix.Remoting10"
+    Friend Shared CommunicatorAssemblyName As String = "LansaTix.Remoting"
 
     ' ********** 
     ' **** コンストラクタ ****
