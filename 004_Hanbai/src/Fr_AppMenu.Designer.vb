@@ -103,7 +103,7 @@ Partial Class Fr_AppMenu
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.MaximizeBox = False
         Me.Name = "Fr_AppMenu"
-        Me.Text = "MANDALA.net 販売管理メニュー"
+        Me.Text = "販売管理メニュー"
         Me.ResumeLayout(False)
 
     End Sub
