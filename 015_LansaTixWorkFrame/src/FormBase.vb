@@ -189,7 +189,8 @@ Public MustInherit Class FormBase
     End Sub
 
     ''' <summary>
-    ''' Writes to the item at Px, so it must come after mr or setInitValue_protected, which set Px.
+    ''' Writes to the item at Px, so it must come after mr, which saves Px and sets it; Px is then
+    ''' restored.
     ''' </summary>
     Protected Sub qd(ByVal pm_Status As Integer, ByVal pm_value As Object)
         ''**
@@ -200,7 +201,7 @@ Public MustInherit Class FormBase
         '' 設定
         nb(Px).Derivative(pm_Status, pm_value)
 
-        ExitInitSub()
+        尓()
 
     End Sub
 
