@@ -107,6 +107,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
 
     '----------
     Protected Overrides Sub k1(ByVal a_mthPoint As Integer, ByVal ex As Exception)
+        If Not IsCentralFormBase() Then MyBase.k1(a_mthPoint, ex) : Exit Sub
         ' A WorkFrameException with the message "EmergencyExit", or any WorkFrameException while 痙
         ' is set, records only a fixed notice and returns early. No detailed report is built and
         ' nothing goes to 瓊 or the console.
@@ -214,6 +215,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Sub 踈()
+        If Not IsCentralFormBase() Then MyBase.踈() : Exit Sub
         ' This is computed before the 痙 test. The follow-up needs 痿 set, pvvp_ok True and zl not
         ' "-" at position Qx.
         Dim pvvp_ok As Boolean = Not (孀 AndAlso 畛)
@@ -369,6 +371,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Function 讙() As String
+        If Not IsCentralFormBase() Then Return MyBase.讙()
         Dim pvr_RCFunction As String
         If 痙 Then
             pvr_RCFunction = Nothing
@@ -393,6 +396,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Sub 讒()
+        If Not IsCentralFormBase() Then MyBase.讒() : Exit Sub
         If 痙 Then Exit Sub
         If DOPL.祕(zq, Qx) = "H"c Then
             疂 = 疔
@@ -413,6 +417,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Function 谺(ByVal bli As Integer, ByVal row As Integer) As String
+        If Not IsCentralFormBase() Then Return MyBase.谺(bli, row)
         Dim pvr_RCFunction As String
         If 痙 Then
             pvr_RCFunction = Nothing
@@ -468,6 +473,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Sub 讚()
+        If Not IsCentralFormBase() Then MyBase.讚() : Exit Sub
         If 痙 Then Exit Sub
         If DOPL.祕(zt, Qx) = "R"c Then
             Try
@@ -740,6 +746,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Sub 讌(ByVal visible As Boolean)
+        If Not IsCentralFormBase() Then MyBase.讌(visible) : Exit Sub
         If 痙 Then
             WorkBool = True
         ElseIf DOPL.祕(za, 46) = "C"c Then
@@ -784,6 +791,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Sub 讎()
+        If Not IsCentralFormBase() Then MyBase.讎() : Exit Sub
         If 痙 Then
             WorkBool = True
         ElseIf DOPL.祕(za, 43) = "C"c Then
@@ -909,6 +917,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
     ' *
     ' */
     Friend Overrides Sub 讓()
+        If Not IsCentralFormBase() Then MyBase.讓() : Exit Sub
         If 痙 Then
             WorkBool = True
         ElseIf DOPL.祕(za, 31) = "C"c Then
@@ -1319,6 +1328,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
 
     '*-----
     Friend Overrides Sub 讖(ByVal a_index As Integer)
+        If Not IsCentralFormBase() Then MyBase.讖(a_index) : Exit Sub
         If 痙 Then
             Exit Sub
         End If

@@ -162,6 +162,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Sub 貳(ByVal p_ssg As String)
+        If Not IsCentralFormBase() Then MyBase.貳(p_ssg) : Exit Sub
         ' Messages accumulate newest first, separated by a blank line. SerializeLclCnt sends the
         ' whole text with the next response and then clears it.
         If CentralHookException Is Nothing OrElse _
@@ -173,6 +174,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Sub 讀(ByVal p_ItemNumber As Integer, ByVal p_PointVal As Short)
+        If Not IsCentralFormBase() Then MyBase.讀(p_ItemNumber, p_PointVal) : Exit Sub
         nb(p_ItemNumber).哘(Nothing, p_PointVal)
     End Sub
 
@@ -181,6 +183,7 @@ Public MustInherit Class FormCentral
     ''' received boolean answer is returned unchanged.
     ''' </summary>
     Friend Overrides Function 譽(ByVal p_onlyMsg As String) As Boolean
+        If Not IsCentralFormBase() Then Return MyBase.譽(p_onlyMsg)
         If Not 孕 Then
             Return 猯
         End If
@@ -198,6 +201,7 @@ Public MustInherit Class FormCentral
 
     ' アプリケーションを停止するメソッド
     Public Overrides Sub EmergencyExit()
+        If Not IsCentralFormBase() Then MyBase.EmergencyExit() : Exit Sub
         ' Always throws; exp_invokedEmergencyExit is set first, so the flag survives the
         ' exception.
         疚("EmergencyExit")
@@ -209,6 +213,7 @@ Public MustInherit Class FormCentral
     ' RecalcAll
 
     Public Overrides Sub RecalcAll()
+        If Not IsCentralFormBase() Then MyBase.RecalcAll() : Exit Sub
         疚("RecalcAll")
         ' In Recalc mode the call is rejected unless InitInternalRecalcMode is set. In that case
         ' it goes on, with a debug warning when DebugConfig is on.
@@ -240,6 +245,7 @@ Public MustInherit Class FormCentral
     ' RecalcHd
 
     Public Overrides Sub RecalcHd()
+        If Not IsCentralFormBase() Then MyBase.RecalcHd() : Exit Sub
         疚("RecalcHd")
         If RecalcMode Then
             If Not 孀 Then
@@ -266,6 +272,7 @@ Public MustInherit Class FormCentral
     ' RecalcBd
 
     Public Overrides Sub RecalcBd()
+        If Not IsCentralFormBase() Then MyBase.RecalcBd() : Exit Sub
         疚("RecalcBd")
         If RecalcMode Then
             If Not 孀 Then
@@ -292,6 +299,7 @@ Public MustInherit Class FormCentral
     ' RecalcBdDe
 
     Public Overrides Sub RecalcBdDe()
+        If Not IsCentralFormBase() Then MyBase.RecalcBdDe() : Exit Sub
         疚("RecalcBdDe")
         If RecalcMode Then
             If Not 孀 Then
@@ -323,6 +331,7 @@ Public MustInherit Class FormCentral
     ' RecalcEd
 
     Public Overrides Sub RecalcEd()
+        If Not IsCentralFormBase() Then MyBase.RecalcEd() : Exit Sub
         疚("RecalcEd")
         If RecalcMode Then
             If Not 孀 Then
@@ -348,6 +357,7 @@ Public MustInherit Class FormCentral
 
     ' RecalcEdDe
     Public Overrides Sub RecalcEdDe()
+        If Not IsCentralFormBase() Then MyBase.RecalcEdDe() : Exit Sub
         疚("RecalcEdDe")
         If RecalcMode Then
             If Not 孀 Then
@@ -378,6 +388,7 @@ Public MustInherit Class FormCentral
 
     ' RecalcTl
     Public Overrides Sub RecalcTl()
+        If Not IsCentralFormBase() Then MyBase.RecalcTl() : Exit Sub
         疚("RecalcTl")
         If RecalcMode Then
             If Not 孀 Then
@@ -404,6 +415,7 @@ Public MustInherit Class FormCentral
     ' systemException
 
     Protected Friend Overrides Sub ni(ByVal e As Exception)
+        If Not IsCentralFormBase() Then MyBase.ni(e) : Exit Sub
         ' A message split at its first comma is treated as a code and a text. The code becomes a
         ' parenthesized tail, and a text ending with "。" is already a sentence and is only
         ' prefixed. A message that is not split is shown as it is.
@@ -453,6 +465,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Protected Overrides Function n1() As String
+        If Not IsCentralFormBase() Then Return MyBase.n1()
         myPath = DOPL.ExecutableDirectory()
         MyBinPath = DOPL.硴()
         Dim gn As String = DOPL.碵()
@@ -497,6 +510,7 @@ Public MustInherit Class FormCentral
         ByVal pm_RequestCode As Byte, _
         ByVal pm_reader As BinaryReader, _
         ByVal pm_upStream As MemoryStream)
+        If Not IsCentralFormBase() Then MyBase.豕(pm_RequestCode, pm_reader, pm_upStream) : Exit Sub
         '
         Select Case pm_RequestCode
             ' Codes 62 and 63 must reach a form that has no id yet (FormBaseId -1).
@@ -656,6 +670,7 @@ Public MustInherit Class FormCentral
     Friend Overrides Sub 豎( _
         ByVal pm_RequestCode As Byte, _
         ByVal pm_writer As BinaryWriter)
+        If Not IsCentralFormBase() Then MyBase.豎(pm_RequestCode, pm_writer) : Exit Sub
         If pm_RequestCode = 61 Then
             Throw New WorkFrameException("83810,SerializeLclCnt")
         End If
@@ -670,6 +685,7 @@ Public MustInherit Class FormCentral
     Friend Overrides Sub 豐( _
         ByVal pm_RequestCode As Byte, _
         ByVal pm_writer As BinaryWriter)
+        If Not IsCentralFormBase() Then MyBase.豐(pm_RequestCode, pm_writer) : Exit Sub
         Select Case pm_RequestCode
             Case 88, 89, 90, 91
                 ' The kind is sent shifted by one, so -1 (no message) goes out as 0.
@@ -1845,6 +1861,7 @@ Public MustInherit Class FormCentral
 
     ' Central 用の RecalcMode 
     Protected Overrides Sub SetMode(ByVal p_me As Integer)
+        If Not IsCentralFormBase() Then MyBase.SetMode(p_me) : Exit Sub
         ' Only modes 1 to 4 are accepted.
         Select Case p_me
             Case 1
@@ -1874,6 +1891,7 @@ Public MustInherit Class FormCentral
     ''' change nothing.
     ''' </summary>
     Friend Overrides Sub 贔(ByVal p_FocusDe As Integer, ByVal p_BodY As Byte, ByVal p_diffDe As Integer)
+        If Not IsCentralFormBase() Then MyBase.贔(p_FocusDe, p_BodY, p_diffDe) : Exit Sub
         If p_diffDe = 0 Then
             Exit Sub
         End If
@@ -1959,6 +1977,7 @@ Public MustInherit Class FormCentral
     ''' all row editing.
     ''' </summary>
     Friend Overrides Sub 跌()
+        If Not IsCentralFormBase() Then MyBase.跌() : Exit Sub
         If Mode = 3 Then
             Throw New WorkFrameException("63110,DeleteDeManager")
         End If
@@ -2040,6 +2059,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Function 跛() As Integer
+        If Not IsCentralFormBase() Then Return MyBase.跛()
         If Mode = 3 Then
             Throw New WorkFrameException("63210,InsertDeManager")
         End If
@@ -2121,6 +2141,7 @@ Public MustInherit Class FormCentral
     End Function
 
     Friend Overrides Sub 跋()
+        If Not IsCentralFormBase() Then MyBase.跋() : Exit Sub
 
         If Mode = 3 Then
             Throw New WorkFrameException("63310,UndoDeManager")
@@ -2196,6 +2217,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Sub 跪()
+        If Not IsCentralFormBase() Then MyBase.跪() : Exit Sub
         If Mode = 3 Then
             Throw New WorkFrameException("63410,CopyDeManager")
         End If
@@ -2288,6 +2310,7 @@ Public MustInherit Class FormCentral
     End Sub
 
     Friend Overrides Function 跫() As Boolean
+        If Not IsCentralFormBase() Then Return MyBase.跫()
         If Px >= BodyPx AndAlso Px < EBodyPx Then
             Return True
         End If
@@ -2298,6 +2321,7 @@ Public MustInherit Class FormCentral
     ''' With no extended body (EBodyV 0), undo applies to the body wherever Px is.
     ''' </summary>
     Friend Overrides Function 跟() As Boolean
+        If Not IsCentralFormBase() Then Return MyBase.跟()
         If ((Px >= BodyPx AndAlso Px < EBodyPx) OrElse (EBodyV = 0)) Then
             Return True
         End If
@@ -2305,6 +2329,7 @@ Public MustInherit Class FormCentral
     End Function
 
     Friend Overrides Function 跣() As Boolean
+        If Not IsCentralFormBase() Then Return MyBase.跣()
         If (Px >= EBodyPx AndAlso Px < TailPx) Then
             Return True
         End If
@@ -2315,6 +2340,7 @@ Public MustInherit Class FormCentral
     ''' With no body (BodyV 0), undo applies to the extended body wherever Px is.
     ''' </summary>
     Friend Overrides Function 跼() As Boolean
+        If Not IsCentralFormBase() Then Return MyBase.跼()
         If ((Px >= EBodyPx AndAlso Px < TailPx) OrElse (BodyV = 0)) Then
             Return True
         End If

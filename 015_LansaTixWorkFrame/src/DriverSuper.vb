@@ -421,8 +421,9 @@ Public MustInherit Class DriverSuper
         ' Throws unless the id of this FormBase equals baseFB.CurrentFormBaseId.
         疚("StatusClear")
 
-        ' VblHookStatusColor sees every color passed in, including ones that then clear nothing.
-        譬(pm_ForeColor)
+        ' VblHookStatusColor sees every color passed in, including ones that then clear nothing; on a
+        ' central FormBase (no status control) only the buffer below is set, as StatusOut does.
+        If IsCentralFormBase() = False Then 譬(pm_ForeColor)
 
         ' The message is cleared only for the all-clear color or the color currently held. Any
         ' other color leaves the buffered status untouched. CurrentStatusBeep is kept as it was.

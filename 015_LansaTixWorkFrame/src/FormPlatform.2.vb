@@ -19,7 +19,7 @@ Partial Public MustInherit Class FormPlatform
     ''' Slots 1 to 8 are filled in n1 and slot 0 is never set there, so the array must hold at
     ''' least 9 elements before n1 runs.
     ''' </summary>
-    Friend 灣() As Color
+    Friend 灣(8) As Color
     Friend 濘 As Boolean
     Friend 巒 As Color
     Friend 嶂 As Boolean
