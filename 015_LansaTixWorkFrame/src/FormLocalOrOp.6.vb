@@ -99,6 +99,7 @@ Partial Public MustInherit Class FormLocalOrOp
   End Sub
 
   Friend Overrides Sub 赱(ByVal pb_ResetScroll As Boolean, ByVal pb_ResetUndo As Boolean)
+    If IsCentralFormBase() Then Exit Sub
     If pb_ResetScroll Then
       AdjustScrlCount()
       壞 = 0 ' Reset start position for setting Grid Line
@@ -113,6 +114,7 @@ Partial Public MustInherit Class FormLocalOrOp
   End Sub
 
   Friend Overrides Sub 赳(ByVal pb_ResetScroll As Boolean, ByVal pb_ResetUndo As Boolean)
+    If IsCentralFormBase() Then Exit Sub
     If pb_ResetScroll Then
       AdjustEScrlCount()
       墺 = 0 ' Reset start position for setting Grid Line
