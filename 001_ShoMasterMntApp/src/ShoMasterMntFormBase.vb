@@ -291,11 +291,16 @@ Class ShoMasterMntFormBase
         Return Me.bi_ShoMasterMnt.Prev(Me)
     End Function
 
+    ' Around the local piece's life: after it starts (za 37, 38), before it closes (za 39).
     Protected Overrides Function z1() As Boolean
-        Return Me.bi_ShoMasterMnt.OpenALcl(Me)
+        Return Me.bi_ShoMasterMnt.BeginPrgALcl(Me)
     End Function
 
     Protected Overrides Function h5() As Boolean
+        Return Me.bi_ShoMasterMnt.OpenALcl(Me)
+    End Function
+
+    Protected Overrides Function h4() As Boolean
         Return Me.bi_ShoMasterMnt.CloseBLcl()
     End Function
 

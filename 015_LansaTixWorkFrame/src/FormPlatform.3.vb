@@ -167,7 +167,7 @@ Partial Public MustInherit Class FormPlatform
         帚(myTimer, 1)
         AddHandler myTimer.Tick, AddressOf nk
 
-        SetFormDone = True
+        控 = True
 
         If AppType.Equals("E") OrElse AppType.Equals("EU") Then
             Mode = 3

@@ -21,7 +21,7 @@ Partial Public MustInherit Class FormPlatform
     Private 校 As Boolean
     Friend 嶐 As Integer
     Private 構 As Integer
-    Friend 嶢 As Integer
+    Friend 嶢 As Integer = -1
 #End Region '内容属性
 
 #End Region 'プロパティ

@@ -211,7 +211,7 @@ Partial Public MustInherit Class FormPlatform
     Private ProcessingMouseInDisp As Boolean = False
 
     '一覧呼び出し処理用変数<必須>--------------------20110127
-    Friend 閻 As Integer
+    Friend 閻 As Integer = -1
 
     Public sListCom As Object = Nothing
 

@@ -442,7 +442,9 @@ Namespace Global.LansaTix
 		End Function
 
 		Friend Shared Function canPaste() As Boolean
-			If Clipboard.GetDataObject.GetDataPresent(DataFormats.Text) Then Return True
+			' Under Mono (X11) an empty clipboard gives no data object at all; Windows gives an empty one.
+			Dim data As IDataObject = Clipboard.GetDataObject
+			If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.Text) Then Return True
 			Return False
 		End Function
 
