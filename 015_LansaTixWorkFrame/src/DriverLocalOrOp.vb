@@ -115,7 +115,7 @@ Public MustInherit Class DriverLocalOrOp
   Friend WorkFlagF As Boolean = False
   Public DeAppendable As Boolean = True
   Public EDeAppendable As Boolean = True
-  Friend SelectDetailEnabled As Boolean = False
+  Friend SelectDetailEnabled As Boolean = True
   Friend InInputDataOnSYMD As Boolean = False
   Friend SkipNextCursorHook As Boolean
 
