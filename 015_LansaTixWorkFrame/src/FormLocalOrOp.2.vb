@@ -888,7 +888,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     趾()
                 End If
                 If Mode >= 3 Then
-                    mv = 厳(True)
+                    mv = 幻(True)
                 Else
                     Beep()
                     mv = 0
@@ -1050,7 +1050,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     趾()
                 End If
                 If Mode >= 3 Then
-                    mv = 源(True)
+                    mv = 減(True)
                 Else
                     Beep()
                     mv = 0
@@ -1087,7 +1087,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     趾()
                 End If
                 If Mode >= 3 Then
-                    mv = 幻(True)
+                    mv = 源(True)
                 Else
                     Beep()
                     mv = 0
@@ -1205,7 +1205,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     趾()
                 End If
                 If Mode >= 3 Then
-                    mv = 減(True)
+                    mv = 厳(True)
                 Else
                     Beep()
                     mv = 0

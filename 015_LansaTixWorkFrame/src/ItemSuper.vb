@@ -1300,8 +1300,9 @@ Public MustInherit Class ItemSuper
         Dim cdS5 As Integer
         Dim keta1 As Integer
 
-        ' Casing is applied before any parsing, so every item type sees cased text; a Nothing
-        ' argument throws here.
+        ' Casing is applied before any parsing, so every item type sees cased text; Nothing (an
+        ' empty value, as FormBase.setValue passes for an empty text) stays Nothing.
+        If cdTpStr Is Nothing Then Return Nothing
         cdTstp = CalculateCharacterCasing(cdTpStr)
         cdTit2 = DOPL.禹(cdTstp)
 
