@@ -159,10 +159,10 @@ Public MustInherit Class AbstractSListBox2
 #End Region
 
     Private Sub DataBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataBox.Click
-        ' Hiding the form ends the modal ShowDialog in MainKeyItem, so hiding is enough to return
-        ' the pick.
+        ' Setting DialogResult hides the form and ends the modal ShowDialog in MainKeyItem (under
+        ' Mono a plain Hide leaves the caller's window disabled), so this returns the pick.
         SelectedText = CStr(DataBox.SelectedItem)
-        Me.Visible = False
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     Protected Overrides Sub SetVisibleCore(ByVal Value As Boolean)
@@ -218,10 +218,10 @@ Public MustInherit Class AbstractSListBox2
         ' selected.
         If e.KeyCode = Windows.Forms.Keys.Escape Then
             SelectedText = Nothing
-            Me.Hide()
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
         ElseIf e.KeyCode = Windows.Forms.Keys.Enter Then
             SelectedText = CStr(DataBox.SelectedItem)
-            Me.Hide()
+            Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
     End Sub
 
