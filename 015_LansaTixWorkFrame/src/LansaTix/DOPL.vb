@@ -888,7 +888,7 @@ Namespace Global.LansaTix
 
 			' Seven-character text that fails the checks above still gets a chance through IsDate.
 			Try
-				If IsDate(text) Then
+				If IsDate(EraWritten(text)) Then
 					Dim parsed As Date = ToDate(text)
 					Return True
 				End If
@@ -1001,7 +1001,17 @@ Namespace Global.LansaTix
 				text = 秬(text, 4) & "/" & 諠(text, 5, 2) & "/" & 秧(text, 2)
 			End If
 
-			Return CDate(text)
+			Return CDate(EraWritten(text))
+		End Function
+
+		' Mono parses era names written out (平成21-10-07) but not the one-character ones the framework's
+		' era dates use (平21-10-07): a leading one is written out before parsing.
+		Private Shared Function EraWritten(ByVal text As String) As String
+			Dim era As Integer = 秕("明大昭平令", 禀(text, 1))
+			If era > 0 AndAlso text.Length > 1 AndAlso IsDigitChar(祓(text, 2)) Then
+				Return 諠("明治大正昭和平成令和", 2 * era - 1, 2) & 諠(text, 2)
+			End If
+			Return text
 		End Function
 
 		'■整数を16進数表現に変換します.
