@@ -1,0 +1,194 @@
+Imports System.IO
+Imports System.Linq
+Imports TokMasterMntApp
+Imports Xunit
+
+''' <summary>
+''' The customer master screen (Fr_TokMasterMnt, TokMasterMntLcl) as its users work it: values keyed
+''' into its items, its buttons clicked, its messages read; the central piece runs in CentralHost's
+''' server and writes 得意先マスタ of the README's database. Codes K00000xx are these tests' own.
+''' </summary>
+<Collection("Screens")>
+Public Class TokMasterMntTests
+    Private Shared ReadOnly Db As SyveTec.DataApp = OpenDb()
+
+    Private Shared Function OpenDb() As SyveTec.DataApp
+        Dim app As New SyveTec.DataApp()
+        app.OpenALcl(Nothing)
+        Return app
+    End Function
+
+    ''' <summary>The customer of code, Nothing when there is none.</summary>
+    Private Shared Function Customer(code As String) As Hanbai.得意先マスタ
+        Dim t As New Hanbai.得意先マスタ(Db)
+        Return If(t.FetchQuick(code), t, Nothing)
+    End Function
+
+    Private Shared Sub Seed(code As String, name As String)
+        Customer(code)?.Delete()
+        Dim t As New Hanbai.得意先マスタ(Db)
+        t.Data.Set得意先コード(code)
+        t.Data.Set得意先名称(name)
+        t.Insert()
+    End Sub
+
+    ''' <summary>Opens the screen; it starts in append mode with the cursor on 得意先コード.</summary>
+    Private Shared Function Open() As Fr_TokMasterMnt
+        Dim f As New Fr_TokMasterMnt()
+        f.Show()
+        Pump(3000)
+        Return f
+    End Function
+
+    Private Shared Function Shown(f As Fr_TokMasterMnt, name As String) As String
+        Return f.Controls.Find(name, True)(0).Text.Trim()
+    End Function
+
+    <Fact>
+    Public Sub AppendWritesTheKeyedCustomer()
+        Customer("K0000001")?.Delete()
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    KeyIn(f, "Hd_得意先コード", "K0000001")
+                    KeyIn(f, "Tl_得意先名称", "ケー商事")
+                    KeyIn(f, "Tl_郵便番号", "123-4567")
+                    KeyIn(f, "Tl_締日", "20")
+                    Click(f, "Cm_Execute")
+                    PutAway(f)
+                End Sub)
+        Dim t = Customer("K0000001")
+        Assert.Equal("ケー商事", t.Data.Get得意先名称)
+        Assert.Equal("123-4567", t.Data.Get郵便番号)
+        Assert.Equal(20, t.Data.Get締日.IntegerV)
+    End Sub
+
+    <Fact>
+    Public Sub SelectedCustomerIsUpdated()
+        Seed("K0000002", "旧名")
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    Click(f, "Cm_SelectCm")
+                    KeyIn(f, "Hd_得意先コード", "K0000002")
+                    Assert.Equal("旧名", Shown(f, "Tl_得意先名称"))
+                    KeyIn(f, "Tl_得意先名称", "新名")
+                    Click(f, "Cm_Execute")
+                    PutAway(f)
+                End Sub)
+        Assert.Equal("新名", Customer("K0000002").Data.Get得意先名称)
+    End Sub
+
+    <Fact>
+    Public Sub SelectedCustomerIsDeleted()
+        Seed("K0000003", "消す")
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    Click(f, "Cm_SelectCm")
+                    KeyIn(f, "Hd_得意先コード", "K0000003")
+                    Click(f, "Cm_DeleteCm")
+                    PutAway(f)
+                End Sub)
+        Assert.Null(Customer("K0000003"))
+    End Sub
+
+    <Fact>
+    Public Sub NextAndPreviousFollowTheCodes()
+        For Each code In {"K0000004", "K0000005", "K0000006"}
+            Seed(code, code)
+        Next
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    Click(f, "Cm_SelectCm")
+                    KeyIn(f, "Hd_得意先コード", "K0000005")
+                    Click(f, "Cm_NextCm")
+                    Assert.Equal("K0000006", Shown(f, "Hd_得意先コード"))
+                    Click(f, "Cm_Prev")
+                    Click(f, "Cm_Prev")
+                    Assert.Equal("K0000004", Shown(f, "Tl_得意先名称"))
+                    PutAway(f)
+                End Sub)
+    End Sub
+
+    ''' <summary>候補 on 担当者コード lists 従業員マスタ; the pick (its first row) is the item's value.</summary>
+    <Fact>
+    Public Sub StaffListFillsTheStaffCode()
+        Dim staff As New Hanbai.従業員マスタ(Db)
+        If Not staff.FetchQuick(New LansaTix.WorkFrame.WrpInteger(9901)) Then
+            staff.Data.Set従業員コード(New LansaTix.WorkFrame.WrpInteger(9901))
+            staff.Data.Set従業員氏名("担当者")
+            staff.Insert()
+        End If
+        Dim first = Hanbai.従業員コードSListModel.CreateModel(Db.GetConnection())
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    KeyIn(f, "Hd_得意先コード", "K0000007")
+                    f.Controls.Find("Tl_従業員コード", True)(0).Focus()
+                    Pump(300)
+                    Click(f, "Cm_SList")
+                    Assert.Equal(first(0).Substring(0, 4).Trim(), Shown(f, "Tl_従業員コード"))
+                    PutAway(f)
+                End Sub)
+    End Sub
+
+    ''' <summary>マスタ保守 on 担当者コード starts the staff master, TanMasterMnt with this program's suffix.</summary>
+    <Fact>
+    Public Sub MasterOfStaffCodeStartsTanMasterMnt()
+        Dim exe = "TanMasterMnt" & SyveTec.AppLauncher.GetSufix() & ".exe"
+        ' AppLauncher starts it from the current folder; where no TanMasterMnt is built there, ColorPause stands in.
+        Dim standIn = Not File.Exists(exe)
+        If standIn Then
+            Dim pause = ExePath("021_LansaTixCommand", "src", "bin", "Debug")
+            File.Copy(Path.Combine(pause, "ColorPause.exe"), exe)
+            File.Copy(Path.Combine(pause, "ColorPause.exe.config"), exe & ".config", True)
+            File.Copy(Path.Combine(pause, "libkernel32stub.so"), "libkernel32stub.so", True)
+        End If
+        Dim started As Process = Nothing
+        Try
+            RunOnUi(Sub()
+                        Dim f = Open()
+                        KeyIn(f, "Hd_得意先コード", "K0000008")
+                        f.Controls.Find("Tl_従業員コード", True)(0).Focus()
+                        Pump(300)
+                        f.Menu.MenuItems.Cast(Of MenuItem).SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)).First(Function(m) m.Text.StartsWith("マスタ保守")).PerformClick()
+                        ' The stand-in ends at once (its standard input is the test host's), so it is looked for right away.
+                        Threading.SpinWait.SpinUntil(Function()
+                                                         started = Process.GetProcesses().FirstOrDefault(Function(p) CmdLine(p).Split(ChrW(0)).Any(Function(a) Path.GetFileName(a) = exe))
+                                                         Return started IsNot Nothing
+                                                     End Function, 5000)
+                        PutAway(f)
+                    End Sub)
+            Assert.NotNull(started)
+        Finally
+            If started IsNot Nothing AndAlso Not started.HasExited Then started.Kill()
+            If standIn Then File.Delete(exe)
+        End Try
+    End Sub
+
+    Private Shared Function CmdLine(p As Process) As String
+        Try
+            Return File.ReadAllText("/proc/" & p.Id & "/cmdline")
+        Catch ex As IOException
+            Return String.Empty
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The checks of a new customer's items: the message of the error and the cursor kept on the
+    ''' item (得意先コード 10110, 郵便番号 10100, 締日 50, 税端数処理区分 10030, 税端数桁区分 10020).
+    ''' </summary>
+    <Theory>
+    <InlineData("Hd_得意先コード", "12345678", "得意先コードは英字 1桁 + 数字 7桁で構成して下さい。")>
+    <InlineData("Tl_郵便番号", "1234567", "郵便番号が正しくありません。")>
+    <InlineData("Tl_締日", "45", "日が正しくありません。")>
+    <InlineData("Tl_税端数処理区分", "4", "消費税端数処理区分が正しくありません。")>
+    <InlineData("Tl_税端数桁区分", "5", "消費税端数処理桁が正しくありません。")>
+    Public Sub WrongValueIsRefusedWithItsMessage(item As String, value As String, message As String)
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    If item <> "Hd_得意先コード" Then KeyIn(f, "Hd_得意先コード", "K0000009")
+                    KeyIn(f, item, value)
+                    Assert.Equal(message, f.Tx_Message.Text.Trim())
+                    Assert.Equal(item, f.ActiveControl.Name)
+                    PutAway(f)
+                End Sub)
+    End Sub
+End Class
