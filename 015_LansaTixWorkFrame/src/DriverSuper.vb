@@ -1063,7 +1063,7 @@ Section_End1:
     '**************************************************
     '*        Driver(Various code)
     '**************************************************
-    Friend Sub 甓(ByVal item As ItemBase, ByVal code As Short)
+    Friend Sub 甞(ByVal item As ItemBase, ByVal code As Short)
 
         ' The driver code is read at Qx, the current item index, while the hook receives the
         ' item's own CpPx.
@@ -1100,7 +1100,7 @@ Section_End1:
     '**************************************************
     '*    Driver(Touch screen)
     '**************************************************
-    Friend Sub 甞(ByVal item As ItemBase, ByVal code As Short)
+    Friend Sub 甓(ByVal item As ItemBase, ByVal code As Short)
 
         Dim byc_Drv1 As Char = DOPL.祕(zp, Qx)
 
