@@ -17,6 +17,7 @@ Public Class JutyuTests
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "JutyuTests", Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
     Private ReadOnly fB As New Jutyu.受注業務FormBase()
     Private ReadOnly Area As New Serializables.JutyuCoherentArea()
+    Private ReadOnly Common As Object = Activator.CreateInstance(Cnt.GetType("Jutyu.Jutyu2LclCommon"), Flags, Nothing, {Area}, Nothing)
     Private ReadOnly Tables As Object() = {Make("受注業務"), Make("商品コード"), Make("発注元コード")}
 
     Public Sub New()
@@ -25,7 +26,7 @@ Public Class JutyuTests
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Dir & f)
         Next
         fB.MyBinPath = Dir
-        GetType(FormSuper).GetMethod("n8", Flags).Invoke(fB, {Activator.CreateInstance(Cnt.GetType("Jutyu.Jutyu2LclCommon"), Flags, Nothing, {Area}, Nothing)})
+        GetType(FormSuper).GetMethod("n8", Flags).Invoke(fB, {Common})
         ' The tables open as the Open hooks open them (受注業務's 開設現地後 for Jutyu.txt and JutyuDe.txt).
         For Each t In Tables
             Run(t, "開設現地後", fB)
@@ -46,6 +47,41 @@ Public Class JutyuTests
     Private Shared Function Run(target As Object, method As String, ParamArray args As Object()) As Object
         Return target.GetType().GetMethod(method, Flags).Invoke(target, args)
     End Function
+
+    Private Shared Sub Put(record As Object, field As String, value As String)
+        record.GetType().GetField(field, Flags).SetValue(record, value)
+    End Sub
+
+    Private Shared Function Field(record As Object, name As String) As String
+        Return CStr(record.GetType().GetField(name, Flags).GetValue(record))
+    End Function
+
+    <Fact>
+    Public Sub OrdersAreAddedUpdatedDeletedAndPagedInJutyuTxt()
+        Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
+        Jutyu.SyveTec.DBMS.TextDBMS.TranStart()
+        For Each code In {"000002", "000001", "000003"}
+            Put(orders, "受注コード", code) : Put(orders, "明細数", "0") : Put(orders, "受注日付", "2026/12/15")
+            Put(orders, "発注元コード", "100001") : Put(orders, "注釈", code)
+            Assert.Equal(0, orders.InsertRecord())
+        Next
+        Put(orders, "受注コード", "000002") : Put(orders, "注釈", "変更")
+        Assert.Equal(0, orders.UpdateRecord("000002"))
+        Assert.Equal(0, orders.DeleteRecord("000003"))
+        Jutyu.SyveTec.DBMS.TextDBMS.TranCommit()
+        Dim lines = File.ReadAllLines(Dir & "Jutyu.txt", Text.Encoding.GetEncoding(932))
+        Assert.Equal({"000001  02026/12/15100001000001", "000002  02026/12/15100001変更"}, lines.Select(Function(l) l.TrimEnd()))
+        Assert.Equal(0, orders.SelectFirst())
+        Assert.Equal(0, orders.SelectNext(Field(orders, "受注コード")))
+        Assert.Equal("000002", Field(orders, "受注コード"))
+        Assert.Equal(102, orders.SelectNext("000002"))
+        Assert.Equal(0, orders.SelectPrev("000002"))
+        Assert.Equal("000001", Field(orders, "受注コード"))
+        ' A new order takes the last order's code + 1 (受注コード's initial value in append mode).
+        Dim codeItem = Activator.CreateInstance(GetType(ItemBase), Flags, Nothing, {fB}, Nothing)
+        fB.Mode = FormSuper.MODE_Append
+        Assert.Equal("3", Run(Make("受注コード"), "初期値", fB, "", codeItem))
+    End Sub
 
     <Fact>
     Public Sub OrderingPartyCodeMustBeInHatmt()
