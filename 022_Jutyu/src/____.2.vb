@@ -252,7 +252,7 @@ Friend Class 受注業務
     Common.受注レコード.受注コード = fB.getValue(受注業務FormBase.ii_受注コード)
 
     '主キー以外
-    Common.受注レコード.受注日付 = FormSuper.FormatDate(Date.Parse(fB.getValue(受注業務FormBase.ii_受注日付)), "yyyy/MM/dd")
+    Common.受注レコード.受注日付 = FormSuper.FormatDate(FormSuper.CVDate(fB.getValue(受注業務FormBase.ii_受注日付)), "yyyy/MM/dd")
     Common.受注レコード.発注元コード = fB.getValue(受注業務FormBase.ii_発注元コード)
     ' This count is what every loader and delete loop later uses as the number of detail lines.
     Common.受注レコード.明細数 = fB.LastDe.ToString

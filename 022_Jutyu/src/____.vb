@@ -22,8 +22,8 @@ Friend Class 受注日付
 
       Return FormSuper.FormatDate(Today, 詳_受注日付.FormatChr)
     Else
-      ' Date.Parse throws on text it cannot parse.
-      Return FormSuper.FormatDate(Date.Parse(受注日付), 詳_受注日付.FormatChr)
+      ' CVDate throws on text it cannot parse.
+      Return FormSuper.FormatDate(FormSuper.CVDate(受注日付), 詳_受注日付.FormatChr)
     End If
   End Function
 

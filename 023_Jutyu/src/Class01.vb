@@ -131,8 +131,8 @@ Friend Class 受注日付
            受注日付.Trim = クリア表示.Trim Then
             Return FormSuper.FormatDate(Today, 詳_受注日付.FormatChr)
         Else
-            ' CDate throws if the text is not a valid date.
-            Return FormSuper.FormatDate(CDate(受注日付), 詳_受注日付.FormatChr)
+            ' CVDate throws if the text is not a valid date.
+            Return FormSuper.FormatDate(FormSuper.CVDate(受注日付), 詳_受注日付.FormatChr)
         End If
     End Function
 
