@@ -8,14 +8,13 @@ Imports Xunit
 Public Class DataTests
 
     ''' <summary>
-    ''' The data half of the product master screen (as 008's ShoMasterMnt) without its form: what
-    ''' TransferToDB would take from the form is set in Entry, and TransferFromDB shows the code.
+    ''' A table app of 商品マスタ without a form (the screen's own path, 008's ShoMasterMnt, is
+    ''' ShoMasterMntTests'): what TransferToDB would take from a form is set in Entry.
     ''' </summary>
     Private Class ProductApp
         Inherits Hanbai.HanbaiDataInputApp
         Public ReadOnly Record As Hanbai.商品マスタ
         Public Entry As String()
-        Public Shown As String
 
         Public Sub New()
             OpenALcl(Nothing)
@@ -33,7 +32,6 @@ Public Class DataTests
         End Sub
 
         Protected Overrides Function TransferFromDB(ByVal fb As FormBase) As Integer
-            Shown = Record.Data.Get商品コード & " " & Record.Data.Get商品名称
             Return BOTTOM
         End Function
 
@@ -49,31 +47,6 @@ Public Class DataTests
         For Each code As String In {"TS000001", "TS000002", "TS000003"}
             If App.Record.FetchQuick(code) Then App.Record.Delete()
         Next
-    End Sub
-
-    <Fact>
-    Public Sub ProductIsAddedFetchedNavigatedUpdatedAndDeleted()
-        Assert.Equal(5, App.Add("TS000001", "テスト一", "100"))
-        Assert.Equal(5, App.Add("TS000002", "テスト二", "250.5"))
-        Assert.Equal(5, App.Add("TS000003", "テスト三", "300"))
-
-        Assert.True(App.Record.Fetch(SyveTec.IndexInfo.NewInstance("TS000002")))
-        Assert.Equal(250.5D, App.Record.Data.Get単価A.DecimalV)
-        Assert.Null(App.Record.Data.Get単価B)
-        Assert.Equal(1, App.NextFh(Nothing))
-        Assert.Equal("TS000003 テスト三", App.Shown)
-        Assert.Equal(1, App.Prev(Nothing))
-        Assert.Equal(1, App.Prev(Nothing))
-        Assert.Equal("TS000001 テスト一", App.Shown)
-
-        App.Entry = {"TS000001", "O'Neil", "120"}
-        Assert.Equal(1, App.Update(Nothing))
-        Assert.True(App.Record.FetchQuick("TS000001"))
-        Assert.Equal("O'Neil", App.Record.Data.Get商品名称)
-        Assert.Equal(120D, App.Record.Data.Get単価A.DecimalV)
-
-        Assert.Equal(1, App.Delete(Nothing))
-        Assert.False(App.Record.FetchQuick("TS000001"))
     End Sub
 
     <Fact>

@@ -338,7 +338,7 @@ Class ShoMasterMntFormBase
                 Me.DerivedOrigin = "TL_税率コード"
                 Me.n6(4)
                 If Me.mr(0, 4) Then
-                    Me.m9(4, Me.na(Me.bi_税率名称.Derived(Me, Me.mg(Me.nb(3).cuVal))), 0)
+                    Me.qd(1, Me.na(Me.bi_税率名称.Derived(Me, Me.mg(Me.nb(3).cuVal))))
                 End If
             End If
             Return 0
@@ -559,13 +559,13 @@ Class ShoMasterMntFormBase
         Me.nq()
 
         Dim o_Infomation() As String = { _
-            "Hd_商品コード 3003 code 8 - A L N ADU - - 1 N 8 C N", _
+            "Hd_商品コード 3300 code 8 - A L N ADU - - 1 N 8 C N", _
             "Tl_商品名称 2002 name 30 - M L N NH- - - 1 N 30 C N", _
             "Tl_単位 2002 name 4 - M L N NH- - - 1 N 4 C N", _
             "Tl_税率コード 3003 intg 1 - A R N 0D- - - 1 N 1 C N", _
-            "Tl_税率名称 1001 name 8 - M L N -D- - - 1 N 8 C N", _
+            "Tl_税率名称 0000 name 8 - M L N -D- - - 1 N 8 C N", _
             "Tl_数量入力可否区分 3003 intg 1 - A R N 0D- - - 1 N 1 C N", _
-            "Tl_数量入力可否区分名称 1001 name 2 - M L N -D- - - 1 N 2 C N", _
+            "Tl_数量入力可否区分名称 0000 name 2 - M L N --- - - 1 N 2 C N", _
             "Tl_単価A 2002 numb 10 - A R N CD- ###,##0.00 - 1 N 10 C N", _
             "Tl_単価B 2002 numb 10 - A R N CD- ###,##0.00 - 1 N 10 C N", _
             "Tl_単価C 2002 numb 10 - A R N CD- ###,##0.00 - 1 N 10 C N"}

@@ -51,7 +51,7 @@ Public Class HelpWindow
 
         ' Messages needs at least one element: element 0 becomes the heading and the rest become
         ' body lines.
-        Dim LineArray(Messages.Length) As String
+        Dim LineArray(Messages.Length - 2) As String
         Array.Copy(Messages, 1, LineArray, 0, Messages.Length - 1)
 
         SharedHelpWindow.HeadText.Text = Messages(0)
