@@ -81,6 +81,14 @@ Public Class UriageTests
         End Try
     End Sub
 
+    ''' <summary>Lets the form work until done holds (the central half writes the database), 10 s at most.</summary>
+    Private Shared Sub PumpUntil(done As Func(Of Boolean))
+        Dim t = Environment.TickCount
+        While Not done() AndAlso Environment.TickCount - t < 10000
+            Pump(200)
+        End While
+    End Sub
+
     ''' <summary>Calls slip no up in select mode (F9).</summary>
     Private Shared Sub CallUp(f As Form, no As String)
         Click(f, "Cm_SelectCm")
@@ -151,7 +159,7 @@ Public Class UriageTests
                      KeyIn(f, "Bd_商品コード_0", "UR000001")
                      KeyIn(f, "Bd_売上数量_0", "3")
                      Click(f, "Cm_Execute")
-                     Pump(2000)
+                     PumpUntil(Function() Query("SELECT CAST(COUNT(*) AS CHAR) FROM 売上明細 WHERE 売上伝票番号=501") = "1")
                  End Sub)
         Assert.Equal("2026-12-01|11|U0000001", Query("SELECT CONCAT_WS('|',伝票日付,取引区分,得意先コード) FROM 売上伝票 WHERE 売上伝票番号=501"))
         Assert.Equal("1|UR000001|3.000|90.000|270.000", Query("SELECT CONCAT_WS('|',行番号,商品コード,売上数量,売上単価,売上金額) FROM 売上明細 WHERE 売上伝票番号=501"))
@@ -167,7 +175,7 @@ Public Class UriageTests
                      Click(f, "Cm_UpdateC")
                      KeyIn(f, "Bd_売上数量_0", "4")
                      Click(f, "Cm_Execute")
-                     Pump(2000)
+                     PumpUntil(Function() Query("SELECT CAST(売上数量 AS CHAR) FROM 売上明細 WHERE 売上伝票番号=9101 AND 行番号=1") = "4.000")
                  End Sub)
         Assert.Equal("4.000|360.000", Query("SELECT CONCAT_WS('|',売上数量,売上金額) FROM 売上明細 WHERE 売上伝票番号=9101 AND 行番号=1"))
         Assert.Equal("2", Query("SELECT CAST(COUNT(*) AS CHAR) FROM 売上明細 WHERE 売上伝票番号=9101"))
@@ -179,7 +187,7 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      CallUp(f, "9102")
                      Click(f, "Cm_DeleteCm")
-                     Pump(2000)
+                     PumpUntil(Function() Query("SELECT CAST(COUNT(*) AS CHAR) FROM 売上伝票 WHERE 売上伝票番号=9102") = "0")
                  End Sub)
         Assert.Equal("0|0", Query("SELECT CONCAT_WS('|',(SELECT COUNT(*) FROM 売上伝票 WHERE 売上伝票番号=9102),(SELECT COUNT(*) FROM 売上明細 WHERE 売上伝票番号=9102))"))
     End Sub
