@@ -25,6 +25,9 @@ Friend Module CentralHost
     Friend Sub Start()
         SyncLock Gate
             If Server IsNot Nothing Then Return
+            ' As CentralMain and the programs run (README: LANG=ja_JP.UTF-8): the slips' dates are
+            ' written in the culture of the threads the server and the screens create from now on.
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("ja-JP")
             Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
             free.Start()
             Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port

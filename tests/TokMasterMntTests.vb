@@ -133,13 +133,12 @@ Public Class TokMasterMntTests
     <Fact>
     Public Sub MasterOfStaffCodeStartsTanMasterMnt()
         Dim exe = "TanMasterMnt" & SyveTec.AppLauncher.GetSufix() & ".exe"
-        ' AppLauncher starts it from the current folder; where no TanMasterMnt is built there, ColorPause stands in.
+        ' AppLauncher starts it from the current folder, where TanMasterMntLcl is built: a copy under
+        ' the name asked for (it stays open, waiting on its CentralMain, until it is killed).
         Dim standIn = Not File.Exists(exe)
         If standIn Then
-            Dim pause = ExePath("021_LansaTixCommand", "src", "bin", "Debug")
-            File.Copy(Path.Combine(pause, "ColorPause.exe"), exe)
-            File.Copy(Path.Combine(pause, "ColorPause.exe.config"), exe & ".config", True)
-            File.Copy(Path.Combine(pause, "libkernel32stub.so"), "libkernel32stub.so", True)
+            File.Copy("TanMasterMntLcl.exe", exe)
+            File.Copy("TanMasterMntLcl.exe.config", exe & ".config", True)
         End If
         Dim started As Process = Nothing
         Try
@@ -149,7 +148,6 @@ Public Class TokMasterMntTests
                         f.Controls.Find("Tl_従業員コード", True)(0).Focus()
                         Pump(300)
                         f.Menu.MenuItems.Cast(Of MenuItem).SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)).First(Function(m) m.Text.StartsWith("マスタ保守")).PerformClick()
-                        ' The stand-in ends at once (its standard input is the test host's), so it is looked for right away.
                         Threading.SpinWait.SpinUntil(Function()
                                                          started = Process.GetProcesses().FirstOrDefault(Function(p) CmdLine(p).Split(ChrW(0)).Any(Function(a) Path.GetFileName(a) = exe))
                                                          Return started IsNot Nothing
@@ -159,7 +157,10 @@ Public Class TokMasterMntTests
             Assert.NotNull(started)
         Finally
             If started IsNot Nothing AndAlso Not started.HasExited Then started.Kill()
-            If standIn Then File.Delete(exe)
+            If standIn Then
+                File.Delete(exe)
+                File.Delete(exe & ".config")
+            End If
         End Try
     End Sub
 

@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -6,7 +5,7 @@ Imports Xunit
 ''' The sales slip Uriage as its users run it: the local form UriageApp.Fr_Uriage (028) with its
 ''' central half UriageCnt (026), which CentralHost's Communicator loads, on the database of
 ''' tests/App.config. Values are typed into the form's boxes, commands are its buttons and menus.
-''' The slips are written in the Japanese date format (README "Database"): the tests run in ja-JP.
+''' The slips are written in the Japanese date format (README "Database"): CentralHost runs in ja-JP.
 ''' </summary>
 Public Class UriageTests
 
@@ -62,23 +61,17 @@ Public Class UriageTests
 
     ''' <summary>Opens the slip form (it starts in append mode) and runs body with it.</summary>
     Private Shared Sub WithSlip(body As Action(Of UriageApp.Fr_Uriage))
-        Dim saved = CultureInfo.DefaultThreadCurrentCulture
-        CultureInfo.DefaultThreadCurrentCulture = New CultureInfo("ja-JP")
-        Try
-            RunOnUi(
-                Sub()
-                    Dim f As New UriageApp.Fr_Uriage()
-                    f.Show()
-                    Pump(3000)
-                    Try
-                        body(f)
-                    Finally
-                        PutAway(f)
-                    End Try
-                End Sub)
-        Finally
-            CultureInfo.DefaultThreadCurrentCulture = saved
-        End Try
+        RunOnUi(
+            Sub()
+                Dim f As New UriageApp.Fr_Uriage()
+                f.Show()
+                Pump(3000)
+                Try
+                    body(f)
+                Finally
+                    PutAway(f)
+                End Try
+            End Sub)
     End Sub
 
     ''' <summary>Lets the form work until done holds (the central half writes the database), 10 s at most.</summary>
