@@ -84,7 +84,7 @@ Friend Module CentralHost
         End While
     End Sub
 
-    Private Sub KeyDown(c As Control, key As Keys)
+    Friend Sub KeyDown(c As Control, key As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(key)})
     End Sub
 
@@ -97,6 +97,11 @@ Friend Module CentralHost
         KeyDown(c, Keys.Enter)
         Pump(1000)
     End Sub
+
+    ''' <summary>The text the form's control named name shows.</summary>
+    Friend Function Shown(f As Form, name As String) As String
+        Return f.Controls.Find(name, True)(0).Text.Trim()
+    End Function
 
     ''' <summary>Clicks the form's button named name (Cm_Execute is F2 ...).</summary>
     Friend Sub Click(f As Form, name As String)
@@ -117,4 +122,29 @@ Friend Module CentralHost
         f.Hide()
         GC.SuppressFinalize(f)
     End Sub
+
+    ''' <summary>Runs a statement on the programs' database (tests/App.config).</summary>
+    Friend Sub Sql(text As String)
+        Dim c = SyveTec.RDBConnection.GetConnection()
+        Try
+            c.ExecuteUpdate(text)
+        Finally
+            c.Close()
+        End Try
+    End Sub
+
+    ''' <summary>The first column of the first row (SQL gives it as text), Nothing with no row.</summary>
+    Friend Function Query(text As String) As String
+        Dim c = SyveTec.RDBConnection.GetConnection()
+        Try
+            Dim rs = c.ExecuteQuery(text)
+            Try
+                Return If(rs.FetchNext(), rs.GetString(0), Nothing)
+            Finally
+                rs.Close()
+            End Try
+        Finally
+            c.Close()
+        End Try
+    End Function
 End Module

@@ -38,19 +38,8 @@ Public Class ShoMasterMntTests
         CentralHost.PutAway(Form)
     End Sub
 
-    Private Shared Sub Sql(text As String)
-        Dim conn = SyveTec.RDBConnection.GetConnection()
-        conn.ExecuteUpdate(text)
-        conn.Close()
-    End Sub
-
     Private Shared Function Product(code As String) As String
-        Dim conn = SyveTec.RDBConnection.GetConnection()
-        Dim rs = conn.ExecuteQuery("SELECT CONCAT_WS(' ', 商品名称, 単位, 税率コード, 数量入力可否区分, 単価A) FROM 商品マスタ WHERE 商品コード='" & code & "'")
-        Dim row As String = Nothing
-        If rs.FetchNext() Then row = rs.GetString(0)
-        conn.Close()
-        Return row
+        Return Query("SELECT CONCAT_WS(' ', 商品名称, 単位, 税率コード, 数量入力可否区分, 単価A) FROM 商品マスタ WHERE 商品コード='" & code & "'")
     End Function
 
     ''' <summary>Answers the program's modal windows: OK on a message box, the Pick row of a list.</summary>
@@ -63,7 +52,7 @@ Public Class ShoMasterMntTests
             If TypeOf w Is SyveTec.AbstractSListBox2 Then
                 Dim list = w.Controls.Find("DataBox", True).OfType(Of ListBox)().Single()
                 list.SelectedIndex = list.FindString(Pick)
-                PressEnter(list)
+                KeyDown(list, Keys.Enter)
             Else
                 Dim ok = w.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "OK")
                 If ok Is Nothing Then w.Close() Else ok.PerformClick()
@@ -82,12 +71,8 @@ Public Class ShoMasterMntTests
         box.Focus()
         Application.DoEvents()
         box.Text = text
-        PressEnter(box)
+        KeyDown(box, Keys.Enter)
         Application.DoEvents()
-    End Sub
-
-    Private Shared Sub PressEnter(c As Control)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyEventArgs(Keys.Enter)})
     End Sub
 
     Private ReadOnly Property Status As String

@@ -48,10 +48,6 @@ Public Class TanMasterMntTests
         Return f
     End Function
 
-    Private Shared Function Shown(f As Fr_TanMasterMnt, name As String) As String
-        Return f.Controls.Find(name, True)(0).Text.Trim()
-    End Function
-
     ''' <summary>Enter on the last item of a new record executes it (APPEND, answered OK).</summary>
     <Fact>
     Public Sub AppendWritesTheKeyedStaff()

@@ -40,10 +40,6 @@ Public Class TokMasterMntTests
         Return f
     End Function
 
-    Private Shared Function Shown(f As Fr_TokMasterMnt, name As String) As String
-        Return f.Controls.Find(name, True)(0).Text.Trim()
-    End Function
-
     <Fact>
     Public Sub AppendWritesTheKeyedCustomer()
         Customer("K0000001")?.Delete()

@@ -18,30 +18,6 @@ Public Class UriageTests
             "VALUES ('UR000001','売上用品','個',1,1,100,90,80), ('UR000002','売上部品','箱',1,1,200,150,120)")
     End Sub
 
-    Private Shared Function Sql(text As String) As Integer
-        Dim c = SyveTec.RDBConnection.GetConnection()
-        Try
-            Return c.ExecuteUpdate(text)
-        Finally
-            c.Close()
-        End Try
-    End Function
-
-    ''' <summary>The first column of the first row (SQL gives it as text), Nothing with no row.</summary>
-    Private Shared Function Query(text As String) As String
-        Dim c = SyveTec.RDBConnection.GetConnection()
-        Try
-            Dim rs = c.ExecuteQuery(text)
-            Try
-                Return If(rs.FetchNext(), rs.GetString(0), Nothing)
-            Finally
-                rs.Close()
-            End Try
-        Finally
-            c.Close()
-        End Try
-    End Function
-
     ''' <summary>Stores slip no of customer U0000001, one row of 2 x UR000001 and one of 1 x UR000002.</summary>
     Private Shared Sub StoreSlip(no As Integer)
         Sql("DELETE FROM 売上明細 WHERE 売上伝票番号=" & no)
@@ -49,10 +25,6 @@ Public Class UriageTests
         Sql("INSERT INTO 売上伝票 VALUES (" & no & ",'2026-12-01',11,'U0000001','')")
         Sql("INSERT INTO 売上明細 VALUES (" & no & ",1,'UR000001',2,90,180), (" & no & ",2,'UR000002',1,150,150)")
     End Sub
-
-    Private Shared Function Text(f As Form, name As String) As String
-        Return f.Controls.Find(name, True)(0).Text.Trim()
-    End Function
 
     ''' <summary>Whether the item at index is in error (its check failed), as the form colours it.</summary>
     Private Shared Function Failed(f As UriageApp.Fr_Uriage, index As Integer) As Boolean
@@ -100,7 +72,7 @@ Public Class UriageTests
         Sql("DELETE FROM 売上伝票 WHERE 売上伝票番号=42")
         WithSlip(Sub(f)
                      KeyIn(f, "Hd_売上伝票番号", "")
-                     Assert.Equal("42", Text(f, "Hd_売上伝票番号"))
+                     Assert.Equal("42", Shown(f, "Hd_売上伝票番号"))
                  End Sub)
         Assert.Equal("42", Query("SELECT CAST(次番号 AS CHAR) FROM 自動採番マスタ WHERE 採番コード=1"))
     End Sub
@@ -108,22 +80,22 @@ Public Class UriageTests
     <Fact>
     Public Sub SlipKindShowsItsName()
         WithSlip(Sub(f)
-                     Assert.Equal("11", Text(f, "Hd_伝票区分"))
+                     Assert.Equal("11", Shown(f, "Hd_伝票区分"))
                      KeyIn(f, "Hd_伝票区分", "13")
-                     Assert.Equal("値引", Text(f, "Hd_伝票区分名称"))
+                     Assert.Equal("値引", Shown(f, "Hd_伝票区分名称"))
                  End Sub)
     End Sub
 
     <Fact>
     Public Sub CustomerBringsNameRankTaxSettingsAndPaymentDate()
         WithSlip(Sub(f)
-                     Assert.Equal(Date.Today.ToString("yyyy-MM-dd"), Text(f, "Hd_伝票日付"))
+                     Assert.Equal(Date.Today.ToString("yyyy-MM-dd"), Shown(f, "Hd_伝票日付"))
                      KeyIn(f, "Hd_伝票日付", "2026-12-25")
                      KeyIn(f, "Hd_得意先コード", "U0000001")
                      Assert.Equal({"売上商事", "B", "明細単位", "1円単位", "切り捨て"},
-                                  {Text(f, "Hd_得意先名称"), Text(f, "Hd_ランク"), Text(f, "Hd_税期間区分名称"), Text(f, "Hd_税端数桁区分名称"), Text(f, "Hd_税端数処理区分名称")})
+                                  {Shown(f, "Hd_得意先名称"), Shown(f, "Hd_ランク"), Shown(f, "Hd_税期間区分名称"), Shown(f, "Hd_税端数桁区分名称"), Shown(f, "Hd_税端数処理区分名称")})
                      ' After the closing day 20, paid on the 10th of the second month.
-                     Assert.Equal("2027-02-10", Text(f, "Hd_支払予定日"))
+                     Assert.Equal("2027-02-10", Shown(f, "Hd_支払予定日"))
                  End Sub)
     End Sub
 
@@ -132,10 +104,10 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      KeyIn(f, "Hd_得意先コード", "U0000001")
                      KeyIn(f, "Bd_商品コード_0", "UR000001")
-                     Assert.Equal({"1", "売上用品", "個", "90.00"}, {Text(f, "Bd_行番号_0"), Text(f, "Bd_商品名称_0"), Text(f, "Bd_単位_0"), Text(f, "Bd_売上単価_0")})
+                     Assert.Equal({"1", "売上用品", "個", "90.00"}, {Shown(f, "Bd_行番号_0"), Shown(f, "Bd_商品名称_0"), Shown(f, "Bd_単位_0"), Shown(f, "Bd_売上単価_0")})
                      KeyIn(f, "Bd_売上数量_0", "3")
                      ' 3 x 90, and 5 % tax of it rounded down; the totals of the slip.
-                     Assert.Equal({"270", "13", "270", "13"}, {Text(f, "Bd_売上金額_0"), Text(f, "Bd_消費税額_0"), Text(f, "Tl_合計売上金額"), Text(f, "Tl_合計消費税額")})
+                     Assert.Equal({"270", "13", "270", "13"}, {Shown(f, "Bd_売上金額_0"), Shown(f, "Bd_消費税額_0"), Shown(f, "Tl_合計売上金額"), Shown(f, "Tl_合計消費税額")})
                  End Sub)
     End Sub
 
@@ -164,7 +136,7 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      CallUp(f, "9101")
                      Assert.Equal({"売上商事", "UR000001", "180", "UR000002", "330"},
-                                  {Text(f, "Hd_得意先名称"), Text(f, "Bd_商品コード_0"), Text(f, "Bd_売上金額_0"), Text(f, "Bd_商品コード_1"), Text(f, "Tl_合計売上金額")})
+                                  {Shown(f, "Hd_得意先名称"), Shown(f, "Bd_商品コード_0"), Shown(f, "Bd_売上金額_0"), Shown(f, "Bd_商品コード_1"), Shown(f, "Tl_合計売上金額")})
                      Click(f, "Cm_UpdateC")
                      KeyIn(f, "Bd_売上数量_0", "4")
                      Click(f, "Cm_Execute")
@@ -192,13 +164,13 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      CallUp(f, "9103")
                      Click(f, "Cm_NextCm")
-                     Assert.Equal("9104", Text(f, "Hd_売上伝票番号"))
+                     Assert.Equal("9104", Shown(f, "Hd_売上伝票番号"))
                      Click(f, "Cm_Prev")
-                     Assert.Equal("9103", Text(f, "Hd_売上伝票番号"))
+                     Assert.Equal("9103", Shown(f, "Hd_売上伝票番号"))
                      Click(f, "Cm_Last")
-                     Assert.Equal(Query("SELECT CAST(MAX(売上伝票番号) AS CHAR) FROM 売上伝票"), Text(f, "Hd_売上伝票番号"))
+                     Assert.Equal(Query("SELECT CAST(MAX(売上伝票番号) AS CHAR) FROM 売上伝票"), Shown(f, "Hd_売上伝票番号"))
                      Click(f, "Cm_First")
-                     Assert.Equal(Query("SELECT CAST(MIN(売上伝票番号) AS CHAR) FROM 売上伝票"), Text(f, "Hd_売上伝票番号"))
+                     Assert.Equal(Query("SELECT CAST(MIN(売上伝票番号) AS CHAR) FROM 売上伝票"), Shown(f, "Hd_売上伝票番号"))
                  End Sub)
     End Sub
 
@@ -211,11 +183,11 @@ Public Class UriageTests
                      f.Controls.Find("Bd_商品コード_0", True)(0).Focus()
                      Pump(500)
                      Menu(f, "明細行削除")
-                     Assert.Equal({"UR000002", ""}, {Text(f, "Bd_商品コード_0"), Text(f, "Bd_商品コード_1")})
+                     Assert.Equal({"UR000002", ""}, {Shown(f, "Bd_商品コード_0"), Shown(f, "Bd_商品コード_1")})
                      Menu(f, "明細行復元")
-                     Assert.Equal({"UR000001", "UR000002"}, {Text(f, "Bd_商品コード_0"), Text(f, "Bd_商品コード_1")})
+                     Assert.Equal({"UR000001", "UR000002"}, {Shown(f, "Bd_商品コード_0"), Shown(f, "Bd_商品コード_1")})
                      Menu(f, "明細行挿入")
-                     Assert.Equal({"", "UR000001", "UR000002"}, {Text(f, "Bd_商品コード_0"), Text(f, "Bd_商品コード_1"), Text(f, "Bd_商品コード_2")})
+                     Assert.Equal({"", "UR000001", "UR000002"}, {Shown(f, "Bd_商品コード_0"), Shown(f, "Bd_商品コード_1"), Shown(f, "Bd_商品コード_2")})
                  End Sub)
     End Sub
 
@@ -228,7 +200,7 @@ Public Class UriageTests
                      Pump(1000)
                      Click(f, "Cm_SList")
                      Pump(1000)
-                     Assert.Equal(Query("SELECT CAST(MIN(売上伝票番号) AS CHAR) FROM 売上伝票"), Text(f, "Hd_売上伝票番号"))
+                     Assert.Equal(Query("SELECT CAST(MIN(売上伝票番号) AS CHAR) FROM 売上伝票"), Shown(f, "Hd_売上伝票番号"))
                  End Sub)
     End Sub
 
@@ -237,7 +209,7 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      KeyIn(f, "Hd_伝票区分", "99")
                      Assert.True(Failed(f, 1))
-                     Assert.Equal("取引区分が正しくありません。", Text(f, "Tx_Message"))
+                     Assert.Equal("取引区分が正しくありません。", Shown(f, "Tx_Message"))
                  End Sub)
     End Sub
 
@@ -246,7 +218,7 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      KeyIn(f, "Hd_伝票日付", "2026-13-45")
                      Assert.True(Failed(f, 3))
-                     Assert.Equal("日付形式が正しくありません。", Text(f, "Tx_Message"))
+                     Assert.Equal("日付形式が正しくありません。", Shown(f, "Tx_Message"))
                  End Sub)
     End Sub
 
@@ -261,7 +233,7 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      KeyIn(f, "Hd_得意先コード", "U9999999")
                      Assert.True(Failed(f, 4))
-                     Assert.Equal("得意先コードが見つかりませんでした。", Text(f, "Tx_Message"))
+                     Assert.Equal("得意先コードが見つかりませんでした。", Shown(f, "Tx_Message"))
                  End Sub)
     End Sub
 
@@ -271,7 +243,7 @@ Public Class UriageTests
                      KeyIn(f, "Hd_得意先コード", "U0000001")
                      KeyIn(f, "Bd_商品コード_0", "UR999999")
                      Assert.True(Failed(f, 18))
-                     Assert.Equal("商品コードが見つかりませんでした。", Text(f, "Tx_Message"))
+                     Assert.Equal("商品コードが見つかりませんでした。", Shown(f, "Tx_Message"))
                  End Sub)
     End Sub
 
@@ -281,7 +253,7 @@ Public Class UriageTests
         WithSlip(Sub(f)
                      KeyIn(f, "Hd_売上伝票番号", "9107")
                      Assert.True(Failed(f, 0))
-                     Assert.Equal("この伝票番号の伝票は既に存在します。", Text(f, "Tx_Message"))
+                     Assert.Equal("この伝票番号の伝票は既に存在します。", Shown(f, "Tx_Message"))
                  End Sub)
     End Sub
 
@@ -290,10 +262,10 @@ Public Class UriageTests
         Sql("DELETE FROM 売上伝票 WHERE 売上伝票番号=9999")
         WithSlip(Sub(f)
                      CallUp(f, "")
-                     Assert.Equal("伝票番号を入力して下さい。", Text(f, "Tx_Message"))
+                     Assert.Equal("伝票番号を入力して下さい。", Shown(f, "Tx_Message"))
                      KeyIn(f, "Hd_売上伝票番号", "9999")
                      Assert.True(Failed(f, 0))
-                     Assert.Equal("この伝票番号の伝票は見つかりませんでした。", Text(f, "Tx_Message"))
+                     Assert.Equal("この伝票番号の伝票は見つかりませんでした。", Shown(f, "Tx_Message"))
                  End Sub)
     End Sub
 
@@ -304,7 +276,7 @@ Public Class UriageTests
             WithSlip(Sub(f)
                          KeyIn(f, "Hd_売上伝票番号", "")
                          Assert.True(Failed(f, 0))
-                         Assert.Equal("伝票番号を採番できませんでした。", Text(f, "Tx_Message"))
+                         Assert.Equal("伝票番号を採番できませんでした。", Shown(f, "Tx_Message"))
                      End Sub)
         Finally
             Sql("INSERT INTO 自動採番マスタ VALUES (1, 600, '売上伝票番号')")
