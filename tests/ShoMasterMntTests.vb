@@ -189,4 +189,21 @@ Public Class ShoMasterMntTests
         Type("Tl_数量入力可否区分", "3")
         Assert.Equal("数量入力可否は 1（可）か 2（否)を指定してください。", Status)
     End Sub
+
+    <Fact>
+    Public Sub ShownProductCarriesItsDerivedNames()
+        SelectProduct("TT000003")
+        Assert.Equal("外税　3 否", Item("Tl_税率名称").Text.Trim() & " " & Item("Tl_数量入力可否区分名称").Text.Trim())
+        Form.Cm_NextCm.PerformClick()
+        Assert.Equal("内税 可", Item("Tl_税率名称").Text.Trim() & " " & Item("Tl_数量入力可否区分名称").Text.Trim())
+    End Sub
+
+    <Fact>
+    Public Sub TypedQuantityFlagShowsItsName()
+        Form.Cm_AppendC.PerformClick()
+        Type("Hd_商品コード", "TT000001")
+        Type("Tl_数量入力可否区分", "2")
+        Assert.Equal("否", Item("Tl_数量入力可否区分名称").Text.Trim())
+    End Sub
+
 End Class

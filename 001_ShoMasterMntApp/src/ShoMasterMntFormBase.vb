@@ -330,7 +330,8 @@ Class ShoMasterMntFormBase
     End Function
 
     ''' <summary>
-    ''' 税率名称 is derived from 税率コード on the central piece (zl "D").
+    ''' 税率名称 is derived from 税率コード on the central piece (zl "D"), 数量入力可否区分名称 from
+    ''' 数量入力可否区分 on the local piece (zl "d").
     ''' </summary>
     Protected Overrides Function iu(ByVal p1 As Integer) As Integer
         If Me.Qx = 3 Then
@@ -342,9 +343,39 @@ Class ShoMasterMntFormBase
                 End If
             End If
             Return 0
+        ElseIf Me.Qx = 5 Then
+            If p1 >= 2 Then
+                Me.DerivedOrigin = "TL_数量入力可否区分"
+                Me.n6(6)
+                If Me.mr(0, 6) Then
+                    Me.qd(1, Me.na(Me.bi_数量入力可否区分.DerivedLC(Me.mf(Me.nb(5).cuVal))))
+                End If
+            End If
+            Return 0
         End If
         Return MyBase.iu(p1)
     End Function
+
+    ''' <summary>
+    ''' A shown record (RecalcAll after its transfer) derives the tail's names, as Uriage's ic/m5
+    ''' do for its header.
+    ''' </summary>
+    Protected Overrides Function ih() As Integer
+        Dim ReadStatus As Integer = MyBase.ih()
+        Dim orgPx As Integer = Me.Px
+        m6()
+        Me.Px = orgPx
+        Return ReadStatus
+    End Function
+
+    Protected Overrides Sub m6()
+        If Me.mr(0, 4) Then
+            Me.qd(1, Me.na(Me.bi_税率名称.Derived(Me, Me.mg(Me.nb(3).cuVal))))
+        End If
+        If Me.mr(0, 6) Then
+            Me.qd(1, Me.na(Me.bi_数量入力可否区分.DerivedLC(Me.mf(Me.nb(5).cuVal))))
+        End If
+    End Sub
 
     Protected Overrides Sub j3()
         If Me.Qx = 0 Then
@@ -534,8 +565,8 @@ Class ShoMasterMntFormBase
         Me.zf = "ii-i"
         ' Per item: check (zn), derivation (zg, zl), help (zq), response (zw), prompt (z8), list (z4).
         Me.zn = "K--K-k"
-        Me.zg = "---D"
-        Me.zl = "---D"
+        Me.zg = "---D-d"
+        Me.zl = "---D-d"
         Me.zq = "hhhhhh-hhh"
         Me.zw = "R--R-R"
         Me.z8 = "pppppp-ppp"

@@ -75,6 +75,19 @@ Namespace Item
             End If
         End Function
 
+        ''' <summary>
+        ''' The name shown beside the flag: 可 or 否; any other value has none.
+        ''' </summary>
+        Public Function DerivedLC(ByVal 数量入力可否区分 As Integer) As String
+            Select Case 数量入力可否区分
+                Case 可
+                    Return "可"
+                Case 否
+                    Return "否"
+            End Select
+            Return Nothing
+        End Function
+
         Public Interface Common
             ReadOnly Property 商品マスタ() As 商品マスタ
         End Interface
