@@ -51,6 +51,7 @@ Public Class ShoMasterMntTests
             Boxes.Add(If(text Is Nothing, w.GetType().Name & String.Concat(w.Controls.OfType(Of TextBox)().Select(Function(t) " " & t.Text)), CStr(text.GetValue(w))))
             If TypeOf w Is SyveTec.AbstractSListBox2 Then
                 Dim list = w.Controls.Find("DataBox", True).OfType(Of ListBox)().Single()
+                Boxes.Add(String.Join("/", list.Items.Cast(Of String)()))
                 list.SelectedIndex = list.FindString(Pick)
                 KeyDown(list, Keys.Enter)
             Else
@@ -206,4 +207,14 @@ Public Class ShoMasterMntTests
         Assert.Equal("否", Item("Tl_数量入力可否区分名称").Text.Trim())
     End Sub
 
+    <Fact>
+    Public Sub QuantityFlagListHoldsJustItsEntries()
+        Form.Cm_AppendC.PerformClick()
+        Type("Hd_商品コード", "TT000001")
+        Item("Tl_数量入力可否区分").Focus()
+        Pick = "2"
+        Form.Cm_SList.PerformClick()
+        Assert.Contains("1 可/2 否", Boxes)
+        Assert.Equal("2", Item("Tl_数量入力可否区分").Text.Trim())
+    End Sub
 End Class

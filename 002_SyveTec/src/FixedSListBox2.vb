@@ -7,10 +7,12 @@ Public Class FixedSListBox2
     ReadOnly FixedSize As System.Drawing.Size
 
     ''' <summary>
-    ''' A list Width characters wide and Height rows high; its rows come from AddItem.
+    ''' A list Width characters wide and Height rows high; its rows come from AddItem alone (the
+    ''' designer's sample row goes, as SetData clears it for the other lists).
     ''' </summary>
     Public Sub New(ByVal FB As LansaTix.WorkFrame.FormBase, ByVal Title As String, ByVal Width As Integer, ByVal Height As Integer)
         MyBase.New()
+        Me.DataBox.Items.Clear()
         FixedSize = New System.Drawing.Size(Width, Height)
         InitializeSlistBox(FB, Title)
     End Sub
