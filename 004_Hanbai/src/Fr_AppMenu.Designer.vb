@@ -8,7 +8,6 @@ Partial Class Fr_AppMenu
     Friend WithEvents Cm_TanMasterMnt As System.Windows.Forms.Button
     Friend WithEvents Cm_TokMasterMnt As System.Windows.Forms.Button
     Friend WithEvents Cm_Uriage As System.Windows.Forms.Button
-    Friend WithEvents Cm_Jutyu As System.Windows.Forms.Button
     Friend WithEvents Cm_EndCm As System.Windows.Forms.Button
 
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -31,7 +30,6 @@ Partial Class Fr_AppMenu
         Me.Cm_TanMasterMnt = New System.Windows.Forms.Button
         Me.Cm_TokMasterMnt = New System.Windows.Forms.Button
         Me.Cm_Uriage = New System.Windows.Forms.Button
-        Me.Cm_Jutyu = New System.Windows.Forms.Button
         Me.Cm_EndCm = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
@@ -71,33 +69,23 @@ Partial Class Fr_AppMenu
         Me.Cm_Uriage.Tag = "Uriage"
         Me.Cm_Uriage.Text = "売上伝票入力"
         '
-        'Cm_Jutyu
-        '
-        Me.Cm_Jutyu.Location = New System.Drawing.Point(24, 192)
-        Me.Cm_Jutyu.Name = "Cm_Jutyu"
-        Me.Cm_Jutyu.Size = New System.Drawing.Size(240, 36)
-        Me.Cm_Jutyu.TabIndex = 4
-        Me.Cm_Jutyu.Tag = "Jutyu2"
-        Me.Cm_Jutyu.Text = "受注計上"
-        '
         'Cm_EndCm
         '
-        Me.Cm_EndCm.Location = New System.Drawing.Point(24, 248)
+        Me.Cm_EndCm.Location = New System.Drawing.Point(24, 204)
         Me.Cm_EndCm.Name = "Cm_EndCm"
         Me.Cm_EndCm.Size = New System.Drawing.Size(240, 36)
-        Me.Cm_EndCm.TabIndex = 5
+        Me.Cm_EndCm.TabIndex = 4
         Me.Cm_EndCm.Text = "終了"
         '
         'Fr_AppMenu
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.CancelButton = Me.Cm_EndCm
-        Me.ClientSize = New System.Drawing.Size(288, 300)
+        Me.ClientSize = New System.Drawing.Size(288, 256)
         Me.Controls.Add(Me.Cm_ShoMasterMnt)
         Me.Controls.Add(Me.Cm_TanMasterMnt)
         Me.Controls.Add(Me.Cm_TokMasterMnt)
         Me.Controls.Add(Me.Cm_Uriage)
-        Me.Controls.Add(Me.Cm_Jutyu)
         Me.Controls.Add(Me.Cm_EndCm)
         Me.Font = New System.Drawing.Font("ＭＳ ゴシック", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle

@@ -16,7 +16,7 @@ Public Class Fr_AppMenu
     End Sub
 
     Private Sub Cm_Program_Click(ByVal sender As Object, ByVal e As EventArgs) _
-            Handles Cm_ShoMasterMnt.Click, Cm_TanMasterMnt.Click, Cm_TokMasterMnt.Click, Cm_Uriage.Click, Cm_Jutyu.Click
+            Handles Cm_ShoMasterMnt.Click, Cm_TanMasterMnt.Click, Cm_TokMasterMnt.Click, Cm_Uriage.Click
         SyveTec.AppLauncher.Launch(CStr(CType(sender, Control).Tag), fB)
     End Sub
 
