@@ -160,6 +160,56 @@ Public Class TokMasterMntTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The one-character items (ランク, 税期間区分, 税端数桁区分, 税端数処理区分) typed and left with a
+    ''' mouse click on the next item, no Enter: 実行 stores what they show.
+    ''' </summary>
+    <Fact>
+    Public Sub OneCharacterItemsLeftByAClickAreStored()
+        Customer("K0000010")?.Delete()
+        RunOnUi(Sub()
+                    Dim f = Open()
+                    KeyIn(f, "Hd_得意先コード", "K0000010")
+                    KeyIn(f, "Tl_得意先名称", "一字")
+                    TypeThenClick(f, "Tl_ランク", "B", "Tl_締日")
+                    TypeThenClick(f, "Tl_税期間区分", "1", "Tl_税端数桁区分")
+                    TypeThenClick(f, "Tl_税端数桁区分", "2", "Tl_税端数処理区分")
+                    TypeThenClick(f, "Tl_税端数処理区分", "3", "Tl_支払日")
+                    Click(f, "Cm_Execute")
+                    PutAway(f)
+                End Sub)
+        Dim d = Customer("K0000010").Data
+        Assert.Equal("B", d.Getランク)
+        Assert.Equal(1, d.Get税期間区分.IntegerV)
+        Assert.Equal(2, d.Get税端数桁区分.IntegerV)
+        Assert.Equal(3, d.Get税端数処理区分.IntegerV)
+    End Sub
+
+    ''' <summary>
+    ''' Types text into the control named name key by key (the key-down, character and key-up
+    ''' messages a keyboard gives it), then leaves it with a left click on the control named clicked.
+    ''' </summary>
+    Private Shared Sub TypeThenClick(f As Form, name As String, text As String, clicked As String)
+        Dim c = f.Controls.Find(name, True)(0)
+        c.Focus()
+        Pump(200)
+        For Each ch In text
+            Send(c, &H100, AscW(Char.ToUpper(ch)))
+            Send(c, &H102, AscW(ch))
+            Send(c, &H101, AscW(Char.ToUpper(ch)))
+        Next
+        Pump(300)
+        Dim target = f.Controls.Find(clicked, True)(0)
+        Send(target, &H201, 1, &H20002)
+        Send(target, &H202, 0, &H20002)
+        Pump(500)
+    End Sub
+
+    Private Shared Sub Send(c As Control, msg As Integer, wParam As Integer, Optional lParam As Integer = 1)
+        Dim m = Message.Create(c.Handle, msg, New IntPtr(wParam), New IntPtr(lParam))
+        GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {m})
+    End Sub
+
     Private Shared Function CmdLine(p As Process) As String
         Try
             Return File.ReadAllText("/proc/" & p.Id & "/cmdline")

@@ -417,7 +417,7 @@ Public MustInherit Class DriverLocalOrOp
       SettingText = True
     End If
     DOPL.諂(pm_Control, pm_Text)
-    If suppressed AndAlso TextChangedDuringSet Then
+    If suppressed AndAlso Not TextChangedDuringSet Then
       SettingText = False
     End If
   End Sub
