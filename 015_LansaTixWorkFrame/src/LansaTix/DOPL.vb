@@ -352,8 +352,13 @@ Namespace Global.LansaTix
 		End Sub
 
 		'■このプロセスを終了します.
-		Friend Shared Sub EndApplication(Optional ByVal exitCode As Integer = 0)
+		Friend Shared Sub ExitProcess(ByVal exitCode As Integer)
 			System.Environment.Exit(exitCode)
+		End Sub
+
+		'■このアプリケーションを終了します. プロセスは終了しません: セントラル側では, 終了要求に
+		' 応答したあとでサーバ (Communicator) がこのセッションを破棄し, 他のセッションを続けます.
+		Friend Shared Sub EndApplication()
 		End Sub
 
 		'■数字列のデータを指定された書式に従った文字列に変換します.
