@@ -111,8 +111,9 @@ Friend Module CentralHost
 
     ''' <summary>
     ''' Puts the screen away hidden, with the forms it owns (Mono keeps its message boxes as owned
-    ''' forms). It is not closed: closing a program's window ends the process of its central
-    ''' half, here the test host (FormCentral hook 4500), and so would its finalizer.
+    ''' forms). It is not closed: a program's end (Ae_MsgL0.AE_Exit) ends its own process, here the
+    ''' test host. Nor is it finalized: its Dispose would then end its central session and lay out
+    ''' its forms (Mono's Form.Dispose) on the finalizer thread, during a later test.
     ''' </summary>
     Friend Sub PutAway(f As Form)
         For Each owned In f.OwnedForms

@@ -66,6 +66,80 @@ Public Class CentralMainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ProgramEndedByItsEndCommandLeavesTheServerServing()
+        ' CentralMain serving ShoMasterMnt (README), the two meeting at a free port set in copies of
+        ' their folders' configs.
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim server = CopyWithPort(Exe, port)
+        Dim sho = CopyWithPort(ExePath("001_ShoMasterMntApp", "src", "bin", "Debug", "ShoMasterMntLcl.exe"), port)
+        Dim psi As New ProcessStartInfo("mono", "CentralMain.exe") With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
+            .WorkingDirectory = server, .StandardOutputEncoding = Text.Encoding.UTF8}
+        psi.EnvironmentVariables("MONO_PATH") = sho
+        Using p = Process.Start(psi)
+            Try
+                WaitFor(p, "で待ち受けます。")
+                ' The program is served, ended with its end command, and served again.
+                For served = 1 To 2
+                    Dim start As New ProcessStartInfo("mono", "ShoMasterMntLcl.exe") With {.UseShellExecute = False, .WorkingDirectory = sho}
+                    start.EnvironmentVariables("MONO_IOMAP") = "all"
+                    Using program = Process.Start(start)
+                        Try
+                            WaitFor(p, "のインスタンスを作成しました。")
+                            ' 終了 (the first command button), then OK on 「終了します。」 (its box is the
+                            ' program's second window).
+                            Dim box As String = Nothing
+                            Assert.True(Threading.SpinWait.SpinUntil(
+                                Function()
+                                    Dim shown = Xdotool("search --pid " & program.Id & " --onlyvisible --maxdepth 1 --name .").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+                                    If shown.Length = 1 Then Xdotool("mousemove --window " & shown(0) & " 22 267 click 1") : Threading.Thread.Sleep(1000)
+                                    box = shown.Skip(1).FirstOrDefault()
+                                    Return box IsNot Nothing
+                                End Function, 60000))
+                            Xdotool("mousemove --window " & box & " 57 69 click 1")
+                            Assert.True(program.WaitForExit(30000))
+                            Assert.Equal(0, program.ExitCode)
+                        Finally
+                            If Not program.HasExited Then program.Kill()
+                        End Try
+                    End Using
+                    WaitFor(p, "をアンロードしました。")
+                Next
+                p.StandardInput.WriteLine("list")
+                WaitFor(p, "アクティブなセッションの数は 0 です。")
+                p.StandardInput.WriteLine("exit")
+                Assert.True(p.WaitForExit(30000))
+            Finally
+                If Not p.HasExited Then p.Kill()
+                Directory.Delete(Path.GetDirectoryName(server), True)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>A copy of the exe's folder, its config's CentralServerURL on the port.</summary>
+    Private Shared Function CopyWithPort(exe As String, port As Integer) As String
+        Dim copy = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "CentralMainTests", port.ToString(), Path.GetFileNameWithoutExtension(exe))).FullName
+        For Each f In Directory.GetFiles(Path.GetDirectoryName(exe))
+            Dim target = Path.Combine(copy, Path.GetFileName(f))
+            File.Copy(f, target, True)
+            If f.EndsWith(".exe.config") Then
+                File.WriteAllText(target, Text.RegularExpressions.Regex.Replace(File.ReadAllText(f), "(""CentralServerURL"" value="")[^""]*", "${1}http://localhost:" & port & "/REMOTING"))
+            End If
+        Next
+        Return copy
+    End Function
+
+    Private Shared Function Xdotool(args As String) As String
+        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {
+                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Return p.StandardOutput.ReadToEnd()
+        End Using
+    End Function
+
     Private Shared Sub WaitFor(p As Process, text As String)
         Do
             Dim line = p.StandardOutput.ReadLine()
