@@ -87,18 +87,19 @@ Public Class CentralMainTests
                 For served = 1 To 2
                     Dim start As New ProcessStartInfo("mono", "ShoMasterMntLcl.exe") With {.UseShellExecute = False, .WorkingDirectory = sho}
                     start.EnvironmentVariables("MONO_IOMAP") = "all"
+                    Dim before = Windows()
                     Using program = Process.Start(start)
                         Try
                             WaitFor(p, "のインスタンスを作成しました。")
-                            ' 終了 (the first command button), then OK on 「終了します。」 (its box is the
-                            ' program's second window).
-                            Dim box As String = Nothing
+                            ' 終了 (the first command button) on the program's window, then OK on
+                            ' 「終了します。」, its next one (Mono's windows carry no process id).
+                            Dim main As String = Nothing, box As String = Nothing
                             Assert.True(Threading.SpinWait.SpinUntil(
                                 Function()
-                                    Dim shown = Xdotool("search --pid " & program.Id & " --onlyvisible --maxdepth 1 --name .").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
-                                    If shown.Length = 1 Then Xdotool("mousemove --window " & shown(0) & " 22 267 click 1") : Threading.Thread.Sleep(1000)
-                                    box = shown.Skip(1).FirstOrDefault()
-                                    Return box IsNot Nothing
+                                    Dim shown = Windows().Except(before).ToArray()
+                                    If shown.Length = 1 Then main = shown(0) : Xdotool("mousemove --window " & main & " 22 267 click 1") : Threading.Thread.Sleep(1000)
+                                    box = shown.FirstOrDefault(Function(w) w <> main)
+                                    Return main IsNot Nothing AndAlso box IsNot Nothing
                                 End Function, 60000))
                             Xdotool("mousemove --window " & box & " 57 69 click 1")
                             Assert.True(program.WaitForExit(30000))
@@ -131,6 +132,11 @@ Public Class CentralMainTests
             End If
         Next
         Return copy
+    End Function
+
+    ''' <summary>The windows shown on the display.</summary>
+    Private Shared Function Windows() As String()
+        Return Xdotool("search --onlyvisible --maxdepth 1 --name .").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
     Private Shared Function Xdotool(args As String) As String
