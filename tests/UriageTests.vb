@@ -111,6 +111,25 @@ Public Class UriageTests
                  End Sub)
     End Sub
 
+    ''' <summary>
+    ''' 12 columns of amount stay on the box's one line, also in the wider font the Japanese desktop
+    ''' (README: LANG=ja_JP.UTF-8) draws the designer's ＭＳ ゴシック with.
+    ''' </summary>
+    <Fact>
+    Public Sub AmountsAndTotalsShowOnTheirBoxesLine()
+        WithSlip(Sub(f)
+                     Dim boxes = {"Bd_売上金額_0", "Bd_消費税額_0", "Tl_合計売上金額", "Tl_合計消費税額"}.Select(Function(n) CType(f.Controls.Find(n, True)(0), TextBox)).ToArray()
+                     For Each b In boxes
+                         b.Font = New Drawing.Font("IPAGothic", b.Font.Size)
+                     Next
+                     KeyIn(f, "Hd_得意先コード", "U0000001")
+                     KeyIn(f, "Bd_商品コード_0", "UR000001")
+                     KeyIn(f, "Bd_売上数量_0", "12")
+                     Assert.Equal({"1,080", "54", "1,080", "54"}, boxes.Select(Function(b) b.Text.Trim()))
+                     Assert.All(boxes, Sub(b) Assert.Equal(b.GetLineFromCharIndex(0), b.GetLineFromCharIndex(b.TextLength - 1)))
+                 End Sub)
+    End Sub
+
     <Fact>
     Public Sub ExecuteAppendsTheSlipAndItsRows()
         Sql("UPDATE 自動採番マスタ SET 次番号=500 WHERE 採番コード=1")

@@ -242,13 +242,19 @@ Public Class Fr_Uriage
             Me.Bd_商品名称(cbRowIdx) = Me.fB.ControlLoad(Me, Me.Bd_商品名称_0, cbRowIdx)
             Me.Bd_商品コード(cbRowIdx) = Me.fB.ControlLoad(Me, Me.Bd_商品コード_0, cbRowIdx)
             Me.Bd_行番号(cbRowIdx) = Me.fB.ControlLoad(Me, Me.Bd_行番号_0, cbRowIdx)
+            ' An amount fills its 12 columns, which the Japanese font here (IPAGothic for ＭＳ ゴシック)
+            ' draws wider than the box: wrapped, its digits go to a line the box does not show.
+            CType(Me.Bd_消費税額(cbRowIdx), System.Windows.Forms.TextBox).WordWrap = False
+            CType(Me.Bd_売上金額(cbRowIdx), System.Windows.Forms.TextBox).WordWrap = False
         Next
         dummyControl = Me.fB.ControlLoad(Me, _
                                         Me.Tl_合計売上金額, _
                                         0)
+        Me.Tl_合計売上金額.WordWrap = False
         dummyControl = Me.fB.ControlLoad(Me, _
                                         Me.Tl_合計消費税額, _
                                         0)
+        Me.Tl_合計消費税額.WordWrap = False
         dummyControl = Me.fB.ControlLoad(Me, _
                                         Me.Tl_摘要, _
                                         0)
