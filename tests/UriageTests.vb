@@ -211,6 +211,25 @@ Public Class UriageTests
     End Sub
 
     <Fact>
+    Public Sub InsertedRowIsNumberedAndExecuteSavesTheRowsRenumbered()
+        StoreSlip(9108)
+        WithSlip(Sub(f)
+                     CallUp(f, "9108")
+                     Click(f, "Cm_UpdateC")
+                     f.Controls.Find("Bd_商品コード_1", True)(0).Focus()
+                     Pump(500)
+                     Menu(f, "明細行挿入")
+                     KeyIn(f, "Bd_商品コード_1", "UR000001")
+                     KeyIn(f, "Bd_売上数量_1", "3")
+                     Assert.Equal({"1", "2", "3", "4"}, Enumerable.Range(0, 4).Select(Function(i) Shown(f, "Bd_行番号_" & i)))
+                     Click(f, "Cm_Execute")
+                     PumpUntil(Function() Query("SELECT CAST(COUNT(*) AS CHAR) FROM 売上明細 WHERE 売上伝票番号=9108") = "3")
+                 End Sub)
+        Assert.Equal("1|UR000001|2.000,2|UR000001|3.000,3|UR000002|1.000",
+                     Query("SELECT GROUP_CONCAT(CONCAT_WS('|',行番号,商品コード,売上数量) ORDER BY 行番号) FROM 売上明細 WHERE 売上伝票番号=9108"))
+    End Sub
+
+    <Fact>
     Public Sub SlipNumberListFillsTheFirstSlip()
         StoreSlip(9106)
         WithSlip(Sub(f)

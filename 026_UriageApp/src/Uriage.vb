@@ -199,8 +199,9 @@ Public Class Uriage
 		'ループ
 		'Body Lineの各値をセット
 		Dim i As Integer = 0
+		' 行番号 is left to its initial value (行番号.InitValLC, the row's place): a stored number
+		' would stay with its row when a row is inserted, deleted or restored above it.
 		While i < StudentsArray.GetSize
-			FB.setValue(UriageFormBase.ii_行番号, i, StudentsArray.Data.Get行番号(i))
 			FB.setValue(UriageFormBase.ii_商品コード, i, StudentsArray.Data.Get商品コード(i))
 			FB.setValue(UriageFormBase.ii_売上数量, i, StudentsArray.Data.Get売上数量(i))
 			FB.setValue(UriageFormBase.ii_売上単価, i, StudentsArray.Data.Get売上単価(i))
