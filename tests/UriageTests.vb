@@ -66,6 +66,16 @@ Public Class UriageTests
         Pump(1000)
     End Sub
 
+    ''' <summary>Types text on the keyboard (xdotool, into the form's window), through the framework's key handling.</summary>
+    Private Shared Sub TypeKeys(f As Form, text As String)
+        Using p = Process.Start(New ProcessStartInfo("xdotool", "type --window " & f.Handle.ToInt64() & " --delay 150 " & text) With {.UseShellExecute = False})
+            While Not p.HasExited
+                Pump(100)
+            End While
+        End Using
+        Pump(1000)
+    End Sub
+
     <Fact>
     Public Sub SlipNumberIsTheNumberingMastersNextNumber()
         Sql("UPDATE 自動採番マスタ SET 次番号=41 WHERE 採番コード=1")
@@ -257,6 +267,16 @@ Public Class UriageTests
                      KeyIn(f, "Hd_伝票日付", "2026-13-45")
                      Assert.True(Failed(f, 3))
                      Assert.Equal("日付形式が正しくありません。", Shown(f, "Tx_Message"))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SlipDateTakesTypedDigitsPastItsSeparators()
+        WithSlip(Sub(f)
+                     f.Controls.Find("Hd_伝票日付", True)(0).Focus()
+                     Pump(500)
+                     TypeKeys(f, "20240229")
+                     Assert.Equal("2024-02-29", Shown(f, "Hd_伝票日付"))
                  End Sub)
     End Sub
 

@@ -86,10 +86,12 @@ Partial Public MustInherit Class FormPlatform
                 CTL = CType(QSoc, Control)
                 ' Only a TextBox can give 濬 = 4. Other TextBoxBase controls get 2 here, although
                 ' EhKeyPress checks for TextBoxBase.
+                ' A typed key's last TextChanged finds 濬 at 2, where the item places the cursor
+                ' (past a date's "-"): a multiline box counts two per key from 4, Mono raises one.
                 If TypeOf CTL Is TextBox Then
                     If 向(CType(QSoc, TextBox)) Then
                         TBfocused = True
-                        濬 = 4
+                        濬 = If(Type.GetType("Mono.Runtime") Is Nothing, 4, 3)
                     Else
                         濬 = 2
                     End If
