@@ -66,6 +66,16 @@ Public Class UriageTests
         Pump(1000)
     End Sub
 
+    ''' <summary>Types text on the keyboard (xdotool, into the form's window), through the framework's key handling.</summary>
+    Private Shared Sub TypeKeys(f As Form, text As String)
+        Using p = Process.Start(New ProcessStartInfo("xdotool", "type --window " & f.Handle.ToInt64() & " --delay 150 " & text) With {.UseShellExecute = False})
+            While Not p.HasExited
+                Pump(100)
+            End While
+        End Using
+        Pump(1000)
+    End Sub
+
     <Fact>
     Public Sub SlipNumberIsTheNumberingMastersNextNumber()
         Sql("UPDATE 自動採番マスタ SET 次番号=41 WHERE 採番コード=1")
@@ -108,6 +118,25 @@ Public Class UriageTests
                      KeyIn(f, "Bd_売上数量_0", "3")
                      ' 3 x 90, and 5 % tax of it rounded down; the totals of the slip.
                      Assert.Equal({"270", "13", "270", "13"}, {Shown(f, "Bd_売上金額_0"), Shown(f, "Bd_消費税額_0"), Shown(f, "Tl_合計売上金額"), Shown(f, "Tl_合計消費税額")})
+                 End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' 12 columns of amount stay on the box's one line, also in the wider font the Japanese desktop
+    ''' (README: LANG=ja_JP.UTF-8) draws the designer's ＭＳ ゴシック with.
+    ''' </summary>
+    <Fact>
+    Public Sub AmountsAndTotalsShowOnTheirBoxesLine()
+        WithSlip(Sub(f)
+                     Dim boxes = {"Bd_売上金額_0", "Bd_消費税額_0", "Tl_合計売上金額", "Tl_合計消費税額"}.Select(Function(n) CType(f.Controls.Find(n, True)(0), TextBox)).ToArray()
+                     For Each b In boxes
+                         b.Font = New Drawing.Font("IPAGothic", b.Font.Size)
+                     Next
+                     KeyIn(f, "Hd_得意先コード", "U0000001")
+                     KeyIn(f, "Bd_商品コード_0", "UR000001")
+                     KeyIn(f, "Bd_売上数量_0", "12")
+                     Assert.Equal({"1,080", "54", "1,080", "54"}, boxes.Select(Function(b) b.Text.Trim()))
+                     Assert.All(boxes, Sub(b) Assert.Equal(b.GetLineFromCharIndex(0), b.GetLineFromCharIndex(b.TextLength - 1)))
                  End Sub)
     End Sub
 
@@ -192,6 +221,25 @@ Public Class UriageTests
     End Sub
 
     <Fact>
+    Public Sub InsertedRowIsNumberedAndExecuteSavesTheRowsRenumbered()
+        StoreSlip(9108)
+        WithSlip(Sub(f)
+                     CallUp(f, "9108")
+                     Click(f, "Cm_UpdateC")
+                     f.Controls.Find("Bd_商品コード_1", True)(0).Focus()
+                     Pump(500)
+                     Menu(f, "明細行挿入")
+                     KeyIn(f, "Bd_商品コード_1", "UR000001")
+                     KeyIn(f, "Bd_売上数量_1", "3")
+                     Assert.Equal({"1", "2", "3", "4"}, Enumerable.Range(0, 4).Select(Function(i) Shown(f, "Bd_行番号_" & i)))
+                     Click(f, "Cm_Execute")
+                     PumpUntil(Function() Query("SELECT CAST(COUNT(*) AS CHAR) FROM 売上明細 WHERE 売上伝票番号=9108") = "3")
+                 End Sub)
+        Assert.Equal("1|UR000001|2.000,2|UR000001|3.000,3|UR000002|1.000",
+                     Query("SELECT GROUP_CONCAT(CONCAT_WS('|',行番号,商品コード,売上数量) ORDER BY 行番号) FROM 売上明細 WHERE 売上伝票番号=9108"))
+    End Sub
+
+    <Fact>
     Public Sub SlipNumberListFillsTheFirstSlip()
         StoreSlip(9106)
         WithSlip(Sub(f)
@@ -219,6 +267,16 @@ Public Class UriageTests
                      KeyIn(f, "Hd_伝票日付", "2026-13-45")
                      Assert.True(Failed(f, 3))
                      Assert.Equal("日付形式が正しくありません。", Shown(f, "Tx_Message"))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SlipDateTakesTypedDigitsPastItsSeparators()
+        WithSlip(Sub(f)
+                     f.Controls.Find("Hd_伝票日付", True)(0).Focus()
+                     Pump(500)
+                     TypeKeys(f, "20240229")
+                     Assert.Equal("2024-02-29", Shown(f, "Hd_伝票日付"))
                  End Sub)
     End Sub
 
