@@ -46,10 +46,7 @@ Public Class AppMenuTests
     ''' </summary>
     <Fact>
     Public Sub UriageButtonOpensTheSlipServedByCentralMainFromTheMenusFolder()
-        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        free.Start()
-        Dim url = "http://localhost:" & CType(free.LocalEndpoint, Net.IPEndPoint).Port & "/REMOTING"
-        free.Stop()
+        Dim url = FreeUrl()
         Dim dir = CopyWithUrl(MenuDir, "Served", url)
         Dim central As New ProcessStartInfo("mono", "CentralMain.exe") With {
             .WorkingDirectory = CopyWithUrl(ExePath("020_My", "src", "bin", "Debug"), "Central", url),
@@ -79,7 +76,7 @@ Public Class AppMenuTests
                 Assert.True(said("アセンブリ ""UriageCnt"" をロードしました。"), out.ToString())
                 Assert.True(said("クラス ""UriageApp.UriageFormBase"" のインスタンスを作成しました。"), out.ToString())
                 ' The slip's window beside the menu, its program still running.
-                Assert.True(SpinWait.SpinUntil(Function() Windows().Any(Function(w) w <> "販売管理メニュー"), 10000))
+                Assert.True(SpinWait.SpinUntil(Function() Windows().Any(Function(w) Xdotool("getwindowname " & w) <> "販売管理メニュー" & vbLf), 10000))
                 Assert.NotNull(Started(exe))
             Finally
                 Started(exe)?.Kill()
@@ -91,45 +88,16 @@ Public Class AppMenuTests
         End Using
     End Sub
 
-    ''' <summary>A copy of the built folder dir whose programs meet CentralMain at url.</summary>
-    Private Shared Function CopyWithUrl(dir As String, name As String, url As String) As String
-        Dim copy = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "AppMenuTests", name)).FullName
-        For Each f In Directory.GetFiles(dir)
-            Dim target = Path.Combine(copy, Path.GetFileName(f))
-            File.Copy(f, target, True)
-            If target.EndsWith(".exe.config") Then
-                File.WriteAllText(target, Text.RegularExpressions.Regex.Replace(File.ReadAllText(target),
-                                  "(""CentralServerURL"" value="")[^""]*", "${1}" & url))
-            End If
-        Next
-        Return copy
-    End Function
-
     ''' <summary>Clicks 売上伝票入力 once the menu's window is shown.</summary>
     Private Shared Sub ClickUriage()
         Dim window As String = Nothing
         ' xdotool's search matches names in ASCII only: the menu's window among the shown ones.
         Assert.True(SpinWait.SpinUntil(Function()
-                                           window = Xdotool("search --maxdepth 1 --onlyvisible --name .").Split(ChrW(10)).FirstOrDefault(
-                                               Function(w) w <> "" AndAlso Xdotool("getwindowname " & w) = "販売管理メニュー" & vbLf)
+                                           window = Windows().FirstOrDefault(Function(w) Xdotool("getwindowname " & w) = "販売管理メニュー" & vbLf)
                                            Return window IsNot Nothing
                                        End Function, 30000))
         Xdotool("mousemove --window " & window & " 144 166 click 1")
     End Sub
-
-    ''' <summary>The names of the shown windows.</summary>
-    Private Shared Function Windows() As IEnumerable(Of String)
-        Return Xdotool("search --maxdepth 1 --onlyvisible --name .").Split(ChrW(10)).Where(Function(w) w <> "").
-            Select(Function(w) Xdotool("getwindowname " & w).TrimEnd(ChrW(10)))
-    End Function
-
-    Private Shared Function Xdotool(args As String) As String
-        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {
-                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True,
-                .StandardOutputEncoding = Text.Encoding.UTF8})
-            Return p.StandardOutput.ReadToEnd()
-        End Using
-    End Function
 
     ''' <summary>The process running exe (mono names them all mono-sgen, but maps the exe it runs).</summary>
     Private Shared Function Started(exe As String) As Process

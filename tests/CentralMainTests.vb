@@ -70,12 +70,9 @@ Public Class CentralMainTests
     Public Sub ProgramEndedByItsEndCommandLeavesTheServerServing()
         ' CentralMain serving ShoMasterMnt (README), the two meeting at a free port set in copies of
         ' their folders' configs.
-        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
-        free.Stop()
-        Dim server = CopyWithPort(Exe, port)
-        Dim sho = CopyWithPort(ExePath("001_ShoMasterMntApp", "src", "bin", "Debug", "ShoMasterMntLcl.exe"), port)
+        Dim url = FreeUrl()
+        Dim server = CopyWithUrl(Path.GetDirectoryName(Exe), "CentralMain", url)
+        Dim sho = CopyWithUrl(ExePath("001_ShoMasterMntApp", "src", "bin", "Debug"), "ShoMasterMnt", url)
         Dim psi As New ProcessStartInfo("mono", "CentralMain.exe") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True,
             .WorkingDirectory = server, .StandardOutputEncoding = Text.Encoding.UTF8}
@@ -120,31 +117,6 @@ Public Class CentralMainTests
             End Try
         End Using
     End Sub
-
-    ''' <summary>A copy of the exe's folder, its config's CentralServerURL on the port.</summary>
-    Private Shared Function CopyWithPort(exe As String, port As Integer) As String
-        Dim copy = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "CentralMainTests", port.ToString(), Path.GetFileNameWithoutExtension(exe))).FullName
-        For Each f In Directory.GetFiles(Path.GetDirectoryName(exe))
-            Dim target = Path.Combine(copy, Path.GetFileName(f))
-            File.Copy(f, target, True)
-            If f.EndsWith(".exe.config") Then
-                File.WriteAllText(target, Text.RegularExpressions.Regex.Replace(File.ReadAllText(f), "(""CentralServerURL"" value="")[^""]*", "${1}http://localhost:" & port & "/REMOTING"))
-            End If
-        Next
-        Return copy
-    End Function
-
-    ''' <summary>The windows shown on the display.</summary>
-    Private Shared Function Windows() As String()
-        Return Xdotool("search --onlyvisible --maxdepth 1 --name .").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
-    End Function
-
-    Private Shared Function Xdotool(args As String) As String
-        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {
-                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-            Return p.StandardOutput.ReadToEnd()
-        End Using
-    End Function
 
     Private Shared Sub WaitFor(p As Process, text As String)
         Do

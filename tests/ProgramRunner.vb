@@ -26,4 +26,43 @@ Friend Module ProgramRunner
             Return out & err.Result
         End Using
     End Function
+
+    ''' <summary>A URL for CentralMain and the programs to meet at, on a free port of this machine.</summary>
+    Friend Function FreeUrl() As String
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Return "http://localhost:" & port & "/REMOTING"
+    End Function
+
+    ''' <summary>
+    ''' A copy of the built folder dir (in the temp folder, under url's port and name) whose programs
+    ''' meet CentralMain at url (setting CentralServerURL).
+    ''' </summary>
+    Friend Function CopyWithUrl(dir As String, name As String, url As String) As String
+        Dim copy = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "Hanbai" & New Uri(url).Port, name)).FullName
+        For Each f In Directory.GetFiles(dir)
+            Dim target = Path.Combine(copy, Path.GetFileName(f))
+            File.Copy(f, target, True)
+            If target.EndsWith(".exe.config") Then
+                File.WriteAllText(target, Text.RegularExpressions.Regex.Replace(File.ReadAllText(target),
+                                  "(""CentralServerURL"" value="")[^""]*", "${1}" & url))
+            End If
+        Next
+        Return copy
+    End Function
+
+    ''' <summary>The windows shown on the display (xdotool's ids).</summary>
+    Friend Function Windows() As String()
+        Return Xdotool("search --onlyvisible --maxdepth 1 --name .").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    Friend Function Xdotool(args As String) As String
+        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {
+                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True,
+                .StandardOutputEncoding = Text.Encoding.UTF8})
+            Return p.StandardOutput.ReadToEnd()
+        End Using
+    End Function
 End Module
