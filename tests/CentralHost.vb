@@ -124,6 +124,15 @@ Friend Module CentralHost
         GC.SuppressFinalize(f)
     End Sub
 
+    ''' <summary>The programs' database (tests/App.config), opened as the masters' data layer opens it.</summary>
+    Friend ReadOnly Db As SyveTec.DataApp = OpenDb()
+
+    Private Function OpenDb() As SyveTec.DataApp
+        Dim app As New SyveTec.DataApp()
+        app.OpenALcl(Nothing)
+        Return app
+    End Function
+
     ''' <summary>Runs a statement on the programs' database (tests/App.config).</summary>
     Friend Sub Sql(text As String)
         Dim c = SyveTec.RDBConnection.GetConnection()

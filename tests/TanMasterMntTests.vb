@@ -9,14 +9,6 @@ Imports Xunit
 ''' </summary>
 <Collection("Screens")>
 Public Class TanMasterMntTests
-    Private Shared ReadOnly Db As SyveTec.DataApp = OpenDb()
-
-    Private Shared Function OpenDb() As SyveTec.DataApp
-        Dim app As New SyveTec.DataApp()
-        app.OpenALcl(Nothing)
-        Return app
-    End Function
-
     ''' <summary>The staff member of code, Nothing when there is none.</summary>
     Private Shared Function Staff(code As Integer) As Hanbai.従業員マスタ
         Dim t As New Hanbai.従業員マスタ(Db)

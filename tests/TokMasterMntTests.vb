@@ -10,14 +10,6 @@ Imports Xunit
 ''' </summary>
 <Collection("Screens")>
 Public Class TokMasterMntTests
-    Private Shared ReadOnly Db As SyveTec.DataApp = OpenDb()
-
-    Private Shared Function OpenDb() As SyveTec.DataApp
-        Dim app As New SyveTec.DataApp()
-        app.OpenALcl(Nothing)
-        Return app
-    End Function
-
     ''' <summary>The customer of code, Nothing when there is none.</summary>
     Private Shared Function Customer(code As String) As Hanbai.得意先マスタ
         Dim t As New Hanbai.得意先マスタ(Db)
