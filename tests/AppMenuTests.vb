@@ -90,13 +90,7 @@ Public Class AppMenuTests
 
     ''' <summary>Clicks 売上伝票入力 once the menu's window is shown.</summary>
     Private Shared Sub ClickUriage()
-        Dim window As String = Nothing
-        ' xdotool's search matches names in ASCII only: the menu's window among the shown ones.
-        Assert.True(SpinWait.SpinUntil(Function()
-                                           window = Windows().FirstOrDefault(Function(w) Xdotool("getwindowname " & w) = "販売管理メニュー" & vbLf)
-                                           Return window IsNot Nothing
-                                       End Function, 30000))
-        Xdotool("mousemove --window " & window & " 144 166 click 1")
+        Xdotool("mousemove --window " & ShownWindow("販売管理メニュー") & " 144 166 click 1")
     End Sub
 
     ''' <summary>The process running exe (mono names them all mono-sgen, but maps the exe it runs).</summary>

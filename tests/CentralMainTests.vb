@@ -117,12 +117,4 @@ Public Class CentralMainTests
             End Try
         End Using
     End Sub
-
-    Private Shared Sub WaitFor(p As Process, text As String)
-        Do
-            Dim line = p.StandardOutput.ReadLine()
-            Assert.NotNull(line)
-            If line.Contains(text) Then Return
-        Loop
-    End Sub
 End Class

@@ -4,10 +4,10 @@ Imports LansaTix.WorkFrame
 Imports Xunit
 
 ''' <summary>
-''' Jutyu, the order entry: the classes of its central half (022, Jutyu2Cnt) as its FormBase calls
-''' them, on a central FormBase (as CentralMain makes it) whose data folder holds copies of the
-''' program's text files. The program's own start stops at its framework level check (it asks for
-''' V10/V9/V6.60.25, the built framework is 8.60.25), so its window and hooks are not run here.
+''' Jutyu, the order entry: its two halves run as the README starts them, an order entered through
+''' the window; then the classes of its central half (022, Jutyu2Cnt) as its FormBase calls them, on
+''' a central FormBase (as CentralMain makes it) whose data folder holds copies of the program's text
+''' files, for the paths one order does not take.
 ''' </summary>
 Public Class JutyuTests
     Implements IDisposable
@@ -56,6 +56,53 @@ Public Class JutyuTests
         Return CStr(record.GetType().GetField(name, Flags).GetValue(record))
     End Function
 
+    ''' <summary>
+    ''' CentralMain from 022's folder serving Jutyu2Lcl from 023's (copies meeting at a free port): an
+    ''' order typed into the window (発注元コード, two rows of 商品コード and 個数) and 登 on the toolbar
+    ''' is written to Jutyu.txt and JutyuDe.txt in CentralMain's folder, each row with Syohn.txt's
+    ''' price and the amount 個数 x 単価.
+    ''' </summary>
+    <Fact>
+    Public Sub OrderEnteredInTheWindowIsWrittenWithItsAmounts()
+        Dim url = FreeUrl()
+        Dim data = CopyWithUrl(ExePath("022_Jutyu", "src", "bin", "Debug"), "Jutyu2Cnt", url)
+        Dim central As New ProcessStartInfo("mono", "CentralMain.exe") With {
+            .WorkingDirectory = data, .UseShellExecute = False, .RedirectStandardInput = True,
+            .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
+        Dim local As New ProcessStartInfo("mono", "Jutyu2Lcl.exe") With {.UseShellExecute = False,
+            .WorkingDirectory = CopyWithUrl(ExePath("023_Jutyu", "src", "bin", "Debug"), "Jutyu2Lcl", url)}
+        central.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
+        local.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
+        ' Orders left by a run in the built folder are not this run's.
+        File.Delete(Path.Combine(data, "Jutyu.txt")) : File.Delete(Path.Combine(data, "JutyuDe.txt"))
+        Dim read = Function(f As String) If(File.Exists(Path.Combine(data, f)), File.ReadAllLines(Path.Combine(data, f),
+                       Text.Encoding.GetEncoding(932)).Select(Function(l) l.TrimEnd()).ToArray(), {})
+        Dim program As Process = Nothing
+        Using server = Process.Start(central)
+            Try
+                WaitFor(server, "で待ち受けます。")
+                program = Process.Start(local)
+                WaitFor(server, "アセンブリ ""Jutyu2Cnt"" をロードしました。")
+                Dim w = ShownWindow("受注計上")
+                Threading.Thread.Sleep(2000) ' its items are drawn after it is shown
+                ' 発注元コード, then per row 商品コード and 個数, each left by Tab (xdotool's type takes the
+                ' rest of its command as text), then 登.
+                For Each item In {(140, 95, "200001"), (72, 147, "A0000002"), (307, 147, "3"), (72, 170, "A0000001"), (307, 170, "2")}
+                    Xdotool($"mousemove --window {w} {item.Item1} {item.Item2} click 1 type {item.Item3}")
+                    Xdotool("key Tab")
+                Next
+                Xdotool($"mousemove --window {w} 173 39 click 1")
+                Threading.SpinWait.SpinUntil(Function() read("JutyuDe.txt").Length = 2 AndAlso read("Jutyu.txt").Length = 1, 30000)
+                Assert.Equal({"1       2" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"}, read("Jutyu.txt"))
+                Assert.Equal({"1       1A0000002   250   3       750", "1       2A0000001   120   2       240"}, read("JutyuDe.txt"))
+            Finally
+                If program IsNot Nothing AndAlso Not program.HasExited Then program.Kill()
+                If Not server.HasExited Then server.Kill()
+                Directory.Delete(Path.GetDirectoryName(data), True)
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub OrdersAreAddedUpdatedDeletedAndPagedInJutyuTxt()
         Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
@@ -92,17 +139,11 @@ Public Class JutyuTests
     End Sub
 
     <Fact>
-    Public Sub ProductCodeMustBeInSyohnAndGivesNameAndPrice()
+    Public Sub ProductCodeMustBeInSyohnAndGivesName()
         Assert.Equal(300, Run(Tables(1), "入力チェック", fB, "Z0000009", "", 0))
         Assert.Equal(0, Run(Tables(1), "入力チェック", fB, "A0000002", "A0000002", 0))
+        ' The name is shown, not stored: the window test does not see it.
         Assert.Equal("ノート              ", Run(Make("商品名称"), "派生値", fB, "A0000002"))
-        Assert.Equal(250D, CType(Run(Make("商品単価"), "派生値", fB, "A0000002", Nothing, ""), WrpDecimal).DecimalV)
-    End Sub
-
-    <Fact>
-    Public Sub AmountIsQuantityTimesPrice()
-        Dim amount = CType(Run(Make("受注金額"), "派生値双方", fB, New WrpDecimal(3), New WrpDecimal(120), Nothing, "A0000001", "A0000001"), WrpDecimal)
-        Assert.Equal(360D, amount.DecimalV)
     End Sub
 
     <Fact>

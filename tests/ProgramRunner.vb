@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Threading
+Imports Xunit
 
 ''' <summary>
 ''' Runs one of the suite's programs as its users do: a process under mono (on Windows the exe
@@ -58,6 +60,16 @@ Friend Module ProgramRunner
         Return Xdotool("search --onlyvisible --maxdepth 1 --name .").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
+    ''' <summary>The shown window named name, once it is shown (xdotool's search matches names in ASCII only).</summary>
+    Friend Function ShownWindow(name As String) As String
+        Dim window As String = Nothing
+        Assert.True(SpinWait.SpinUntil(Function()
+                                           window = Windows().FirstOrDefault(Function(w) Xdotool("getwindowname " & w) = name & vbLf)
+                                           Return window IsNot Nothing
+                                       End Function, 30000), name)
+        Return window
+    End Function
+
     Friend Function Xdotool(args As String) As String
         Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {
                 .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True,
@@ -65,4 +77,14 @@ Friend Module ProgramRunner
             Return p.StandardOutput.ReadToEnd()
         End Using
     End Function
+
+    ''' <summary>Reads the console of p (CentralMain) up to the line that holds text, for a minute at most.</summary>
+    Friend Sub WaitFor(p As Process, text As String)
+        Do
+            Dim line = p.StandardOutput.ReadLineAsync()
+            Assert.True(line.Wait(60000), text)
+            Assert.NotNull(line.Result)
+            If line.Result.Contains(text) Then Return
+        Loop
+    End Sub
 End Module
