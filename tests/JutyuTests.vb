@@ -84,6 +84,21 @@ Public Class JutyuTests
     End Sub
 
     <Fact>
+    Public Sub TypedOrderNumberFindsTheOrderInSelectMode()
+        ' The window's order numbers are 1, 2, ...; Jutyu.txt keeps them left-aligned in 6.
+        Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
+        Jutyu.SyveTec.DBMS.TextDBMS.TranStart()
+        Put(orders, "受注コード", "1") : Put(orders, "明細数", "0") : Put(orders, "受注日付", "2026/12/15")
+        Put(orders, "発注元コード", "100001") : Put(orders, "注釈", "")
+        Assert.Equal(0, orders.InsertRecord())
+        Jutyu.SyveTec.DBMS.TextDBMS.TranCommit()
+        Dim codeItem = Activator.CreateInstance(GetType(ItemBase), Flags, Nothing, {fB}, Nothing)
+        fB.Mode = FormSuper.MODE_Select
+        Assert.Equal(0, Run(Make("受注コード"), "入力チェック", fB, "1", "", codeItem))
+        Assert.Equal("1     ", Area.画面データキー)
+    End Sub
+
+    <Fact>
     Public Sub OrderingPartyCodeMustBeInHatmt()
         Assert.Equal(200, Run(Tables(2), "入力チェック", fB, "999999"))
         Assert.Equal(200, Run(Tables(2), "入力チェック", fB, ""))

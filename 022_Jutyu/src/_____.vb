@@ -89,12 +89,12 @@ Friend Class 受注コード
     ElseIf fB.Mode = FormMode.MdAppend Then
       ' In append mode a code SelectEqual does not find returns 600. A found code needs
       ' ChOprtLater(3). If that is refused, the previous code is put back and 601 is returned.
-      rtn = Common.受注レコード.SelectEqual(受注コード)
+      rtn = Common.受注レコード.SelectEqual(SyveTec.DBMS.TextDBMS.AlignLeft(受注コード, 6))
       If rtn <> 0 Then
         Return 600
       ElseIf rtn = 0 Then
         If fB.ChOprtLater(3) Then
-          Common.画面データキー = 受注コード
+          Common.画面データキー = Common.受注レコード.受注コード
           Return 0
         Else
           受注コード = 前_受注コード
@@ -103,11 +103,11 @@ Friend Class 受注コード
       End If
 
     ElseIf fB.Mode = FormMode.MdUpdate Then
-      rtn2 = Common.受注レコード.SelectEqual(受注コード)
+      rtn2 = Common.受注レコード.SelectEqual(SyveTec.DBMS.TextDBMS.AlignLeft(受注コード, 6))
       If rtn2 <> 0 Then
         Return 600
       ElseIf rtn2 = 0 Then
-        Common.画面データキー = 受注コード
+        Common.画面データキー = Common.受注レコード.受注コード
         Return 0
       End If
     End If
