@@ -327,6 +327,19 @@ Public Class UriageTests
                  End Sub)
     End Sub
 
+    ''' <summary>
+    ''' 選択 puts the cursor back in 伝票番号, where it was (the framework moves it there through its
+    ''' hidden box): a number typed on the keyboard goes into 伝票番号.
+    ''' </summary>
+    <Fact>
+    Public Sub NumberTypedAfterSelectGoesIntoTheSlipNumber()
+        WithSlip(Sub(f)
+                     Click(f, "Cm_SelectCm")
+                     TypeKeys(f, "9105")
+                     Assert.Equal("9105", Shown(f, "Hd_売上伝票番号"))
+                 End Sub)
+    End Sub
+
     <Fact>
     Public Sub NumberingWithoutItsRowGivesNoNumber()
         Sql("DELETE FROM 自動採番マスタ WHERE 採番コード=1")

@@ -305,8 +305,9 @@ Partial Public MustInherit Class FormPlatform
         Try
 
             ' There is no range check here. A bad index or an empty slot throws, and the
-            ' exception is logged and swallowed.
-            ControlsA(index).Focus()
+            ' exception is logged and swallowed. Mono still counts the control just left for
+            ' CursorRest as focused while CursorRest's Enter runs, and Focus() then does nothing.
+            If ControlsA(index).Focused Then ControlsA(index).Select() Else ControlsA(index).Focus()
 
         Catch ex As Exception
 
