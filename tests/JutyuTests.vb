@@ -57,13 +57,11 @@ Public Class JutyuTests
     End Function
 
     ''' <summary>
-    ''' CentralMain from 022's folder serving Jutyu2Lcl from 023's (copies meeting at a free port): an
-    ''' order typed into the window (発注元コード, two rows of 商品コード and 個数) and 登 on the toolbar
-    ''' is written to Jutyu.txt and JutyuDe.txt in CentralMain's folder, each row with Syohn.txt's
-    ''' price and the amount 個数 x 単価.
+    ''' Runs body with the id of Jutyu's window and CentralMain's folder: CentralMain from 022's folder
+    ''' serving Jutyu2Lcl from 023's (copies meeting at a free port), Jutyu.txt and JutyuDe.txt in
+    ''' CentralMain's folder holding the given orders and rows (Shift_JIS, as the program keeps them).
     ''' </summary>
-    <Fact>
-    Public Sub OrderEnteredInTheWindowIsWrittenWithItsAmounts()
+    Private Shared Sub WithWindow(orders As String(), rows As String(), body As Action(Of String, String))
         Dim url = FreeUrl()
         Dim data = CopyWithUrl(ExePath("022_Jutyu", "src", "bin", "Debug"), "Jutyu2Cnt", url)
         Dim central As New ProcessStartInfo("mono", "CentralMain.exe") With {
@@ -73,10 +71,9 @@ Public Class JutyuTests
             .WorkingDirectory = CopyWithUrl(ExePath("023_Jutyu", "src", "bin", "Debug"), "Jutyu2Lcl", url)}
         central.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
         local.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
-        ' Orders left by a run in the built folder are not this run's.
-        File.Delete(Path.Combine(data, "Jutyu.txt")) : File.Delete(Path.Combine(data, "JutyuDe.txt"))
-        Dim read = Function(f As String) If(File.Exists(Path.Combine(data, f)), File.ReadAllLines(Path.Combine(data, f),
-                       Text.Encoding.GetEncoding(932)).Select(Function(l) l.TrimEnd()).ToArray(), {})
+        ' The given orders, not those a run left in the built folder.
+        File.WriteAllLines(Path.Combine(data, "Jutyu.txt"), orders, Text.Encoding.GetEncoding(932))
+        File.WriteAllLines(Path.Combine(data, "JutyuDe.txt"), rows, Text.Encoding.GetEncoding(932))
         Dim program As Process = Nothing
         Using server = Process.Start(central)
             Try
@@ -85,6 +82,30 @@ Public Class JutyuTests
                 WaitFor(server, "アセンブリ ""Jutyu2Cnt"" をロードしました。")
                 Dim w = ShownWindow("受注計上")
                 Threading.Thread.Sleep(2000) ' its items are drawn after it is shown
+                body(w, data)
+            Finally
+                If program IsNot Nothing AndAlso Not program.HasExited Then program.Kill()
+                If Not server.HasExited Then server.Kill()
+                Directory.Delete(Path.GetDirectoryName(data), True)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The lines of the text file f in CentralMain's folder data, trimmed (none while it is missing).</summary>
+    Private Shared Function Read(data As String, f As String) As String()
+        Return If(File.Exists(Path.Combine(data, f)), File.ReadAllLines(Path.Combine(data, f),
+                  Text.Encoding.GetEncoding(932)).Select(Function(l) l.TrimEnd()).ToArray(), {})
+    End Function
+
+    ''' <summary>
+    ''' An order typed into the window (発注元コード, two rows of 商品コード and 個数) and 登 on the
+    ''' toolbar is written to Jutyu.txt and JutyuDe.txt in CentralMain's folder, each row with
+    ''' Syohn.txt's price and the amount 個数 x 単価.
+    ''' </summary>
+    <Fact>
+    Public Sub OrderEnteredInTheWindowIsWrittenWithItsAmounts()
+        WithWindow({}, {},
+            Sub(w, data)
                 ' 発注元コード, then per row 商品コード and 個数, each left by Tab (xdotool's type takes the
                 ' rest of its command as text), then 登.
                 For Each item In {(140, 95, "200001"), (72, 147, "A0000002"), (307, 147, "3"), (72, 170, "A0000001"), (307, 170, "2")}
@@ -92,15 +113,31 @@ Public Class JutyuTests
                     Xdotool("key Tab")
                 Next
                 Xdotool($"mousemove --window {w} 173 39 click 1")
-                Threading.SpinWait.SpinUntil(Function() read("JutyuDe.txt").Length = 2 AndAlso read("Jutyu.txt").Length = 1, 30000)
-                Assert.Equal({"1       2" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"}, read("Jutyu.txt"))
-                Assert.Equal({"1       1A0000002   250   3       750", "1       2A0000001   120   2       240"}, read("JutyuDe.txt"))
-            Finally
-                If program IsNot Nothing AndAlso Not program.HasExited Then program.Kill()
-                If Not server.HasExited Then server.Kill()
-                Directory.Delete(Path.GetDirectoryName(data), True)
-            End Try
-        End Using
+                Threading.SpinWait.SpinUntil(Function() Read(data, "JutyuDe.txt").Length = 2 AndAlso Read(data, "Jutyu.txt").Length = 1, 30000)
+                Assert.Equal({"1       2" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"}, Read(data, "Jutyu.txt"))
+                Assert.Equal({"1       1A0000002   250   3       750", "1       2A0000001   120   2       240"}, Read(data, "JutyuDe.txt"))
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The function keys follow the mode: an order called up from 選's list (F5) is shown in display
+    ''' mode, where 更 (F9) turns to update mode (the menus, whose keys these are, take the mode when
+    ''' the cursor parks in the framework's hidden box); 個数 changed there is written by 登 (F12).
+    ''' </summary>
+    <Fact>
+    Public Sub OrderCalledUpWithF5IsChangedAfterF9()
+        Dim order = "1       1" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"
+        WithWindow({order.PadRight(75)}, {"1       1A0000002   250   3       750"},
+            Sub(w, data)
+                For Each keys In {$"mousemove --window {w} 250 67 click 1 key F5", "key Return", "key F9"}
+                    Xdotool(keys)
+                    Threading.Thread.Sleep(2000)
+                Next
+                Xdotool($"mousemove --window {w} 307 147 click 1 key ctrl+a type 5")
+                Xdotool("key Tab F12")
+                Threading.SpinWait.SpinUntil(Function() Read(data, "JutyuDe.txt").Contains("1       1A0000002   250   5      1250"), 30000)
+                Assert.Equal({"1       1A0000002   250   5      1250"}, Read(data, "JutyuDe.txt"))
+            End Sub)
     End Sub
 
     <Fact>

@@ -527,7 +527,7 @@ Partial Public MustInherit Class FormPlatform
 
         贍(0, ControlsC - 1, 1)
 
-        DOPL.SetEnabled(CursorRest, False)
+        SetCtTabStop(CursorRest, False)
 
         DOPL.SetEnabled(烱, False)
 
