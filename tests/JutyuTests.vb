@@ -140,6 +140,25 @@ Public Class JutyuTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' An unknown 発注元コード (999999, not in Hatmt.txt) is refused: Tab from it goes to row 1 only to
+    ''' bring the cursor back to it (the header is checked when the cursor leaves it), so 200001 typed
+    ''' next takes its place and the order is written with it.
+    ''' </summary>
+    <Fact>
+    Public Sub UnknownOrderingPartyKeepsTheCursorUntilItIsMended()
+        WithWindow({}, {},
+            Sub(w, data)
+                For Each keys In {$"mousemove --window {w} 140 95 click 1 type 999999", "key Tab", "type 200001", "type A0000002", "type 3", "key Tab", "key F12"}
+                    Xdotool(keys)
+                    Threading.Thread.Sleep(1000)
+                Next
+                Threading.SpinWait.SpinUntil(Function() Read(data, "JutyuDe.txt").Length = 1, 30000)
+                Assert.Equal({"1       1" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"}, Read(data, "Jutyu.txt"))
+                Assert.Equal({"1       1A0000002   250   3       750"}, Read(data, "JutyuDe.txt"))
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub OrdersAreAddedUpdatedDeletedAndPagedInJutyuTxt()
         Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)

@@ -112,6 +112,7 @@ Public Class UriageTests
     <Fact>
     Public Sub ProductBringsUnitNameRankPriceAmountAndTax()
         WithSlip(Sub(f)
+                     KeyIn(f, "Hd_売上伝票番号", "")
                      KeyIn(f, "Hd_得意先コード", "U0000001")
                      KeyIn(f, "Bd_商品コード_0", "UR000001")
                      Assert.Equal({"1", "売上用品", "個", "90.00"}, {Shown(f, "Bd_行番号_0"), Shown(f, "Bd_商品名称_0"), Shown(f, "Bd_単位_0"), Shown(f, "Bd_売上単価_0")})
@@ -132,6 +133,7 @@ Public Class UriageTests
                      For Each b In boxes
                          b.Font = New Drawing.Font("IPAGothic", b.Font.Size)
                      Next
+                     KeyIn(f, "Hd_売上伝票番号", "")
                      KeyIn(f, "Hd_得意先コード", "U0000001")
                      KeyIn(f, "Bd_商品コード_0", "UR000001")
                      KeyIn(f, "Bd_売上数量_0", "12")
@@ -298,6 +300,7 @@ Public Class UriageTests
     <Fact>
     Public Sub UnknownProductIsRefused()
         WithSlip(Sub(f)
+                     KeyIn(f, "Hd_売上伝票番号", "")
                      KeyIn(f, "Hd_得意先コード", "U0000001")
                      KeyIn(f, "Bd_商品コード_0", "UR999999")
                      Assert.True(Failed(f, 18))

@@ -413,7 +413,7 @@ EH_Return:
                     If typeA = 82 OrElse typeA = 114 Then
                     ElseIf typeA = 75 Then
                     Else
-                        SetCursor(對)
+                        MoveCursorTo(對)
                         嶬 = False
                         GoTo EH_Return
                     End If
