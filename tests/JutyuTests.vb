@@ -4,10 +4,10 @@ Imports LansaTix.WorkFrame
 Imports Xunit
 
 ''' <summary>
-''' Jutyu, the order entry: the classes of its central half (022, Jutyu2Cnt) as its FormBase calls
-''' them, on a central FormBase (as CentralMain makes it) whose data folder holds copies of the
-''' program's text files. The program's own start stops at its framework level check (it asks for
-''' V10/V9/V6.60.25, the built framework is 8.60.25), so its window and hooks are not run here.
+''' Jutyu, the order entry: its two halves run as the README starts them, an order entered through
+''' the window; then the classes of its central half (022, Jutyu2Cnt) as its FormBase calls them, on
+''' a central FormBase (as CentralMain makes it) whose data folder holds copies of the program's text
+''' files, for the paths one order does not take.
 ''' </summary>
 Public Class JutyuTests
     Implements IDisposable
@@ -56,6 +56,109 @@ Public Class JutyuTests
         Return CStr(record.GetType().GetField(name, Flags).GetValue(record))
     End Function
 
+    ''' <summary>
+    ''' Runs body with the id of Jutyu's window and CentralMain's folder: CentralMain from 022's folder
+    ''' serving Jutyu2Lcl from 023's (copies meeting at a free port), Jutyu.txt and JutyuDe.txt in
+    ''' CentralMain's folder holding the given orders and rows (Shift_JIS, as the program keeps them).
+    ''' </summary>
+    Private Shared Sub WithWindow(orders As String(), rows As String(), body As Action(Of String, String))
+        Dim url = FreeUrl()
+        Dim data = CopyWithUrl(ExePath("022_Jutyu", "src", "bin", "Debug"), "Jutyu2Cnt", url)
+        Dim central As New ProcessStartInfo("mono", "CentralMain.exe") With {
+            .WorkingDirectory = data, .UseShellExecute = False, .RedirectStandardInput = True,
+            .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
+        Dim local As New ProcessStartInfo("mono", "Jutyu2Lcl.exe") With {.UseShellExecute = False,
+            .WorkingDirectory = CopyWithUrl(ExePath("023_Jutyu", "src", "bin", "Debug"), "Jutyu2Lcl", url)}
+        central.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
+        local.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
+        ' The given orders, not those a run left in the built folder.
+        File.WriteAllLines(Path.Combine(data, "Jutyu.txt"), orders, Text.Encoding.GetEncoding(932))
+        File.WriteAllLines(Path.Combine(data, "JutyuDe.txt"), rows, Text.Encoding.GetEncoding(932))
+        Dim program As Process = Nothing
+        Using server = Process.Start(central)
+            Try
+                WaitFor(server, "で待ち受けます。")
+                program = Process.Start(local)
+                WaitFor(server, "アセンブリ ""Jutyu2Cnt"" をロードしました。")
+                Dim w = ShownWindow("受注計上")
+                Threading.Thread.Sleep(2000) ' its items are drawn after it is shown
+                body(w, data)
+            Finally
+                If program IsNot Nothing AndAlso Not program.HasExited Then program.Kill()
+                If Not server.HasExited Then server.Kill()
+                Directory.Delete(Path.GetDirectoryName(data), True)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The lines of the text file f in CentralMain's folder data, trimmed (none while it is missing).</summary>
+    Private Shared Function Read(data As String, f As String) As String()
+        Return If(File.Exists(Path.Combine(data, f)), File.ReadAllLines(Path.Combine(data, f),
+                  Text.Encoding.GetEncoding(932)).Select(Function(l) l.TrimEnd()).ToArray(), {})
+    End Function
+
+    ''' <summary>
+    ''' An order typed into the window (発注元コード, two rows of 商品コード and 個数) and 登 on the
+    ''' toolbar is written to Jutyu.txt and JutyuDe.txt in CentralMain's folder, each row with
+    ''' Syohn.txt's price and the amount 個数 x 単価.
+    ''' </summary>
+    <Fact>
+    Public Sub OrderEnteredInTheWindowIsWrittenWithItsAmounts()
+        WithWindow({}, {},
+            Sub(w, data)
+                ' 発注元コード, then per row 商品コード and 個数, each left by Tab (xdotool's type takes the
+                ' rest of its command as text), then 登.
+                For Each item In {(140, 95, "200001"), (72, 147, "A0000002"), (307, 147, "3"), (72, 170, "A0000001"), (307, 170, "2")}
+                    Xdotool($"mousemove --window {w} {item.Item1} {item.Item2} click 1 type {item.Item3}")
+                    Xdotool("key Tab")
+                Next
+                Xdotool($"mousemove --window {w} 173 39 click 1")
+                Threading.SpinWait.SpinUntil(Function() Read(data, "JutyuDe.txt").Length = 2 AndAlso Read(data, "Jutyu.txt").Length = 1, 30000)
+                Assert.Equal({"1       2" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"}, Read(data, "Jutyu.txt"))
+                Assert.Equal({"1       1A0000002   250   3       750", "1       2A0000001   120   2       240"}, Read(data, "JutyuDe.txt"))
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The function keys follow the mode: an order called up from 選's list (F5) is shown in display
+    ''' mode, where 更 (F9) turns to update mode (the menus, whose keys these are, take the mode when
+    ''' the cursor parks in the framework's hidden box); 個数 changed there is written by 登 (F12).
+    ''' </summary>
+    <Fact>
+    Public Sub OrderCalledUpWithF5IsChangedAfterF9()
+        Dim order = "1       1" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"
+        WithWindow({order.PadRight(75)}, {"1       1A0000002   250   3       750"},
+            Sub(w, data)
+                For Each keys In {$"mousemove --window {w} 250 67 click 1 key F5", "key Return", "key F9"}
+                    Xdotool(keys)
+                    Threading.Thread.Sleep(2000)
+                Next
+                Xdotool($"mousemove --window {w} 307 147 click 1 key ctrl+a type 5")
+                Xdotool("key Tab F12")
+                Threading.SpinWait.SpinUntil(Function() Read(data, "JutyuDe.txt").Contains("1       1A0000002   250   5      1250"), 30000)
+                Assert.Equal({"1       1A0000002   250   5      1250"}, Read(data, "JutyuDe.txt"))
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' An unknown 発注元コード (999999, not in Hatmt.txt) is refused: Tab from it goes to row 1 only to
+    ''' bring the cursor back to it (the header is checked when the cursor leaves it), so 200001 typed
+    ''' next takes its place and the order is written with it.
+    ''' </summary>
+    <Fact>
+    Public Sub UnknownOrderingPartyKeepsTheCursorUntilItIsMended()
+        WithWindow({}, {},
+            Sub(w, data)
+                For Each keys In {$"mousemove --window {w} 140 95 click 1 type 999999", "key Tab", "type 200001", "type A0000002", "type 3", "key Tab", "key F12"}
+                    Xdotool(keys)
+                    Threading.Thread.Sleep(1000)
+                Next
+                Threading.SpinWait.SpinUntil(Function() Read(data, "JutyuDe.txt").Length = 1, 30000)
+                Assert.Equal({"1       1" & Today.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture) & "200001"}, Read(data, "Jutyu.txt"))
+                Assert.Equal({"1       1A0000002   250   3       750"}, Read(data, "JutyuDe.txt"))
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub OrdersAreAddedUpdatedDeletedAndPagedInJutyuTxt()
         Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
@@ -84,6 +187,21 @@ Public Class JutyuTests
     End Sub
 
     <Fact>
+    Public Sub TypedOrderNumberFindsTheOrderInSelectMode()
+        ' The window's order numbers are 1, 2, ...; Jutyu.txt keeps them left-aligned in 6.
+        Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
+        Jutyu.SyveTec.DBMS.TextDBMS.TranStart()
+        Put(orders, "受注コード", "1") : Put(orders, "明細数", "0") : Put(orders, "受注日付", "2026/12/15")
+        Put(orders, "発注元コード", "100001") : Put(orders, "注釈", "")
+        Assert.Equal(0, orders.InsertRecord())
+        Jutyu.SyveTec.DBMS.TextDBMS.TranCommit()
+        Dim codeItem = Activator.CreateInstance(GetType(ItemBase), Flags, Nothing, {fB}, Nothing)
+        fB.Mode = FormSuper.MODE_Select
+        Assert.Equal(0, Run(Make("受注コード"), "入力チェック", fB, "1", "", codeItem))
+        Assert.Equal("1     ", Area.画面データキー)
+    End Sub
+
+    <Fact>
     Public Sub OrderingPartyCodeMustBeInHatmt()
         Assert.Equal(200, Run(Tables(2), "入力チェック", fB, "999999"))
         Assert.Equal(200, Run(Tables(2), "入力チェック", fB, ""))
@@ -92,17 +210,11 @@ Public Class JutyuTests
     End Sub
 
     <Fact>
-    Public Sub ProductCodeMustBeInSyohnAndGivesNameAndPrice()
+    Public Sub ProductCodeMustBeInSyohnAndGivesName()
         Assert.Equal(300, Run(Tables(1), "入力チェック", fB, "Z0000009", "", 0))
         Assert.Equal(0, Run(Tables(1), "入力チェック", fB, "A0000002", "A0000002", 0))
+        ' The name is shown, not stored: the window test does not see it.
         Assert.Equal("ノート              ", Run(Make("商品名称"), "派生値", fB, "A0000002"))
-        Assert.Equal(250D, CType(Run(Make("商品単価"), "派生値", fB, "A0000002", Nothing, ""), WrpDecimal).DecimalV)
-    End Sub
-
-    <Fact>
-    Public Sub AmountIsQuantityTimesPrice()
-        Dim amount = CType(Run(Make("受注金額"), "派生値双方", fB, New WrpDecimal(3), New WrpDecimal(120), Nothing, "A0000001", "A0000001"), WrpDecimal)
-        Assert.Equal(360D, amount.DecimalV)
     End Sub
 
     <Fact>
