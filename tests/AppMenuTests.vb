@@ -54,27 +54,15 @@ Public Class AppMenuTests
             .StandardOutputEncoding = Text.Encoding.UTF8}
         central.EnvironmentVariables("MONO_PATH") = dir
         central.EnvironmentVariables("LANG") = "ja_JP.UTF-8"
-        Dim out As New Text.StringBuilder
-        Dim said = Function(text As String) SpinWait.SpinUntil(Function()
-                                                                   SyncLock out
-                                                                       Return out.ToString().Contains(text)
-                                                                   End SyncLock
-                                                               End Function, 30000)
         Dim exe = Path.Combine(dir, "UriageLcl.exe")
         Using server = Process.Start(central),
               shell = Process.Start(New ProcessStartInfo("mono", "AppMenuLcl.exe") With {
                 .WorkingDirectory = dir, .UseShellExecute = False, .RedirectStandardInput = True})
-            AddHandler server.OutputDataReceived, Sub(o, e)
-                                                      SyncLock out
-                                                          out.AppendLine(e.Data)
-                                                      End SyncLock
-                                                  End Sub
-            server.BeginOutputReadLine()
             Try
-                Assert.True(said("で待ち受けます。"))
+                WaitFor(server, "で待ち受けます。")
                 ClickUriage()
-                Assert.True(said("アセンブリ ""UriageCnt"" をロードしました。"), out.ToString())
-                Assert.True(said("クラス ""UriageApp.UriageFormBase"" のインスタンスを作成しました。"), out.ToString())
+                WaitFor(server, "アセンブリ ""UriageCnt"" をロードしました。")
+                WaitFor(server, "クラス ""UriageApp.UriageFormBase"" のインスタンスを作成しました。")
                 ' The slip's window beside the menu, its program still running.
                 Assert.True(SpinWait.SpinUntil(Function() Windows().Any(Function(w) Xdotool("getwindowname " & w) <> "販売管理メニュー" & vbLf), 10000))
                 Assert.NotNull(Started(exe))
