@@ -163,27 +163,31 @@ Public Class JutyuTests
     Public Sub OrdersAreAddedUpdatedDeletedAndPagedInJutyuTxt()
         Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
         Jutyu.SyveTec.DBMS.TextDBMS.TranStart()
-        For Each code In {"000002", "000001", "000003"}
+        ' The window's order numbers 1 to 10, kept as it keeps them: text left-aligned in 6.
+        For Each code In {"2", "1", "3", "4", "5", "6", "7", "8", "9", "10"}
             Put(orders, "受注コード", code) : Put(orders, "明細数", "0") : Put(orders, "受注日付", "2026/12/15")
             Put(orders, "発注元コード", "100001") : Put(orders, "注釈", code)
             Assert.Equal(0, orders.InsertRecord())
         Next
-        Put(orders, "受注コード", "000002") : Put(orders, "注釈", "変更")
-        Assert.Equal(0, orders.UpdateRecord("000002"))
-        Assert.Equal(0, orders.DeleteRecord("000003"))
+        Put(orders, "受注コード", "2") : Put(orders, "注釈", "変更")
+        Assert.Equal(0, orders.UpdateRecord("2     "))
+        Assert.Equal(0, orders.DeleteRecord("3     "))
         Jutyu.SyveTec.DBMS.TextDBMS.TranCommit()
         Dim lines = File.ReadAllLines(Dir & "Jutyu.txt", Text.Encoding.GetEncoding(932))
-        Assert.Equal({"000001  02026/12/15100001000001", "000002  02026/12/15100001変更"}, lines.Select(Function(l) l.TrimEnd()))
+        Assert.Equal({"1       02026/12/151000011", "10      02026/12/1510000110", "2       02026/12/15100001変更", "4       02026/12/151000014"},
+                     lines.Take(4).Select(Function(l) l.TrimEnd()))
+        Assert.Equal(9, lines.Length)
         Assert.Equal(0, orders.SelectFirst())
         Assert.Equal(0, orders.SelectNext(Field(orders, "受注コード")))
-        Assert.Equal("000002", Field(orders, "受注コード"))
-        Assert.Equal(102, orders.SelectNext("000002"))
-        Assert.Equal(0, orders.SelectPrev("000002"))
-        Assert.Equal("000001", Field(orders, "受注コード"))
-        ' A new order takes the last order's code + 1 (受注コード's initial value in append mode).
+        Assert.Equal("10    ", Field(orders, "受注コード"))
+        Assert.Equal(102, orders.SelectNext("9     "))
+        Assert.Equal(0, orders.SelectPrev("10    "))
+        Assert.Equal("1     ", Field(orders, "受注コード"))
+        ' A new order takes the highest stored code + 1 (受注コード's initial value in append mode),
+        ' though the last key is 9.
         Dim codeItem = Activator.CreateInstance(GetType(ItemBase), Flags, Nothing, {fB}, Nothing)
         fB.Mode = FormSuper.MODE_Append
-        Assert.Equal("3", Run(Make("受注コード"), "初期値", fB, "", codeItem))
+        Assert.Equal("11", Run(Make("受注コード"), "初期値", fB, "", codeItem))
     End Sub
 
     <Fact>

@@ -18,11 +18,15 @@ Friend Class 受注コード
     Dim Common As Common = fB.getCommon()
 
     If fB.Mode = FormMode.MdAppend Then
-      ' The last record is read only on the first append. After that the counter is reused, and
-      ' 後処理 advances it. Example: a last stored code of 123 gives 124.
+      ' The records are read only on the first append. After that the counter is reused, and
+      ' 後処理 advances it. Example: a highest stored code of 123 gives 124. The keys are text
+      ' left-aligned, so the last key (9 after 10) need not be the highest code.
       If 受注コード原本 = 0 Then
-        Common.受注レコード.SelectLast()
-        受注コード原本 = Val(Common.受注レコード.受注コード) + 1
+        受注コード原本 = 1
+        Common.受注レコード.SetCursorForAllRecords()
+        Do Until Common.受注レコード.ReadSequential() <> 0
+          受注コード原本 = Math.Max(受注コード原本, Val(Common.受注レコード.受注コード) + 1)
+        Loop
       End If
       Common.画面データキー = Format(受注コード原本.ToString, iB_受注コード.FormatChr)
       Return Format(受注コード原本.ToString, iB_受注コード.FormatChr)
