@@ -60,9 +60,10 @@ Public MustInherit Class DataInputApp
     ''' </summary>
     Private ServerURL As String
     Public Function AboutDialog_GetEvent(ByVal FB As LansaTix.WorkFrame.FormBase) As Boolean
-        Dim Dialog As New AboutDialog
-        Dialog.SetServerURL(ServerURL)
-        Dialog.ShowDialog(CType(FB, LansaTix.WorkFrame.DriverSuper).MyForm)
+        Using Dialog As New AboutDialog
+            Dialog.SetServerURL(ServerURL)
+            Dialog.ShowDialog(CType(FB, LansaTix.WorkFrame.DriverSuper).MyForm)
+        End Using
         Return True
     End Function
 

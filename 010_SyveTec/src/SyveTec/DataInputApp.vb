@@ -410,10 +410,11 @@ Public MustInherit Class DataInputApp
     ''' <param name="FB"></param>
     ''' <returns></returns>
     Public Function AboutDialog_GetEvent(ByVal FB As FormBase) As Boolean
-        Dim ad As New AboutDialog()
-        'サーバURLの登録をする
-        ad.SetServerURL(ServerURL)
-        ad.ShowDialog(FB.myForm)
+        Using ad As New AboutDialog()
+            'サーバURLの登録をする
+            ad.SetServerURL(ServerURL)
+            ad.ShowDialog(FB.myForm)
+        End Using
         Return True
     End Function
 
