@@ -10,6 +10,7 @@ Public Class ExceptionDialog
         ' e must not be Nothing. ToString gives the type, message and stack trace in one text.
         dialog.StackTraceBox.Text = e.ToString()
         dialog.ShowDialog()
+        dialog.Dispose()
     End Sub
 
     ''' <summary>
