@@ -37,11 +37,10 @@ Friend Class HanbaiMsgLib
                     Return True
                 End If
             Case "DELETECM"   ' データをデータベースから削除。
-                ' Without DefaultButton2, OK is the default button here, unlike for insert and
-                ' update.
+                ' DefaultButton2 puts the focus on Cancel, as for insert and update.
                 If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(fB.myForm, _
                                  "表示中のデータをデータベースから削除します。" _
-                                , MsgBoxStyle.Information Or MsgBoxStyle.OkCancel _
+                                , MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.Information Or MsgBoxStyle.OkCancel _
                                 , fB.MyTitle) <> MsgBoxResult.Ok Then
                     Return True
                 End If

@@ -682,7 +682,7 @@ Friend Class Ae_MsgL0
                 ' ********** 
 
                 If Not fB.MessageBoxShow(fB.myForm, "伝票を削除します。", fB.MyTitle, _
-                                         MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = DialogResult.OK Then
+                                         MessageBoxButtons.OKCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = DialogResult.OK Then
                     Return True
                 End If
 

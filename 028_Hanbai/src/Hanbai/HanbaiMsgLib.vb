@@ -95,8 +95,8 @@ Friend Class HanbaiMsgLib : Inherits Ae_MsgL0
         Dim mg_MsgCodeUPPER As String = pm_MsgCode.ToUpper
         Select Case mg_MsgCodeUPPER
             Case "APPEND"
-                ' APPEND and UPDATE add DefaultButton2, so Enter picks Cancel and a slip is not
-                ' saved by accident. APPENDC and DELETECM leave OK as the default.
+                ' APPEND, UPDATE and DELETECM add DefaultButton2, so Enter picks Cancel and a slip is not
+                ' saved or deleted by accident. APPENDC leaves OK as the default.
                 If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(CType(fB, LansaTix.WorkFrame.DriverSuper).myForm _
                         , "データを確定してデータベースに新規登録します。", MsgBoxStyle.OkCancel Or _
                         MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
@@ -113,7 +113,7 @@ Friend Class HanbaiMsgLib : Inherits Ae_MsgL0
             Case "DELETECM"
                 If CType(fB, LansaTix.WorkFrame.FormLocalOrOp).MsgBox(CType(fB, LansaTix.WorkFrame.DriverSuper).myForm _
                         , "表示中のデータをデータベースから削除します。", MsgBoxStyle.OkCancel Or _
-                        MsgBoxStyle.Information, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
+                        MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2, CType(fB, LansaTix.WorkFrame.FormSuper).MyTitle) _
                         <> MsgBoxResult.Ok Then
                     Return True
                 End If
