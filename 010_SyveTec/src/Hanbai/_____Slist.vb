@@ -5,8 +5,8 @@ Imports LansaTix.WorkFrame
 
 Namespace Hanbai
 ''' <summary>
-''' Product code pick list. GetSelectedValue assumes each row starts with the code as its first 8
-''' characters.
+''' Product code pick list. GetSelectedValue assumes each row starts with the code, followed by a
+''' space and the name.
 ''' </summary>
 Public Class 商品コードSlist
     Inherits AbstractSListBox2
@@ -25,9 +25,13 @@ Public Class 商品コードSlist
         If Temp Is Nothing Then
             Return Nothing
         End If
-        ' Returns the first 8 characters of the selected row as the code. Returns Nothing when no
+        ' Returns the part of the selected row before the first space as the code. Returns Nothing when no
         ' row is selected.
-        Return Temp.Substring(0, 8)
+        Dim Pos As Integer = Temp.IndexOf(" "c)
+        If Pos < 0 Then
+            Return Temp
+        End If
+        Return Temp.Substring(0, Pos)
     End Function
 End Class
 End Namespace
