@@ -124,15 +124,18 @@ Namespace Hanbai
 
 		''' <summary>
 		''' A loaded record is saved by deleting its row and inserting the current values. A new
-		''' record is only inserted. GetUpdateSQL is not used here. The delete keys on 従業員コード as it
-		''' stands now, so a code changed after loading deletes by the new code.
+		''' record is only inserted. GetUpdateSQL is not used here. The delete keys on the 従業員コード
+		''' held when the record was loaded, so a code changed after loading still deletes the original row.
 		''' </summary>
 		Public Overrides Sub Flush()
 
 			'Updateなのか、Insertなのか
 			If (Me.readFromDB = True) Then
 				'検索済
+				Dim cur従業員コード As WrpInteger = Me.Data.S_従業員コード
+				Me.Data.S_従業員コード = Me.PrimaryKey.GetItem(0)
 				Me.Delete()
+				Me.Data.S_従業員コード = cur従業員コード
 				Me.Insert()
 			Else
 				'新規追加
