@@ -32,6 +32,7 @@ Namespace SyveTec.Data
 
         Public Function ExecuteQuery(sql As String) As RDBRowSet
             Dim Command As New OleDbCommand(sql, SysConnection)
+            Command.Transaction = SysTransaction
             Return New RDBRowSet(Command.ExecuteReader)
         End Function
 
@@ -49,6 +50,7 @@ Namespace SyveTec.Data
 
         Public Function GetProcedure(sql As String) As RDBProcedure
             Dim Command As New OleDbCommand(sql, SysConnection)
+            Command.Transaction = SysTransaction
             Return New RDBProcedure(Command)
         End Function
 
