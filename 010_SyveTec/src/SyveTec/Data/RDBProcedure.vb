@@ -66,7 +66,9 @@ Namespace SyveTec.Data
             If direction = PARAMETER_INPUT Then
                 Dim Param As New OleDbParameter
                 ' For input, the OLE DB type follows the runtime type of value.
-                If TypeOf value Is WrpInteger Then
+                If value Is Nothing Then
+                    Param.Value = DBNull.Value
+                ElseIf TypeOf value Is WrpInteger Then
                     Param.OleDbType = OleDbType.Integer
                     If value IsNot Nothing Then
                         Param.Value = CType(value, WrpInteger).IntegerV
