@@ -645,7 +645,7 @@ Namespace SyveTec.Data
         ''' <returns>データが検出されたとき true </returns>
         Public Overridable Function FetchLast() As Boolean
             Dim SQL As String
-            SQL = GetRelativeFetchSQL(Nothing, SelectionKeyNameList & " DESC")
+            SQL = GetRelativeFetchSQL(Nothing, SelectionKeyNameListWithDesc)
             Return Fetch(SQL)
         End Function
 
@@ -668,12 +668,16 @@ Namespace SyveTec.Data
                 IsLast = (Index = SelectionKeyIndexes.Length - 1)
                 ColumnId = ColumnIdArray(SelectionKeyIndexes(Index))
                 Buf.Append(QuotationIdentifier(ColumnId.ColumnName))
-                Data = ColumnData(ColumnId.GetDataIndex)
+                If readFromDB Then
+                    Data = ColumnSave(ColumnId.GetDataIndex)
+                Else
+                    Data = ColumnData(ColumnId.GetDataIndex)
+                End If
                 If HasNoData(Data) Then
                     Buf.Append(" Is Null")
                 Else
                     Buf.Append("=")
-                    Buf.Append(GetEscapedValue(ColumnId, 0))
+                    Buf.Append(GetEscapedValue(ColumnId, Data))
                 End If
                 If Not IsLast Then
                     Buf.Append(" AND ")
@@ -834,7 +838,7 @@ Namespace SyveTec.Data
 
                 Row += 1
 
-                If MaxRows = 0 Then
+                If MaxRows = 0 OrElse Row >= MaxRows Then
                     Exit Do
                 End If
             Loop
@@ -1148,6 +1152,9 @@ Namespace SyveTec.Data
 
             For Row As Integer = 0 To DataNum - 1
                 SQL = GetUpdateSQL(Row)
+                If SQL Is Nothing Then
+                    Continue For
+                End If
                 UpdateCnt = MyConnection.ExecuteUpdate(SQL)
                 If (SavedRowCount <> 0 AndAlso UpdateCnt = 0) Then
                     Throw New DataException("RDBMSにより更新処理が行われませんでした。")
@@ -1419,7 +1426,11 @@ Namespace SyveTec.Data
             Dim Ans As Boolean
 
             SourceData = ApproxDataArray(index)
-            Ans = Fetch(SourceData.GetPrimaryKey)
+            Dim Key As Object() = New Object(SelectionKeyIndexes.Length - 1) {}
+            For K As Integer = 0 To Key.Length - 1
+                Key(K) = SourceData.ColumnData(ColumnIdArray(SelectionKeyIndexes(K)).GetDataIndex())
+            Next
+            Ans = Fetch(Key)
             If Ans Then
                 ApproxIndex = index
             End If
@@ -1617,6 +1628,9 @@ Namespace SyveTec.Data
             If MyConnection.GetSQLType = 10 Then
                 Dim format As String = ColumnFormat(id.ColumnIndex)
                 If Not String.IsNullOrEmpty(format) Then
+                    If String.IsNullOrEmpty(dateStr) Then
+                        Return "NULL"
+                    End If
                     Dim dt As Date
                     If Date.TryParseExact(dateStr, format, Nothing, Globalization.DateTimeStyles.None, dt) Then
                         Return EscapeObject(dt.ToString("yyyy-MM-ddTHH:mm:ss.fff"))
