@@ -175,9 +175,9 @@ Public MustInherit Class DataInputApp
 
         GetConnection.BeginTransaction()
 
-        TransferToDB(fb)
-
         Try
+            TransferToDB(fb)
+
             MainTable.Insert()
 
             If BodyTable IsNot Nothing Then
@@ -206,6 +206,9 @@ Public MustInherit Class DataInputApp
             End If
             GetConnection.Rollback()
             Return 0
+        Catch
+            GetConnection.Rollback()
+            Throw
         End Try
         GetConnection.Commit()
 
