@@ -84,7 +84,7 @@ Public Class RDBConnection
 
             'キーの値が文字列であることに注意してください
             key_IntegratedSecurity = GetSetting(KeyPrefix + "IntegratedSecurity")
-            ui_IntegratedSecurity = Boolean.Parse(key_IntegratedSecurity)
+            ui_IntegratedSecurity = key_IntegratedSecurity.Length > 0 AndAlso Boolean.Parse(key_IntegratedSecurity)
 
             If ui_IntegratedSecurity Then
                 sb.Append("Integrated Security=SSPI;")
@@ -145,6 +145,7 @@ Public Class RDBConnection
     ''' <remarks></remarks>
     Public Function ExecuteQuery(ByVal sql As String) As RDBRowSet
         Dim OleDbCmd As System.Data.OleDb.OleDbCommand = New System.Data.OleDb.OleDbCommand(sql, _Connection)
+        OleDbCmd.Transaction = _Transaction
         Return New RDBRowSet(OleDbCmd.ExecuteReader)
     End Function
 
@@ -172,6 +173,7 @@ Public Class RDBConnection
     ''' <remarks></remarks>
     Public Function GetProcedure(ByVal sql As String) As RDBProcedure
         Dim OleDbCmd As System.Data.OleDb.OleDbCommand = New System.Data.OleDb.OleDbCommand(sql, _Connection)
+        OleDbCmd.Transaction = _Transaction
         Return New RDBProcedure(OleDbCmd)
     End Function
 
