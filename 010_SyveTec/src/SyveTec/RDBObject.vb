@@ -1,6 +1,7 @@
 Imports LansaTix.WorkFrame
 Imports System.Text
 Imports System.Data.OleDb
+Imports System.Globalization
 
 Namespace SyveTec
 ''' <summary>
@@ -333,7 +334,8 @@ Public MustInherit Class RDBObject
         If DateVal Is Nothing Then
             Return "NULL"
         End If
-        Return DateVal.DateV.ToString()
+        ' Unquoted like Escape(String): the callers write the quotes around it.
+        Return DateVal.DateV.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
