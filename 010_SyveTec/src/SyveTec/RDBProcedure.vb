@@ -34,6 +34,7 @@ Public Class RDBProcedure
     ''' <remarks></remarks>
     Public Function Execute() As Boolean
         _command.ExecuteScalar()
+        Return True
     End Function
 
     ''' <summary>
@@ -118,7 +119,9 @@ Public Class RDBProcedure
     Public Sub AddParameter(ByVal direction As Integer, ByVal parameterIndex As Integer, ByVal value As Object)
         If direction = PARAMETER_INPUT Then
             Dim p As New OleDbParameter()
-            If TypeOf value Is WrpInteger Then
+            If value Is Nothing Then
+                p.Value = DBNull.Value
+            ElseIf TypeOf value Is WrpInteger Then
                 p.OleDbType = OleDbType.Integer
                 If value IsNot Nothing Then
                     p.Value = CType(value, WrpInteger).IntegerV
