@@ -374,6 +374,7 @@ Public Class ButtonIM
         ' top.
         Dim _BevelWidth As Integer
         Dim _FaceBrush As Pen
+        Dim _G As System.Drawing.Graphics = Nothing
 		
 		_BevelWidth = mnBevelWidth
 		' Same 1-4 range as the BevelWidth setter, so every bevel loop below runs 1 to 4 times.
@@ -433,19 +434,21 @@ UPPER:
 			
 			' 汎用ペンの作成
 			_BackBrush = New SolidBrush(BackColor)
+			_G = CreateGraphics()
 			
 			' ボタンに背景色を設定
-			CreateGraphics().FillRectangle(_BackBrush, 4, 4, Width - 7, Height - 7)
+			_G.FillRectangle(_BackBrush, 4, 4, Width - 7, Height - 7)
+			_BackBrush.Dispose()
 			
 			' フォーカスを受け取っていれば 
 			If FocusShapeVisible Then
 				'フォーカス用の陰線
 				If _BevelWidth = 0 Then
-					CreateGraphics().DrawRectangle(_FaceBrush, 2, 2, Width - 5, Height - 5)
+					_G.DrawRectangle(_FaceBrush, 2, 2, Width - 5, Height - 5)
 				End If
 
 				'フォーカス用の実線
-				CreateGraphics().DrawRectangle(_FaceBrush, 2, 2, Width - 5, Height - 5)
+				_G.DrawRectangle(_FaceBrush, 2, 2, Width - 5, Height - 5)
 			End If
 		Else
             ' No caption and disabled: DisabledImage is shown in place of the drawn button.
@@ -462,13 +465,13 @@ UPPER:
                 Dim _OutLineBrush As New Pen(Color.Black, 1)
 
                 '黒枠描画
-                CreateGraphics().DrawRectangle(_OutLineBrush, 0, 0, Width - 1, Height - 1)
+                _G.DrawRectangle(_OutLineBrush, 0, 0, Width - 1, Height - 1)
 
                 ' 汎用ペンを解放
                 _OutLineBrush.Dispose()
             ElseIf Not FocusShapeVisible Then
                 ' コントロール枠描画
-                CreateGraphics().DrawRectangle(_FaceBrush, 0, 0, Width - 1, Height - 1)
+                _G.DrawRectangle(_FaceBrush, 0, 0, Width - 1, Height - 1)
             End If
         End If
 		
@@ -484,18 +487,19 @@ UPPER:
 					' 78 and 77.
 					For i As Integer = 1 To _BevelWidth
 						' 下線 / 右線の描画
-						CreateGraphics().DrawLine(_FaceBrush, _BevelWidth + 1, Height - 1 - i, Width - 2, Height - 1 - i)
-                        CreateGraphics().DrawLine(_FaceBrush, Width - 1 - i, _BevelWidth + 1, Width - 1 - i, Height - 2)
+						_G.DrawLine(_FaceBrush, _BevelWidth + 1, Height - 1 - i, Width - 2, Height - 1 - i)
+                        _G.DrawLine(_FaceBrush, Width - 1 - i, _BevelWidth + 1, Width - 1 - i, Height - 2)
                     Next i
                 Else
                     ' Raised: the bottom and right bevel rows get a gray shadow.
                     For i As Integer = 1 To _BevelWidth
                         ' 下線 / 右線の描画
-                        CreateGraphics().DrawLine(_hiLightBrush, i, Height - 1 - i, Width - 2, Height - 1 - i)
-                        CreateGraphics().DrawLine(_hiLightBrush, Width - 1 - i, i, Width - 1 - i, Height - 2)
+                        _G.DrawLine(_hiLightBrush, i, Height - 1 - i, Width - 2, Height - 1 - i)
+                        _G.DrawLine(_hiLightBrush, Width - 1 - i, i, Width - 1 - i, Height - 2)
                     Next i
                 End If
             End If
+            _hiLightBrush.Dispose()
         ElseIf Enabled Then
             ' Enabled with no caption: DownImage is shown only while pressed, and otherwise no
             ' picture.
@@ -540,8 +544,10 @@ UPPER:
 			sf = New System.Drawing.StringFormat(System.Drawing.StringFormatFlags.NoWrap)
 			sf.Alignment = System.Drawing.StringAlignment.Center
 			sf.LineAlignment = System.Drawing.StringAlignment.Center
-            CreateGraphics().DrawString(mnText, _Font, _ForeBrush, _Caption, sf)
+            _G.DrawString(mnText, _Font, _ForeBrush, _Caption, sf)
 			_ForePen.Dispose()
+			_ForeBrush.Dispose()
+			sf.Dispose()
 		End If
 		
 		' 見出しが表示されている場合、傾斜の設定
@@ -556,16 +562,16 @@ UPPER:
 				If PushState = True Then
 					'会点時の境界線の表示
 					For i As Integer = 1 To _BevelWidth
-						CreateGraphics().DrawLine(hiLightBrush, i, i, Width - 2, i)
-                        CreateGraphics().DrawLine(hiLightBrush, i, i, i, Height - 2)
+						_G.DrawLine(hiLightBrush, i, i, Width - 2, i)
+                        _G.DrawLine(hiLightBrush, i, i, i, Height - 2)
                     Next i
                 Else
                     '未会点時の境界線の表示
                     For i As Integer = 1 To _BevelWidth
                         ' 左上
-                        CreateGraphics().DrawLine(faceBrush, i, i, Width - 2 - i, i)
+                        _G.DrawLine(faceBrush, i, i, Width - 2 - i, i)
                         ' Raised: the top and left bevel is a white highlight.
-                        CreateGraphics().DrawLine(faceBrush, i, i, i, Height - 2 - i)
+                        _G.DrawLine(faceBrush, i, i, i, Height - 2 - i)
                     Next i
                 End If
             End If
@@ -576,6 +582,7 @@ UPPER:
 		
 		' 汎用ペンの解放
 		_FaceBrush.Dispose()
+		If Not _G Is Nothing Then _G.Dispose()
 	End Sub
 	
 	'*************************************************************************
