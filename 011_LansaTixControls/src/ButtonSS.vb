@@ -162,6 +162,7 @@ Public Class ButtonSS
 		If nBevelWidth > 4 Then nBevelWidth = 4
 		If nBevelWidth <= 0 Then nBevelWidth = 1
 		Dim pen As New System.Drawing.Pen(Me.BackColor, 1)
+		Dim g As System.Drawing.Graphics = Nothing
         ' Keeps the pressed state from before this call, so a release can be detected below.
         ex_PushState = PushState    ' push 状態を記録する
 		Dim br As System.Drawing.Brush
@@ -189,14 +190,16 @@ Public Class ButtonSS
 		If Me.FlatStyle = Windows.Forms.FlatStyle.Standard Then
 			' 平面に色を塗る
 			br = New System.Drawing.SolidBrush(Me.BackColor)
+			g = Me.CreateGraphics
 			' Leaves 4 px on the left and top and 3 px on the right and bottom for the border and
 			' bevel. A 75x23 button gets a 68x16 fill at 4,4.
-			Me.CreateGraphics.FillRectangle(br, 4, 4, Me.Width - 7, Me.Height - 7)
+			g.FillRectangle(br, 4, 4, Me.Width - 7, Me.Height - 7)
+			br.Dispose()
 
             ' focus 処理 背景色で書く
             If FocusShapeVisible Then
                 ' The focus frame is drawn in the back colour, 2 px inside the edge.
-                Me.CreateGraphics.DrawRectangle(pen, 2, 2, Me.Width - 5, Me.Height - 5)
+                g.DrawRectangle(pen, 2, 2, Me.Width - 5, Me.Height - 5)
             End If
 		End If
         ' Windows Style の場合には外枠を書く
@@ -206,11 +209,11 @@ Public Class ButtonSS
 			' edge is painted in the back colour.
 			If Me.mnOutLine = True OrElse FocusShapeVisible Then
 				Dim blackPen As New System.Drawing.Pen(Color.Black, 1)
-				Me.CreateGraphics.DrawRectangle(blackPen, 0, 0, Me.Width - 1, Me.Height - 1)
+				g.DrawRectangle(blackPen, 0, 0, Me.Width - 1, Me.Height - 1)
 				blackPen.Dispose()
 				blackPen = Nothing
 			ElseIf FocusShapeVisible = False Then
-				Me.CreateGraphics.DrawRectangle(pen, 0, 0, Me.Width - 1, Me.Height - 1)
+				g.DrawRectangle(pen, 0, 0, Me.Width - 1, Me.Height - 1)
 			End If
 		End If
         ' Windows Style(standard)の場合 3D minutes effects を付ける
@@ -226,18 +229,20 @@ Public Class ButtonSS
 				' which removes the dark shade.
 				If PushState Then   ' DarkGray 白 の順番にする
 					For nIndex = 1 To nBevelWidth
-						Me.CreateGraphics.DrawLine(pen, nBevelWidth + 1, Me.Height - 1 - nIndex, Me.Width - 2, Me.Height - 1 - nIndex)
-						Me.CreateGraphics.DrawLine(pen, Me.Width - 1 - nIndex, nBevelWidth + 1, Me.Width - 1 - nIndex, Me.Height - 2)
+						g.DrawLine(pen, nBevelWidth + 1, Me.Height - 1 - nIndex, Me.Width - 2, Me.Height - 1 - nIndex)
+						g.DrawLine(pen, Me.Width - 1 - nIndex, nBevelWidth + 1, Me.Width - 1 - nIndex, Me.Height - 2)
 					Next
 				Else   ' 白 DarkGray の順番にする
 					' When raised, the gray shade steps one pixel inward per bevel row along the
 					' bottom and right edges.
 					For nIndex = 1 To nBevelWidth
-						Me.CreateGraphics.DrawLine(DarkGrayPen, nIndex, Me.Height - 1 - nIndex, Me.Width - 2, Me.Height - 1 - nIndex)
-						Me.CreateGraphics.DrawLine(DarkGrayPen, Me.Width - 1 - nIndex, nIndex, Me.Width - 1 - nIndex, Me.Height - 2)
+						g.DrawLine(DarkGrayPen, nIndex, Me.Height - 1 - nIndex, Me.Width - 2, Me.Height - 1 - nIndex)
+						g.DrawLine(DarkGrayPen, Me.Width - 1 - nIndex, nIndex, Me.Width - 1 - nIndex, Me.Height - 2)
 					Next
 				End If
 			End If
+			WhiteGrayPen.Dispose()
+			DarkGrayPen.Dispose()
 		End If
         'Windows Style (standard) の場合 標題を書く
 		If Not mnText = String.Empty AndAlso Me.FlatStyle = windows.Forms.FlatStyle.Standard Then
@@ -269,7 +274,9 @@ Public Class ButtonSS
 			' 横方向には中央   縦方向にも中央
 			sf.Alignment = StringAlignment.Center
 			sf.LineAlignment = StringAlignment.Center
-			Me.CreateGraphics.DrawString(Me.mnText, baseFont, sBrush, rect, sf)
+			g.DrawString(Me.mnText, baseFont, sBrush, rect, sf)
+			sBrush.Dispose()
+			sf.Dispose()
 			fillColor.Dispose()
 			fillColor = Nothing
 		End If
@@ -286,13 +293,13 @@ Public Class ButtonSS
 				' raised.
 				If Me.PushState Then         '  offsetのcanvsスペースをgrayラインで連結
 					For nIndex = 1 To nBevelWidth
-						Me.CreateGraphics.DrawLine(DarkGrayPen, nIndex, nIndex, Me.Width - 2, nIndex)
-						Me.CreateGraphics.DrawLine(DarkGrayPen, nIndex, nIndex, nIndex, Me.Height - 2)
+						g.DrawLine(DarkGrayPen, nIndex, nIndex, Me.Width - 2, nIndex)
+						g.DrawLine(DarkGrayPen, nIndex, nIndex, nIndex, Me.Height - 2)
 					Next
 				Else                 '   offsetのcanvsスペースをwhiteラインで連結
 					For nIndex = 1 To nBevelWidth
-						Me.CreateGraphics.DrawLine(WhiteGrayPen, nIndex, nIndex, Me.Width - 2 - nIndex, nIndex)
-						Me.CreateGraphics.DrawLine(WhiteGrayPen, nIndex, nIndex, nIndex, Me.Height - 2 - nIndex)
+						g.DrawLine(WhiteGrayPen, nIndex, nIndex, Me.Width - 2 - nIndex, nIndex)
+						g.DrawLine(WhiteGrayPen, nIndex, nIndex, nIndex, Me.Height - 2 - nIndex)
 					Next
 				End If
 			End If
@@ -303,6 +310,7 @@ Public Class ButtonSS
 		End If
 		pen.Dispose()
 		pen = Nothing
+		If g IsNot Nothing Then g.Dispose()
 	End Sub
 
 #Region "標準の Button のメソッド"
