@@ -160,7 +160,9 @@ Public Class CheckBoxTC
 	Private Sub PaintHelper()
 		If mnOutLine Then
 			Dim pen As New System.Drawing.Pen(Color.Black, 1)
-			Me.CreateGraphics.DrawRectangle(pen, 0, 0, Me.Width - 1, Me.Height - 1)
+			Using g As System.Drawing.Graphics = Me.CreateGraphics()
+				g.DrawRectangle(pen, 0, 0, Me.Width - 1, Me.Height - 1)
+			End Using
 			pen.Dispose()
 			pen = Nothing
 		End If
