@@ -98,6 +98,7 @@ Public Class ButtonIM
 	'*************************************************************************
 	Public Sub ResetBevelWidth()
 		mnBevelWidth = dflt_BevelWidth
+		CallInvalidate()
 		PaintHelper()
 	End Sub
 	

@@ -52,6 +52,7 @@ Public Class ButtonSS
 
 	Public Sub ResetBevelWidth()
 		mnBevelWidth = dflt_BevelWidth
+		CallInvalidate()
 		PaintHelper()
 	End Sub
 

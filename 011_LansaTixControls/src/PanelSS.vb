@@ -128,6 +128,7 @@ Public Class PanelSS
     ''' <remarks></remarks>
     Public Sub ResetBevelInner()
         mnBevelInner = dflt_BevelInner
+        CallInvalidate()
         PaintHelper()
 
     End Sub
@@ -177,6 +178,7 @@ Public Class PanelSS
     ''' <remarks></remarks>
     Public Sub ResetBevelOuter()
         mnBevelOuter = dflt_BevelOuter
+        CallInvalidate()
         PaintHelper()
 
     End Sub
@@ -248,6 +250,7 @@ Public Class PanelSS
     ''' <remarks></remarks>
     Public Sub ResetBorderWidth()
         mnBorderWidth = dflt_BorderWidth
+        CallInvalidate()
         PaintHelper()
 
     End Sub
@@ -394,7 +397,9 @@ Public Class PanelSS
             Dim oPen As New Pen(Color.Black, 1)
             ' A one-pixel pen draws Width-1 by Height-1 across Width by Height pixels, so the
             ' edges land on the first and last columns and rows.
-            Me.CreateGraphics.DrawRectangle(oPen, 0, 0, Me.Width - 1, Me.Height - 1)
+            Dim oLineGfx As Graphics = Me.CreateGraphics()
+            oLineGfx.DrawRectangle(oPen, 0, 0, Me.Width - 1, Me.Height - 1)
+            oLineGfx.Dispose()
             oPen.Dispose()
         End If
         '文字の表示
@@ -454,26 +459,30 @@ Public Class PanelSS
             End Select
             Dim gfx As Graphics = Me.CreateGraphics()
             gfx.DrawString(mnText, oFont, oBrush, oRect, oSF)
+            gfx.Dispose()
+            oBrush.Dispose()
+            oSF.Dispose()
             oFrCol.Dispose()
         End If
 
         If BorderStyle = System.Windows.Forms.BorderStyle.None Then
             Dim pwhite As New Pen(Color.White, 1)   '傾斜の色を決定
             Dim pgray As New Pen(Color.Gray, 1)
+            Dim oGfx As Graphics = Me.CreateGraphics()
             Select Case mnBevelOuter   '外側の傾斜の種類を決定
                 Case BevelStyle.Inset
                     ' The outer bevel lies one pixel inside the outline, from 1 to Width-2 and
                     ' Height-2. It does not depend on BorderWidth, and it is drawn even when
                     ' OutLine is False.
-                    Me.CreateGraphics.DrawLine(pgray, 1, 1, Me.Width - 2, 1)
-                    Me.CreateGraphics.DrawLine(pgray, 1, 1, 1, Me.Height - 2)
-                    Me.CreateGraphics.DrawLine(pwhite, 1, Me.Height - 1 - 1, Me.Width - 2, Me.Height - 1 - 1)
-                    Me.CreateGraphics.DrawLine(pwhite, Me.Width - 1 - 1, 1, Me.Width - 1 - 1, Me.Height - 2)
+                    oGfx.DrawLine(pgray, 1, 1, Me.Width - 2, 1)
+                    oGfx.DrawLine(pgray, 1, 1, 1, Me.Height - 2)
+                    oGfx.DrawLine(pwhite, 1, Me.Height - 1 - 1, Me.Width - 2, Me.Height - 1 - 1)
+                    oGfx.DrawLine(pwhite, Me.Width - 1 - 1, 1, Me.Width - 1 - 1, Me.Height - 2)
                 Case BevelStyle.Raised
-                    Me.CreateGraphics.DrawLine(pwhite, 1, 1, Me.Width - 2, 1)
-                    Me.CreateGraphics.DrawLine(pwhite, 1, 1, 1, Me.Height - 2)
-                    Me.CreateGraphics.DrawLine(pgray, 1, Me.Height - 1 - 1, Me.Width - 2, Me.Height - 1 - 1)
-                    Me.CreateGraphics.DrawLine(pgray, Me.Width - 1 - 1, 1, Me.Width - 1 - 1, Me.Height - 2)
+                    oGfx.DrawLine(pwhite, 1, 1, Me.Width - 2, 1)
+                    oGfx.DrawLine(pwhite, 1, 1, 1, Me.Height - 2)
+                    oGfx.DrawLine(pgray, 1, Me.Height - 1 - 1, Me.Width - 2, Me.Height - 1 - 1)
+                    oGfx.DrawLine(pgray, Me.Width - 1 - 1, 1, Me.Width - 1 - 1, Me.Height - 2)
                 Case Else
                     ' それ以外：未対応
             End Select
@@ -499,18 +508,19 @@ Public Class PanelSS
                     ' The inner bevel sits BorderWidth plus 2 pixels in from each edge. With Width
                     ' 100, Height 50 and BorderWidth 2, the top line is at y 4 from x 4 to 94, the
                     ' bottom line is at y 45 and the right line is at x 95.
-                    Me.CreateGraphics.DrawLine(pgray, lnFocusValue + 2, lnFocusValue + 2, Me.Width - 4 - lnFocusValue, lnFocusValue + 2)
-                    Me.CreateGraphics.DrawLine(pgray, lnFocusValue + 2, lnFocusValue + 2, lnFocusValue + 2, Me.Height - 4 - lnFocusValue)
-                    Me.CreateGraphics.DrawLine(pwhite, lnFocusValue + 2, Me.Height - 3 - lnFocusValue, Me.Width - 4 - lnFocusValue, Me.Height - 3 - lnFocusValue)
-                    Me.CreateGraphics.DrawLine(pwhite, Me.Width - 3 - lnFocusValue, lnFocusValue + 2, Me.Width - 3 - lnFocusValue, Me.Height - 3 - lnFocusValue)
+                    oGfx.DrawLine(pgray, lnFocusValue + 2, lnFocusValue + 2, Me.Width - 4 - lnFocusValue, lnFocusValue + 2)
+                    oGfx.DrawLine(pgray, lnFocusValue + 2, lnFocusValue + 2, lnFocusValue + 2, Me.Height - 4 - lnFocusValue)
+                    oGfx.DrawLine(pwhite, lnFocusValue + 2, Me.Height - 3 - lnFocusValue, Me.Width - 4 - lnFocusValue, Me.Height - 3 - lnFocusValue)
+                    oGfx.DrawLine(pwhite, Me.Width - 3 - lnFocusValue, lnFocusValue + 2, Me.Width - 3 - lnFocusValue, Me.Height - 3 - lnFocusValue)
                 Case BevelStyle.Raised
-                    Me.CreateGraphics.DrawLine(pwhite, lnFocusValue + 2, lnFocusValue + 2, Me.Width - 4 - lnFocusValue, lnFocusValue + 2)
-                    Me.CreateGraphics.DrawLine(pwhite, lnFocusValue + 2, lnFocusValue + 2, lnFocusValue + 2, Me.Height - 4 - lnFocusValue)
-                    Me.CreateGraphics.DrawLine(pgray, lnFocusValue + 2, Me.Height - 3 - lnFocusValue, Me.Width - 4 - lnFocusValue, Me.Height - 3 - lnFocusValue)
-                    Me.CreateGraphics.DrawLine(pgray, Me.Width - 3 - lnFocusValue, lnFocusValue + 2, Me.Width - 3 - lnFocusValue, Me.Height - 3 - lnFocusValue)
+                    oGfx.DrawLine(pwhite, lnFocusValue + 2, lnFocusValue + 2, Me.Width - 4 - lnFocusValue, lnFocusValue + 2)
+                    oGfx.DrawLine(pwhite, lnFocusValue + 2, lnFocusValue + 2, lnFocusValue + 2, Me.Height - 4 - lnFocusValue)
+                    oGfx.DrawLine(pgray, lnFocusValue + 2, Me.Height - 3 - lnFocusValue, Me.Width - 4 - lnFocusValue, Me.Height - 3 - lnFocusValue)
+                    oGfx.DrawLine(pgray, Me.Width - 3 - lnFocusValue, lnFocusValue + 2, Me.Width - 3 - lnFocusValue, Me.Height - 3 - lnFocusValue)
                 Case Else
                     ' それ以外：未対応
             End Select
+            oGfx.Dispose()
             pwhite.Dispose()
             pgray.Dispose()
         End If
