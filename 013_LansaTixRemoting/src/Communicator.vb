@@ -69,23 +69,25 @@ Public Class Communicator
 
     Public Sub Sweep()
         Dim dllName As String
-        For i As Integer = 0 To SessionNoMax
-            If SweepCountsArray(i) >= 3 Then
-                SweepCountsArray(i) -= 1
-            ElseIf SweepCountsArray(i) = 2 Then
-                CType(fBsArray(i), FormCentral).KillThread()
-                SweepCountsArray(i) = 1
-            ElseIf SweepCountsArray(i) = 1 Then
-                fBsArray(i) = Nothing
-                Console.WriteLine(i & ": クラス """ & ClassNamesArray(i) & """ のインスタンスを破棄します。")
-                ClassNamesArray(i) = String.Empty
-                dllName = assembliesArray(i).GetName().Name
-                assembliesArray(i) = Nothing
-                UnLoadAssembly(dllName)
-                ActiveCount -= 1
-                SweepCountsArray(i) = 0
-            End If
-        Next
+        SyncLock fBsArray
+            For i As Integer = 0 To SessionNoMax
+                If SweepCountsArray(i) >= 3 Then
+                    SweepCountsArray(i) -= 1
+                ElseIf SweepCountsArray(i) = 2 Then
+                    CType(fBsArray(i), FormCentral).KillThread()
+                    SweepCountsArray(i) = 1
+                ElseIf SweepCountsArray(i) = 1 Then
+                    fBsArray(i) = Nothing
+                    Console.WriteLine(i & ": クラス """ & ClassNamesArray(i) & """ のインスタンスを破棄します。")
+                    ClassNamesArray(i) = String.Empty
+                    dllName = assembliesArray(i).GetName().Name
+                    assembliesArray(i) = Nothing
+                    UnLoadAssembly(dllName)
+                    ActiveCount -= 1
+                    SweepCountsArray(i) = 0
+                End If
+            Next
+        End SyncLock
     End Sub
 
     Public Sub SetJavaDotNet(ByVal pm_JavaDotNet As Boolean)
@@ -113,16 +115,18 @@ Public Class Communicator
 
                 loadErrorMessage = String.Empty
                 assemblyFound = False
-                For sessionId = 0 To ActiveNoMax
-                    If fBsArray(sessionId) Is Nothing Then
-                        assemblyFound = True
-                        loadErrorMessage = LoadFormBase(sessionId, requestCode, pm_upStream, pm_upReader)
-                        If loadErrorMessage Is Nothing OrElse loadErrorMessage.Length = 0 Then
-                            ActiveCount += 1
+                SyncLock fBsArray
+                    For sessionId = 0 To ActiveNoMax
+                        If fBsArray(sessionId) Is Nothing Then
+                            assemblyFound = True
+                            loadErrorMessage = LoadFormBase(sessionId, requestCode, pm_upStream, pm_upReader)
+                            If loadErrorMessage Is Nothing OrElse loadErrorMessage.Length = 0 Then
+                                ActiveCount += 1
+                            End If
+                            Exit For
                         End If
-                        Exit For
-                    End If
-                Next
+                    Next
+                End SyncLock
                 If Not assemblyFound Then
                     loadErrorMessage = "最大同時アクティブ数 " & ActiveNoMax + 1 & " を超えることになるので､ これを起動することができません。"
                 End If
@@ -173,9 +177,11 @@ Public Class Communicator
                     dllName = assembliesArray(sessionId).GetName().Name
                     assembliesArray(sessionId) = Nothing
                     UnLoadAssembly(dllName)
-                    ActiveCount -= 1
+                    SyncLock fBsArray
+                        ActiveCount -= 1
+                    End SyncLock
                     Return rtrnByte
-                ElseIf SweepCountsArray(sessionId) >= 1 Then
+                ElseIf SweepCountsArray(sessionId) >= 1 OrElse fBsArray(sessionId) Is Nothing Then
                     Return Nothing
                 Else
                     Dim rtrnByte() As Byte
@@ -190,7 +196,9 @@ Public Class Communicator
                     dllName = assembliesArray(sessionId).GetName().Name
                     assembliesArray(sessionId) = Nothing
                     UnLoadAssembly(dllName)
-                    ActiveCount -= 1
+                    SyncLock fBsArray
+                        ActiveCount -= 1
+                    End SyncLock
                     Return rtrnByte
                 End If
 
@@ -201,7 +209,7 @@ Public Class Communicator
                 Else
                     sessionId = pm_upReader.ReadInt32()
                 End If
-                If SweepCountsArray(sessionId) > 0 Then
+                If SweepCountsArray(sessionId) > 0 OrElse fBsArray(sessionId) Is Nothing Then
                     Return Nothing
                 End If
                 Dim rtrnByte() As Byte
@@ -324,6 +332,9 @@ Friend Class Serializer
             Return
         End If
         Dim bytesLength As Integer = ShiftJisEncoding.GetByteCount(pm_data)
+        If bytesLength > 65535 Then
+            Throw New IOException("文字列のバイト数が制限値(65535)を超えています。")
+        End If
         Dim bytesArray() As Byte = ShiftJisEncoding.GetBytes(pm_data)
         pm_writer.Write(CByte((bytesLength >> 8) And MASK_OneByte))
         pm_writer.Write(CByte(bytesLength And MASK_OneByte))

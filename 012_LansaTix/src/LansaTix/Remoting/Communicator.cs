@@ -162,22 +162,24 @@ namespace LansaTix.Remoting
 
 		public void Sweep()
 		{
-			for (int i = 0; i <= SessionNoMax; i++) {
-				if (SweepCountsArray[i] >= 3) {
-					SweepCountsArray[i] -= 1;
-				} else if (SweepCountsArray[i] == 2) {
-					((WorkFrame.FormCentral)fBsArray[i]).KillThread();
-					SweepCountsArray[i] = 1;
-				} else if (SweepCountsArray[i] == 1) {
-					fBsArray[i] = null;
-					CallFormBaseDestroyed(i,ClassNamesArray[i]);
-					ClassNamesArray[i] = string.Empty;
-					UserNameArray[i] = null;
-					string assemblyUnloaded = assembliesArray[i].GetName().Name;
-					assembliesArray[i] = null;
-					UnLoadAssembly(assemblyUnloaded);
-					ActiveCount -= 1;
-					SweepCountsArray[i] = 0;
+			lock (fBsArray) {
+				for (int i = 0; i <= SessionNoMax; i++) {
+					if (SweepCountsArray[i] >= 3) {
+						SweepCountsArray[i] -= 1;
+					} else if (SweepCountsArray[i] == 2) {
+						((WorkFrame.FormCentral)fBsArray[i]).KillThread();
+						SweepCountsArray[i] = 1;
+					} else if (SweepCountsArray[i] == 1) {
+						fBsArray[i] = null;
+						CallFormBaseDestroyed(i,ClassNamesArray[i]);
+						ClassNamesArray[i] = string.Empty;
+						UserNameArray[i] = null;
+						string assemblyUnloaded = assembliesArray[i].GetName().Name;
+						assembliesArray[i] = null;
+						UnLoadAssembly(assemblyUnloaded);
+						ActiveCount -= 1;
+						SweepCountsArray[i] = 0;
+					}
 				}
 			}
 		}
@@ -282,7 +284,7 @@ namespace LansaTix.Remoting
 						UnLoadAssembly(assemblyUnloaded2);
 						ActiveCount -= 1;
 						return downBytes;
-					} else if (SweepCountsArray[pProcNo] >= 1) {
+					} else if (SweepCountsArray[pProcNo] >= 1 || fBsArray[pProcNo] == null) {
 						return null;
 					} else {
 						downBytes = ((WorkFrame.FormCentral)fBsArray[pProcNo]).request(requestCode, upStream);
@@ -305,7 +307,7 @@ namespace LansaTix.Remoting
 						i = upReader.ReadInt32();
 					}
 
-					if (SweepCountsArray[i] > 0) {
+					if (SweepCountsArray[i] > 0 || fBsArray[i] == null) {
 						return null;
 					} else {
 						downBytes = ((WorkFrame.FormCentral)fBsArray[i]).request(requestCode, upStream);
