@@ -23,7 +23,12 @@ Public Class AppRequestHandler
             Dim cntLength As Integer = CType(tmpstream.Length, Integer)
             Dim bfBytes(cntLength - 1) As Byte
 
-            Dim cnt As Integer = context.Request.InputStream.Read(bfBytes, 0, cntLength)
+            Dim cnt As Integer = 0
+            Do While cnt < cntLength
+                Dim n As Integer = context.Request.InputStream.Read(bfBytes, cnt, cntLength - cnt)
+                If n <= 0 Then Exit Do
+                cnt += n
+            Loop
 
             Dim afBytes() As Byte = sharedCommunicator.UpDownBytes(bfBytes)
 
@@ -31,6 +36,7 @@ Public Class AppRequestHandler
 
         Catch e As Exception
             Console.WriteLine(e.ToString())
+            context.Response.StatusCode = 500
         End Try
     End Sub
 
