@@ -227,7 +227,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                     疥(202)
                     Dim pvvp_d1 As Integer = Px
                     ' DerivedByInitVal and 瘡 are True only around iu(3), and both are set back
-                    ' afterwards on the normal path.
+                    ' afterwards, also when it throws.
                     DerivedByInitVal = True
                     InDriver = True
                     iu(3)
@@ -237,6 +237,8 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                         Throw New WorkFrameException("6040,DerivedRelCheckDriver44")
                     End If
                 Catch ex As Exception
+                    InDriver = False
+                    DerivedByInitVal = False
                     k1(202, ex)
                 End Try
                 畴(202)
@@ -276,8 +278,8 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
         If 痙 Then Exit Sub
         If DOPL.祕(za, 37) = "C"c Then
             Try
-                WorkBool = z1()
                 nz(138)
+                WorkBool = z1()
             Catch ex As Exception
                 k1(138, ex)
                 ' When a hook fails, WorkBool gets True, the same value the default hooks return.
@@ -587,6 +589,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(120, ex)
                 LastDe = 0
                 LastEDe = 0
@@ -623,6 +626,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(116, ex)
                 LastDe = 0
                 LastEDe = 0
@@ -659,6 +663,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(117, ex)
                 LastDe = 0
                 LastEDe = 0
@@ -695,6 +700,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(118, ex)
                 LastDe = 0
                 LastEDe = 0
@@ -731,6 +737,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(119, ex)
                 LastDe = 0
                 LastEDe = 0
@@ -993,6 +1000,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(120, ex)
                 LastDe = 0
                 LastEDe = 0
@@ -1221,9 +1229,9 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
         Else
             Throw New WorkFrameException("74900,UpdateChkDriver11")
         End If
-        ' The follow-up needs za to have "C" at position 19 and at position 13, 嫩 set, bypassed
-        ' False and a True result from the hook.
-        If 痙 OrElse Not pvr_RCFunction OrElse Not 嫩 OrElse bypassed OrElse DOPL.祕(za, 19) <> "C"c OrElse DOPL.祕(za, 13) <> "C"c OrElse DOPL.祕(za, 13) = "L"c OrElse DOPL.祕(zb, 13) = "L"c Then
+        ' The follow-up needs za to have "C" at position 19, no "L" at position 13 of za or zb, 嫩
+        ' set, bypassed False and a True result from the hook.
+        If 痙 OrElse Not pvr_RCFunction OrElse Not 嫩 OrElse bypassed OrElse DOPL.祕(za, 19) <> "C"c OrElse DOPL.祕(za, 13) = "L"c OrElse DOPL.祕(zb, 13) = "L"c Then
             崋 = 121
         Else
             SetMode(寶)
@@ -1261,6 +1269,7 @@ Public MustInherit Class DriverCentral : Inherits FormLocal
                 寳 = False
                 尅(LastEDe)
             Catch ex As Exception
+                寳 = False
                 k1(120, ex)
                 LastDe = 0
                 LastEDe = 0
