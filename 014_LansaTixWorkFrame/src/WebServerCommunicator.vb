@@ -154,34 +154,36 @@ Public Class WebServerCommunicator
 
             ReportError(-1, "最大アクティブ数の指定が許容範囲を超えています。最大アクティブ数は {0} に設定されました。", MAX_INSTANCES)
         Else
-            activeMax = pm_ActiveNoMax
+            activeMax = pm_ActiveNoMax - 1
         End If
     End Sub
 
 
     ''' インスタンステーブル内の死んだインスタンスを掃除する。
     Public Sub Sweep()
-        For li_i As Integer = 0 To MAX_INSTANCES
-            If remainingLives(li_i) >= 3 Then
-                '-- ここは生きている場所
-                remainingLives(li_i) -= 1
-            ElseIf remainingLives(li_i) = 2 Then
-                '-- ここが DISCONNECT にした場所
-                formBases(li_i).KillThread()
-                remainingLives(li_i) = 1
-            ElseIf remainingLives(li_i) = 1 Then
-                '-- ここがスレッドを KILL して，デタッチした場所
-                formBases(li_i) = Nothing
-                NotifyFormBaseDestroyed(li_i, formBaseClassNames(li_i))
-                formBaseClassNames(li_i) = String.Empty
-                userNames(li_i) = Nothing  ' @since 10.12.01
-                Dim asmName As String = loadedAssemblies(li_i).GetName().Name
-                loadedAssemblies(li_i) = Nothing
-                ReleaseAssembly(asmName)
-                activeCount -= 1
-                remainingLives(li_i) = 0
-            End If
-        Next
+        SyncLock formBases
+            For li_i As Integer = 0 To MAX_INSTANCES
+                If remainingLives(li_i) >= 3 Then
+                    '-- ここは生きている場所
+                    remainingLives(li_i) -= 1
+                ElseIf remainingLives(li_i) = 2 Then
+                    '-- ここが DISCONNECT にした場所
+                    formBases(li_i).KillThread()
+                    remainingLives(li_i) = 1
+                ElseIf remainingLives(li_i) = 1 Then
+                    '-- ここがスレッドを KILL して，デタッチした場所
+                    formBases(li_i) = Nothing
+                    NotifyFormBaseDestroyed(li_i, formBaseClassNames(li_i))
+                    formBaseClassNames(li_i) = String.Empty
+                    userNames(li_i) = Nothing  ' @since 10.12.01
+                    Dim asmName As String = loadedAssemblies(li_i).GetName().Name
+                    loadedAssemblies(li_i) = Nothing
+                    ReleaseAssembly(asmName)
+                    activeCount -= 1
+                    remainingLives(li_i) = 0
+                End If
+            Next
+        End SyncLock
     End Sub
 
 
@@ -267,17 +269,21 @@ Public Class WebServerCommunicator
                 End If
 
                 If (moved) Then
-                    If statements Is Nothing OrElse statements.Length = 0 Then
-                        formBaseClassNames(i) = String.Empty
-                        userNames(i) = Nothing ' @since 10.12.01
-                        formBases(i) = Nothing
-                        remainingLives(i) = 0
+                    If statements IsNot Nothing AndAlso statements.Length > 0 Then
+                        SyncLock formBases
+                            formBaseClassNames(i) = String.Empty
+                            userNames(i) = Nothing ' @since 10.12.01
+                            formBases(i) = Nothing
+                            remainingLives(i) = 0
 
-                        ' modified.
-                        ' @since 10.46.05
-                        Dim asmName As String = loadedAssemblies(i).GetName().Name
-                        loadedAssemblies(i) = Nothing
-                        ReleaseAssembly(asmName)
+                            ' modified.
+                            ' @since 10.46.05
+                            If loadedAssemblies(i) IsNot Nothing Then
+                                Dim asmName As String = loadedAssemblies(i).GetName().Name
+                                loadedAssemblies(i) = Nothing
+                                ReleaseAssembly(asmName)
+                            End If
+                        End SyncLock
                     End If
                 End If
 
@@ -312,11 +318,13 @@ Public Class WebServerCommunicator
                     loadedAssemblies(sessionId) = Nothing
                     ReleaseAssembly(asmName)
 
-                    activeCount -= 1
+                    SyncLock formBases
+                        activeCount -= 1
+                    End SyncLock
 
                     Return ret
 
-                ElseIf remainingLives(sessionId) >= 1 Then
+                ElseIf remainingLives(sessionId) >= 1 OrElse formBases(sessionId) Is Nothing Then
                     Return Nothing
 
                 Else
@@ -332,7 +340,9 @@ Public Class WebServerCommunicator
                     loadedAssemblies(sessionId) = Nothing
                     ReleaseAssembly(asmName)
 
-                    activeCount -= 1
+                    SyncLock formBases
+                        activeCount -= 1
+                    End SyncLock
 
                     Return ret
                 End If
@@ -350,10 +360,11 @@ Public Class WebServerCommunicator
 
                 End If
 
-                If remainingLives(sessionId) > 0 Then
+                Dim fb As FormBase = formBases(sessionId)
+                If remainingLives(sessionId) > 0 OrElse fb Is Nothing Then
                     Return Nothing
                 Else
-                    Dim ret() As Byte = formBases(sessionId).request(opecode, upStream)
+                    Dim ret() As Byte = fb.request(opecode, upStream)
                     Return ret
                 End If
 
