@@ -66,12 +66,20 @@ Public NotInheritable Class WrpBoolean
 	''' </summary>
 	''' <param name="pm_WrpObject">比較されるＯｂｊｅｃｔ</param>
 	''' <returns>指定したオブジェクトと等しければｔｒｕｅ，それ以外ならｆａｌｓｅ</returns>
-	Public Function equals(ByVal pm_WrpObject As Object) As Boolean
+	Public Overrides Function equals(ByVal pm_WrpObject As Object) As Boolean
 		If (TypeOf (pm_WrpObject) Is WrpBoolean) Then
 			Return (BooleanV = CType(pm_WrpObject, WrpBoolean).booleanValue())
 		Else
-			Throw New WorkFrameException("｢WrpBoolean にキャストできません (equals)｣")
+			Return (False)
 		End If
+	End Function
+
+	''' <summary>
+	''' このオブジェクトのハッシュ値を返す
+	''' </summary>
+	''' <returns>ハッシュ値</returns>
+	Public Overrides Function GetHashCode() As Integer
+		Return (BooleanV.GetHashCode())
 	End Function
 #End Region
 
@@ -80,7 +88,7 @@ Public NotInheritable Class WrpBoolean
 	''' このＢｏｏｌｅａｎ値を表す, ｔｒｕｅ，ｆａｌｓｅ の内のいずれかの文字列を返す
 	''' </summary>
 	''' <returns>文字列表現</returns>
-	Public Function toString() As String
+	Public Overrides Function toString() As String
 		If (BooleanV) Then
 			Return ("true")
 		End If
