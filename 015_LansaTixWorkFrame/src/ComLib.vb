@@ -250,7 +250,7 @@ Friend Class ComLib
     Friend Const CtrlAttr9 As Int32 = 9
     Friend Const CtrlAttr10 As Int32 = 10
     Friend Const CtrlAttrSelectList As Int32 = 256
-    Friend Const CtrlAttrSelectListClear As Int32 = 64767
+    Friend Const CtrlAttrSelectListClear As Int32 = 65279
     Friend Const CtrlAttrBit512 As Int32 = 512
     ''' <summary>
     ''' 65023 is 65535 - 512. And-ing with it clears the 512 bit and also every bit from 65536
@@ -282,7 +282,7 @@ Friend Class ComLib
     Friend Const CtrlOptBit14 As Int32 = 16384
     Friend Const CtrlOptBit15 As Int32 = 32768
     Friend Const CtrlOptBit16 As Int32 = 65536
-    Friend Const CtrlOptBit17 As Int32 = 131032
+    Friend Const CtrlOptBit17 As Int32 = 131072
     Friend Const CtrlOptBit18 As Int32 = 262144
     ''' <summary>
     ''' CtrlOptDefault takes the value 1, and the CtrlOptBit series starts at 2. The two are kept
@@ -428,7 +428,7 @@ Friend Class ComLib
     '   関数群
     '
 
-    Private Shared ReadOnly LocalHookNames() As String = New String(49) {"Open" _
+    Private Shared ReadOnly LocalHookNames() As String = New String(50) {"Open" _
     , "ErrorMsg" _
     , "Select" _
     , "Indicate" _
@@ -477,7 +477,8 @@ Friend Class ComLib
     , "VisibleChanged" _
     , "HideInvoked" _
     , "BrightOnOff" _
-    , "GetEventEx"}
+    , "GetEventEx" _
+    , "Reserved"}
 
     '   標準コントロール関数
     Private Shared ReadOnly StdCtrlHookNames() As String = New String(43) {"Open" _
@@ -526,7 +527,7 @@ Friend Class ComLib
     , "StartDrag"}
 
     '   問題点収集コントロール用
-    Private Shared ReadOnly DerivedHookNames() As String = New String(16) {"Derived" _
+    Private Shared ReadOnly DerivedHookNames() As String = New String(17) {"Derived" _
     , "DerivedRelCheck" _
     , "RecalcHd" _
     , "RecalcBd" _
@@ -542,7 +543,8 @@ Friend Class ComLib
     , "InitValAll" _
     , "ErrorLogCaller" _
     , "StartUpCaller" _
-    , "DebugCaller"}
+    , "DebugCaller" _
+    , "Reserved"}
 
     ''' <summary>
     ''' This maps a control name to a CtrlType code using only its first three characters. Only an
