@@ -475,6 +475,7 @@ Point1:
 
                 ' A failing hook is passed to k1 with its code, and both LastDe and LastEDe
                 ' become 0, so the redraw below takes the zero branch.
+                now_FC = False                                          'FirstC でコール中フラグのクリア
                 Call k1(116, e)
                 Me.LastDe = 0                                           'フロント戻り値を 0 にする
                 Me.LastEDe = 0                                          'フロント戻り値を 0 にする
