@@ -803,7 +803,7 @@ PerformScrl_Exit:
           已 = Mode
           Return 1
         End If
-      ElseIf Px >= BodyTx AndAlso _
+      ElseIf Px >= BodyPx AndAlso _
           Px < EBodyPx AndAlso _
           De > LastDe - li_De Then
         Beep()

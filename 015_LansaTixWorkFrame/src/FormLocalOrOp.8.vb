@@ -267,7 +267,7 @@ displayRecord1:
             If item.啖() = False OrElse item.啜() = False Then
                 WorkBool = 譽("OutputOnly")
                 Return True
-            ElseIf (BodyTx <= Px) AndAlso (Px < EBodyPx) AndAlso _
+            ElseIf (BodyPx <= Px) AndAlso (Px < EBodyPx) AndAlso _
                 (De > LastDe - tx_max) Then
                 WorkBool = 譽("InActiveDe")
                 Return True

@@ -682,7 +682,7 @@ Partial Public MustInherit Class FormLocalOrOp
 					End If
 			End Select
 
-			If Px >= BodyTx AndAlso Px < EBodyPx AndAlso De > LastDe - ln Then
+			If Px >= BodyPx AndAlso Px < EBodyPx AndAlso De > LastDe - ln Then
 				Beep()
 				WorkBool = ErrorProc("Cursor")
 				byGoobye = True

@@ -115,7 +115,7 @@ Partial Public MustInherit Class FormLocalOrOp
             End If
 
             ' Check item active/inactive relation 
-            If Px >= BodyTx AndAlso Px < EBodyPx AndAlso De > LastDe - BodyInactive Then
+            If Px >= BodyPx AndAlso Px < EBodyPx AndAlso De > LastDe - BodyInactive Then
                 WorkBool = 嶂("InActiveDe")
                 Return True
             End If
