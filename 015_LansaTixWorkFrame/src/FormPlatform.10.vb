@@ -30,6 +30,8 @@ Partial Public MustInherit Class FormPlatform
         ''' ActivateTab.
         ''' </summary>
         Sub HrInit()
+        Sub AddTab(<[In]> hwnd As IntPtr)
+        Sub DeleteTab(<[In]> hwnd As IntPtr)
         Sub ActivateTab(<[In]> hwnd As IntPtr)
     End Interface
 
