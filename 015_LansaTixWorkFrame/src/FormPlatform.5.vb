@@ -519,11 +519,11 @@ EH_Return:
                     el = 銖()
                     el = ReformatValue(SListPx, el)
                 Else
-                    ' Past the check below, el is Nothing on this path, so the value block does
-                    ' not run. A pending sListCom raises 31775.
+                    ' A pending sListCom is brought into the field's display form and is applied
+                    ' by the value block below.
                     el = sListCom
                     If sListCom IsNot Nothing Then
-                        Throw New WorkFrameException("31775,EH_Enter")
+                        el = ReformatValue(Px, el)
                     End If
                 End If
                 ' A list value is applied only when it was fetched for this same Px, was not
