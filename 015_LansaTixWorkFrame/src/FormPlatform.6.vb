@@ -1050,7 +1050,11 @@ LT_End:
                             ' or 貎.
                             If 貔(lb) > 0 AndAlso 豼(lb) > 0 Then
                                 myPItm.嚴 = 3
-                                戝(lb, 豼(lb) - myPItm.嘯)
+                                If 豼(lb) - myPItm.嘯 > 0 Then
+                                    戝(lb, 豼(lb) - myPItm.嘯)
+                                Else
+                                    戝(lb, 0)
+                                End If
                             End If
                             現 = myLevel
                             Exit Sub
