@@ -139,7 +139,7 @@ Partial Public MustInherit Class FormPlatform
                     ' SetSelected and 戝 here fall into the empty 疇 branch of this handler. It
                     ' goes back to False once the row work is done.
                     Dim listCtl As ListBox = CType(sender, ListBox)
-                    If DOPL.稾(listCtl) <> Tx Then Throw New WorkFrameException("｢setValue などを用いてください (SelectedIndexChanged)｣")
+                    If DOPL.稾(listCtl) <> Tx Then 疇 = False : Throw New WorkFrameException("｢setValue などを用いてください (SelectedIndexChanged)｣")
                     If listCtl.SelectionMode > 0 Then
                         ' Snaps the selection to the start of its group of 嘯 rows and gives
                         ' each row of that group the selected state read at SelectedIndex.
