@@ -202,8 +202,9 @@ Partial Public MustInherit Class FormPlatform
         ' after it go to the new objects.
         SetContextMenuCaption(ItemHelp, SList, RelInf, Master, ItemCopy, ItemCut, ItemPaste, ItemClear, ItemUndo, Esc)
 
-        ' ItemCopy1Used lets the second separator and the text Copy/Cut/Paste items be
-        ' appended only once. The Clear inside the call above runs before this check.
+        ' The Clear inside the call above removed the second separator and the text
+        ' Copy/Cut/Paste items, so they are appended again on every call.
+        ItemCopy1Used = False
         If Not ItemCopy1Used Then
             ItemCopy1Used = True
             DOPL.AddDynamicMenuItemTo(ctxMenu, mnuSepExt)
