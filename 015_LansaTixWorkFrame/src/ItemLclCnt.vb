@@ -248,7 +248,6 @@ Sejo:
                 End If
                 sw = 嚏.燧(reader)
                 If sw = 0 Then
-                    TpStr = String.Empty
                     exVal = Nothing
                 Else
                     si = 嚏.燼(reader)
