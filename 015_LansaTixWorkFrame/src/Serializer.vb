@@ -106,6 +106,9 @@ Public Class Serializer
             pm_writer.Write(CType(&H0, Byte))
         Else
             Dim i_cnt As Int32 = DOPL.舫.GetByteCount(ps_Data)
+            If i_cnt > tC_MaxUShortVal Then
+                Throw New System.IO.IOException("文字列のバイト数が制限値(65535)を超えています。")
+            End If
             Dim ba_data As Byte() = DOPL.舫.GetBytes(ps_Data)
 
             pm_writer.Write(CType(i_cnt >> 8 And tC_MaxByteVal, Byte))
@@ -445,6 +448,9 @@ Public Class Serializer
             ElseIf t Is ms_wrpdec Then
                 WriteUByte(pm_writer, tC_decimal)
                 write(pm_writer, CType(pm_obj, WrpDecimal).toString)
+            ElseIf t Is ms_decimal Then
+                WriteUByte(pm_writer, tC_decimal)
+                write(pm_writer, CType(pm_obj, Decimal).ToString)
             ElseIf t Is ms_date Then
                 WriteUByte(pm_writer, tC_DateTime)
                 write(pm_writer, CType(pm_obj, System.DateTime))
@@ -886,7 +892,7 @@ Public Class Serializer
     End Function
 
     Private Shared Function GetFieldList(ByVal pm_type As Type) As System.Reflection.FieldInfo()
-        Return (pm_type.GetFields)
+        Return (pm_type.GetFields(BindingFlags.Public Or BindingFlags.Instance))
     End Function
 
     Private Shared Function FindField(ByVal pm_type As Type, ByVal ps_name As String) As System.Reflection.FieldInfo

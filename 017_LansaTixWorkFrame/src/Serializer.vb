@@ -149,7 +149,7 @@ Friend Class Serializer
         Return
     End Sub
     Private Shared Sub WriteFields(ByVal pm_Stream As System.IO.BinaryWriter, ByVal pm_Value As Object)
-        Dim fields As FieldInfo() = pm_Value.GetType().GetFields()
+        Dim fields As FieldInfo() = pm_Value.GetType().GetFields(BindingFlags.Public Or BindingFlags.Instance)
         ' 先頭に「FIELD_TYPE_Term」は書かない
         Dim index As Integer, typeId As Integer, fieldValue As Object, field As FieldInfo, fieldName As String, fieldType As Type
         For index = 0 To fields.Length - 1
