@@ -212,6 +212,8 @@ Public MustInherit Class DriverCentral
         DerivedByInitVal = False
         If Px <> t Then Throw New WorkFrameException("6040,DerivedRelCheckDriver44")
       Catch ex As Exception
+        calledByDerivedRelChk = False
+        DerivedByInitVal = False
         PreparePrompt(202, ex)
       End Try
       Deactivate(202)
@@ -255,8 +257,8 @@ Public MustInherit Class DriverCentral
     If kan Then Exit Sub
     If DOPL.StCk(BS_ST, 37) = "C"c Then
       Try
-        WorkBool = UnconstrainedItemsHook()
         SetFunction(138)
+        WorkBool = UnconstrainedItemsHook()
       Catch ex As Exception
         PreparePrompt(138, ex)
         ' If the hook fails, WorkBool falls back to True, the same value the hook returns by
@@ -568,6 +570,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(120, ex)
         LastDe = 0 : LastEDe = 0
       End Try
@@ -601,6 +604,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(116, ex)
         LastDe = 0 : LastEDe = 0
       End Try
@@ -634,6 +638,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(117, ex)
         LastDe = 0 : LastEDe = 0
       End Try
@@ -667,6 +672,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(118, ex)
         LastDe = 0 : LastEDe = 0
       End Try
@@ -700,6 +706,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(119, ex)
         LastDe = 0 : LastEDe = 0
       End Try
@@ -953,6 +960,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(120, ex)
         LastDe = 0 : LastEDe = 0
       End Try
@@ -1215,7 +1223,7 @@ Public MustInherit Class DriverCentral
     End If
 
     If kan OrElse Not UpdateChkDriver OrElse Not Hoyu OrElse error_ock OrElse
-       DOPL.StCk(BS_ST, 19) <> "C"c OrElse DOPL.StCk(BS_ST, 13) <> "C"c OrElse
+       DOPL.StCk(BS_ST, 19) <> "C"c OrElse
        DOPL.StCk(BS_ST, 13) = "L"c OrElse DOPL.StCk(BS_LC, 13) = "L"c Then
       ModeRewrite = 121
     Else
@@ -1251,6 +1259,7 @@ Public MustInherit Class DriverCentral
         calledByDriver = False
         FuzzyByteSet(LastEDe)
       Catch ex As Exception
+        calledByDriver = False
         PreparePrompt(120, ex)
         LastDe = 0 : LastEDe = 0
       End Try
