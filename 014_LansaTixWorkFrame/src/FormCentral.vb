@@ -1268,7 +1268,7 @@ Public MustInherit Class FormCentral
                         Throw New WorkFrameException("576405,getTargetFB")
                     End If
             End Select
-        ElseIf Not getTheDescendantAtTheTime(targetFBId).墻 Is Nothing Then
+        ElseIf Not getTheDescendantAtTheTime(targetFBId) Is Nothing AndAlso Not getTheDescendantAtTheTime(targetFBId).墻 Is Nothing Then
             tgtFB = getTheDescendantAtTheTime(targetFBId).墻
             If targetFBId <> tgtFB.FormBaseId Then
                 Throw New WorkFrameException("576415,getTargetFB")

@@ -1499,7 +1499,7 @@ End If
 
 End Select
 
-ElseIf Not Me.findDescendant(Me.p_DeSerialize_FormBaseId).BFB Is Nothing Then
+ElseIf Not Me.findDescendant(Me.p_DeSerialize_FormBaseId) Is Nothing AndAlso Not Me.findDescendant(Me.p_DeSerialize_FormBaseId).BFB Is Nothing Then
 
 targetFB = Me.findDescendant(Me.p_DeSerialize_FormBaseId).BFB
 
@@ -1660,7 +1660,7 @@ Case 72
 	
 Case 73
 
-	If DOPL.CharAt(Me.modeChars, 0) <> "R"c Then
+	If DOPL.CharAt(Me.modeChars.ToUpper, 0) <> "R"c Then
 		Throw New WorkFrameException("576438,requestHelper")
 	End If
 
