@@ -452,7 +452,7 @@ Class ComLib
     ''' <summary>コントロールフック名</summary>
     Private Shared ReadOnly ControlHookNames As String() = New String() {"Open", "InitVal", "Skip", "Prompt", "Help", "SList", "RelInf", "Master", "Check", "Check", "Term", "Close", "BeginPrg", "Init", "NextCtrl", "Unprompt", "GetEvent", "CheckC", "CheckC", "DblClick", "KeyPreview", "Furigana", "CheckR", "Derived", "DerivedC", "DerivedLC", "DerivedCLC", "CheckLC", "CheckLC", "CheckCLC", "CheckCLC", "CheckRLC", "BeginPrgALcl", "OpenALcl", "CloseBLcl", "DeletedCreateObject", "Central", "Local", "Response", "InitValLC", "DerivedR", "DerivedRLC", "SetDerived", "StartDrag"}
     ''' <summary>ルーチンフック名</summary>
-    Private Shared ReadOnly RoutineHookNames As String() = New String() {"Derived", "DerivedRelCheck", "RecalcHd", "RecalcBd", "RecalcBdDe", "RecalcEd", "RecalcEdDe", "RecalcTl", "AE_End", "AE_KeyInOkChar", "AE_MsgBox", "AE_MsgLibrary", "RecalcAll", "InitValAll", "ErrorLogCaller", "StartUpCaller", "DebugCaller"}
+    Private Shared ReadOnly RoutineHookNames As String() = New String() {"Derived", "DerivedRelCheck", "RecalcHd", "RecalcBd", "RecalcBdDe", "RecalcEd", "RecalcEdDe", "RecalcTl", "AE_End", "AE_KeyInOkChar", "AE_MsgBox", "AE_MsgLibrary", "RecalcAll", "InitValAll", "ErrorLogCaller", "StartUpCaller", "DebugCaller", "Extra"}
 
     ''' <summary>コントロール名の接頭辞からコントロール種別を取得する</summary>
     ''' <param name="controlName">コントロール名</param>
