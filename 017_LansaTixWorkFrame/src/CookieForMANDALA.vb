@@ -23,18 +23,23 @@ Friend Class CookieForMANDALA
                     If (ch = "="c) Then ' KEY が終わった。
                         key = buffer.ToString() : buffer.Remove(0, buffer.Length) : value = String.Empty : state = 2
                     ElseIf (ch = ";"c) Then ' KEY が終わった。空の VALUE を想定する
-                        key = buffer.ToString() : entries.Add(key, String.Empty) : buffer.Remove(0, buffer.Length) : key = Nothing : value = Nothing : state = 0
+                        key = buffer.ToString() : entries(key) = String.Empty : buffer.Remove(0, buffer.Length) : key = Nothing : value = Nothing : state = 0
                     Else ' KEY の途中
                         buffer.Append(ch)
                     End If
                 Case 2 ' VALUE の処理中
                     If (ch = ";"c) Then ' VALUE が終わった
-                        value = buffer.ToString() : entries.Add(key, value) : buffer.Remove(0, buffer.Length) : key = Nothing : value = Nothing : state = 0
+                        value = buffer.ToString() : entries(key) = value : buffer.Remove(0, buffer.Length) : key = Nothing : value = Nothing : state = 0
                     Else ' VALUE の途中
                         buffer.Append(ch)
                     End If
             End Select : pos += 1
         End While
+        If (state = 1) Then ' 最後の KEY。空の VALUE を想定する
+            entries(buffer.ToString()) = String.Empty
+        ElseIf (state = 2) Then ' 最後の VALUE
+            entries(key) = buffer.ToString()
+        End If
     End Sub
     Friend Function GetValue(ByVal pm_Key As String) As String
         GetValue = entries(pm_Key) : Return GetValue
