@@ -201,7 +201,7 @@ Public MustInherit Class DriverSuper
             k6()
 
         Catch ex As Exception
-            k1(215, ex)
+            k1(218, ex)
 
         End Try
         畴(218)
@@ -808,6 +808,7 @@ Public MustInherit Class DriverSuper
 
         ' Visits rows from 0 up to the smaller of LastDe and MaxDe + 1. With LastDe = 5 and MaxDe
         ' = 3, rows 0 to 3 run and HasNextDe turns False on row 3. With LastDe = 0 no row runs.
+        Try
         While De < LastDe AndAlso De <= MaxDe
             If (De + 1 = LastDe) OrElse (De = MaxDe) Then 畛 = False
             Dim recalcBaseItem As Integer = RecalcBdDeCall()
@@ -817,11 +818,13 @@ Public MustInherit Class DriverSuper
             If recalcBaseItem Then i_RcB0 = recalcBaseItem
             疆(De + 1)
         End While
+        Finally
 
         畛 = False
 
         畭()
         疇 = bl_PrePostCopy
+        End Try
 
         If ErrorC Then
             ' WorkBool receives the answer of ReportRecalcError. The loop's own result is returned
@@ -847,6 +850,7 @@ Public MustInherit Class DriverSuper
 
         當(0)
 
+        Try
         While De < LastEDe AndAlso De <= MaxEDe
             If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then 畛 = False
             Dim RecalcEBaseItem As Integer = RecalcEdDeCall()
@@ -856,11 +860,13 @@ Public MustInherit Class DriverSuper
             If RecalcEBaseItem Then i_ReE0 = RecalcEBaseItem
             疆(De + 1)
         End While
+        Finally
 
         畛 = False
 
         畭()
         疇 = bl_PrePostCopy
+        End Try
 
         If ErrorC Then
             WorkBool = 譽("Recalc")

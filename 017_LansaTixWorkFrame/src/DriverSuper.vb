@@ -160,7 +160,7 @@ Public MustInherit Class DriverSuper
 			BeforeWFOM(218)
 			m_CallHelp()
 		Catch ex As System.Exception
-			ErrCatch(215, ex)
+			ErrCatch(218, ex)
 		End Try
 		LeaveProc(218)
 	End Sub 'CallHelpDriver
@@ -646,6 +646,7 @@ Public MustInherit Class DriverSuper
         ' the SsSize save slots.
         ChangeSaveDeTo(0)
 
+        Try
         Do While De < LastDe AndAlso De <= MaxDe
             If De + 1 = LastDe OrElse De = MaxDe Then
                 mfEvaluatingLastBody = False
@@ -657,11 +658,13 @@ Public MustInherit Class DriverSuper
             End If
             ChangeDeTo(De + 1)
         Loop
+        Finally
         mfEvaluatingLastBody = False
 
         'Desとmform.itemをもとにもどす
         RestoreDes()
         mfRecheckMode = lb_RecheckMode
+        End Try
         If Not (ErrorC = 0) Then
             WorkBool = ForceExit("Recalc")
         End If
@@ -684,6 +687,7 @@ Public MustInherit Class DriverSuper
 		mfEvaluatingLastBody = True
 		ChangeSaveDeTo(0)
 
+        Try
         Do While De < LastEDe AndAlso De <= MaxEDe
             If De + 1 = LastEDe OrElse De = MaxEDe Then
                 mfEvaluatingLastBody = False
@@ -695,12 +699,13 @@ Public MustInherit Class DriverSuper
             End If
             ChangeDeTo(De + 1)
         Loop
-
+        Finally
 		mfEvaluatingLastBody = False
 
 		'Desとmform.itemをもとにもどす
 		RestoreDes()
 		mfRecheckMode = lb_RecheckMode
+        End Try
 		If Not (ErrorC = 0) Then
 			WorkBool = ForceExit("Recalc")
 		End If
