@@ -60,6 +60,11 @@ Partial Friend Class ExceptionForm
 
 		Catch ex As Exception
 			Call DOPL.碪(ex.ToString())
+			Try
+				Call DOPL.羣(doplOutputFile)
+			Catch closeEx As Exception
+				Call DOPL.碪(closeEx.ToString())
+			End Try
 			Call DOPL.SetVisible(btnCopy, True)
 			Exit Sub
 		End Try

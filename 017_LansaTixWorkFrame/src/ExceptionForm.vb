@@ -79,6 +79,11 @@ Friend Class ExceptionForm
             DOPL.佰(filehandle, lblMessage.Text + DOPL.楚 + DOPL.楚 + txtDetail.Text)
         Catch ex As Exception
             DOPL.斟(ex.ToString())
+            Try
+                DOPL.硤(filehandle)
+            Catch closeEx As Exception
+                DOPL.斟(closeEx.ToString())
+            End Try
             Me.btnCopy.Visible = True
             Exit Sub
         End Try
