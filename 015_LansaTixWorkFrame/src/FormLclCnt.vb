@@ -1023,7 +1023,7 @@ Partial Public MustInherit Class FormLclCnt
             End If
         Loop
 
-        Dim flags() As Boolean = New Boolean(flagCount) {}
+        Dim flags() As Boolean = New Boolean(flagCount - 1) {}
         Dim position As Integer = 0
         Dim current As BooleanList
         current = flagHead

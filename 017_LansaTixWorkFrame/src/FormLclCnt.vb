@@ -647,7 +647,7 @@ Public MustInherit Class FormLclCnt
         Dim length As Integer = ReadUsInt29(p_Br)
         If length = 0 Then
             return_Obj = Nothing
-        ElseIf length > m_bytes_offset Then
+        ElseIf length >= m_bytes_offset Then
             Dim buf_Ms As New MemoryStream(p_Br.ReadBytes(length - m_bytes_offset))
             return_Obj = buf_Ms.ToArray
         Else
@@ -1230,7 +1230,7 @@ Public MustInherit Class FormLclCnt
         Loop
 
         Dim work_boolean() As Boolean
-        ReDim work_boolean(m_boolean_preparation_index)
+        ReDim work_boolean(m_boolean_preparation_index - 1)
         Dim index_number As Integer = 0
         Dim read_boolean_list As BooleanList = m_boolean_list
 
