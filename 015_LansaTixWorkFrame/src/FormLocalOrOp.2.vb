@@ -911,10 +911,10 @@ Partial Public MustInherit Class FormLocalOrOp
                         テンキーのtrigger()
 
 
-                        myForm.Cursor = Cursors.Default
-
                     Catch ex As Exception
                         DOPL.碪(ex.ToString)
+                    Finally
+                        myForm.Cursor = Cursors.Default
                     End Try
 
                     mv = 0

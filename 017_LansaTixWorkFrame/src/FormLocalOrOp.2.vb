@@ -316,9 +316,10 @@ Partial Public MustInherit Class FormLocalOrOp
 						DOPL.StartDoWriteU()
 						myForm.Cursor = Cursors.WaitCursor
 						DoHardcopy()
-						myForm.Cursor = Cursors.Default
 					Catch e As Exception
 						DOPL.ErrMessage(e.ToString)
+					Finally
+						myForm.Cursor = Cursors.Default
 					End Try
 					Return 0
 				End If
