@@ -1111,7 +1111,7 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
         If EBodyN > 0 AndAlso NxTx >= EBodyTx AndAlso NxTx < TailTx Then '可変部
             '現在位置が属している行の最初の項目の位置
-            SaveTx = EBodyTx + (NxTx - EBodyTx) \ EBodyN * EBodyN
+            SaveTx = EBodyTx + ((NxTx - EBodyTx) \ EBodyN) * EBodyN
             ' The row start comes from integer division first. With EBodyTx = 30, EBodyN = 3
             ' and NxTx = 35, it is 30 + 1 * 3 = 33.
             If FindPrevStop(NxTx, SaveTx) Then
@@ -1120,7 +1120,7 @@ Partial Public MustInherit Class FormLocalOrOp
                 Return SaveTx
             End If
         ElseIf BodyN > 0 AndAlso NxTx >= BodyTx AndAlso NxTx < EBodyTx Then '可変部
-            SaveTx = BodyTx + (NxTx - BodyTx) \ BodyN * BodyN
+            SaveTx = BodyTx + ((NxTx - BodyTx) \ BodyN) * BodyN
             If FindPrevStop(NxTx, SaveTx) Then
                 Return -1
             Else
