@@ -313,6 +313,7 @@ Partial Public MustInherit Class FormLocalOrOp
                                     If Not (嫐 AndAlso wItem.咬 AndAlso wretcode = " "c) Then
                                         幎(古, wPos)
                                         wCtx = False
+                                        Exit Do
                                     End If
                                 End If
                                 wPos = wPos + 1
@@ -907,7 +908,7 @@ Partial Public MustInherit Class FormLocalOrOp
                     ElseIf (孀 AndAlso wPos2 > 1 AndAlso (wItem.嚆 = 6 OrElse wItem.嚆 = 5)) _
                     OrElse (鍮 AndAlso wPos2 > 1) Then
                         wStr = 堡(FormSuper.LenWid(DOPL.諠(DOPL.諍(古), wCtx2 + 1, wPos2))) & DOPL.秬(wStr, wCtx2) & DOPL.諠(wStr, wCtx2 + wPos2 + 1)
-                    ElseIf wStr.Length >= wPos + 1 _
+                    ElseIf wStr.Length >= wCtx2 + 1 _
                     OrElse 鍮 AndAlso wStr.Length >= wPos Then
                         wStr = 堡(FormSuper.LenWid(DOPL.禀(DOPL.諍(古), wCtx2 + 1))) & DOPL.秬(wStr, wCtx2) & DOPL.諠(wStr, wCtx2 + 2)
                     End If

@@ -59,9 +59,9 @@ Partial Public MustInherit Class FormLocalOrOp
 					If FormPlatform.穉(ctlList) > 0 Then
 						If FormPlatform.竢(ctlList) > 0 Then
 							item.旧 = 3
-							' This passes 竢 minus 浬, and only when 竢 > 0. Example: 竢 5 and 浬 3
+							' This passes 竢 minus 浬, not below 0, and only when 竢 > 0. Example: 竢 5 and 浬 3
 							' give 2.
-							FormPlatform.罅(ctlList, FormPlatform.竢(ctlList) - item.浬)
+							FormPlatform.罅(ctlList, Math.Max(FormPlatform.竢(ctlList) - item.浬, 0))
 						End If
 					End If
 					Return False
@@ -284,8 +284,8 @@ Partial Public MustInherit Class FormLocalOrOp
 					' ë÷Ç¶ÇÕTRUE 
 				ElseIf Me.SelValid AndAlso selLen = itemText.Length _
 				 AndAlso itemText.Length > 0 Then
-					' This loop has no Exit, so the last match wins. The caret ends on the
-					' rightmost accepted character below textLen, or at textLen if none is found.
+					' This loop exits at the first match. The caret ends on the
+					' leftmost accepted character below textLen, or at textLen if none is found.
 					If item.堪 = 1 Then
 						' âEÇ≤Ç®Ç≥Ç´ÉíÉFÉbÉN
 						notFoundLeft = True
@@ -297,6 +297,7 @@ Partial Public MustInherit Class FormLocalOrOp
 								If Not (Me.們 AndAlso item.樌() AndAlso ch = " "c) Then
 									鹿(ctl, pos)
 									notFoundLeft = False
+									Exit Do
 								End If
 							End If
 							pos = pos + 1
@@ -382,7 +383,7 @@ Partial Public MustInherit Class FormLocalOrOp
 								   OrElse DOPL.駒(itemText, pos + 2) = " "c _
 								   OrElse ch = ","c _
 								   OrElse ch = "."c _
-								   OrElse ch <> "\"c _
+								   OrElse ch = "\"c _
 								   OrElse pos = 0 Then
 								Else
 									鹿(ctl, pos)
@@ -729,7 +730,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						  & DOPL.麦(itemText, delPos) _
 						  & DOPL.假(itemText, delPos + selLen + 1)
 					Else
-						If itemText.Length >= pos + 1 Then
+						If itemText.Length >= delPos + 1 Then
 							itemText = DOPL.儖(" "c, FormSuper.LenWid(DOPL.醗(FormPlatform.簣(ctl), delPos + 1))) _
 							  & DOPL.麦(itemText, delPos) _
 							  & DOPL.假(itemText, delPos + 2)
