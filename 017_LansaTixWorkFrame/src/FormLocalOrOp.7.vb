@@ -389,13 +389,14 @@ EndOfInsOvr:
                         End If
 
                         AllInvalid = True
-                        ' The loop always runs SelStart down to 0. SelStart returns to the
+                        ' The loop moves SelStart left until it passes a valid character. SelStart returns to the
                         ' control's selection start only when no character before it was valid.
                         Do While SelStart > 0
                             Dim PrevChar As Char = DOPL.型(OrgText, SelStart)
                             SelStart = SelStart - 1
                             If 硼(PrevChar, TargetItem.KeyInOkClass) Then
                                 AllInvalid = False
+                                Exit Do
                             End If
                         Loop
 
