@@ -979,9 +979,10 @@ Inherits FormPlatform
 
             Dim objI As ItemBase = nb(valC + blockPX)              '属性を格納するオブジェクト
 
-            ' Unlike 糊, any item that differs from 貝 makes the row non-blank, whatever its
-            ' StatusC.
-            If Not (DOPL.邇(objI.TpStr).Equals(DOPL.邇(objI.貝))) Then
+            ' As in 糊, an item that differs from 貝 makes the row non-blank only while its
+            ' StatusC is 6 or below.
+            If Not (DOPL.邇(objI.TpStr).Equals(DOPL.邇(objI.貝))) AndAlso
+                objI.StatusC <= 6 Then
 
                 Return (False)
                 '項目の値が既定値でない項目がある明細行
