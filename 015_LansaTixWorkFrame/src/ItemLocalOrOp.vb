@@ -117,14 +117,14 @@ Public MustInherit Class ItemLocalOrOp
                 i = 1
                 If Not 嚊 Then
                     ' A character rejected by 嚏.錮 is removed without advancing i, because the
-                    ' next character moves into position i. The cursor moves back by the
-                    ' removed width only when the removal was before it.
+                    ' next character moves into position i. The cursor moves back by one
+                    ' character only when the removal was before it.
                     Do While i <= DcVW.Length
                         If Not (嚏.錮(DOPL.祓(DcVW, i), KeyInOkClass)) Then
                             tmpDcLen = FormSuper.LenWid(DOPL.諠(DcVW, i, 1))
                             DcVW = DOPL.秬(DcVW, i - 1) + DOPL.諠(DcVW, i + 1)
                             If evaDcLen > i Then
-                                evaDcLen = evaDcLen - tmpDcLen
+                                evaDcLen = evaDcLen - 1
                             End If
                         Else
                             i = i + 1
@@ -256,7 +256,7 @@ set_cursor:
             If TypeA = 73 Then
                 oaFlag = (preProcessFLag = 1)
                 throEnflg = True
-                Throw New WorkFrameException("93928,AfterChange")
+                GoTo skip_change
             End If
 
             DcLen = FormSuper.LenWid(DcVW)

@@ -93,9 +93,9 @@ Public MustInherit Class ItemLocalOrOp : Inherits ItemPlatform
                             iWid = FormSuper.LenWid(DOPL.假(str_disp, iI, 1))
                             str_disp = DOPL.麦(str_disp, (iI - 1)) & DOPL.假(str_disp, (iI + 1))
                             ' Only removals left of the cursor move it. The cursor moves back
-                            ' by the removed character's width.
+                            ' by one character.
                             If (px1 > iI) Then
-                                px1 = px1 - iWid
+                                px1 = px1 - 1
                             End If
                         Else
                             iI = iI + 1
@@ -218,7 +218,7 @@ Try_Ok:
                 If .TypeA = Asc("I") Then
                     bEnter = (iFig = 1)
                     bReturn = True
-                    Throw New WorkFrameException("93928,AfterChange")
+                    GoTo End_Sub
                 End If
                 ' Recomputed because the "M" rewrite can change the width.
                 iLenM = FormSuper.LenWid(str_disp) ' 全角２　半角１に
