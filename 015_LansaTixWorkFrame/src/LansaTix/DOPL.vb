@@ -199,10 +199,9 @@ Namespace Global.LansaTix
 		Private Shared Function OmitTerminator(ByVal text As String) As String
 			Dim index As Integer
 			index = text.IndexOf(秡(0))
-			' IndexOf gives a 0-based position and FindString a 1-based one, so both point at the
-			' same first NUL when index equals FindString minus one. Any disagreement raises
-			' 77598.
-			If index <> 秕(text, 諢(秡(0), 1)) - 1 Then
+			' The character search and an ordinal string search must point at the same first
+			' NUL (a culture search finds NUL at 0). Any disagreement raises 77598.
+			If index <> text.IndexOf(諢(秡(0), 1), StringComparison.Ordinal) Then
 				Throw New WorkFrameException("77598,OmitTerminator")
 			End If
 
@@ -246,7 +245,7 @@ Namespace Global.LansaTix
 			' before the first NUL.
 			Dim windowsDir As String = 諢(秡(0), 256)
 			GetWindowsDirectory(windowsDir, 255)
-			windowsDir = 秬(windowsDir, 秕(windowsDir, 諢(秡(0), 1)) - 1)
+			windowsDir = OmitTerminator(windowsDir)
 
 			' A root such as "C:\" loses its backslash, so callers can append "\name", as
 			' PlayStartupSound does.
@@ -388,9 +387,9 @@ Namespace Global.LansaTix
 			End If
 			' With pos at the start of the year, pos+5 is the slot after one separator and pos+4
 			' the slot right after the year. The separated form is tested first.
-			If 諠(pattern, pos + 5, 2).Equals("mm") Then
+			If pos > 0 AndAlso 諠(pattern, pos + 5, 2).Equals("mm") Then
 				pattern = 秬(pattern, pos + 4) & "MM" & 諠(pattern, pos + 7)
-			ElseIf 諠(pattern, pos + 4, 2).Equals("mm") Then
+			ElseIf pos > 0 AndAlso 諠(pattern, pos + 4, 2).Equals("mm") Then
 				pattern = 秬(pattern, pos + 3) & "MM" & 諠(pattern, pos + 6)
 			End If
 			pos = 秕(pattern.ToUpper, "DD")
@@ -442,9 +441,9 @@ Namespace Global.LansaTix
 			If pos > 0 Then
 				pattern = 秬(pattern, pos - 1) & "yyyy" & 諠(pattern, pos + 4)
 			End If
-			If 諠(pattern, pos + 5, 2).Equals("mm") Then
+			If pos > 0 AndAlso 諠(pattern, pos + 5, 2).Equals("mm") Then
 				pattern = 秬(pattern, pos + 4) & "MM" & 諠(pattern, pos + 7)
-			ElseIf 諠(pattern, pos + 4, 2).Equals("mm") Then
+			ElseIf pos > 0 AndAlso 諠(pattern, pos + 4, 2).Equals("mm") Then
 				pattern = 秬(pattern, pos + 3) & "MM" & 諠(pattern, pos + 6)
 			End If
 			pos = 秕(pattern.ToUpper, "DD")
@@ -664,15 +663,9 @@ Namespace Global.LansaTix
 				If file.BaseStream.Position >= file.BaseStream.Length Then
 					'ストリームの読み込みがすべて終わった場合, 残りを保持する.
 					Dim rest As String = file.Reader.ReadToEnd
-					' One trailing CR LF or LF is dropped so the final line break does not yield
-					' an extra empty line.
-					If rest.EndsWith(脣) Then
-						file.Remainder = 秬(rest, rest.Length - 2)
-					ElseIf rest.EndsWith(LfString) Then
-						file.Remainder = 秬(rest, rest.Length - 1)
-					Else
-						file.Remainder = rest
-					End If
+					' The final line break is kept: splitting it off below already yields no extra
+					' empty line, and a blank last line still comes back as one.
+					file.Remainder = rest
 				End If
 				Return line
 			ElseIf file.Remainder.Length > 0 Then

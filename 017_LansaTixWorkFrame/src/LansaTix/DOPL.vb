@@ -185,7 +185,7 @@ Friend Class DOPL
 		Dim rtn As String
 		' The text is cut before its first NUL, or returned whole when there is none.
 		Dim pos As Integer = text.IndexOf(ChrShiftJis(0))
-		If pos <> InStrPos(text, RepeatChar(ChrShiftJis(0), 1)) - 1 Then
+		If pos <> text.IndexOf(RepeatChar(ChrShiftJis(0), 1), StringComparison.Ordinal) Then
 			Throw New WorkFrame.WorkFrameException("77598,OmitTerminator")
 		End If
 		If pos >= 0 Then
@@ -201,7 +201,7 @@ Friend Class DOPL
 		' One character of the 256 is kept spare. A root result such as "C:\" loses its backslash,
 		' so the result never ends in "\".
 		GetWindowsDirectory(sp, 255)
-		sp = LeftStr(sp, InStrPos(sp, RepeatChar(ChrShiftJis(0), 1)) - 1)
+		sp = TrimAtNull(sp)
 		If sp.EndsWith("\") Then
 			Return LeftStr(sp, sp.Length - 1)
 		Else
@@ -242,9 +242,9 @@ Friend Class DOPL
 		If ofs > 0 Then
 			pattern = LeftStr(pattern, ofs - 1) + "yyyy" + MidStr(pattern, ofs + 4)
 		End If
-		If MidStr(pattern, ofs + 5, 2).Equals("mm") Then ' "YYYY/MM/DD"
+		If ofs > 0 AndAlso MidStr(pattern, ofs + 5, 2).Equals("mm") Then ' "YYYY/MM/DD"
 			pattern = LeftStr(pattern, ofs + 4) + "MM" + MidStr(pattern, ofs + 7)
-		ElseIf MidStr(pattern, ofs + 4, 2).Equals("mm") Then ' "YYYY/MM/DD"
+		ElseIf ofs > 0 AndAlso MidStr(pattern, ofs + 4, 2).Equals("mm") Then ' "YYYY/MM/DD"
 			pattern = LeftStr(pattern, ofs + 3) + "MM" + MidStr(pattern, ofs + 6)
 		End If
 		ofs = InStrPos(pattern.ToUpper, "DD")
@@ -287,9 +287,9 @@ Friend Class DOPL
 		If ofs > 0 Then
 			pattern = LeftStr(pattern, ofs - 1) + "yyyy" + MidStr(pattern, ofs + 4)
 		End If
-		If MidStr(pattern, ofs + 5, 2).Equals("mm") Then ' "YYYY/MM/DD"
+		If ofs > 0 AndAlso MidStr(pattern, ofs + 5, 2).Equals("mm") Then ' "YYYY/MM/DD"
 			pattern = LeftStr(pattern, ofs + 4) + "MM" + MidStr(pattern, ofs + 7)
-		ElseIf MidStr(pattern, ofs + 4, 2).Equals("mm") Then ' "YYYY/MM/DD"
+		ElseIf ofs > 0 AndAlso MidStr(pattern, ofs + 4, 2).Equals("mm") Then ' "YYYY/MM/DD"
 			pattern = LeftStr(pattern, ofs + 3) + "MM" + MidStr(pattern, ofs + 6)
 		End If
 		ofs = InStrPos(pattern.ToUpper, "DD")
@@ -534,12 +534,12 @@ Friend Class DOPL
 			If inFile.BaseStream.Position >= inFile.BaseStream.Length Then
 				' 残りを読み込む
 				Dim rremain As String = inFile.Reader.ReadToEnd
-				' Only one trailing line end is dropped, so a file ending in a blank line still
+				' The trailing line end is kept, so a file ending in a blank line still
 				' yields an empty last line.
-				If rremain.EndsWith(NewLineCrLf) Then ' 最終行末を除去
-					inFile.Remain = LeftStr(rremain, rremain.Length - 2)
+				If rremain.EndsWith(NewLineCrLf) Then ' 最終行末を保持
+					inFile.Remain = rremain
 				ElseIf rremain.EndsWith(NewLineLf) Then
-					inFile.Remain = LeftStr(rremain, rremain.Length - 1)
+					inFile.Remain = rremain
 				Else '　行末がない場合
 					inFile.Remain = rremain
 				End If

@@ -190,13 +190,12 @@ Namespace Global.LansaTix
                 Dim line As String = inputFile.Reader.ReadLine()
                 If inputFile.BaseStream.Position >= inputFile.BaseStream.Length Then
                     Dim rest As String = inputFile.Reader.ReadToEnd()
-                    ' One trailing line break is dropped so the last line does not yield an extra
-                    ' empty line. Example: a rest of "a\r\nb\r\n" is stored as "a\r\nb", which
-                    ' gives "a" and then "b".
+                    ' The trailing line break is kept, so a file ending in a blank line still
+                    ' yields it. Example: a rest of "a\r\nb\r\n" gives "a" and then "b".
                     If rest.EndsWith(CrLfText) Then
-                        inputFile.RemainingText = LeftText(rest, rest.Length - 2)
+                        inputFile.RemainingText = rest
                     ElseIf rest.EndsWith(LfText) Then
-                        inputFile.RemainingText = LeftText(rest, rest.Length - 1)
+                        inputFile.RemainingText = rest
                     Else
                         inputFile.RemainingText = rest
                     End If
