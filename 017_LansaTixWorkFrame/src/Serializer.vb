@@ -43,8 +43,7 @@ Friend Class Serializer
         Else
             Dim byteCount As Integer = DOPL.稲.GetByteCount(pm_Value)
             Dim bytes As Byte() = DOPL.稲.GetBytes(pm_Value)
-            pm_Stream.Write((CByte((byteCount >> 8) And MAX_LENGTH_OF_1BYTE)))
-            pm_Stream.Write(CByte(byteCount And MAX_LENGTH_OF_1BYTE))
+            WriteUShort(pm_Stream, byteCount)
             pm_Stream.Write(bytes)
         End If : Return
     End Sub
@@ -191,7 +190,7 @@ Friend Class Serializer
         Dim index As Integer, element As Object, elementType As Type
         For index = 0 To count - 1
             element = values.GetValue(index)
-            elementType = element.GetType
+            elementType = If(element Is Nothing, values.GetType().GetElementType(), element.GetType())
             If (elementType.IsArray()) Then
                 WriteArrayElements(pm_Stream, element, pm_TypeId) ' pm_Value のままでは入れ子の配列に進めないので、element を渡す
             Else
@@ -285,7 +284,7 @@ Lop:    ReadObject = ReadValue(pm_Stream, valueType) : Return ReadObject
                 element = ReadValue(pm_Stream, elementType) : values.SetValue(element, i)
             Next i : ReadArrayElements = values : Return ReadArrayElements
         Else ' 多次元配列の場合
-            Dim values As Array = Nothing, i As Integer, element As Object
+            Dim values As Array = Array.CreateInstance(pm_Type.GetElementType(), count), i As Integer, element As Object
             For i = 0 To count - 1
                 element = ReadArrayElements(pm_Stream, pm_Type.GetElementType(), pm_Depth - 1)
                 If (values Is Nothing) Then values = Array.CreateInstance(element.GetType(), count)
@@ -323,6 +322,7 @@ Lop:    ReadObject = ReadValue(pm_Stream, valueType) : Return ReadObject
             If (expectedId <> typeId) Then
                 Throw New IOException("送信されたフィールドの型 (ID: " & typeId.ToString() & ") と、定義情報の型(" & fieldType.FullName() & ")がマッチしません。")
             End If
+            If (typeId = FIELD_TYPE_Any) Then ReadString(pm_Stream) ' 汎用型 : フルネームを読み飛ばす
             fieldValue = ReadValue(pm_Stream, fieldType)
             Try
                 field.SetValue(pm_Target, fieldValue)
