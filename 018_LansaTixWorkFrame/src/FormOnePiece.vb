@@ -102,7 +102,7 @@ Public MustInherit Class FormOnePiece : Inherits FormLocalOrOp
 
         ' Central_Inferior's debug text reads ItemRef(Qx), so Qx must be set before any hook
         ' runs. Unlike invokeLocalAt, these fields are not restored afterwards.
-        Qx = pm_strPos
+        Qx = toItemPos(pm_strPos)
         PxDe = BodyV * De
         PxEDe = EBodyV * De
 
