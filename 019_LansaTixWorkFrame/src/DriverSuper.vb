@@ -191,7 +191,7 @@ Public MustInherit Class DriverSuper
             ItemHookTrace(218)
             HelpHook()
         Catch ex As Exception
-            HookException(215, ex)
+            HookException(218, ex)
         End Try
         HookExit(218)
     End Sub
@@ -589,19 +589,22 @@ Public MustInherit Class DriverSuper
         MoreRowsPending = True
         ' Pushing before SetDe lets RestoreDes put the caller's De and De2 back after the loop.
         PushAndSetDe(0)
-        Do While (De < LastDe AndAlso De <= MaxDe)
-            If (De + 1 = LastDe) OrElse (De = MaxDe) Then
-                MoreRowsPending = False
-            End If
-            CurrentDe = RecalcBdDeDriver()
-            If (CurrentDe <> RetNg) Then
-                RecalcStatus = CurrentDe
-            End If
-            SetDe(De + 1)
-        Loop
-        MoreRowsPending = False
-        RestoreDes()
-        HookMoveAllowed = W_HookIsAllowedAction
+        Try
+            Do While (De < LastDe AndAlso De <= MaxDe)
+                If (De + 1 = LastDe) OrElse (De = MaxDe) Then
+                    MoreRowsPending = False
+                End If
+                CurrentDe = RecalcBdDeDriver()
+                If (CurrentDe <> RetNg) Then
+                    RecalcStatus = CurrentDe
+                End If
+                SetDe(De + 1)
+            Loop
+        Finally
+            MoreRowsPending = False
+            RestoreDes()
+            HookMoveAllowed = W_HookIsAllowedAction
+        End Try
         If (ErrorC <> 0) Then
             WorkBool = ShowErrorSummary("Recalc")
         End If
@@ -616,19 +619,22 @@ Public MustInherit Class DriverSuper
         ErrorC = 0
         MoreRowsPending = True
         PushAndSetDe(0)
-        Do While (De < LastEDe AndAlso De <= MaxEDe)
-            If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then
-                MoreRowsPending = False
-            End If
-            CurrentDe = RecalcEdDeDriver()
-            If (CurrentDe <> RetNg) Then
-                RecalcStatus = CurrentDe
-            End If
-            SetDe(De + 1)
-        Loop
-        MoreRowsPending = False
-        RestoreDes()
-        HookMoveAllowed = W_HookIsAllowedAction
+        Try
+            Do While (De < LastEDe AndAlso De <= MaxEDe)
+                If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then
+                    MoreRowsPending = False
+                End If
+                CurrentDe = RecalcEdDeDriver()
+                If (CurrentDe <> RetNg) Then
+                    RecalcStatus = CurrentDe
+                End If
+                SetDe(De + 1)
+            Loop
+        Finally
+            MoreRowsPending = False
+            RestoreDes()
+            HookMoveAllowed = W_HookIsAllowedAction
+        End Try
         If (ErrorC <> 0) Then
             WorkBool = ShowErrorSummary("Recalc")
         End If
@@ -729,6 +735,7 @@ Public MustInherit Class DriverSuper
                     InCompletionHookMethod = False
                 Catch ex As Exception
                     HookException(114, ex)
+                    InCompletionHookMethod = False
                     WorkBool = False
                 End Try
                 CheckCursorGuard(114)
@@ -756,6 +763,7 @@ Public MustInherit Class DriverSuper
                     InCompletionHookMethod = False
                 Catch ex As Exception
                     HookException(14, ex)
+                    InCompletionHookMethod = False
                     WorkBool = False
                 End Try
                 CheckCursorGuard(14)
@@ -862,13 +870,13 @@ Public MustInherit Class DriverSuper
             End If
             If (BodyV > 0) Then
                 Dim Status As Integer = RecalcBodyRows()
-                If (Status <> 0 AndAlso RecalcStatus <> 0) Then
+                If (Status <> 0 AndAlso RecalcStatus = 0) Then
                     RecalcStatus = Status
                 End If
             End If
             If (EBodyV > 0) Then
                 Dim Status As Integer = RecalcEBodyRows()
-                If (Status <> 0 AndAlso RecalcStatus <> 0) Then
+                If (Status <> 0 AndAlso RecalcStatus = 0) Then
                     RecalcStatus = Status
                 End If
             End If
@@ -878,7 +886,7 @@ Public MustInherit Class DriverSuper
                 Dim Status As Integer = DoRecalcTail()
                 InRecalcHookMethod = False
                 RecalcMode = St
-                If (Status <> 0 AndAlso RecalcStatus <> 0) Then
+                If (Status <> 0 AndAlso RecalcStatus = 0) Then
                     RecalcStatus = Status
                 End If
             End If
