@@ -697,9 +697,10 @@ InitValTagOrNullHelper_END:
 					Try
 						myForm.Cursor = System.Windows.Input.Cursors.Wait
 						峅()
-						myForm.Cursor = System.Windows.Input.Cursors.Arrow
 					Catch ex As Exception
 						DOPL.睹(ex.ToString())
+					Finally
+						myForm.Cursor = System.Windows.Input.Cursors.Arrow
 					End Try
 					Ｊ = 0
 				End If
