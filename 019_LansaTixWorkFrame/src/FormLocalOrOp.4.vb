@@ -204,7 +204,6 @@ Partial Public MustInherit Class FormLocalOrOp
                 ElseIf UndoEDeNo <= LastEDe + 1 AndAlso UndoEDeNo <= MaxEDe AndAlso LastEDe <= MaxEDe Then
                     LastEDe += 1
                 Else
-                    LastEDe += 1
                     Beep()
                     璧()
                     Return
@@ -874,7 +873,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
         If 跣() Then
 
-            If De = 0 OrElse (De = 1 AndAlso 垈(0)) Then
+            If De = 0 OrElse 垈(De - 1) Then
                 WorkBool = 譴("CopyItemManager")
                 Return
             End If
