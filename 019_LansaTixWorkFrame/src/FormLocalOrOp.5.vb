@@ -189,8 +189,11 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
 
         嬶 = True
-        全体再計算(False, False)
-        嬶 = False
+        Try
+            全体再計算(False, False)
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -223,20 +226,22 @@ Partial Public MustInherit Class FormLocalOrOp
 
         嬶 = True
 
-        ' zc holds one flag character per section: position 0 is all, 1 the header, 2 the tail, 3
-        ' the body and 4 the extra body. The local path needs an upper-case R. The other branch
-        ' upper-cases first, so a lower-case r reaches only 珞. 鞫 code 1 is the header.
-        If RunOptionLocalPiece AndAlso DOPL.碎(zc, 1) = "R"c Then
+        Try
+            ' zc holds one flag character per section: position 0 is all, 1 the header, 2 the tail, 3
+            ' the body and 4 the extra body. The local path needs an upper-case R. The other branch
+            ' upper-cases first, so a lower-case r reaches only 珞. 鞫 code 1 is the header.
+            If RunOptionLocalPiece AndAlso DOPL.碎(zc, 1) = "R"c Then
 
-            鞫(1, -1, False)
+                鞫(1, -1, False)
 
-        ElseIf DOPL.碎(zc.ToUpper, 1) = "R"c Then
+            ElseIf DOPL.碎(zc.ToUpper, 1) = "R"c Then
 
-            珞()
+                珞()
 
-        End If
-
-        嬶 = False
+            End If
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -268,8 +273,11 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
 
         嬶 = True
-        ボディ再計算(False)
-        嬶 = False
+        Try
+            ボディ再計算(False)
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -307,8 +315,11 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
 
         嬶 = True
-        ボディDe再計算(False)
-        嬶 = False
+        Try
+            ボディDe再計算(False)
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -341,8 +352,11 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
 
         嬶 = True
-        エキストラボディ再計算(False)
-        嬶 = False
+        Try
+            エキストラボディ再計算(False)
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -380,8 +394,11 @@ Partial Public MustInherit Class FormLocalOrOp
         End If
 
         嬶 = True
-        エキストラボディDe再計算(False)
-        嬶 = False
+        Try
+            エキストラボディDe再計算(False)
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -414,18 +431,20 @@ Partial Public MustInherit Class FormLocalOrOp
 
         嬶 = True
 
-        ' Position 2 of zc is the tail, and 鞫 code 4 is the tail. A lower-case r reaches only 獺.
-        If RunOptionLocalPiece AndAlso DOPL.碎(zc, 2) = "R"c Then
+        Try
+            ' Position 2 of zc is the tail, and 鞫 code 4 is the tail. A lower-case r reaches only 獺.
+            If RunOptionLocalPiece AndAlso DOPL.碎(zc, 2) = "R"c Then
 
-            鞫(4, -1, False)
+                鞫(4, -1, False)
 
-        ElseIf DOPL.碎(zc.ToUpper, 2) = "R"c Then
+            ElseIf DOPL.碎(zc.ToUpper, 2) = "R"c Then
 
-            獺()
+                獺()
 
-        End If
-
-        嬶 = False
+            End If
+        Finally
+            嬶 = False
+        End Try
 
     End Sub
 
@@ -678,6 +697,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                 Catch ex As Exception  ' エラーにしない
 
+                    孃 = False
                     k1(116, ex)
 
                     LastDe = 0
@@ -808,6 +828,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                 Catch ex As Exception '　エラーにしない
 
+                    孃 = False
                     k1(118, ex)
 
                     LastDe = 0
@@ -924,6 +945,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                 Catch ex As Exception  ' エラーにしない
 
+                    孃 = False
                     k1(120, ex)
 
                     LastDe = 0
@@ -1091,6 +1113,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                 Catch ex As Exception  '　エラーにしない
 
+                    孃 = False
                     k1(119, ex)
 
                     LastDe = 0
@@ -1222,6 +1245,7 @@ Partial Public MustInherit Class FormLocalOrOp
 
                 Catch ex As Exception '　エラーにしない
 
+                    孃 = False
                     k1(117, ex)
 
                     LastDe = 0
