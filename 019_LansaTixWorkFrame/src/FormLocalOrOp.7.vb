@@ -69,7 +69,7 @@ Partial Public MustInherit Class FormLocalOrOp
 						If FormPlatform.貔(lb) > 0 Then
 							If FormPlatform.豼(lb) > 0 Then
 								itemPx.嗔 = 3
-								FormPlatform.戝(lb, FormPlatform.豼(lb) - itemPx.喞)
+								FormPlatform.戝(lb, Math.Max(FormPlatform.豼(lb) - itemPx.喞, 0))
 							End If
 						End If
 						Return False
@@ -277,6 +277,7 @@ Partial Public MustInherit Class FormLocalOrOp
 										If Not Me.姙 OrElse Not itemPx.叺() OrElse carInBox <> " "c Then
 											Me.SetCtSelectionStart([control], carPos)
 											b = False
+											Exit While
 										End If
 									End If
 									carPos = carPos + 1
@@ -558,7 +559,7 @@ Partial Public MustInherit Class FormLocalOrOp
 								ElseIf (b > 0) AndAlso (DOPL.磆(DOPL.磅(str0, b)).Length = 0) Then
 								Else
 									j = 0
-									While (j <= b)
+									While (j < b)
 										Dim ss As String
 										ss = DOPL.謔(str0, j + 1, 1)
 										If DOPL.磆(ss).Length > 0 Then
