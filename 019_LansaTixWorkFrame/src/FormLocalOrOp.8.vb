@@ -210,7 +210,7 @@ L1:
 
                 ' Rows beyond LastDe minus the compensation count are not editable. The InActiveDe
                 ' hook is told instead.
-                If Px >= BodyTx AndAlso Px < EBodyPx AndAlso _
+                If Px >= BodyPx AndAlso Px < EBodyPx AndAlso _
                    De > LastDe - bodyCompensation Then
                     WorkBool = 譴("InActiveDe")
                     result = True
@@ -237,7 +237,7 @@ L1:
 
                     If selStart = 0 Then
                         If DOPL.碾("01234", inputText) > 0 Then
-                            inputText = DOPL.礑("平昭大明平", DOPL.誦(inputText) + 1)
+                            inputText = DOPL.礑("平明大昭平", DOPL.誦(inputText) + 1)
                         Else
                             If DOPL.碾("MTSH", inputText.ToUpper) > 0 Then
                                 inputText = DOPL.礑("明大昭平", DOPL.碾("MTSH", inputText.ToUpper))
@@ -285,8 +285,10 @@ L1:
                 End If
 
                 ' From here the key code is rebuilt from the accepted character, replacing the
-                ' code received.
-                keyCode = DOPL.諱(inputChar)
+                ' code received, except for the full-width space converted above for class 77.
+                If Not (keyCode = DOPL.諱("　"c) AndAlso targetItem.KeyInOkClass = 77) Then
+                    keyCode = DOPL.諱(inputChar)
+                End If
 
                 inputText = String.Empty
                 If inputChar <> Nothing Then
