@@ -280,8 +280,6 @@ Public MustInherit Class FormOnePiece
 				Me.WorkBool = True
 			End Try
 			瓠(140)
-		Else
-			Me.WorkBool = True
 		End If
 	End Sub
 
@@ -506,16 +504,18 @@ Public MustInherit Class FormOnePiece
 		QxSav = Me.Qx
 		Dim PxDeSav As Integer = Me.PxDe
 		Dim PxEDeSav As Integer = Me.PxEDe
-		Me.Qx = GetQxFromPx(Px)
-		Me.PxDe = Me.BodyV * Me.De
-		Me.PxEDe = Me.EBodyV * Me.De
+		Try
+			Me.Qx = GetQxFromPx(Px)
+			Me.PxDe = Me.BodyV * Me.De
+			Me.PxEDe = Me.EBodyV * Me.De
 
-		RwyObj = Local(RmObj, Px)
-
-		'領域の復元
-		Me.Qx = QxSav
-		Me.PxDe = PxDeSav
-		Me.PxEDe = PxEDeSav
+			RwyObj = Local(RmObj, Px)
+		Finally
+			'領域の復元
+			Me.Qx = QxSav
+			Me.PxDe = PxDeSav
+			Me.PxEDe = PxEDeSav
+		End Try
 
 		' The result is copied before it leaves, so later changes by the hook do not reach the
 		' caller.
