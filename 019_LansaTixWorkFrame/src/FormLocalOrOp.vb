@@ -1177,12 +1177,15 @@ Partial Public MustInherit Class FormLocalOrOp
     ''' at the end throws 71747. RecalcMode bypasses the guard entirely.
     ''' </summary>
     Private Sub CheckManager(ByVal pm_Px As Integer, ByVal pm_Value As Object, ByVal pm_Kind As Short, ByVal pm_Move As Boolean, ByVal pm_Lock As Boolean, ByVal pm_Extra As Boolean)
+        Dim blnLocked As Boolean = False
         If pm_Lock And Not RecalcMode Then
             If 幵 Then
                 Throw New WorkFrameException("71745,CheckManager")
             End If
             幵 = True
+            blnLocked = True
         End If
+        Try
         Dim objItem As ItemBase = nb(pm_Px)
         Qx = GetQxFromPx(pm_Px)
         PxDe = BodyV * De
@@ -1266,6 +1269,12 @@ Partial Public MustInherit Class FormLocalOrOp
             End If
             幵 = False
         End If
+        Catch
+            If blnLocked Then
+                幵 = False
+            End If
+            Throw
+        End Try
         澤()
     End Sub
 
