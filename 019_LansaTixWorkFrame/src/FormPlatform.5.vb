@@ -1018,7 +1018,11 @@ Partial Public MustInherit Class FormPlatform
                             ' box exits here even when nothing moved.
                             If 貔(ListBox4) > 0 AndAlso 豼(ListBox4) > 0 Then
                                 MMO.嗔 = 3
-                                戝(ListBox4, 豼(ListBox4) - MMO.喞)
+                                If 豼(ListBox4) - MMO.喞 > 0 Then
+                                    戝(ListBox4, 豼(ListBox4) - MMO.喞)
+                                Else
+                                    戝(ListBox4, 0)
+                                End If
                             End If
 
                             五(JISV)
