@@ -106,6 +106,7 @@ Partial Public MustInherit Class FormPlatform
         牽.Header = 貢
 
         蚋.Items.Clear()
+        購 = False
 
         ' An item is appended only when its argument is non-empty, so passing Nothing or ""
         ' hides it even though its stored caption is kept.
@@ -187,8 +188,8 @@ Partial Public MustInherit Class FormPlatform
         ' overload re-creates 蛬, 権 and 牽 from 衡, 講 and 貢.
         SetContextMenuCaption(ItemHelp, SList, RelInf, Master, ItemCopy, ItemCut, ItemPaste, ItemClear, ItemUndo, Esc)
 
-        ' The separator and the three extra items are appended only while 購 is False. Setting
-        ' it here means this block runs at most once per instance.
+        ' The separator and the three extra items are appended only while 購 is False. The
+        ' ten-argument overload resets it when it clears the items, so this block runs once per rebuild.
         If 購 = False Then
             購 = True
             DOPL.站(蚋, 蛞)
