@@ -934,14 +934,9 @@ Partial Public MustInherit Class FormPlatform
                     obj = 廁(SListPx, oldValue)
 
                 Else
+                    ' A value the list left in sListCom is applied below; without one there is
+                    ' nothing to apply.
                     obj = sListCom
-
-                    ' Without a value from the list there is nothing to apply, so 31775 is
-                    ' raised and passed to ni.
-                    If sListCom Is Nothing Then
-                        Throw New WorkFrameException("31775,EH_Enter")
-                    End If
-
 
                 End If
 
