@@ -454,7 +454,7 @@ Partial Public MustInherit Class FormPlatform
             Dim radio As System.Windows.Controls.RadioButton = CType(pm_control, System.Windows.Controls.RadioButton)
             AddHandler radio.Click, AddressOf 庫
             AddHandler radio.GotKeyboardFocus, AddressOf 弧
-            AddHandler radio.MouseDown, AddressOf 戸
+            AddHandler radio.PreviewMouseDown, AddressOf 戸
         End If
     End Sub
 
