@@ -187,6 +187,7 @@ Partial Public MustInherit Class FormPlatform
                     Dim lb_Renamed As ListBox = CType(塞, ListBox)
 
                     If DOPL.祟(lb_Renamed) <> Tx Then
+                        珱 = False
                         Throw New WorkFrameException(
                             "｢setValue などを用いてください (SelectedIndexChanged)｣")
                     End If
@@ -441,6 +442,9 @@ Partial Public MustInherit Class FormPlatform
                     Call 豢(Px, 峩, True)
                 End If
             Else
+                Qx = saveQx
+                PxDe = savePxDe
+                PxEDe = savePxEDe
                 If TypeOf ctl Is ComboBox Then
                     Dim cb_Renamed As ComboBox = CType(ctl, ComboBox)
                     If DOPL.礫(cb_Renamed) Then
