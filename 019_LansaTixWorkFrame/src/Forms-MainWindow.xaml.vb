@@ -41,6 +41,11 @@ Partial Public Class ExceptionForm
         Catch ex As Exception
             DOPL.睹(ex.ToString)
             DOPL.諍(CopyButton, True)
+            Try
+                DOPL.纛(outfile)
+            Catch ex2 As Exception
+                DOPL.睹(ex2.ToString)
+            End Try
             Return
         End Try
         Try
