@@ -33,7 +33,7 @@ Public Class InfoBox
         End If
 
         cl_box.in_window.Visibility = System.Windows.Visibility.Collapsed
-        ' Centring needs the window's Width and Height, which SizeToContent only fills in once
+        ' Centring needs the window's ActualWidth and ActualHeight, which are only measured once
         ' the window is shown, so Show must come before the position is set.
         cl_box.in_window.Show()
 
@@ -47,8 +47,8 @@ Public Class InfoBox
         cl_box.in_window.WindowStartupLocation = System.Windows.WindowStartupLocation.Manual
         ' For example, owner Left 100, Width 800 and popup Width 300 give Left = 100 + (800 -
         ' 300) / 2 = 350.
-        cl_box.in_window.Left = pm_owner.Left + (pm_owner.Width - cl_box.in_window.Width) / 2
-        cl_box.in_window.Top = pm_owner.Top + (pm_owner.Height - cl_box.in_window.Height) / 2
+        cl_box.in_window.Left = pm_owner.Left + (pm_owner.Width - cl_box.in_window.ActualWidth) / 2
+        cl_box.in_window.Top = pm_owner.Top + (pm_owner.Height - cl_box.in_window.ActualHeight) / 2
         cl_box.in_window.Visibility = System.Windows.Visibility.Visible
     End Sub
 
@@ -162,6 +162,7 @@ Public Class InfoBox
     ''' Event handler
     ''''''''''''''''''''''''''''''''''''
     Private Sub in_Completed_closeAnime(sender As Object, e As System.EventArgs)
+        Me.in_closeTimer.Stop()
         Me.in_window.Close()
     End Sub
 
