@@ -164,7 +164,7 @@ Partial Public MustInherit Class ItemPlatform
             convM = ImeConversionModeValues.Alphanumeric
         ElseIf im = 75 Then             '"K"
             mode = InputMethodState.On
-            convM = ImeConversionModeValues.Katakana Or ImeConversionModeValues.FullShape
+            convM = ImeConversionModeValues.Native Or ImeConversionModeValues.Katakana Or ImeConversionModeValues.FullShape
         ElseIf im = 107 Then            '"k"
             mode = InputMethodState.On
             convM = ImeConversionModeValues.Native Or ImeConversionModeValues.Katakana
