@@ -243,7 +243,7 @@ Namespace Global.LansaTix
         Private Shared Function OmitTerminator(ByVal text As String) As String
 
             Dim terminatorIndex As Integer = text.IndexOf(ChrCode(0))
-            If terminatorIndex <> InStrText(text, RepeatChar(ChrCode(0), 1)) - 1 Then
+            If terminatorIndex <> text.IndexOf(RepeatChar(ChrCode(0), 1), StringComparison.Ordinal) Then
                 Throw New WorkFrame.WorkFrameException("77598,OmitTerminator")
             End If
             If terminatorIndex >= 0 Then
@@ -315,7 +315,7 @@ Namespace Global.LansaTix
         Private Shared Function ReadWindowsDirectory() As String
             Dim buffer As String = RepeatChar(ChrCode(0), 256)
             GetWindowsDirectory(buffer, 255)
-            buffer = LeftText(buffer, InStrText(buffer, RepeatChar(ChrCode(0), 1)) - 1)
+            buffer = OmitTerminator(buffer)
             If buffer.EndsWith("\") Then
                 Return LeftText(buffer, buffer.Length - 1)
             Else
@@ -436,11 +436,11 @@ Namespace Global.LansaTix
         End Function
 
         Friend Shared Function ShowMessage(ByVal owner As System.Windows.Forms.Form, ByVal text As String, ByVal caption As String, ByVal buttons As System.Windows.Forms.MessageBoxButtons, ByVal icon As System.Windows.Forms.MessageBoxIcon) As System.Windows.Forms.DialogResult
-            Return System.Windows.Forms.MessageBox.Show(text, caption, buttons, icon)
+            Return System.Windows.Forms.MessageBox.Show(owner, text, caption, buttons, icon)
         End Function
 
         Friend Shared Function ShowMessage(ByVal owner As System.Windows.Forms.Form, ByVal text As String, ByVal caption As String, ByVal buttons As System.Windows.Forms.MessageBoxButtons, ByVal icon As System.Windows.Forms.MessageBoxIcon, ByVal defaultButton As System.Windows.Forms.MessageBoxDefaultButton) As System.Windows.Forms.DialogResult
-            Return System.Windows.Forms.MessageBox.Show(text, caption, buttons, icon)
+            Return System.Windows.Forms.MessageBox.Show(owner, text, caption, buttons, icon, defaultButton)
         End Function
 
 #End Region
@@ -477,9 +477,9 @@ Namespace Global.LansaTix
             End If
             ' Only an "mm" directly behind the year, or behind one separator after it, is a month.
             ' Any other "mm" stays minutes.
-            If MidText(formatText, position + 5, 2).Equals("mm") Then
+            If position > 0 AndAlso MidText(formatText, position + 5, 2).Equals("mm") Then
                 formatText = LeftText(formatText, position + 4) + "MM" + MidText(formatText, position + 7)
-            ElseIf MidText(formatText, position + 4, 2).Equals("mm") Then
+            ElseIf position > 0 AndAlso MidText(formatText, position + 4, 2).Equals("mm") Then
                 formatText = LeftText(formatText, position + 3) + "MM" + MidText(formatText, position + 6)
             End If
             position = InStrText(formatText.ToUpper, "DD")
@@ -518,9 +518,9 @@ Namespace Global.LansaTix
             If position > 0 Then
                 formatText = LeftText(formatText, position - 1) + "yyyy" + MidText(formatText, position + 4)
             End If
-            If MidText(formatText, position + 5, 2).Equals("mm") Then
+            If position > 0 AndAlso MidText(formatText, position + 5, 2).Equals("mm") Then
                 formatText = LeftText(formatText, position + 4) + "MM" + MidText(formatText, position + 7)
-            ElseIf MidText(formatText, position + 4, 2).Equals("mm") Then
+            ElseIf position > 0 AndAlso MidText(formatText, position + 4, 2).Equals("mm") Then
                 formatText = LeftText(formatText, position + 3) + "MM" + MidText(formatText, position + 6)
             End If
             position = InStrText(formatText.ToUpper, "DD")
