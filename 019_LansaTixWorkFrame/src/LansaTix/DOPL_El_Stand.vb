@@ -1178,9 +1178,12 @@ Namespace Global.LansaTix
             startInfo.WindowStyle = CType(windowStyle, System.Diagnostics.ProcessWindowStyle)
             startInfo.Arguments = arguments
 
-            Dim started As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
-
-            Return started.Id
+            Using started As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
+                If started Is Nothing Then
+                    Return 0
+                End If
+                Return started.Id
+            End Using
         End Function
 
         Friend Shared Function StartProcess(ByVal fileName As String, ByVal arguments As String, ByVal windowStyle As DoplWindowStyle) As System.Diagnostics.Process
@@ -1194,7 +1197,8 @@ Namespace Global.LansaTix
         End Function
 
         Friend Shared Sub OpenWithShell(ByVal fileName As String)
-            System.Diagnostics.Process.Start(fileName)
+            Using opened As System.Diagnostics.Process = System.Diagnostics.Process.Start(fileName)
+            End Using
         End Sub
 
 #End Region
