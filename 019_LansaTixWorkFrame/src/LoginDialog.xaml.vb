@@ -12,8 +12,8 @@ Partial Public Class LoginForm
     Inherits System.Windows.Window
 
     ''' <summary>
-    ''' One shared dialog is reused across Login calls, so earlier entries are kept in the
-    ''' boxes.
+    ''' The last dialog is kept and its entries are carried into the next Login call, so
+    ''' earlier entries are kept in the boxes.
     ''' </summary>
     Private Shared 形LoginForm As LoginForm = Nothing
     Public Sub New()
@@ -44,8 +44,12 @@ Partial Public Class LoginForm
         Return Login(Nothing)
     End Function
     Public Shared Function Login(ByVal pm_owner As System.Windows.Window) As LoginForm
-        If 形LoginForm Is Nothing Then
-            形LoginForm = New LoginForm()
+        Dim prevForm As LoginForm = 形LoginForm
+        形LoginForm = New LoginForm()
+        If prevForm IsNot Nothing Then
+            形LoginForm.Title = prevForm.Title
+            形LoginForm.Hd_UsernameTextBox.Text = prevForm.Hd_UsernameTextBox.Text
+            形LoginForm.Hd_PasswordTextBox.Text = prevForm.Hd_PasswordTextBox.Text
         End If
         Dim result As Nullable(Of Boolean)
         ' Without an owner the dialog shows in the taskbar so it can be found; with one it
