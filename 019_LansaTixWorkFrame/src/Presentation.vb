@@ -1224,9 +1224,8 @@ Public Class Presentation
     If flashStoryboards.ContainsKey(pm_control) = True Then
       flashStoryboards(pm_control).Stop()
       flashStoryboards.Remove(pm_control)
-    Else
-      flashStoryboards.Add(pm_control, 保留)
     End If
+    flashStoryboards.Add(pm_control, 保留)
 
 
     If TypeOf pm_brush1 Is System.Windows.Media.GradientBrush Then
@@ -1316,7 +1315,7 @@ Public Class Presentation
 
     ' Only a current value of exactly the same runtime type is animated. Anything else returns
     ' without change.
-    If ob.GetType.Equals(pm_brush.GetType) Then
+    If ob IsNot Nothing AndAlso ob.GetType.Equals(pm_brush.GetType) Then
 
     Else
       Exit Sub
