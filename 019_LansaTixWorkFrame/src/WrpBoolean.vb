@@ -65,24 +65,29 @@ Public NotInheritable Class WrpBoolean
   '
   ' 同値演算子
   '
-  Public Function equals(
+  Public Overrides Function equals(
       pm_WrpObject As Object
     ) As Boolean
 
-    ' Anything other than a WrpBoolean, Nothing included, throws instead of returning False.
-    ' Without Overrides this hides Object.Equals, so a call through an Object reference still
-    ' compares references.
+    ' Anything other than a WrpBoolean, Nothing included, returns False.
     If TypeOf pm_WrpObject Is WrpBoolean Then
 
       Return BooleanV = CType(pm_WrpObject, WrpBoolean).booleanValue()
     Else
-      Throw New WorkFrameException("｢WrpBoolean にキャストできません (equals)｣")
+      Return False
     End If
+  End Function
+  '
+  ' ハッシュ値を取得する
+  '
+  Public Overrides Function GetHashCode() As Integer
+
+    Return BooleanV.GetHashCode()
   End Function
   '
   ' 文字列を生成する
   '
-  Public Function toString() As String
+  Public Overrides Function toString() As String
 
     If BooleanV = True Then
 

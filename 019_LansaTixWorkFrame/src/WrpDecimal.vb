@@ -66,18 +66,25 @@ Public NotInheritable Class WrpDecimal
   '
   ' 同値演算子
   '
-  Public Function equals(
+  Public Overrides Function equals(
       pm_WrpObject As Object
     ) As Boolean
 
-    ' Decimal equality ignores scale, so 1.0 equals 1.00. A non-WrpDecimal or Nothing throws
-    ' instead of returning False.
+    ' Decimal equality ignores scale, so 1.0 equals 1.00. A non-WrpDecimal or Nothing returns
+    ' False.
     If TypeOf pm_WrpObject Is WrpDecimal Then
 
       Return DecimalV = CType(pm_WrpObject, WrpDecimal).DecimalV
     Else
-      Throw New WorkFrameException("｢WrpDecimal にキャストできません (equals)｣")
+      Return False
     End If
+  End Function
+  '
+  ' ハッシュ値を取得する
+  '
+  Public Overrides Function GetHashCode() As Integer
+
+    Return DecimalV.GetHashCode()
   End Function
   '
   ' 大小比較演算子
@@ -106,7 +113,7 @@ Public NotInheritable Class WrpDecimal
   '
   ' 文字列を生成する
   '
-  Public Function toString() As String
+  Public Overrides Function toString() As String
 
     Return DecimalV.ToString()
   End Function

@@ -46,17 +46,24 @@ Public NotInheritable Class WrpInteger
   '
   ' 同値演算子
   '
-  Public Function equals(
+  Public Overrides Function equals(
       pm_WrpObject As Object
     ) As Boolean
 
-    ' A non-WrpInteger or Nothing throws instead of returning False.
+    ' A non-WrpInteger or Nothing returns False.
     If TypeOf pm_WrpObject Is WrpInteger Then
 
       Return IntegerV = CType(pm_WrpObject, WrpInteger).intValue()
     Else
-      Throw New WorkFrameException("｢WrpInteger にキャストできません (equals)｣")
+      Return False
     End If
+  End Function
+  '
+  ' ハッシュ値を取得する
+  '
+  Public Overrides Function GetHashCode() As Integer
+
+    Return IntegerV.GetHashCode()
   End Function
   '
   ' 大小比較演算子
@@ -86,7 +93,7 @@ Public NotInheritable Class WrpInteger
   '
   ' 文字列を生成する
   '
-  Public Function toString() As String
+  Public Overrides Function toString() As String
 
     Return IntegerV.ToString()
   End Function
