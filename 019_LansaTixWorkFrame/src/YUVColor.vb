@@ -106,8 +106,8 @@ Friend Class YUVColor
     Set(
         value As Double
       )
-      If value < 0.0 Then
-        Me.pv_U = 0.0
+      If value < -255.0 Then
+        Me.pv_U = -255.0
       ElseIf value > 255.0 Then
         Me.pv_U = 255.0
       Else
@@ -126,8 +126,8 @@ Friend Class YUVColor
     Set(
         value As Double
       )
-      If value < 0.0 Then
-        Me.pv_V = 0.0
+      If value < -255.0 Then
+        Me.pv_V = -255.0
       ElseIf value > 255.0 Then
         Me.pv_V = 255.0
       Else
