@@ -128,9 +128,9 @@ Friend Class MenuShortcutParser
 				' Key.C.
 				Return CType(AscW(Char.ToUpper(c)) - AscW("A"c) + Key.A, Key)
 			End If
-			' Only 1 through 9 are mapped here; other single characters fall through to
+			' Only 0 through 9 are mapped here; other single characters fall through to
 			' Key.None.
-			If "1"c <= c AndAlso c <= "9"c Then
+			If "0"c <= c AndAlso c <= "9"c Then
 				Return CType(AscW(c) - AscW("0"c) + Key.D0, Key)
 			End If
 		End If
