@@ -114,7 +114,7 @@ Namespace SyveTec.DBMS
                 If RowFirst Is Nothing Then Return -1
                 Cursor = RowFirst
             Else
-                If Cursor Is RowLast Then Return -1
+                If Cursor Is RowLast OrElse Cursor.nextRow Is Nothing Then Return -1
                 Cursor = Cursor.nextRow
             End If
             ' ReadSequential leaves RecordNumber unchanged. It returns -1 on an empty table or
@@ -329,11 +329,11 @@ Namespace SyveTec.DBMS
             If TranStarted Then
                 wk_Table = ConnectedReadWriteFirst
                 Do While wk_Table IsNot Nothing
-                    ' Only tables changed since TranStart are rewritten. Unchanged tables are
-                    ' skipped and keep TranMode.
+                    ' Only tables changed since TranStart are rewritten. Every table leaves
+                    ' TranMode.
+                    wk_Table.TranMode = False
                     If wk_Table.ReadWriteFlag Then
                         wk_Table.ReadWriteFlag = False
-                        wk_Table.TranMode = False
                         If wk_Table.CommitHelper() <> 0 Then Throw New WorkFrameException("｢データの一貫性が損なわれた (TranCommit)｣")
                     End If
                     wk_Table = wk_Table.nextTable
@@ -352,9 +352,9 @@ Namespace SyveTec.DBMS
                 Do While wk_Table IsNot Nothing
                     ' Changed tables are reloaded from their files, which discards the in-memory
                     ' edits. ConnectHelper returns 1 when the file cannot be opened.
+                    wk_Table.TranMode = False
                     If wk_Table.ReadWriteFlag Then
                         wk_Table.ReadWriteFlag = False
-                        wk_Table.TranMode = False
                         If wk_Table.ConnectHelper() <> 0 Then Throw New WorkFrameException("｢データの一貫性が損なわれた (TranAbort)｣")
                     End If
                     wk_Table = wk_Table.nextTable
