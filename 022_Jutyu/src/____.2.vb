@@ -266,14 +266,22 @@ Friend Class 受注業務
     Common.受注明細レコード.受注コード = fB.getValue(受注業務FormBase.ii_受注コード)
     Common.受注明細レコード.明細番号 = fB.getValue(受注業務FormBase.ii_明細番号, 明細インデックス).toString
     Common.受注明細レコード.商品コード = fB.getValue(受注業務FormBase.ii_商品コード, 明細インデックス)
-    Common.受注明細レコード.商品単価 = fB.getValue(受注業務FormBase.ii_商品単価, 明細インデックス).toString
-    ' An empty quantity is stored as an empty string. The other fields call ToString directly.
+    If fB.getValue(受注業務FormBase.ii_商品単価, 明細インデックス) Is Nothing Then
+      Common.受注明細レコード.商品単価 = String.Empty
+    Else
+      Common.受注明細レコード.商品単価 = fB.getValue(受注業務FormBase.ii_商品単価, 明細インデックス).toString
+    End If
+    ' An empty quantity, price or amount is stored as an empty string.
     If fB.getValue(受注業務FormBase.ii_受注個数, 明細インデックス) Is Nothing Then
       Common.受注明細レコード.受注個数 = String.Empty
     Else
       Common.受注明細レコード.受注個数 = fB.getValue(受注業務FormBase.ii_受注個数, 明細インデックス).toString
     End If
-    Common.受注明細レコード.受注金額 = fB.getValue(受注業務FormBase.ii_受注金額, 明細インデックス).toString
+    If fB.getValue(受注業務FormBase.ii_受注金額, 明細インデックス) Is Nothing Then
+      Common.受注明細レコード.受注金額 = String.Empty
+    Else
+      Common.受注明細レコード.受注金額 = fB.getValue(受注業務FormBase.ii_受注金額, 明細インデックス).toString
+    End If
 
   End Sub
 
