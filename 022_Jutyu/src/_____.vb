@@ -35,7 +35,7 @@ Friend Class 受注コード
       ' After an append, 後処理 has already advanced the counter, so counter minus 1 is the code
       ' just added.
       Common.画面データキー = Format((受注コード原本 - 1).ToString, iB_受注コード.FormatChr)
-      Return Format(受注コード原本.ToString, iB_受注コード.FormatChr)
+      Return Format((受注コード原本 - 1).ToString, iB_受注コード.FormatChr)
 
     Else
       If 受注コード = String.Empty Then
