@@ -287,6 +287,9 @@ Friend Class 受注業務
         lpHelpFile = Left(lpHelpFile, InStr(lpHelpFile, "\Jutyu2\bin")) & "Jutyu.html"
 
         pr = System.Diagnostics.Process.Start(lpHelpFile)
+        If pr IsNot Nothing Then
+            pr.Dispose()
+        End If
 
         Return True
     End Function
