@@ -102,14 +102,22 @@ Public Class 売上伝票番号
 		Dim trybtc As Integer = 0
 		Dim TempNextDenNumber As Integer = MyNextDenNumber
 		Do
-			TempNextDenNumber = TempNextDenNumber + 1
+			TempNextDenNumber = MyNextDenNumber + 1
 			' The WHERE on the value read means the UPDATE matches only while no other session has
 			' changed 次番号 since the read.
 			Dim my_strSQL As String = "UPDATE 自動採番マスタ SET 次番号=" & TempNextDenNumber.ToString _
 				& " WHERE 採番コード=1 AND 次番号=" & MyNextDenNumber.ToString
 			result = Conn.ExecuteUpdate(my_strSQL)
 			trybtc = trybtc + 1
+			If result = 0 Then
+				MyRS = Conn.ExecuteQuery("SELECT 次番号 FROM 自動採番マスタ WHERE 採番コード=1")
+				If MyRS.FetchNext Then NextDenNumber = MyRS.GetInteger(0) Else NextDenNumber = Nothing
+				MyRS.Close()
+				If NextDenNumber Is Nothing Then Return Nothing
+				MyNextDenNumber = NextDenNumber.intValue
+			End If
 		Loop While result = 0 And trybtc < 100
+		If result = 0 Then Return Nothing
 		Return New WrpInteger(TempNextDenNumber)
 
 	End Function
