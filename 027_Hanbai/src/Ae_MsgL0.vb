@@ -228,15 +228,15 @@ Class Ae_MsgL0
 
     ''' <summary>キーインチェック対象外の文字</summary>
     ''' <remarks></remarks>
-    Friend ReadOnly ch_Return As Char = ChrW(&H6)    'ACCEPT
+    Friend ReadOnly ch_Return As Char = ChrW(&HD)    'ACCEPT
 
     ''' <summary>キーインチェック対象外の文字</summary>
     ''' <remarks></remarks>
-    Friend ReadOnly ch_Back As Char = ChrW(&H2)    'BACKSPACE
+    Friend ReadOnly ch_Back As Char = ChrW(&H8)    'BACKSPACE
 
     ''' <summary>キーインチェック対象外の文字</summary>
     ''' <remarks></remarks>
-    Friend ReadOnly ch_Escape As Char = ChrW(&HD)           'ESCAPE
+    Friend ReadOnly ch_Escape As Char = ChrW(&H1B)           'ESCAPE
 
     ''' <summary>
     ''' This text is used only in the calls to ShowException for CENTRALLOAD and CENTRALFORMLOAD.
