@@ -41,10 +41,9 @@ Public Class Uriage
 		Else
 			resdate = deliveryday.AddMonths(支払月区分)
 		End If
-		' Subtracting the day count lands on the last day of the previous month. A 支払日 larger than
-		' the target month's length rolls into the following month.
-		resdate = resdate.AddDays(resdate.Day * -1)
-		resdate = resdate.AddDays(支払日)
+		' The date moves to day 支払日 of that month; a 支払日 larger than the month's length gives its
+		' last day.
+		resdate = resdate.AddDays(Math.Min(支払日, Date.DaysInMonth(resdate.Year, resdate.Month)) - resdate.Day)
 		Return resdate.ToString("yyyy-MM-dd")
 	End Function
 

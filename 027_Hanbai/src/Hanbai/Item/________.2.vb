@@ -20,9 +20,9 @@ Public Class 支払予定日
             支払日 As LansaTix.WorkFrame.WrpInteger,
             支払月区分 As LansaTix.WorkFrame.WrpInteger) As String
 
-        ' A missing slip date, payment day or month division gives Nothing.
+        ' A missing slip date, closing day, payment day or month division gives Nothing.
         If 伝票日付 Is Nothing OrElse 伝票日付.Length = 0 Then Return Nothing
-        If 支払日 Is Nothing OrElse 支払月区分 Is Nothing Then Return Nothing
+        If 締日 Is Nothing OrElse 支払日 Is Nothing OrElse 支払月区分 Is Nothing Then Return Nothing
 
         ' 伝票日付
         Dim m_payDate As Date = LansaTix.WorkFrame.FormSuper.CVDate(伝票日付)
@@ -42,7 +42,7 @@ Public Class 支払予定日
             ' 99 means month end, so the date moves to the last day of the shifted month.
             m_payDate = m_payDate.AddDays(System.DateTime.DaysInMonth(m_payDate.Year, m_payDate.Month) - m_payDate.Day)
         Else
-            m_payDate = m_payDate.AddDays(支払日.intValue() - m_payDate.Day)
+            m_payDate = m_payDate.AddDays(Math.Min(支払日.intValue(), System.DateTime.DaysInMonth(m_payDate.Year, m_payDate.Month)) - m_payDate.Day)
         End If
 
         Return m_payDate.ToString("yyyy/MM/dd")
