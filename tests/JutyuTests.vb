@@ -249,4 +249,28 @@ Public Class JutyuTests
         Assert.Equal(101, Run(orderDate, "入力チェック双方", fB, "2026/03/31"))
         Assert.Equal(0, Run(orderDate, "入力チェック双方", fB, "2026/04/01"))
     End Sub
+
+    ''' <summary>
+    ''' Reading on after the order just read, the last one, was deleted finds no more orders; after
+    ''' the commit no table takes a change outside a transaction, also JutyuDe.txt's, left unchanged.
+    ''' </summary>
+    <Fact>
+    Public Sub ReadingEndsAtADeletedLastOrderAndCommitEndsTheTransactionOfEveryTable()
+        Dim orders = Common.GetType().GetProperty("受注レコード", Flags).GetValue(Common)
+        Dim rows = Common.GetType().GetProperty("受注明細レコード", Flags).GetValue(Common)
+        Jutyu.SyveTec.DBMS.TextDBMS.TranStart()
+        For Each code In {"1", "2"}
+            Put(orders, "受注コード", code) : Put(orders, "明細数", "0") : Put(orders, "受注日付", "2026/12/15")
+            Put(orders, "発注元コード", "100001") : Put(orders, "注釈", "")
+            Assert.Equal(0, orders.InsertRecord())
+        Next
+        orders.SetCursorForAllRecords()
+        Assert.Equal(0, orders.ReadSequential())
+        Assert.Equal(0, orders.ReadSequential())
+        Assert.Equal(0, orders.DeleteRecord("2     "))
+        Jutyu.SyveTec.DBMS.TextDBMS.TranCommit()
+        Assert.Equal(-1, orders.ReadSequential())
+        Put(rows, "受注コード", "1") : Put(rows, "明細番号", "1")
+        Assert.Throws(Of WorkFrameException)(Function() rows.InsertRecord())
+    End Sub
 End Class
