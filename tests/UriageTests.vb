@@ -283,6 +283,11 @@ Public Class UriageTests
     End Sub
 
     <Fact>
+    Public Sub PaymentDayPastTheMonthsEndGivesItsLastDay()
+        Assert.Equal("2026-04-30", New Uriage().支払予定日_DerivedLC("2026-04-10", 20, 0, 31))
+    End Sub
+
+    <Fact>
     Public Sub RankMustBeAToC()
         Assert.Equal(Hanbai.Item.ランク.WRONG_RANK, New Hanbai.Item.ランク().CheckLC("X"))
         Assert.Equal(0, New Hanbai.Item.ランク().CheckLC("C"))
