@@ -68,4 +68,46 @@ Public Class DataTests
         Assert.False(App.Record.FetchQuick("TS000002"))
         Assert.True(App.Record.FetchQuick("TS000001"))
     End Sub
+
+    ''' <summary>A query run inside a transaction (FetchQuick after BeginTransaction) sees its insert.</summary>
+    <Fact>
+    Public Sub QueryInATransactionSeesItsInsert()
+        Dim conn As SyveTec.RDBConnection = App.GetConnection()
+        conn.BeginTransaction()
+        App.Record.Data.Set商品コード("TS000002")
+        App.Record.Data.Set商品名称("テスト二")
+        App.Record.Insert()
+        Assert.True(App.Record.FetchQuick("TS000002"))
+        conn.Rollback()
+        Assert.False(App.Record.FetchQuick("TS000002"))
+    End Sub
+
+    ''' <summary>An entry that fails conversion ends Append's transaction, so the next entry is added.</summary>
+    <Fact>
+    Public Sub AppendAfterAFailedEntryStillAdds()
+        Assert.Throws(Of FormatException)(Function() App.Add("TS000002", "テスト二", "百"))
+        Assert.Equal(5, App.Add("TS000003", "テスト三", "300"))
+        Assert.True(App.Record.FetchQuick("TS000003"))
+    End Sub
+
+    ''' <summary>A slip's date is written as that date in any culture the program runs in, here en-US.</summary>
+    <Fact>
+    Public Sub SlipDateIsWrittenInAnyCulture()
+        Dim slip As New Hanbai.売上伝票(App)
+        If slip.FetchQuick(New WrpInteger(9801)) Then slip.Delete()
+        slip.Data.Set売上伝票番号(New WrpInteger(9801))
+        slip.Data.Set伝票日付(New SyveTec.WrpDate(New Date(2026, 12, 1)))
+        slip.Data.Set取引区分(New WrpInteger(11))
+        slip.Data.Set得意先コード("U0000001")
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            slip.Insert()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Dim written = Query("SELECT CAST(伝票日付 AS CHAR) FROM 売上伝票 WHERE 売上伝票番号=9801")
+        Sql("DELETE FROM 売上伝票 WHERE 売上伝票番号=9801")
+        Assert.Equal("2026-12-01", written)
+    End Sub
 End Class
