@@ -49,6 +49,7 @@ Public Class ShoMasterMntTests
             GC.SuppressFinalize(w)
             Dim text = w.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Boxes.Add(If(text Is Nothing, w.GetType().Name & String.Concat(w.Controls.OfType(Of TextBox)().Select(Function(t) " " & t.Text)), CStr(text.GetValue(w))))
+            Boxes.Add("Enter: " & w.ActiveControl?.Text)
             If TypeOf w Is SyveTec.AbstractSListBox2 Then
                 Dim list = w.Controls.Find("DataBox", True).OfType(Of ListBox)().Single()
                 Boxes.Add(String.Join("/", list.Items.Cast(Of String)()))
@@ -117,7 +118,7 @@ Public Class ShoMasterMntTests
     Public Sub ProductIsDeleted()
         SelectProduct("TT000003")
         Form.Cm_DeleteCm.PerformClick()
-        Assert.Contains("表示中のデータをデータベースから削除します。", Boxes)
+        Assert.Equal({"表示中のデータをデータベースから削除します。", "Enter: Cancel"}, Boxes.Take(2))
         Assert.Null(Product("TT000003"))
     End Sub
 
