@@ -144,15 +144,15 @@ Public MustInherit Class ItemSuper
     '******************************************************************************************
     '* 機能       AutoEnter に対するビットセットとビットマスクを行う
     '******************************************************************************************
-    Friend Sub SetIFc(ByVal BitNbr As Integer)
+    Friend Sub SetIFc(ByVal Bits As Integer)
         ' Or adds the given bits. The result must fit in a Short, or CShort throws
         ' OverflowException.
-        AutoEnter = CShort(AutoEnter Or BitNbr)
+        AutoEnter = CShort(AutoEnter Or Bits)
     End Sub
 
-    Friend Sub AndIFc(ByVal BitNbr As Integer)
-        ' Keeps only the bits that are set in BitNbr.
-        AutoEnter = CShort(AutoEnter And BitNbr)
+    Friend Sub AndIFc(ByVal Mask As Integer)
+        ' Keeps only the bits that are set in Mask.
+        AutoEnter = CShort(AutoEnter And Mask)
     End Sub
 
     '******************************************************************************************
