@@ -809,21 +809,20 @@ Public MustInherit Class DriverSuper
         ' Visits rows from 0 up to the smaller of LastDe and MaxDe + 1. With LastDe = 5 and MaxDe
         ' = 3, rows 0 to 3 run and HasNextDe turns False on row 3. With LastDe = 0 no row runs.
         Try
-        While De < LastDe AndAlso De <= MaxDe
-            If (De + 1 = LastDe) OrElse (De = MaxDe) Then 畛 = False
-            Dim recalcBaseItem As Integer = RecalcBdDeCall()
+            While De < LastDe AndAlso De <= MaxDe
+                If (De + 1 = LastDe) OrElse (De = MaxDe) Then 畛 = False
+                Dim recalcBaseItem As Integer = RecalcBdDeCall()
 
-            ' A later nonzero row result replaces an earlier one and a zero leaves it in place.
-            ' Rows returning 0, 2, 0, 1 give 1.
-            If recalcBaseItem Then i_RcB0 = recalcBaseItem
-            疆(De + 1)
-        End While
+                ' A later nonzero row result replaces an earlier one and a zero leaves it in place.
+                ' Rows returning 0, 2, 0, 1 give 1.
+                If recalcBaseItem Then i_RcB0 = recalcBaseItem
+                疆(De + 1)
+            End While
         Finally
+            畛 = False
 
-        畛 = False
-
-        畭()
-        疇 = bl_PrePostCopy
+            畭()
+            疇 = bl_PrePostCopy
         End Try
 
         If ErrorC Then
@@ -851,21 +850,20 @@ Public MustInherit Class DriverSuper
         當(0)
 
         Try
-        While De < LastEDe AndAlso De <= MaxEDe
-            If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then 畛 = False
-            Dim RecalcEBaseItem As Integer = RecalcEdDeCall()
+            While De < LastEDe AndAlso De <= MaxEDe
+                If (De + 1 = LastEDe) OrElse (De = MaxEDe) Then 畛 = False
+                Dim RecalcEBaseItem As Integer = RecalcEdDeCall()
 
-            ' A later nonzero row result replaces an earlier one, so rows returning 3, 0, 2 give
-            ' 2.
-            If RecalcEBaseItem Then i_ReE0 = RecalcEBaseItem
-            疆(De + 1)
-        End While
+                ' A later nonzero row result replaces an earlier one, so rows returning 3, 0, 2 give
+                ' 2.
+                If RecalcEBaseItem Then i_ReE0 = RecalcEBaseItem
+                疆(De + 1)
+            End While
         Finally
+            畛 = False
 
-        畛 = False
-
-        畭()
-        疇 = bl_PrePostCopy
+            畭()
+            疇 = bl_PrePostCopy
         End Try
 
         If ErrorC Then

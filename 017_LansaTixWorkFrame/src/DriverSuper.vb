@@ -647,23 +647,23 @@ Public MustInherit Class DriverSuper
         ChangeSaveDeTo(0)
 
         Try
-        Do While De < LastDe AndAlso De <= MaxDe
-            If De + 1 = LastDe OrElse De = MaxDe Then
-                mfEvaluatingLastBody = False
-            End If
+            Do While De < LastDe AndAlso De <= MaxDe
+                If De + 1 = LastDe OrElse De = MaxDe Then
+                    mfEvaluatingLastBody = False
+                End If
 
-            Dim li_ReturnCode_OK_NG As Integer = p_RecalcBdDe()
-            If li_ReturnCode_OK_NG <> RET_OK Then
-                li_ReturnCode = li_ReturnCode_OK_NG
-            End If
-            ChangeDeTo(De + 1)
-        Loop
+                Dim li_ReturnCode_OK_NG As Integer = p_RecalcBdDe()
+                If li_ReturnCode_OK_NG <> RET_OK Then
+                    li_ReturnCode = li_ReturnCode_OK_NG
+                End If
+                ChangeDeTo(De + 1)
+            Loop
         Finally
-        mfEvaluatingLastBody = False
+            mfEvaluatingLastBody = False
 
-        'Desとmform.itemをもとにもどす
-        RestoreDes()
-        mfRecheckMode = lb_RecheckMode
+            'Desとmform.itemをもとにもどす
+            RestoreDes()
+            mfRecheckMode = lb_RecheckMode
         End Try
         If Not (ErrorC = 0) Then
             WorkBool = ForceExit("Recalc")
@@ -688,23 +688,23 @@ Public MustInherit Class DriverSuper
 		ChangeSaveDeTo(0)
 
         Try
-        Do While De < LastEDe AndAlso De <= MaxEDe
-            If De + 1 = LastEDe OrElse De = MaxEDe Then
-                mfEvaluatingLastBody = False
-            End If
+            Do While De < LastEDe AndAlso De <= MaxEDe
+                If De + 1 = LastEDe OrElse De = MaxEDe Then
+                    mfEvaluatingLastBody = False
+                End If
 
-            Dim li_ReturnCode_OK_NG As Integer = p_RecalcEdDe()
-            If li_ReturnCode_OK_NG <> RET_OK Then
-                li_ReturnCode = li_ReturnCode_OK_NG
-            End If
-            ChangeDeTo(De + 1)
-        Loop
+                Dim li_ReturnCode_OK_NG As Integer = p_RecalcEdDe()
+                If li_ReturnCode_OK_NG <> RET_OK Then
+                    li_ReturnCode = li_ReturnCode_OK_NG
+                End If
+                ChangeDeTo(De + 1)
+            Loop
         Finally
-		mfEvaluatingLastBody = False
+			mfEvaluatingLastBody = False
 
-		'Desとmform.itemをもとにもどす
-		RestoreDes()
-		mfRecheckMode = lb_RecheckMode
+			'Desとmform.itemをもとにもどす
+			RestoreDes()
+			mfRecheckMode = lb_RecheckMode
         End Try
 		If Not (ErrorC = 0) Then
 			WorkBool = ForceExit("Recalc")
