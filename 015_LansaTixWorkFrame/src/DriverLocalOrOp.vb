@@ -211,8 +211,11 @@ Public MustInherit Class DriverLocalOrOp
 
       '方針  Executing を True にしてから実行し、実行終了後に False に戻す。
       Executing = True
-      retVal = mw()
-      Executing = False
+      Try
+        retVal = mw()
+      Finally
+        Executing = False
+      End Try
     End If
 
     Return retVal
