@@ -328,8 +328,11 @@ Public MustInherit Class DriverLocalOrOp
         Dim Answer As Integer = 0
         If Not Executing Then
             Executing = True
-            Answer = KInvokeF()
-            Executing = False
+            Try
+                Answer = KInvokeF()
+            Finally
+                Executing = False
+            End Try
         End If
         Return Answer
     End Function
