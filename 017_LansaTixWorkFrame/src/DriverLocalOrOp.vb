@@ -167,8 +167,11 @@ Public MustInherit Class DriverLocalOrOp
         Dim Ret As Integer = 0
         If Not Executing Then
             Executing = True
-            Ret = mw()
-            Executing = False
+            Try
+                Ret = mw()
+            Finally
+                Executing = False
+            End Try
         End If
         Return Ret
     End Function
