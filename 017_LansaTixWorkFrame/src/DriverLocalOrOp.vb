@@ -1608,7 +1608,7 @@ NoMode:
                 If Me.BodyN = 0 Then m_Checking += 1
                 If (Me.歳 > 0) AndAlso (((m_Checking - Me.EBodyTx) Mod Me.EBodyN) = 0) AndAlso _
                     (m_Checking > Me.EBodyTx) AndAlso (Me.潼 = 6) Then
-                    If m_Checking + ((Me.EBodyN * (Me.MaxEDspC + 1)) \ (Me.歳 + 1)) > Me.EBodyTx Then Return True
+                    If m_Checking + ((Me.EBodyN * (Me.MaxEDspC + 1)) \ (Me.歳 + 1)) > Me.TailTx Then Return True
                     m_Checking += ((Me.EBodyN * (Me.MaxEDspC + 1)) \ (Me.歳 + 1)) - Me.EBodyN
                 End If
                 If Not Me.廴 AndAlso (m_Checking = Me.EBodyTx) Then ByPassed = Me.isvalidcursor(m_Checking, 1)
