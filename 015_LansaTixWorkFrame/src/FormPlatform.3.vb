@@ -954,9 +954,9 @@ Partial Public MustInherit Class FormPlatform
 
                 If EBodyN > 0 Then
                     Dim I, J As Integer
-                    J = 0
+                    J = 1
                     Do While J <= MaxEDspC
-                        I = 1
+                        I = 0
                         Do While I < EBodyN
 
                             Dim K As Integer
