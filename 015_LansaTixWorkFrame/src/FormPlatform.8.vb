@@ -559,7 +559,7 @@ Partial Public MustInherit Class FormPlatform
 			DOPL.碪(fe.ToString)
 		End Try
 
-		SendKeys.Send("%{PRTSC}")
+		SendKeys.SendWait("%{PRTSC}")
 
 		Me.浩 = System.Windows.Forms.Clipboard.GetDataObject
 
