@@ -131,10 +131,10 @@ Partial Public MustInherit Class FormPlatform
         ' HideIndicator during the fade does nothing.
         If DOPL.腮() Then
             Dim animation As DoubleAnimation = Me.Presentation.凉(漉, New PropertyPath(UIElement.OpacityProperty), 1, 0, New Duration(TimeSpan.FromSeconds(2)))
-            漉.BeginAnimation(UIElement.OpacityProperty, animation)
-            ' Completed is raised on a later frame of the same dispatcher, so attaching the
-            ' handler after BeginAnimation does not miss it.
+            ' The handler is attached before BeginAnimation, so the clock made from the animation
+            ' carries it.
             AddHandler animation.Completed, New EventHandler(AddressOf Me.IndicatorFadeCompleted)
+            漉.BeginAnimation(UIElement.OpacityProperty, animation)
         Else
             If 漉 IsNot Nothing Then
                 漉.Close()
