@@ -709,7 +709,19 @@ Partial Public MustInherit Class FormPlatform
                 Return False
             End If
         Next
+        For Each pmObj As Object In 閤
+            If pmObj Is 塞 Then
+                Return False
+            End If
+        Next
         Dim pmRet As Boolean = True
+        ' The logical children are visited first; "And" rather than "AndAlso" visits every child,
+        ' and an excluded one below keeps this element and its ancestors enabled.
+        If TypeOf 塞 Is DependencyObject Then
+            For Each pmChild As Object In LogicalTreeHelper.GetChildren(CType(塞, DependencyObject))
+                pmRet = 合(pmChild) And pmRet
+            Next
+        End If
         ' 潦 is never disabled. It received focus just before this call.
         If 塞 Is 潦 Then
         ElseIf pmRet AndAlso 塞 IsNot myForm AndAlso TypeOf 塞 Is System.Windows.UIElement Then
