@@ -350,7 +350,7 @@ Public MustInherit Class FormSuper
 		ItemHookOption = 0
 		itemBit = 1
 		For itemIndex = 0 To 43
-			Select Case hookIndex + 1
+			Select Case itemIndex + 1
 				Case 24 To 27, 41, 42
 				Case Else
 					ItemHookOption += itemBit
