@@ -3111,7 +3111,10 @@ Public MustInherit Class FormSuper
 		Dim N As Integer
 		Dim amulate2 As Integer = 0
 		For N = 0 To HeadV - 1
-			amulate2 = RecalcCheckItem(N)
+			Dim checkResult As Integer = RecalcCheckItem(N)
+			If checkResult <> 0 Then
+				amulate2 = checkResult
+			End If
 		Next
 		m1 = amulate2
 	End Function
