@@ -3155,7 +3155,10 @@ Public MustInherit Class FormSuper
 		Dim N As Integer
 		Dim amulate2 As Integer = 0
 		For N = TailPx To TailPx + TailV - 1
-			amulate2 = RecalcCheckItem(N)
+			Dim checkResult As Integer = RecalcCheckItem(N)
+			If checkResult <> 0 Then
+				amulate2 = checkResult
+			End If
 		Next
 		m4 = amulate2
 	End Function
