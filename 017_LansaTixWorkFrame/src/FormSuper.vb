@@ -2518,7 +2518,10 @@ Public MustInherit Class FormSuper
         Dim itemPx As Integer
         Dim result As Integer = 0
         For itemPx = TailPx To TailPx + TailV - 1
-            result = RecalcDoCheck(itemPx)
+            Dim code As Integer = RecalcDoCheck(itemPx)
+            If code <> 0 Then
+                result = code
+            End If
         Next
         Return result
     End Function
