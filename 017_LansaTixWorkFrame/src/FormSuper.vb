@@ -1803,7 +1803,7 @@ Public MustInherit Class FormSuper
     End Sub
 
     Private Sub ResetIncoherent(ByVal pm_Item As ItemBase)
-        Dim flag As Char = DOPL.君(bp, GetQxFromPx(Qx))
+        Dim flag As Char = DOPL.君(bp, Qx)
         If Not (RunOptionLocalPiece AndAlso flag = "I"c) Then
             pm_Item.Incoherent = False
         End If
