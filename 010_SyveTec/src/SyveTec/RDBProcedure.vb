@@ -157,6 +157,8 @@ Public Class RDBProcedure
                 p.OleDbType = OleDbType.Integer
             ElseIf value.Equals(GetType(String)) Then
                 p.OleDbType = OleDbType.VarChar
+                '可変長の出力パラメタには受け取る最大長が必要です。
+                p.Size = 4000
             ElseIf value.Equals(GetType(WrpDecimal)) Then
                 p.OleDbType = OleDbType.Decimal
             ElseIf value.Equals(GetType(WrpBoolean)) Then

@@ -107,6 +107,8 @@ Namespace SyveTec.Data
                     Param.OleDbType = OleDbType.Integer
                 ElseIf value.Equals(GetType(String)) Then
                     Param.OleDbType = OleDbType.VarChar
+                    ' A variable-length output parameter needs the longest value it may receive.
+                    Param.Size = 4000
                 ElseIf value.Equals(GetType(WrpDecimal)) Then
                     Param.OleDbType = OleDbType.Decimal
                 ElseIf value.Equals(GetType(WrpBoolean)) Then
