@@ -110,4 +110,32 @@ Public Class DataTests
         Sql("DELETE FROM 売上伝票 WHERE 売上伝票番号=9801")
         Assert.Equal("2026-12-01", written)
     End Sub
+
+    ''' <summary>A customer loaded and given another code is moved by Flush: its old row goes.</summary>
+    <Fact>
+    Public Sub FlushOfAnEditedCodeMovesTheCustomer()
+        Sql("DELETE FROM 得意先マスタ WHERE 得意先コード LIKE 'TD%'")
+        Sql("INSERT INTO 得意先マスタ (得意先コード,得意先名称) VALUES ('TD000001','テスト一')")
+        Dim customer As New Hanbai.得意先マスタ(App)
+        Assert.True(customer.FetchQuick("TD000001"))
+        customer.Data.Set得意先コード("TD000002")
+        customer.Flush()
+        Dim codes = Query("SELECT GROUP_CONCAT(得意先コード) FROM 得意先マスタ WHERE 得意先コード LIKE 'TD%'")
+        Sql("DELETE FROM 得意先マスタ WHERE 得意先コード LIKE 'TD%'")
+        Assert.Equal("TD000002", codes)
+    End Sub
+
+    ''' <summary>A Flush whose insert fails (the new code is taken) keeps the row it would delete.</summary>
+    <Fact>
+    Public Sub FlushToATakenCodeKeepsTheCustomer()
+        Sql("DELETE FROM 得意先マスタ WHERE 得意先コード LIKE 'TD%'")
+        Sql("INSERT INTO 得意先マスタ (得意先コード,得意先名称) VALUES ('TD000001','テスト一'),('TD000002','テスト二')")
+        Dim customer As New Hanbai.得意先マスタ(App)
+        Assert.True(customer.FetchQuick("TD000001"))
+        customer.Data.Set得意先コード("TD000002")
+        Assert.NotNull(Record.Exception(Sub() customer.Flush()))
+        Dim codes = Query("SELECT GROUP_CONCAT(得意先コード ORDER BY 得意先コード) FROM 得意先マスタ WHERE 得意先コード LIKE 'TD%'")
+        Sql("DELETE FROM 得意先マスタ WHERE 得意先コード LIKE 'TD%'")
+        Assert.Equal("TD000001,TD000002", codes)
+    End Sub
 End Class

@@ -112,13 +112,25 @@ Public Class 商品マスタ
   End Sub
 
   ''' <summary>
-  ''' A row that was read is rewritten as Delete plus Insert rather than UPDATE. Afterwards Data is
-  ''' cleared, so it must be refilled before the next Flush.
+  ''' A row that was read is rewritten as Delete (by the code it was read with) plus Insert, in one
+  ''' transaction, rather than UPDATE. Afterwards Data is cleared, so it must be refilled before the
+  ''' next Flush.
   ''' </summary>
   Public Overrides Sub Flush()
     If Me.readFromDB = True Then
-      Me.Delete()
-      Me.Insert()
+      Dim cur商品コード As String = Me.Data.S_商品コード
+      Me.connection.BeginTransaction()
+      Try
+        Me.Data.S_商品コード = CStr(Me.PrimaryKey.GetItem(0))
+        Me.Delete()
+        Me.Data.S_商品コード = cur商品コード
+        Me.Insert()
+      Catch
+        Me.Data.S_商品コード = cur商品コード
+        Me.connection.Rollback()
+        Throw
+      End Try
+      Me.connection.Commit()
     Else
       Me.Insert()
     End If

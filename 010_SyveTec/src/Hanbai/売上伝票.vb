@@ -83,10 +83,22 @@ Public Class 売上伝票
   End Sub
 
   Public Overrides Sub Flush()
-    ' A read slip is replaced by Delete then Insert. Flush always ends with Clear.
+    ' A read slip is replaced by Delete (by the number it was read with) then Insert, in one
+    ' transaction. Flush always ends with Clear.
     If Me.readFromDB = True Then
-      Me.Delete()
-      Me.Insert()
+      Dim cur売上伝票番号 As WrpInteger = Me.Data.S_売上伝票番号
+      Me.connection.BeginTransaction()
+      Try
+        Me.Data.S_売上伝票番号 = CType(Me.PrimaryKey.GetItem(0), WrpInteger)
+        Me.Delete()
+        Me.Data.S_売上伝票番号 = cur売上伝票番号
+        Me.Insert()
+      Catch
+        Me.Data.S_売上伝票番号 = cur売上伝票番号
+        Me.connection.Rollback()
+        Throw
+      End Try
+      Me.connection.Commit()
     Else
       Me.Insert()
     End If

@@ -103,8 +103,21 @@ Partial Public Class 売上明細
 
   Public Overrides Sub Flush()
     If Me.readFromDB = True Then
-      Me.Delete()
-      Me.Insert()
+      ' The lines read are deleted by the slip number they were read with, then the current lines
+      ' inserted, in one transaction.
+      Dim cur売上伝票番号 As WrpInteger = Me.Data.S_売上伝票番号
+      Me.connection.BeginTransaction()
+      Try
+        Me.Data.S_売上伝票番号 = CType(Me.PrimaryKey.GetItem(0), WrpInteger)
+        Me.Delete()
+        Me.Data.S_売上伝票番号 = cur売上伝票番号
+        Me.Insert()
+      Catch
+        Me.Data.S_売上伝票番号 = cur売上伝票番号
+        Me.connection.Rollback()
+        Throw
+      End Try
+      Me.connection.Commit()
     Else
       Me.Insert()
     End If

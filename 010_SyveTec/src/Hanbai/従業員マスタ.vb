@@ -123,9 +123,10 @@ Namespace Hanbai
 
 
 		''' <summary>
-		''' A loaded record is saved by deleting its row and inserting the current values. A new
-		''' record is only inserted. GetUpdateSQL is not used here. The delete keys on the 従業員コード
-		''' held when the record was loaded, so a code changed after loading still deletes the original row.
+		''' A loaded record is saved by deleting its row and inserting the current values, in one
+		''' transaction. A new record is only inserted. GetUpdateSQL is not used here. The delete keys
+		''' on the 従業員コード held when the record was loaded, so a code changed after loading still
+		''' deletes the original row.
 		''' </summary>
 		Public Overrides Sub Flush()
 
@@ -133,10 +134,18 @@ Namespace Hanbai
 			If (Me.readFromDB = True) Then
 				'検索済
 				Dim cur従業員コード As WrpInteger = Me.Data.S_従業員コード
-				Me.Data.S_従業員コード = Me.PrimaryKey.GetItem(0)
-				Me.Delete()
-				Me.Data.S_従業員コード = cur従業員コード
-				Me.Insert()
+				Me.connection.BeginTransaction()
+				Try
+					Me.Data.S_従業員コード = Me.PrimaryKey.GetItem(0)
+					Me.Delete()
+					Me.Data.S_従業員コード = cur従業員コード
+					Me.Insert()
+				Catch
+					Me.Data.S_従業員コード = cur従業員コード
+					Me.connection.Rollback()
+					Throw
+				End Try
+				Me.connection.Commit()
 			Else
 				'新規追加
 				Me.Insert()

@@ -374,17 +374,29 @@ Namespace Hanbai
 
 
 		''' <summary>
-		''' A loaded record is saved by deleting its row and inserting the current values. A new
-		''' record is only inserted. GetUpdateSQL is not used here. The delete keys on 得意先コード as it
-		''' stands now, so a code changed after loading deletes by the new code.
+		''' A loaded record is saved by deleting its row and inserting the current values, in one
+		''' transaction. A new record is only inserted. GetUpdateSQL is not used here. The delete keys
+		''' on the 得意先コード held when the record was loaded, so a code changed after loading still
+		''' deletes the original row.
 		''' </summary>
 		Public Overrides Sub Flush()
 
 			'Updateなのか、Insertなのか
 			If (Me.readFromDB = True) Then
 				'検索済
-				Me.Delete()
-				Me.Insert()
+				Dim cur得意先コード As String = Me.Data.S_得意先コード
+				Me.connection.BeginTransaction()
+				Try
+					Me.Data.S_得意先コード = Me.PrimaryKey.GetItem(0)
+					Me.Delete()
+					Me.Data.S_得意先コード = cur得意先コード
+					Me.Insert()
+				Catch
+					Me.Data.S_得意先コード = cur得意先コード
+					Me.connection.Rollback()
+					Throw
+				End Try
+				Me.connection.Commit()
 			Else
 				'新規追加
 				Me.Insert()

@@ -122,17 +122,28 @@ Namespace Hanbai
 
 
 		''' <summary>
-		''' A loaded record is saved by deleting its row and inserting the current values. A new
-		''' record is only inserted. GetUpdateSQL is not used here. The delete keys on 税率コード as it
-		''' stands now.
+		''' A loaded record is saved by deleting its row and inserting the current values, in one
+		''' transaction. A new record is only inserted. GetUpdateSQL is not used here. The delete keys
+		''' on the 税率コード held when the record was loaded.
 		''' </summary>
 		Public Overrides Sub Flush()
 
 			'Updateなのか、Insertなのか
 			If (Me.readFromDB = True) Then
 				'検索済
-				Me.Delete()
-				Me.Insert()
+				Dim cur税率コード As WrpInteger = Me.Data.S_税率コード
+				Me.connection.BeginTransaction()
+				Try
+					Me.Data.S_税率コード = Me.PrimaryKey.GetItem(0)
+					Me.Delete()
+					Me.Data.S_税率コード = cur税率コード
+					Me.Insert()
+				Catch
+					Me.Data.S_税率コード = cur税率コード
+					Me.connection.Rollback()
+					Throw
+				End Try
+				Me.connection.Commit()
 			Else
 				'新規追加
 				Me.Insert()

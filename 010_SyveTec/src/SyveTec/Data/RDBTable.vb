@@ -969,8 +969,15 @@ Namespace SyveTec.Data
         Public Overridable Sub Flush()
             If readFromDB Then
                 '' 読み込まれていればDelete ＆ insert
-                Delete()
-                Insert()
+                MyConnection.BeginTransaction()
+                Try
+                    Delete()
+                    Insert()
+                Catch
+                    MyConnection.Rollback()
+                    Throw
+                End Try
+                MyConnection.Commit()
             Else
                 '' 読み込まれていなければinsert
                 Insert()
