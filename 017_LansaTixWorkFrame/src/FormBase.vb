@@ -2378,7 +2378,7 @@ Public MustInherit Class FormBase
            ' ファイルが見つからないときは、バイナリパスからさかのぼる
            WStr_Solution = pm_SolutionFileName
            Dim Wbin As String
-           If DOPL.馬(pm_SolutionFileName, "") = 0 Then
+           If DOPL.馬(pm_SolutionFileName, "\") = 0 Then
                Wbin = MyBinPath
                While Wbin.Length() > 0
                    WStr_Solution = Wbin & pm_SolutionFileName
