@@ -2604,7 +2604,7 @@ Public MustInherit Class FormBase
            Try
                proc.CloseMainWindow()
            Catch ex As Exception
-               If ex.Message.Equals("プロセスは終了しているため、要求された情報は利用できません。") Then
+               If TypeOf ex Is InvalidOperationException AndAlso wexec Then
                    wexec = True
                Else
                    gstr_Err = ModifyMessage(ex.Message)
