@@ -168,6 +168,8 @@ Friend Class Serializer
             Case FIELD_TYPE_String : WriteValue(pm_Stream, CStr(pm_Value))
             Case FIELD_TYPE_Decimal : WriteValue(pm_Stream, CDec(pm_Value).ToString())
             Case FIELD_TYPE_DateTime : WriteValue(pm_Stream, CDate(pm_Value))
+            Case FIELD_TYPE_Double : WriteValue(pm_Stream, BitConverter.DoubleToInt64Bits(CDbl(pm_Value))) ' IEEE 754 のビット列を上位バイトから
+            Case FIELD_TYPE_Float : WriteValue(pm_Stream, BitConverter.ToInt32(BitConverter.GetBytes(CSng(pm_Value)), 0))
             Case FIELD_TYPE_Array : WriteArray(pm_Stream, pm_Value)
             Case FIELD_TYPE_Any : WriteFields(pm_Stream, pm_Value)
             Case Else : Throw New IOException("フィールドタイプ ID が範囲外の値です。(" & pm_TypeId.ToString() & ")")
@@ -243,6 +245,10 @@ Lop:    ReadObject = ReadValue(pm_Stream, valueType) : Return ReadObject
             End If
         ElseIf (pm_Type.Equals(GetType(DateTime))) Then
             ReadValue = ReadDateTime(pm_Stream)
+        ElseIf (pm_Type.Equals(GetType(Double))) Then
+            ReadValue = BitConverter.Int64BitsToDouble(ReadLong(pm_Stream))
+        ElseIf (pm_Type.Equals(GetType(Single))) Then
+            ReadValue = BitConverter.ToSingle(BitConverter.GetBytes(ReadInteger(pm_Stream)), 0)
         Else
             ReadValue = CreateAndReadObject(pm_Stream, pm_Type)
         End If : Return ReadValue
@@ -351,6 +357,8 @@ Lop:    ReadObject = ReadValue(pm_Stream, valueType) : Return ReadObject
             Case FIELD_TYPE_String : GetTypeFromId = GetType(String)
             Case FIELD_TYPE_Decimal : GetTypeFromId = GetType(Decimal)
             Case FIELD_TYPE_DateTime : GetTypeFromId = GetType(DateTime)
+            Case FIELD_TYPE_Double : GetTypeFromId = GetType(Double)
+            Case FIELD_TYPE_Float : GetTypeFromId = GetType(Single)
             Case FIELD_TYPE_Array : GetTypeFromId = GetType(Object())
             Case Else : GetTypeFromId = GetType(Object)
         End Select : Return GetTypeFromId
