@@ -179,7 +179,8 @@ Friend Class Serializer
         Dim depth As Integer = 0, elementType As Type = pm_Value.GetType()
         While (elementType.IsArray()) : depth += 1 : elementType = elementType.GetElementType() : End While
         Dim typeId As Integer = GetFieldTypeId(elementType)
-        WriteUByte(pm_Stream, typeId) : WriteUByte(pm_Stream, depth)
+        WriteUByte(pm_Stream, typeId) : If (typeId = FIELD_TYPE_Any) Then WriteValue(pm_Stream, elementType.FullName()) ' 汎用型 : 要素型のフルネームを書く
+        WriteUByte(pm_Stream, depth)
         WriteArrayElements(pm_Stream, pm_Value, typeId) : Return
     End Sub
     Private Shared Sub WriteArrayElements(ByVal pm_Stream As System.IO.BinaryWriter, ByVal pm_Value As Object, ByVal pm_TypeId As Integer)
@@ -268,6 +269,7 @@ Lop:    ReadObject = ReadValue(pm_Stream, valueType) : Return ReadObject
                 targetType = GetTypeFromId(typeId)
             End If
         Else
+            If (typeId = FIELD_TYPE_Any) Then ReadString(pm_Stream) ' 汎用型 : フルネームを読み飛ばす
             targetType = pm_Type
             While (targetType.IsArray()) : targetType = targetType.GetElementType() : End While
         End If
