@@ -468,10 +468,10 @@ Partial Public MustInherit Class FormLclCnt
             If 嬌 Then
                 result = Serializer.曼(New System.IO.BinaryReader(ms))
             ElseIf 嬋 Then
-                Dim soap As SoapFormatter = New SoapFormatter()
+                Dim soap As SoapFormatter = New SoapFormatter() With {.Binder = New PeerTypeBinder()}
                 result = soap.Deserialize(ms, Nothing)
             Else
-                Dim formatter As BinaryFormatter = New BinaryFormatter()
+                Dim formatter As BinaryFormatter = New BinaryFormatter() With {.Binder = New PeerTypeBinder()}
                 result = formatter.Deserialize(ms, Nothing)
             End If
         End If
@@ -1169,6 +1169,28 @@ Partial Public MustInherit Class FormLclCnt
     Public Shared Function GetAppSetting(ps_Key As String) As String
         Return System.Configuration.ConfigurationManager.AppSettings(ps_Key)
     End Function
+
+    ' 相手から受け取ったオブジェクトに復元を許す型: 基本型 (String, Decimal, Date を含む) と Object、
+    ' それらの配列、フレームワークの型、およびフレームワークを参照する業務アセンブリの型
+    Private Class PeerTypeBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim found As Type = Type.GetType(typeName & ", " & assemblyName, False)
+            If found Is Nothing OrElse Not IsAdmitted(found) Then
+                Throw New WorkFrameException("｢オブジェクト通信中に復元できない型 '" & typeName & "' を受信｣")
+            End If
+            Return found
+        End Function
+
+        Private Shared Function IsAdmitted(candidate As Type) As Boolean
+            If candidate.IsArray Then Return IsAdmitted(candidate.GetElementType())
+            If candidate Is GetType(Object) OrElse Type.GetTypeCode(candidate) <> TypeCode.Object Then Return True
+            Dim frameworkName As String = GetType(FormLclCnt).Assembly.GetName().Name
+            Return candidate.Assembly Is GetType(FormLclCnt).Assembly OrElse
+                Array.Exists(candidate.Assembly.GetReferencedAssemblies(), Function(name) name.Name = frameworkName)
+        End Function
+    End Class
 
     Private Class BooleanList
         Friend NextNode As BooleanList = Nothing

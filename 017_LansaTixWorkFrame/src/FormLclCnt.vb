@@ -657,10 +657,10 @@ Public MustInherit Class FormLclCnt
                 return_Obj = Serializer.觸(New BinaryReader(m_Ms))
             Else
                 If 侘 Then
-                    Dim SoapF As New SoapFormatter
+                    Dim SoapF As New SoapFormatter With {.Binder = New PeerTypeBinder}
                     return_Obj = SoapF.Deserialize(m_Ms)
                 Else
-                    Dim BinaryF As New BinaryFormatter
+                    Dim BinaryF As New BinaryFormatter With {.Binder = New PeerTypeBinder}
                     return_Obj = BinaryF.Deserialize(m_Ms)
                 End If
             End If
@@ -1152,6 +1152,28 @@ Public MustInherit Class FormLclCnt
     End Function
 
 #End Region
+
+    ' 相手から受け取ったオブジェクトに復元を許す型: 基本型 (String, Decimal, Date を含む) と Object、
+    ' それらの配列、フレームワークの型、およびフレームワークを参照する業務アセンブリの型
+    Private Class PeerTypeBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim found As Type = Type.GetType(typeName & ", " & assemblyName, False)
+            If found Is Nothing OrElse Not IsAdmitted(found) Then
+                Throw New WorkFrameException("｢オブジェクト通信中に復元できない型 '" & typeName & "' を受信｣")
+            End If
+            Return found
+        End Function
+
+        Private Shared Function IsAdmitted(ByVal pm_Type As Type) As Boolean
+            If pm_Type.IsArray Then Return IsAdmitted(pm_Type.GetElementType())
+            If pm_Type Is GetType(Object) OrElse Type.GetTypeCode(pm_Type) <> TypeCode.Object Then Return True
+            Dim frameworkName As String = GetType(FormLclCnt).Assembly.GetName().Name
+            Return pm_Type.Assembly Is GetType(FormLclCnt).Assembly OrElse
+                Array.Exists(pm_Type.Assembly.GetReferencedAssemblies(), Function(pm_Name) pm_Name.Name = frameworkName)
+        End Function
+    End Class
 
 #Region "   Binary_Serialize FLAG Functions BooleanList"
     Private Class BooleanList
