@@ -218,4 +218,14 @@ Public Class ShoMasterMntTests
         Assert.Contains("1 可/2 否", Boxes)
         Assert.Equal("2", Item("Tl_数量入力可否区分").Text.Trim())
     End Sub
+
+    <Fact>
+    Public Sub HelpShowsAgainAfterItsCloseBox()
+        Form.Cm_AppendC.PerformClick()
+        Item("Hd_商品コード").Focus()
+        Form.Cm_Help.PerformClick()
+        Application.OpenForms.OfType(Of SyveTec.HelpWindow)().Single().Close()
+        Form.Cm_Help.PerformClick()
+        Assert.True(Application.OpenForms.OfType(Of SyveTec.HelpWindow)().Single().Visible)
+    End Sub
 End Class

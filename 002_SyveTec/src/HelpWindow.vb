@@ -86,6 +86,15 @@ Public Class HelpWindow
         Me.Hide()
     End Sub
 
+    Private Sub HelpWindow_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' The title-bar close box hides the window as the close button does, so the shared
+        ' instance is not disposed while SharedHelpWindow still refers to it.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        End If
+    End Sub
+
     Private Sub HelpWindow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Escape Then
             Me.Hide()
