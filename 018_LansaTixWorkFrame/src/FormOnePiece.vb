@@ -90,7 +90,6 @@ Public MustInherit Class FormOnePiece : Inherits FormLocalOrOp
         Else
             ' 「Integrit | Inferior」 フックメソッドが選択されているなら、
             ' 整合性チェックを以下では実施しません。
-            WorkBool = True
         End If
 
     End Sub
