@@ -117,4 +117,20 @@ Public Class CentralMainTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub StartFailsWhenItsPortIsInUse()
+        Dim url = FreeUrl()
+        Dim server = CopyWithUrl(Path.GetDirectoryName(Exe), "CentralMain", url)
+        Dim busy As New Net.Sockets.TcpListener(Net.IPAddress.Any, New Uri(url).Port)
+        busy.Start()
+        Try
+            Dim out = Run(Path.Combine(server, "CentralMain.exe"), "", "exit" & vbLf)
+            Assert.DoesNotContain("で待ち受けます。", out)
+            Assert.Contains("Exception", out)
+        Finally
+            busy.Stop()
+            Directory.Delete(Path.GetDirectoryName(server), True)
+        End Try
+    End Sub
 End Class

@@ -42,6 +42,8 @@ Public Class CentralMain
         Catch ex As Exception
             Debug.WriteLine(ex.Message)
             Debugger.Break()
+            ' Without a channel nothing is served: the start fails here and does not report listening.
+            Throw
         End Try
 
         '処理するコマンド
