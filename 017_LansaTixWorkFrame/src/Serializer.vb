@@ -152,8 +152,10 @@ Friend Class Serializer
         ' 先頭に「FIELD_TYPE_Term」は書かない
         Dim index As Integer, typeId As Integer, fieldValue As Object, field As FieldInfo, fieldName As String, fieldType As Type
         For index = 0 To fields.Length - 1
-            field = fields(index) : fieldType = field.FieldType : typeId = GetFieldTypeId(fieldType) : WriteUByte(pm_Stream, typeId) : fieldName = field.Name : WriteValue(pm_Stream, fieldName)
-            fieldValue = field.GetValue(pm_Value) : If (typeId = FIELD_TYPE_Any) Then WriteValue(pm_Stream, fieldType.FullName()) ' 汎用型 : フルネームを書く
+            field = fields(index) : fieldType = field.FieldType : typeId = GetFieldTypeId(fieldType) : fieldValue = field.GetValue(pm_Value)
+            If (fieldValue Is Nothing AndAlso (typeId = FIELD_TYPE_Any OrElse typeId = FIELD_TYPE_Array)) Then Continue For ' Nothing の汎用型・配列は書かない (読込側ではインスタンスの値のまま)
+            WriteUByte(pm_Stream, typeId) : fieldName = field.Name : WriteValue(pm_Stream, fieldName)
+            If (typeId = FIELD_TYPE_Any) Then WriteValue(pm_Stream, fieldType.FullName()) ' 汎用型 : フルネームを書く
             WriteByTypeId(pm_Stream, fieldValue, typeId)
         Next index
         WriteUByte(pm_Stream, FIELD_TYPE_Term) ' 終了バイトを書く
