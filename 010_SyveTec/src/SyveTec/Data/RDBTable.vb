@@ -400,7 +400,7 @@ Namespace SyveTec.Data
         ''' </summary>
         ''' <param name="Id">カラム識別</param>
         ''' <param name="Condition">日付</param>
-        Public Overloads Overridable Sub SetCondition(ByVal Id As ColumnIdDate, ByVal Condition As WrpBoolean)
+        Public Overloads Overridable Sub SetCondition(ByVal Id As ColumnIdDate, ByVal Condition As String)
             ColumnCondition(Id.ColumnIndex) = Condition
         End Sub
 
