@@ -28,13 +28,13 @@ Public Class 支払予定日
         Dim m_payDate As Date = LansaTix.WorkFrame.FormSuper.CVDate(伝票日付)
 
         ' 締日より小さいかどうか確認
-        ' 締日より小さいなら、月ずらし区分の値だけ月をずらす。締日以降なら、１ヶ月多く月をずらす。
+        ' 締日より小さいなら、月ずらし区分の値より１ヶ月少なく月をずらす。締日以降なら、月ずらし区分の値だけ月をずらす。
         If 締日.intValue() > m_payDate.Day Then
-            ' Example: slip on day 20, closing day 25, 区分 1 moves one month ahead. A slip on day
-            ' 25 or later moves two months.
-            m_payDate = m_payDate.AddMonths(支払月区分.intValue())
+            ' Example: slip on day 20, closing day 25, 区分 1 stays in the same month. A slip on day
+            ' 25 or later moves one month.
+            m_payDate = m_payDate.AddMonths(支払月区分.intValue() - 1)
         Else
-            m_payDate = m_payDate.AddMonths(支払月区分.intValue() + 1)
+            m_payDate = m_payDate.AddMonths(支払月区分.intValue())
         End If
 
         ' 支払日が月末保留コードである場合
