@@ -644,7 +644,7 @@ Partial Public MustInherit Class FormLocalOrOp
             .Modified = Mode
 
             Dim viewval As Object
-            ' viewval keeps the value from before the restore, and it is what 蛔 shows at the end.
+            ' viewval keeps the value from before the restore; 蛔 hands it on with status 8 at the end, as 015 does.
             viewval = .cuVal
 
             .cuVal = .exVal
@@ -692,7 +692,7 @@ Partial Public MustInherit Class FormLocalOrOp
                                     ActiveDe -= 1
                                 End If
                                 AdjustScrlCount()
-                                ' This return skips the 蛔 display below even when skipDisplay is
+                                ' This return skips the 蛔 call below even when skipDisplay is
                                 ' False.
                                 Return
                             End If
